@@ -1,0 +1,39 @@
+Imports TTS
+Imports System.Web.UI
+Public Class EmployeePic
+    Inherits System.Web.UI.Page
+
+    Private objEmployeePic As New TTS.EmployeePic
+    Private objEmployeePics As New EmployeePics
+    Private strEmployeeId As String
+    Private strAccountId As String
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        If Session.Item("ses_object_type") Is Nothing Then
+            Response.Write("<SCRIPT LANGUAGE='javascript'>")
+            Response.Write("window.open('../Login.aspx', '_parent')")
+            Response.Write("</SCRIPT>")
+            Response.End()
+        End If
+        Dim CtrlStartTags As UserControl = CType(Page.FindControl("StartTags"), UserControl)
+        Dim StartTags As StartTags = CType(CtrlStartTags, StartTags)
+        Call StartTags.SetFilePrivileges()
+
+        strEmployeeId = Request.QueryString("EmployeeId")
+
+        If strEmployeeId.Length > 0 Then
+            objEmployeePic = objEmployeePics.GetById(strEmployeeId)
+            If Not IsDBNull(objEmployeePic.Picture) Or Not objEmployeePic.Picture Is Nothing Then
+                Try
+
+                    Response.BinaryWrite(objEmployeePic.Picture)
+                    Response.Flush()
+                    Response.End()
+                Catch ex As Exception
+                End Try
+            End If
+        End If
+
+
+    End Sub
+End Class

@@ -1,0 +1,42 @@
+Imports System.Web
+
+Public Class GetElectronicSignature
+    Implements System.Web.IHttpHandler
+
+    Public Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
+        context.Response.ContentType = "image/jpeg"
+        Dim ReadBuffer As Byte()
+
+        Dim id As Guid = Guid.Parse(context.Request.QueryString("ID").ToString)
+
+        Dim FST As IO.Stream = ShowEmpImage(id)
+        ReadBuffer = New Byte(4096) {}
+
+        If FST.Length > 0 Then
+            Dim iReadValue As Integer = FST.Read(ReadBuffer, 0, 4096)
+            Do While iReadValue > 0
+                context.Response.OutputStream.Write(ReadBuffer, 0, iReadValue)
+                iReadValue = FST.Read(ReadBuffer, 0, 4096)
+            Loop
+        End If
+    End Sub
+
+    Function ShowEmpImage(ByVal gEmployeeId As Guid) As IO.Stream
+        Dim _cEmpPic As New TTS.EmployeePic
+        Dim _cEmpPics As New TTS.EmployeePics
+        _cEmpPic = CType(_cEmpPics.GetById(gEmployeeId.ToString), TTS.EmployeePic)
+
+        If Not _cEmpPic.Signature Is Nothing Then
+            Return New IO.MemoryStream(_cEmpPic.Signature.ToArray())
+        Else
+            Return New IO.MemoryStream(0)
+        End If
+    End Function
+
+    ReadOnly Property IsReusable() As Boolean Implements IHttpHandler.IsReusable
+        Get
+            Return False
+        End Get
+    End Property
+
+End Class

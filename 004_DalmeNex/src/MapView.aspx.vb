@@ -1,0 +1,9 @@
+Public Class MapView
+    Inherits System.Web.UI.Page
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+
+        ViewState("cord") = Request.QueryString("cord").ToString
+    End Sub
+
+End Class

@@ -1,0 +1,41 @@
+Imports System.Web
+
+Public Class ShowCompanyLogo
+    Implements System.Web.IHttpHandler
+
+
+    Public Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
+        context.Response.ContentType = "image/jpeg"
+        Dim gID As Guid = Guid.Parse(context.Request.QueryString("ID").ToString())
+        Dim Stream As System.IO.Stream
+        Dim buffer() As Byte
+
+        Stream = ShowEmpImage(gID)
+        ReDim buffer(4096)
+
+        If Stream.Length > 0 Then
+            Dim bytesRead As Integer
+            bytesRead = Stream.Read(buffer, 0, 4096)
+            Do While (bytesRead > 0)
+                context.Response.OutputStream.Write(buffer, 0, bytesRead)
+                bytesRead = Stream.Read(buffer, 0, 4096)
+            Loop
+        End If
+    End Sub
+    Public Function ShowEmpImage(ByVal gAccountId As Guid) As IO.Stream
+        Dim objAccount As TTS.GeneralPreferences = New TTS.GeneralPreferences
+        Dim objAccounts As TTS.GeneralPreferencess = New TTS.GeneralPreferencess
+        objAccount = objAccounts.GetById(gAccountId.ToString())
+
+        If Not (objAccount.Logo Is Nothing) Then
+            Return New IO.MemoryStream(objAccount.Logo.ToArray())
+        End If
+        Return New IO.MemoryStream(0)
+    End Function
+    ReadOnly Property IsReusable() As Boolean Implements IHttpHandler.IsReusable
+        Get
+            Return False
+        End Get
+    End Property
+
+End Class
