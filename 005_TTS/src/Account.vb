@@ -58,7 +58,7 @@ Public Class Account
 
     Public Sub New()
 
-        a = "tblAccount"
+        m_strTableName = "tblAccount"
         ' SetId writes into AccountId, the field named here.
         m_strPrimaryFieldName = "AccountId"
     End Sub

@@ -37,7 +37,7 @@ Public Class AccountExpense
     ''' </summary>
     Public Sub New()
         MyBase.New()
-        strBaseTableName = "tblAccountExpense"
+        m_strTableName = "tblAccountExpense"
         m_strPrimaryFieldName = "AccountExpenseId"
     End Sub
 

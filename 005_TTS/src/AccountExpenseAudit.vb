@@ -24,7 +24,7 @@ Public Class AccountExpenseAudit
 
     Public Sub New()
         MyBase.New()
-        strBaseTableName = "tblAccountExpenseAudit"
+        m_strTableName = "tblAccountExpenseAudit"
         m_strPrimaryFieldName = "AccountExpenseAuditId"
     End Sub
 

@@ -17,7 +17,7 @@ Public Class AccountInitial
 
     Sub New()
         MyBase.New()
-        strTableName = "tblAccountInitial"
+        m_strTableName = "tblAccountInitial"
         m_strPrimaryFieldName = "AccountInitialId"
     End Sub
 

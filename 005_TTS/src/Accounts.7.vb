@@ -286,9 +286,9 @@ Partial Public Class Accounts
         ' catches an exception raised on the new thread.
         Dim t As System.Threading.Thread
         ' ParameterizedThreadStart passes a single Object, so the account is wrapped in a
-        ' one-element array. SendMailUsingThread receives that array, not the Account itself.
+        ' one-element array. SendEmailUsingThread receives that array, not the Account itself.
         Dim args As Object = New Object() {objAccount}
-        t = New System.Threading.Thread(AddressOf eLib.SendMailUsingThread)
+        t = New System.Threading.Thread(AddressOf SendEmailUsingThread)
         ' Lowest is only a scheduling hint. It does not delay the start or guarantee the mail is
         ' sent after the caller's work.
         t.Priority = Threading.ThreadPriority.Lowest

@@ -174,7 +174,7 @@ Public Class ApprovalType
     Private m_gudApprovalTypeId As Guid
     Private m_strName As String = ""
     Sub New()
-        strTable = "tblApprovalType"
+        m_strTableName = "tblApprovalType"
         m_strPrimaryFieldName = "ApprovalTypeId"
     End Sub
     Property ApprovalTypeId() As Guid

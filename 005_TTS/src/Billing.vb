@@ -3,7 +3,7 @@ Public Class Billing
     Private m_gudBillingId As Guid
     Private m_strName As String = ""
     Sub New()
-        strTable = "tblBilling"
+        m_strTableName = "tblBilling"
         m_strPrimaryFieldName = "BillingId"
     End Sub
     Property BillingId() As Guid
@@ -43,7 +43,7 @@ Public Class BillingCategory
     Private m_gudBillingCategoryId As Guid
     Private m_strName As String = ""
     Sub New()
-        strTable = "tblBillingCategory"
+        m_strTableName = "tblBillingCategory"
         m_strPrimaryFieldName = "BillingCategoryId"
     End Sub
     Property BillingCategoryId() As Guid

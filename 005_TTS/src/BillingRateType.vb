@@ -104,7 +104,7 @@ Public Class BillingRateType
 	Public Sub New()
 		MyBase.New()
 
-		Me.TableName = "tblBillingRateType"
+		Me.m_strTableName = "tblBillingRateType"
 		' Key column name for this record.
 		Me.m_strPrimaryFieldName = "BillingRateTypeId"
 	End Sub

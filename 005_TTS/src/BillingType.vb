@@ -29,7 +29,7 @@ Public Class BillingType
         MyBase.New()
 
         ' Table and key column names for this record type.
-        Me.TableName = "tblBillingType"
+        Me.m_strTableName = "tblBillingType"
         Me.m_strPrimaryFieldName = "BillingTypeId"
     End Sub
 

@@ -277,7 +277,7 @@ Public Class Client
 #End Region
 
     Public Sub New()
-        strTableName = "tblClient"
+        m_strTableName = "tblClient"
         m_strPrimaryFieldName = "ClientId"
     End Sub
     Public Overrides Sub SetId(ByVal PKId As System.Guid)

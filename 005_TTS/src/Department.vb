@@ -19,7 +19,7 @@ Public Class Department
     Private m_objAccount As Account
 
     Public Sub New()
-        m_strDefaultTable = "tblDepartment"
+        m_strTableName = "tblDepartment"
         m_strPrimaryFieldName = "DepartmentId"
     End Sub
     Public Property DepartmentId() As Guid

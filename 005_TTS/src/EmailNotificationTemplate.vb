@@ -33,7 +33,7 @@ Public Class EmailNotificationTemplate : Inherits BaseRecord
 
     Public Sub New()
         MyBase.New()
-        strTableName = "tblEmailNotificationTemplate"
+        m_strTableName = "tblEmailNotificationTemplate"
         ' The key column is EmailNotificationId, so the template's own id and its link to a
         ' notification are one value. SetId writes it.
         m_strPrimaryFieldName = "EmailNotificationId"

@@ -15,12 +15,11 @@ Public Class Employee
 
 #Region " Constructors "
     ''' <summary>
-    ''' Names the table and key column this record works against. M_TABLE here and m_TABLE in
-    ''' EmployeeAttendance are the same inherited member, because Visual Basic names ignore case.
+    ''' Names the table and key column this record works against.
     ''' </summary>
     Public Sub New()
         MyBase.New()
-        M_TABLE = "tblEmployee"
+        m_strTableName = "tblEmployee"
         m_strPrimaryFieldName = "EmployeeId"
     End Sub
 
@@ -627,7 +626,7 @@ Public Class Employee
     Public Function Status() As Status
         If m_objStatus Is Nothing Then
             Dim objStatuss As New ArrayList
-            objStatuss = GetStatus(m_gudStatusId.ToString, True, False, "")
+            objStatuss = Utilities.GetStatus(m_gudStatusId.ToString, True, False, "")
             If objStatuss.Count > 0 Then
                 m_objStatus = CType(objStatuss(0), Status)
             End If

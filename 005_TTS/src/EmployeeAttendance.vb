@@ -14,12 +14,11 @@ Public Class EmployeeAttendance
 
 #Region " Constructors "
     ''' <summary>
-    ''' Names the table and key column for this record. m_TABLE is the same inherited member that
-    ''' Employee writes as M_TABLE.
+    ''' Names the table and key column for this record.
     ''' </summary>
     Public Sub New()
         MyBase.New()
-        m_TABLE = "tblEmployeeAttendance"
+        m_strTableName = "tblEmployeeAttendance"
         m_strPrimaryFieldName = "EmployeeAttendanceId"
     End Sub
 
@@ -231,7 +230,7 @@ Public Class EmployeeAttendance
     Public Function Status() As Status
         If m_objStatus Is Nothing Then
             Dim objStatuss As New ArrayList
-            objStatuss = GetStatus(m_gudStatusId.ToString, True, False, "")
+            objStatuss = Utilities.GetStatus(m_gudStatusId.ToString, True, False, "")
             If objStatuss.Count > 0 Then
                 m_objStatus = CType(objStatuss(0), Status)
             End If

@@ -1,5 +1,5 @@
 Public Class EmployeeBillingRateHistory
-	Inherits TTSL.BaseRecord
+	Inherits BaseRecord
 
 #Region "Properties"
 

@@ -48,7 +48,7 @@ Public Class EmployeeTimeOff
     Public Sub New()
         MyBase.New()
         'set the table name
-        m_strDBTable = "tblEmployeeTimeOff"
+        m_strTableName = "tblEmployeeTimeOff"
         ' Keep these two names in step with the database table and column, and with
         ' EmployeeTimeOffId, which SetId fills.
         m_strPrimaryFieldName = "EmployeeTimeOffId"

@@ -44,7 +44,7 @@ Public Class EmployeeTimeOffAproval
     Public Sub New()
         MyBase.New()
         'set the table name
-        m_strDBTable = "tblEmployeeTimeOffAproval"
+        m_strTableName = "tblEmployeeTimeOffAproval"
         ' Keep these names, including the spelling Aproval, in step with the database table and
         ' column, and with EmployeeTimeOffAprovalId, which SetId fills.
         m_strPrimaryFieldName = "EmployeeTimeOffAprovalId"

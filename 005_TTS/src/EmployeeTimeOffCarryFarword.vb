@@ -12,7 +12,7 @@ Public Class EmployeeTimeOffCarryFarword
 	Private m_objTimeOffType As TimeOffType
 
     Public Sub New()
-        m_ThisTable = "tblEmployeeTimeOffCarryFarword"
+        m_strTableName = "tblEmployeeTimeOffCarryFarword"
         m_strPrimaryFieldName = "EmployeeTimeOffCarryFarwordId"
     End Sub
 

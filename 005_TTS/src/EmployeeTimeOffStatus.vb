@@ -37,7 +37,7 @@ Public Class EmployeeTimeOffStatus
     ''' Fixes the table and key column this record maps to.
     ''' </summary>
     Public Sub New()
-        Me.TableName = "tblEmployeeTimeOffStatus"
+        Me.m_strTableName = "tblEmployeeTimeOffStatus"
         Me.m_strPrimaryFieldName = "EmployeeTimeOffStatusId"
     End Sub
     Public Property [EmployeeTimeOffStatusId] As Guid

@@ -47,7 +47,7 @@ Public Class EmployeeTimeOffs
 
         'Join
         If strJoin IsNot Nothing Then
-            For Each join In strJoin
+            For Each join As String In strJoin
                 strSQL = strSQL + " " & join
             Next
         End If
@@ -201,7 +201,7 @@ Public Class EmployeeTimeOffs
 
         'Join
         If strJoin IsNot Nothing Then
-            For Each join In strJoin
+            For Each join As String In strJoin
                 strSQL = strSQL + " " & join
             Next
         End If

@@ -92,7 +92,7 @@ Public Class EmployeeTimesheetSubmission
         MyBase.New()
         ' These two names tie the record to its table and key column. The key name must stay in
         ' step with the EmployeeTimesheetSubmissionId property and with SetId.
-        m_tablename = "tblEmployeeTimesheetSubmission"
+        m_strTableName = "tblEmployeeTimesheetSubmission"
         m_strPrimaryFieldName = "EmployeeTimesheetSubmissionId"
     End Sub
 

@@ -36,7 +36,7 @@ Public Class Expense
         MyBase.New()
         ' The base record uses these names to find the table and its key column, so they must
         ' match the database.
-        mstrTableName = "tblExpense"
+        m_strTableName = "tblExpense"
         m_strPrimaryFieldName = "ExpenseId"
     End Sub
 

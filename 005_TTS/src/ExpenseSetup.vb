@@ -32,7 +32,7 @@ Public Class ExpenseSetup
     Private m_objAccount As Account
 
     Sub New()
-        msTableName = "tblExpenseSetup"
+        m_strTableName = "tblExpenseSetup"
         ' The base class is given AccountId as the primary field name, while SetId below writes
         ' ExpenseSetupId.
         m_strPrimaryFieldName = "AccountId"

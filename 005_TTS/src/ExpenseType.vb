@@ -156,7 +156,7 @@ Public Class ExpenseType
         ' the next call queries again.
         If m_objStatus Is Nothing Then
             Dim arrStatus As New ArrayList
-            arrStatus = GetStatus(m_gudStatusId.ToString, True, False, "")
+            arrStatus = Utilities.GetStatus(m_gudStatusId.ToString, True, False, "")
             If arrStatus.Count > 0 Then m_objStatus = arrStatus(0)
         End If
         Return m_objStatus

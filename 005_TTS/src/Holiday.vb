@@ -155,7 +155,7 @@ Public Class Holiday
         If m_objStatus Is Nothing Then
             ' The True, False and empty-string arguments are passed as they stand, and only the
             ' first element of the result is kept.
-            arlStatuses = GetStatus(m_gudStatusId.ToString, True, False, "")
+            arlStatuses = Utilities.GetStatus(m_gudStatusId.ToString, True, False, "")
 
             'even though I asked for an array, the function will return just one
             'instantiated Status object

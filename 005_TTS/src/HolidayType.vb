@@ -22,7 +22,7 @@ Public Class HolidayType
     Public Sub New()
         ' define table name
         MyBase.New()
-        Me.strTableName = "tblHolidayType"
+        Me.m_strTableName = "tblHolidayType"
         Me.m_strPrimaryFieldName = "HolidayTypeId"
     End Sub
 

@@ -32,7 +32,7 @@ Public Class Invoice
 
     Public Sub New()
         MyBase.New()
-        Me.TableName = "tblInvoice"
+        Me.m_strTableName = "tblInvoice"
         Me.m_strPrimaryFieldName = "InvoiceId"
     End Sub
 

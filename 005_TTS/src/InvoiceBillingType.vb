@@ -15,7 +15,7 @@ Public Class InvoiceBillingType
 
     Public Sub New()
         MyBase.New()
-        Me.TableName = "tblInvoiceBillingType"
+        Me.m_strTableName = "tblInvoiceBillingType"
         Me.m_strPrimaryFieldName = "InvoiceBillingTypeId"
     End Sub
 

@@ -19,7 +19,7 @@ Public Class Location : Inherits BaseRecord
     Private m_objModifyBy As Employee
     Private m_objAccount As Account
     Sub New()
-        Me.m_strBaseFieldName = "tblLocation"
+        Me.m_strTableName = "tblLocation"
         Me.m_strPrimaryFieldName = "LocationId"
     End Sub
     Public Property LocationId() As Guid
@@ -107,7 +107,7 @@ Public Class Location : Inherits BaseRecord
         ' lookup runs again on the next call.
         If Me.m_objStatus Is Nothing Then
             Dim objRows As New ArrayList
-            objRows = GetStatus(Me.m_gudStatusId.ToString, True, False, "")
+            objRows = Utilities.GetStatus(Me.m_gudStatusId.ToString, True, False, "")
             If objRows.Count > 0 Then
                 Me.m_objStatus = CType(objRows(0), Status)
             End If

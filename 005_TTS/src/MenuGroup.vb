@@ -11,7 +11,7 @@ Public Class MenuGroup : Inherits BaseRecord : Implements iDeletable
 
     Sub New()
         ' The primary key column name must stay matched to MenuGroupId, which SetId fills.
-        Me.m_strBaseFieldName = "tblMenuGroup"
+        Me.m_strTableName = "tblMenuGroup"
         Me.m_strPrimaryFieldName = "MenuGroupId"
     End Sub
 

@@ -73,7 +73,7 @@ Public Class MenuGroups
             strSQL &= " * FROM " & objBaseRecordObject.GetTableName()
         Else
             Dim nCount = 0
-            For Each str In strfield
+            For Each str As String In strfield
                 ' The last field gets FROM instead of a comma. For example, {"a","b","c"}
                 ' becomes "a, b, c FROM" followed by the table.
                 If nCount = strfield.Count - 1 Then
@@ -87,7 +87,7 @@ Public Class MenuGroups
 
         ' Joins are added after FROM and before WHERE, in array order.
         If Not (strJoin Is Nothing) Then
-            For Each str In strJoin
+            For Each str As String In strJoin
                 strSQL &= " " & str
             Next
         End If

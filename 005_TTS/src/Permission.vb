@@ -10,7 +10,7 @@ Public Class Permission
     Sub New()
         MyBase.New()
         ' Table and key column this record maps to; the key column holds the Guid PermissionId.
-        TableName = "tblPermission"
+        m_strTableName = "tblPermission"
         m_strPrimaryFieldName = "PermissionId"
     End Sub
 

@@ -9,7 +9,7 @@ Public Class Prefix
     Sub New()
         MyBase.New()
         ' Table and key column this record maps to; the key column holds the Guid PrefixId.
-        TableName = "tblPrefix"
+        m_strTableName = "tblPrefix"
         m_strPrimaryFieldName = "PrefixId"
     End Sub
 

@@ -31,7 +31,7 @@ Public Class Priority
 
     Sub New()
         MyBase.New()
-        TableName = "tblPriority"
+        m_strTableName = "tblPriority"
         m_strPrimaryFieldName = "PriorityId"
     End Sub
 

@@ -12,7 +12,7 @@ Public Class ProjectBillingType
     ''' The base record uses these values as the table and key column names.
     ''' </summary>
     Public Sub New()
-        strTableName = "tblProjectBillingType"
+        m_strTableName = "tblProjectBillingType"
         m_strPrimaryFieldName = "ProjectBillingTypeId"
     End Sub
 

@@ -26,7 +26,7 @@ Public Class ProjectRole
 
     Public Sub New()
         MyBase.New()
-        m_strPrimaryTableName = "tblProjectRole"
+        m_strTableName = "tblProjectRole"
         m_strPrimaryFieldName = "ProjectRoleId"
     End Sub
 
@@ -126,7 +126,7 @@ Public Class ProjectRole
         ' a status already loaded.
         If m_objStatus Is Nothing Then
             Dim arlStatus As New ArrayList
-            arlStatus = GetStatus(m_gudStatusId.ToString, True, False, "")
+            arlStatus = Utilities.GetStatus(m_gudStatusId.ToString, True, False, "")
             If arlStatus.Count > 0 Then
                 ' Only the first row returned is used.
                 m_objStatus = CType(arlStatus.Item(0), Status)

@@ -35,7 +35,7 @@ Public Class ProjectRoleBillingRateHistory
 
     Public Sub New()
         MyBase.New()
-        m_strPrimaryTableName = "tblProjectRoleBillingRateHistory"
+        m_strTableName = "tblProjectRoleBillingRateHistory"
         m_strPrimaryFieldName = "ProjectRoleBillingRateHistoryId"
     End Sub
 
@@ -180,7 +180,7 @@ Public Class ProjectRoleBillingRateHistory
         ' loaded.
         If m_objStatus Is Nothing Then
             Dim arlStatus As New ArrayList
-            arlStatus = GetStatus(m_gudStatusId.ToString, True, False, "")
+            arlStatus = Utilities.GetStatus(m_gudStatusId.ToString, True, False, "")
             If arlStatus.Count > 0 Then
                 ' Only the first row returned is used.
                 m_objStatus = CType(arlStatus.Item(0), Status)

@@ -33,7 +33,7 @@ Public Class ProjectSetup
   
   Sub New()
     MyBase.New
-    m_strMyTableName = "tblProjectSetup"
+    m_strTableName = "tblProjectSetup"
     ' The primary field is AccountId, while SetId writes ProjectSetupId.
     m_strPrimaryFieldName = "AccountId"
   End Sub

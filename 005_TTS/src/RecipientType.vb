@@ -61,7 +61,7 @@ Public Class RecipientType
     ''' </summary>
     Public Sub New()
 
-        strTableName = "tblRecipientType"
+        m_strTableName = "tblRecipientType"
         m_strPrimaryFieldName = "RecipientTypeId"
     End Sub
 End Class

@@ -4,7 +4,7 @@ Public Class RoleType
     Private m_strName As String = ""
    
     Public Sub New()
-        strTableName = "tblRoleType"
+        m_strTableName = "tblRoleType"
         m_strPrimaryFieldName = "RoleTypeId"
     End Sub
 

@@ -14,7 +14,7 @@ Public Class SentMail
     
   
     Public Sub New()
-        strTableName = "tblSentMail"
+        m_strTableName = "tblSentMail"
         m_strPrimaryFieldName = "SentMailId"
     End Sub
     Public Property SentMailId() As Guid

@@ -7,7 +7,7 @@ Public Class ShowAdditionalProjectInformationTypeinTimesheet
 
     Public Sub New()
 
-        strTableName = "tblShowAdditionalProjectInformationTypeinTimesheet"
+        m_strTableName = "tblShowAdditionalProjectInformationTypeinTimesheet"
         m_strPrimaryFieldName = "ShowAdditionalProjectInformationTypeinTimesheetId"
     End Sub
 

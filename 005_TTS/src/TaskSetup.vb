@@ -21,7 +21,7 @@ Public Class TaskSetup
 
     Public Sub New()
         MyBase.New()
-        MyBase.TableName = "tblTaskSetup"
+        MyBase.m_strTableName = "tblTaskSetup"
         m_strPrimaryFieldName = "AccountId"
     End Sub
 

@@ -9,7 +9,7 @@ Public Class TaxZone
         MyBase.New()
         ' The table name and primary key column set here are the ones the base record uses to
         ' read and write this row.
-        TableName = "tblTaxZone"
+        m_strTableName = "tblTaxZone"
         m_strPrimaryFieldName = "TaxZoneId"
     End Sub
     Private m_gudTaxZoneId As Guid

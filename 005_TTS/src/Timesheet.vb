@@ -259,7 +259,7 @@ Public Class Timesheet
     Public Sub New()
         ' Table and key-column names for this record. Keep them in step with the TimesheetId
         ' property above.
-        strTableName = "tblTimesheet"
+        m_strTableName = "tblTimesheet"
         m_strPrimaryFieldName = "TimesheetId"
     End Sub
 End Class

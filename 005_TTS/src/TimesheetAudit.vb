@@ -144,7 +144,7 @@ Public Class TimesheetAudit
     Public Sub New()
         ' Table and key-column names for this record. Keep them in step with the TimesheetAuditId
         ' property above.
-        strTableName = "tblTimesheetAudit"
+        m_strTableName = "tblTimesheetAudit"
         m_strPrimaryFieldName = "TimesheetAuditId"
     End Sub
 End Class

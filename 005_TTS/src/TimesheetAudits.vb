@@ -45,7 +45,7 @@ Public Class TimesheetAudits
             Next
         End If
         If Not strJoin Is Nothing Then
-            For Each join In strJoin
+            For Each join As String In strJoin
                 strQuery += " " & join
             Next
         End If

@@ -35,7 +35,7 @@ Public Class TimesheetDetailTime
 
     Public Sub New()
         MyBase.New()
-        TableName = "tblTimesheetDetailTime"
+        m_strTableName = "tblTimesheetDetailTime"
         m_strPrimaryFieldName = "TimesheetDetailTimeId"
     End Sub
 
@@ -374,7 +374,7 @@ Public Class TimesheetDetailTime
     Public Function Status() As Status
         If m_objStatus Is Nothing Then
             Dim arrStatuss As New ArrayList
-            arrStatuss = GetStatus(m_gudStatusId.ToString, True, False, "")
+            arrStatuss = Utilities.GetStatus(m_gudStatusId.ToString, True, False, "")
             If arrStatuss.Count > 0 Then
                 m_objStatus = arrStatuss(0)
             End If

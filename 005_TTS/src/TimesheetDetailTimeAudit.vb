@@ -20,7 +20,7 @@ Public Class TimesheetDetailTimeAudit
 
     Public Sub New()
         MyBase.New()
-        TableName = "tblTimesheetDetailTimeAudit"
+        m_strTableName = "tblTimesheetDetailTimeAudit"
         m_strPrimaryFieldName = "TimesheetDetailTimeAuditId"
     End Sub
 

@@ -859,14 +859,16 @@ Public MustInherit Class Utilities
     End Enum
 
     ''' <summary>
-    ''' Only 1, 6, 7 and 8 are named; role values 2 to 5 have no member here.
+    ''' Only 1, 6, 7 and 8 are named; role values 2 to 5 have no member here. EditMasterTable is a
+    ''' RoleId of tblRole, as Employee.IsEmployeeHaveRole compares it.
     ''' </summary>
-    Public Enum Role As Byte
-        System_Administrator = 1
-        Application_Administrator = 6
-        Project_Manager = 7
-        Download_Application_Administrator = 8
-    End Enum
+    Public Class Role
+        Public Const System_Administrator As Byte = 1
+        Public Const Application_Administrator As Byte = 6
+        Public Const Project_Manager As Byte = 7
+        Public Const Download_Application_Administrator As Byte = 8
+        Public Const EditMasterTable As String = "525c74c4-98a5-48c2-9f84-d9655c4f8bfc"
+    End Class
 
     Public Enum Hours As Integer
         Working = 24

@@ -17,7 +17,7 @@ Public Class WorkingType
     Private m_objCreatedBy, m_objModifyBy As Employee
     Private m_objAccount As Account
     Public Sub New()
-        a = "tblWorkingType"
+        m_strTableName = "tblWorkingType"
         m_strPrimaryFieldName = "WorkingTypeId"
     End Sub
 #Region "Properties"

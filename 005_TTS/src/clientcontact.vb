@@ -343,7 +343,7 @@ Public Class ClientContact
 		MyBase.New()
 
         'Table Name
-		TABLE_NAME = "tblClientContact"
+		m_strTableName = "tblClientContact"
 
         'Primary Field Name
         m_strPrimaryFieldName = "ClientContactId"

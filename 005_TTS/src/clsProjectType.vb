@@ -134,7 +134,7 @@ Public Class ProjectType
     Public Function Status() As Status
         If m_objStatus Is Nothing Then
             Dim objStatusList As New ArrayList
-            objStatusList = GetStatus(m_gudStatusId.ToString, True, False, "")
+            objStatusList = Utilities.GetStatus(m_gudStatusId.ToString, True, False, "")
             If objStatusList.Count > 0 Then
                 m_objStatus = objStatusList.Item(0)
             End If
@@ -208,7 +208,7 @@ Public Class ProjectType
     ''' </summary>
     Public Sub New()
 
-        strTableName = "tblProjectType"
+        m_strTableName = "tblProjectType"
         m_strPrimaryFieldName = "ProjectTypeId"
     End Sub
 

@@ -7,7 +7,7 @@ Public Class File
     Private m_strDescription As String = ""
 
     Public Sub New()
-        MyBase.m_DBTableName = "tblFile"
+        MyBase.m_strTableName = "tblFile"
         MyBase.m_strPrimaryFieldName = "FileId"
     End Sub
 

@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Imports System.ComponentModel
 
 
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' Base for record objects. Derived classes set m_strTableName and m_strPrimaryFieldName; every
 ''' other member finds fields through TypeDescriptor by property name.

@@ -1,7 +1,7 @@
 Option Strict Off
 
 Imports TTS
-Namespace Global.CALLANIX
+Namespace Global.TTS
 #Region "Custom Code"
 
 

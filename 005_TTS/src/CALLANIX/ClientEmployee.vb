@@ -1,5 +1,5 @@
 Imports TTS
-Namespace Global.CALLANIX
+Namespace Global.TTS
 Public Class ClientEmployee
     Inherits BaseRecord
 
@@ -228,7 +228,7 @@ Public Class ClientEmployee
     Private m_objPrefix As Prefix
     Public Function Prefix() As Prefix
         If m_objPrefix Is Nothing Then
-            Dim objPrefixs As New CALLANIX.Prefixs
+            Dim objPrefixs As New TTS.Prefixs
             m_objPrefix = objPrefixs.GetById(m_gudPrefixId.ToString)
         End If
         Return m_objPrefix
@@ -237,7 +237,7 @@ Public Class ClientEmployee
     Private m_objClient As Client
     Public Function Client() As Client
         If m_objClient Is Nothing Then
-            Dim objClients As New CALLANIX.Clients
+            Dim objClients As New TTS.Clients
             m_objClient = objClients.GetById(m_gudClientId.ToString)
         End If
         Return m_objClient
@@ -246,7 +246,7 @@ Public Class ClientEmployee
     Private m_objTimesZone As TimeZone
     Public Function Timezone() As TimeZone
         If m_objTimesZone Is Nothing Then
-            Dim objTimesZones As New CALLANIX.TimeZones
+            Dim objTimesZones As New TTS.TimeZones
             m_objTimesZone = objTimesZones.GetById(m_gudTimesZoneId.ToString)
         End If
         Return m_objTimesZone
@@ -267,7 +267,7 @@ Public Class ClientEmployee
     Private m_objCreatedBy As Employee
     Public Function CreatedBy() As Employee
         If m_objCreatedBy Is Nothing Then
-            Dim objEmployees As New CALLANIX.Employees
+            Dim objEmployees As New TTS.Employees
             m_objCreatedBy = objEmployees.GetById(m_gudCreatedById.ToString)
         End If
         Return m_objCreatedBy
@@ -276,7 +276,7 @@ Public Class ClientEmployee
     Private m_objModifyBy As Employee
     Public Function ModifyBy() As Employee
         If m_objModifyBy Is Nothing Then
-            Dim objEmployees As New CALLANIX.Employees
+            Dim objEmployees As New TTS.Employees
             m_objModifyBy = objEmployees.GetById(m_gudModifyById.ToString)
         End If
         Return m_objModifyBy
@@ -285,7 +285,7 @@ Public Class ClientEmployee
     Private m_objAccount As Account
     Public Function Account() As Account
         If m_objAccount Is Nothing Then
-            Dim objAccounts As New CALLANIX.Accounts
+            Dim objAccounts As New TTS.Accounts
             m_objAccount = objAccounts.GetById(m_gudAccountId.ToString)
         End If
         Return m_objAccount
@@ -296,7 +296,7 @@ Public Class ClientEmployee
     End Sub
 
     Public Overrides Function Copy(Optional ByVal bClone As Boolean = False) As Object
-        Dim objNewClientEmployee As New CALLANIX.ClientEmployee
+        Dim objNewClientEmployee As New TTS.ClientEmployee
         If bClone Then
             Me.Clone(objNewClientEmployee)
         End If

@@ -1,5 +1,5 @@
 Imports TTS
-Namespace Global.CALLANIX
+Namespace Global.TTS
 Public Class ClientEmployeeRole
     Inherits BaseRecord
 
@@ -52,7 +52,7 @@ Public Class ClientEmployeeRole
     Private m_objClientEmployee As ClientEmployee
     Public Function ClientEmployee() As ClientEmployee
         If m_objClientEmployee Is Nothing Then
-            Dim objClientEmployees As New CALLANIX.ClientEmployees
+            Dim objClientEmployees As New TTS.ClientEmployees
             m_objClientEmployee = objClientEmployees.GetById(m_gudClientEmployeeId.ToString)
         End If
         Return m_objClientEmployee
@@ -61,7 +61,7 @@ Public Class ClientEmployeeRole
     Private m_objRole As Role
     Public Function Role() As Role
         If m_objRole Is Nothing Then
-            Dim objRoles As New CALLANIX.Roles
+            Dim objRoles As New TTS.Roles
             m_objRole = objRoles.GetById(m_gudRoleId.ToString)
         End If
         Return m_objRole
@@ -70,7 +70,7 @@ Public Class ClientEmployeeRole
     Private m_objAccount As Account
     Public Function Account() As Account
         If m_objAccount Is Nothing Then
-            Dim objAccounts As New CALLANIX.Accounts
+            Dim objAccounts As New TTS.Accounts
             m_objAccount = objAccounts.GetById(m_gudAccountId.ToString)
         End If
         Return m_objAccount
@@ -81,7 +81,7 @@ Public Class ClientEmployeeRole
     End Sub
 
     Public Overrides Function Copy(Optional ByVal bClone As Boolean = False) As Object
-        Dim objNewClientEmployeeRole As New CALLANIX.ClientEmployeeRole
+        Dim objNewClientEmployeeRole As New TTS.ClientEmployeeRole
         If bClone Then
             Me.Clone(objNewClientEmployeeRole)
         End If

@@ -1,7 +1,7 @@
 Imports TTS
 Imports Encryption
 
-Namespace Global.CALLANIX
+Namespace Global.TTS
 Public Class ClientEmployeeRoles
     Inherits BaseTable
 

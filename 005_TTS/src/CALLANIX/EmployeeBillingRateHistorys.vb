@@ -5,7 +5,7 @@ Imports System.Data.SQLClient
 Imports System.Diagnostics.Debug
 #End If
 
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' Table-level access for EmployeeBillingRateHistory rows. Every filter is optional and is applied
 ''' only when it differs from its default; all applied filters are joined with "and".

@@ -1,7 +1,7 @@
 Imports TTS
 Imports System.Data.SqlClient
 
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' Record in tblEmployeePic holding an employee's picture and signature bytes. EmployeeId is the
 ''' primary key, so there is one row per employee.

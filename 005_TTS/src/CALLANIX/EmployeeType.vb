@@ -1,6 +1,6 @@
 Imports TTS
 Imports TTSL
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' Represents a single employeeType
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports TTS
 Imports System.Security.Cryptography
 Imports TTSL
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' Builds and reads licence keys of the form "expiry,users,accountId,mac", stored encrypted. Each
 ''' read fills the fields below, so one instance should not be shared across threads.

@@ -1,5 +1,5 @@
 Imports TTS
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' A single feature row stored in tblFeature and keyed by FeatureId.
 ''' </summary>

@@ -1,5 +1,5 @@
 Imports TTS
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' Links one feature to one account through tblFeatureAccount.
 ''' </summary>

@@ -1,5 +1,5 @@
 Imports TTS
-Namespace Global.CALLANIX
+Namespace Global.TTS
 Public Class InvoiceReceivable
     Inherits BaseRecord
 #Region "Member Variables"

@@ -2,7 +2,7 @@ Imports TTS
 Imports Encryption
 Imports System.Data.SqlClient
 
-Namespace Global.CALLANIX
+Namespace Global.TTS
 Public Class Language
     Inherits BaseRecord
 
@@ -53,7 +53,7 @@ Public Class Language
     '* Purpose: Return a copy of the object.
     '************************************************************************
     Public Overrides Function Copy(Optional ByVal bClone As Boolean = False) As Object
-        Dim objLanguage As CALLANIX.Language = New CALLANIX.Language()
+        Dim objLanguage As TTS.Language = New TTS.Language()
         If (bClone) Then
             Me.Clone(objLanguage)
         End If
@@ -84,7 +84,7 @@ Public Class Languages
     Inherits BaseTable
 
     Public Sub New()
-        MyBase.New(New CALLANIX.Language())
+        MyBase.New(New TTS.Language())
     End Sub
 
     '******************************************************************************

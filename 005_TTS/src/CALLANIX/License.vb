@@ -3,7 +3,7 @@ Imports System
 Imports System.Data.SqlClient
 
 
-Namespace Global.CALLANIX
+Namespace Global.TTS
 Public Class License
     Inherits BaseRecord
 
@@ -205,8 +205,8 @@ Public Class License
 
     Public Function CreatedBy() As Employee
         If m_objCreatedBy Is Nothing Then
-            Dim objEmployees As CALLANIX.Employees
-            objEmployees = New CALLANIX.Employees()
+            Dim objEmployees As TTS.Employees
+            objEmployees = New TTS.Employees()
 
             m_objCreatedBy = objEmployees.GetById(m_gudCreatedById.ToString())
         End If
@@ -216,8 +216,8 @@ Public Class License
 
     Public Function ModifyBy() As Employee
         If m_objModifyBy Is Nothing Then
-            Dim objEmployees As CALLANIX.Employees
-            objEmployees = New CALLANIX.Employees()
+            Dim objEmployees As TTS.Employees
+            objEmployees = New TTS.Employees()
 
             m_objModifyBy = objEmployees.GetById(m_gudModifyById.ToString())
         End If
@@ -226,8 +226,8 @@ Public Class License
 
     Public Function Account() As Account
         If m_objAccount Is Nothing Then
-            Dim objAccounts As CALLANIX.Accounts
-            objAccounts = New CALLANIX.Accounts()
+            Dim objAccounts As TTS.Accounts
+            objAccounts = New TTS.Accounts()
 
             m_objAccount = objAccounts.GetById(m_gudAccountId.ToString())
         End If
@@ -243,7 +243,7 @@ Public Class License
     '* Purpose: Return a copy of the object.
     '************************************************************************
     Public Overrides Function Copy(Optional ByVal bClone As Boolean = False) As Object
-        Dim objLicense As CALLANIX.License = New CALLANIX.License()
+        Dim objLicense As TTS.License = New TTS.License()
         If (bClone) Then
             Me.Clone(objLicense)
         End If

@@ -1,5 +1,5 @@
 Imports TTS
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' Collection class for page size records. The PageSize passed to the base supplies the table name
 ''' and the primary key column used by the queries below.

@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Imports System.Math
 Imports TTSL
 
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' Record for one tblPaymentMethod row. The dates start at 1/1/1900, which is the same value the
 ''' PaymentMethods filters read as "no date given".
@@ -37,7 +37,7 @@ Public Class PaymentMethod
     ''' table and key column in the database.
     ''' </summary>
     Public Sub New()
-        mdtable_name = "tblPaymentMethod"
+        m_strTableName = "tblPaymentMethod"
         m_strPrimaryFieldName = "PaymentMethodId"
     End Sub
 

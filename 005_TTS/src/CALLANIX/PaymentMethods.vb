@@ -1,5 +1,5 @@
 Imports TTS
-Namespace Global.CALLANIX
+Namespace Global.TTS
 ''' <summary>
 ''' Collection class for payment method records. The PaymentMethod passed to the base supplies the
 ''' table name and key column.

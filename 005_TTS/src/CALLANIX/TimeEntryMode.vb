@@ -1,7 +1,7 @@
 Imports TTS
 Imports TTSL.BaseTypes.DB.QueryManager
 Imports CALLANIX.DB.QueryManager
-Namespace Global.CALLANIX
+Namespace Global.TTS
 
     ''' <summary>
     ''' Record for one row of tblTimeEntryMode.

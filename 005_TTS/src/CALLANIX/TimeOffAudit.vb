@@ -1,7 +1,7 @@
 Imports TTS
 Imports TTSL.BaseTypes.DB.QueryManager
 Imports CALLANIX.DB.QueryManager
-Namespace Global.CALLANIX
+Namespace Global.TTS
 
     ''' <summary>
     ''' One row of tblTimeOffAudit: a single field change on a time-off entry, with the old and new

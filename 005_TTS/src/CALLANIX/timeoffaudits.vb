@@ -1,5 +1,5 @@
 Imports TTS
-Namespace Global.CALLANIX
+Namespace Global.TTS
 	Public Class TimeOffAudits
 		Inherits BaseTable
 		

@@ -1,6 +1,6 @@
 Imports TTS
 Imports System
-Namespace Global.CALLANIX
+Namespace Global.TTS
     Public Class TimeOffPolicy
         Inherits BaseRecord
 
@@ -21,7 +21,7 @@ Namespace Global.CALLANIX
 
         Public Sub New()
             MyBase.New()
-            MyBase.m_TableName = "tblTimeOffPolicy"
+            MyBase.m_strTableName = "tblTimeOffPolicy"
             MyBase.m_strPrimaryFieldName = "TimeOffPolicyId"
         End Sub
 

@@ -1,6 +1,6 @@
 Imports TTS
 Imports System
-Namespace Global.CALLANIX
+Namespace Global.TTS
     Public Class TimeOffPolicyDetial
         Inherits BaseRecord
 
@@ -34,7 +34,7 @@ Namespace Global.CALLANIX
 
         Public Sub New()
             MyBase.New()
-            MyBase.m_TableName = "tblTimeOffPolicyDetial"
+            MyBase.m_strTableName = "tblTimeOffPolicyDetial"
             MyBase.m_strPrimaryFieldName = "TimeOffPolicyDetialId"
         End Sub
 

@@ -1,0 +1,122 @@
+''' <summary>
+''' Summary of tblAbsenceType. Rows are the absence kinds named by Utilities.absencetype_*.
+''' </summary>
+Public Class AbsenceType
+    Inherits BaseRecord
+
+    Private m_gudAbsenceTypeId As Guid
+    Private m_intID As Int32 = 0
+    Private m_strName As String = ""
+    Private m_gudStatusId As Guid
+    Private m_dtStatusChangeDate As DateTime = #1/1/1900#
+    Private m_dtCreationDate As DateTime = #1/1/1900#
+    Private m_gudCreatedById As Guid
+    Private m_dtModificationDate As DateTime = #1/1/1900#
+    Private m_gudModifyById As Guid
+    Private m_gudAccountId As Guid
+
+    Public Sub New()
+        m_strTableName = "tblAbsenceType"
+        m_strPrimaryFieldName = "AbsenceTypeId"
+    End Sub
+
+#Region "Properties"
+    Public Property AbsenceTypeId() As Guid
+        Get
+            Return m_gudAbsenceTypeId
+        End Get
+        Set(ByVal Value As Guid)
+            m_gudAbsenceTypeId = Value
+        End Set
+    End Property
+    Public Property ID() As Int32
+        Get
+            Return m_intID
+        End Get
+        Set(ByVal Value As Int32)
+            m_intID = Value
+        End Set
+    End Property
+    Public Property Name() As String
+        Get
+            Return m_strName
+        End Get
+        Set(ByVal Value As String)
+            m_strName = Value
+        End Set
+    End Property
+    Public Property StatusId() As Guid
+        Get
+            Return m_gudStatusId
+        End Get
+        Set(ByVal Value As Guid)
+            m_gudStatusId = Value
+        End Set
+    End Property
+    Public Property StatusChangeDate() As DateTime
+        Get
+            Return m_dtStatusChangeDate
+        End Get
+        Set(ByVal Value As DateTime)
+            m_dtStatusChangeDate = Value
+        End Set
+    End Property
+    Public Property CreationDate() As DateTime
+        Get
+            Return m_dtCreationDate
+        End Get
+        Set(ByVal Value As DateTime)
+            m_dtCreationDate = Value
+        End Set
+    End Property
+    Public Property CreatedById() As Guid
+        Get
+            Return m_gudCreatedById
+        End Get
+        Set(ByVal Value As Guid)
+            m_gudCreatedById = Value
+        End Set
+    End Property
+    Public Property ModificationDate() As DateTime
+        Get
+            Return m_dtModificationDate
+        End Get
+        Set(ByVal Value As DateTime)
+            m_dtModificationDate = Value
+        End Set
+    End Property
+    Public Property ModifyById() As Guid
+        Get
+            Return m_gudModifyById
+        End Get
+        Set(ByVal Value As Guid)
+            m_gudModifyById = Value
+        End Set
+    End Property
+    Public Property AccountId() As Guid
+        Get
+            Return m_gudAccountId
+        End Get
+        Set(ByVal Value As Guid)
+            m_gudAccountId = Value
+        End Set
+    End Property
+#End Region
+
+#Region "Public Methods from BaseRecord"
+    Public Overrides Overloads Sub SetId(ByVal PKId As System.Guid)
+        AbsenceTypeId = PKId
+    End Sub
+    Public Overrides Overloads Function Copy(Optional ByVal bClone As Boolean = False) As Object
+        Dim objAbsenceType As New AbsenceType
+        If bClone Then
+            Clone(objAbsenceType)
+        End If
+        Return objAbsenceType
+    End Function
+    Public Overrides Function GetTableLevelClassName() As String
+        Return "AbsenceTypes"
+    End Function
+#End Region
+
+End Class
