@@ -1,3 +1,4 @@
+Imports System
 Imports System.ComponentModel
 Imports System.Web
 Imports System.Web.UI
@@ -79,12 +80,13 @@ Public Class DateInput
 
     Protected Overrides Sub AddAttributesToRender(ByVal writer As System.Web.UI.HtmlTextWriter)
         ' Comparing a Date with Nothing compares it with the default Date, so an unset Max is
-        ' skipped. The attribute text comes from Date.ToString under the server culture.
+        ' skipped. The attribute text is the HTML5 form, yyyy-MM-dd or yyyy-MM for a month.
+        Dim strFormat As String = If(Me.Type = InputType.Month, "yyyy-MM", "yyyy-MM-dd")
         If Not Me.Max = Nothing Then
-            Me.Attributes.Add("max", Me.Max.ToString)
+            Me.Attributes.Add("max", Me.Max.ToString(strFormat, Globalization.CultureInfo.InvariantCulture))
         End If
         If Not Me.Min = Nothing Then
-            Me.Attributes.Add("min", Me.Min.ToString)
+            Me.Attributes.Add("min", Me.Min.ToString(strFormat, Globalization.CultureInfo.InvariantCulture))
         End If
         ' An unset Increment reads as 0, because a missing ViewState entry converts to 0
         ' rather than keeping the initial 1. A value of 0 renders no step attribute.

@@ -1,3 +1,4 @@
+Imports System
 Imports System.ComponentModel
 Imports System.Web
 Imports System.Web.UI
@@ -55,9 +56,8 @@ Public Class DateTimeInput
             Return _dateTime
         End Get
         Set(ByVal value As Date)
-            ' Min is stored as a Date converted to UTC, while Max is stored as local text.
-            ' Example: a local 10:00 on a server at UTC+2 is stored and rendered as 08:00.
-            Me.ViewState("Min") = value.ToUniversalTime
+            ' Min is stored as local text, as Max is.
+            Me.ViewState("Min") = value.ToString
         End Set
     End Property
 
@@ -77,12 +77,16 @@ Public Class DateTimeInput
     End Property
 
     Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
-        ' A default Date counts as unset, and no max attribute is written for it.
+        ' A default Date counts as unset, and no max attribute is written for it. The text is the
+        ' HTML5 form: time HH:mm:ss, datetime-local without zone, datetime with the server's offset.
+        Dim strFormat As String = "yyyy-MM-ddTHH:mm:sszzz"
+        If Me.Type = InputType.TimeInput Then strFormat = "HH:mm:ss"
+        If Me.Type = InputType.DateTimeLocal Then strFormat = "yyyy-MM-ddTHH:mm:ss"
         If Not Me.Max = Nothing Then
-            Me.Attributes.Add("max", Me.Max.ToString)
+            Me.Attributes.Add("max", Me.Max.ToString(strFormat, Globalization.CultureInfo.InvariantCulture))
         End If
         If Not Me.Min = Nothing Then
-            Me.Attributes.Add("min", Me.Min.ToString)
+            Me.Attributes.Add("min", Me.Min.ToString(strFormat, Globalization.CultureInfo.InvariantCulture))
         End If
         ' An unset Increment reads as 0, which renders no step attribute.
         If Not Me.Increment = Nothing Then

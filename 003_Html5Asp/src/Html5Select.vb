@@ -1,3 +1,4 @@
+Imports System
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls

@@ -1,3 +1,4 @@
+Imports System
 Imports System.ComponentModel
 Imports System.Web
 Imports System.Web.UI
