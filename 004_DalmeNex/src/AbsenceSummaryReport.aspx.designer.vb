@@ -61,7 +61,7 @@ Partial Public Class AbsenceSummaryReport
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagStartTags As Global.System.Web.UI.UserControl
+    Protected WithEvents tagStartTags As Global.DalmeNex.StartTags
 
     '''<summary>
     '''tagMenu control.
@@ -70,7 +70,7 @@ Partial Public Class AbsenceSummaryReport
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagMenu As Global.System.Web.UI.UserControl
+    Protected WithEvents tagMenu As Global.DalmeNex.MenuTag
 
     '''<summary>
     '''tagLeftMenu1 control.
@@ -79,7 +79,7 @@ Partial Public Class AbsenceSummaryReport
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagLeftMenu1 As Global.System.Web.UI.UserControl
+    Protected WithEvents tagLeftMenu1 As Global.DalmeNex.LeftMenu
 
     '''<summary>
     '''tagHeader control.
@@ -88,7 +88,7 @@ Partial Public Class AbsenceSummaryReport
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagHeader As Global.System.Web.UI.UserControl
+    Protected WithEvents tagHeader As Global.DalmeNex.HeaderTag
 
     '''<summary>
     '''tagNavigation control.
@@ -97,7 +97,7 @@ Partial Public Class AbsenceSummaryReport
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagNavigation As Global.System.Web.UI.UserControl
+    Protected WithEvents tagNavigation As Global.DalmeNex.NavigationTag
 
     '''<summary>
     '''upAdd control.
@@ -115,7 +115,7 @@ Partial Public Class AbsenceSummaryReport
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormA As Global.System.Web.UI.UserControl
+    Protected WithEvents tagFormA As Global.DalmeNex.FormTagA
 
     '''<summary>
     '''ddEmployee control.
@@ -223,7 +223,7 @@ Partial Public Class AbsenceSummaryReport
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormB As Global.System.Web.UI.UserControl
+    Protected WithEvents tagFormB As Global.DalmeNex.FormTagB
 
     '''<summary>
     '''tagFormC control.
@@ -232,7 +232,7 @@ Partial Public Class AbsenceSummaryReport
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormC As Global.System.Web.UI.UserControl
+    Protected WithEvents tagFormC As Global.DalmeNex.FormTagC
 
     '''<summary>
     '''rv control.
@@ -250,5 +250,5 @@ Partial Public Class AbsenceSummaryReport
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents FormTagD As Global.System.Web.UI.UserControl
+    Protected WithEvents FormTagD As Global.DalmeNex.FormTagD
 End Class

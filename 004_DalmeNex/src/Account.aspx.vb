@@ -250,8 +250,8 @@ Public Class Account
     ''' </summary>
     Private Function GetMAC() As String
         Dim SMacAddress As String = ""
-        For Each nic As Net.NetworkInformation.NetworkInterface In Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces
-            If nic.OperationalStatus = Net.NetworkInformation.OperationalStatus.Up Then
+        For Each nic As System.Net.NetworkInformation.NetworkInterface In System.Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces
+            If nic.OperationalStatus = System.Net.NetworkInformation.OperationalStatus.Up Then
                 SMacAddress = SMacAddress & nic.GetPhysicalAddress.ToString
                 ' Stop at the first matching interface so that addresses are never concatenated.
                 Exit For

@@ -383,7 +383,7 @@ Public Class AccountExpense
                 dg.RenderControl(hw)
                 Dim sr As New StringReader(sw.ToString())
                 ' The margins are left, right and top 10 points, with a bottom margin of 0.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 ' The writer is bound to the output stream before Open, so Close writes the PDF
                 ' bytes straight into the response.

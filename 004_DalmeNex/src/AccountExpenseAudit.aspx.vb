@@ -26,7 +26,7 @@ Public Class AccountExpenseAudit
     Dim strAccountExpenseId As String
     Dim objAccountExpenseAudit As New TTS.AccountExpenseAudit
     Dim objAccountExpenseAudits As New AccountExpenseAudits
-    Dim objAccountExpense As New AccountExpense
+    Dim objAccountExpense As New TTS.AccountExpense
     Dim objAccountExpenses As New AccountExpenses
     Dim objAccountExpenseDetailAudit As New AccountExpenseDetailAudit
     Dim objAccountExpenseDetailAudits As New AccountExpenseDetailAudits
@@ -280,7 +280,7 @@ Public Class AccountExpenseAudit
                 dg.RenderControl(hw)
                 Dim sr As StringReader = New StringReader(sw.ToString())
                 'you can change page size according to your requirement
-                Dim pdfDoc As Document = New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As Document = New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As HTMLWorker = New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, Response.OutputStream)
                 pdfDoc.Open()
@@ -471,7 +471,7 @@ Public Class AccountExpenseAudit
                 dg.RenderControl(hw)
                 Dim sr As StringReader = New StringReader(sw.ToString())
                 'you can change page size according to your requirement
-                Dim pdfDoc As Document = New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As Document = New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As HTMLWorker = New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, Response.OutputStream)
                 pdfDoc.Open()

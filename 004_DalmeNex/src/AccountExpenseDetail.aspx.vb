@@ -20,11 +20,11 @@ Public Class AccountExpenseDetail
     Private objAccountExpenseDetails As New AccountExpenseDetails
     Private objGeneralPreferences As New GeneralPreferences
     Private objGeneralPreferencess As New GeneralPreferencess
-    Private objAccountExpense As New AccountExpense
+    Private objAccountExpense As New TTS.AccountExpense
     Private objAccountExpenses As New AccountExpenses
-    Private objExpense As New Expense
+    Private objExpense As New TTS.Expense
     Private objExpenses As New Expenses
-    Protected objTaxCode As New TaxCode
+    Protected objTaxCode As New TTS.TaxCode
     Private objTaxCodes As New TaxCodes
     Private bSetStatusEnabeDisable As Boolean = True
     Dim dt As New DataTable
@@ -143,7 +143,7 @@ Public Class AccountExpenseDetail
 
     Public Sub CheckExpenseStatus()
 
-        Dim objScr As New AccountExpense
+        Dim objScr As New TTS.AccountExpense
         Dim objScr2 As New AccountExpenses
 
         If Not strAccountExpenseId = "" Then
@@ -346,7 +346,7 @@ Public Class AccountExpenseDetail
 
 
     Private Sub FillExpenseSheetStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arlist As New ArrayList
 
         Try
@@ -462,7 +462,7 @@ Public Class AccountExpenseDetail
     End Sub
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arlist As New ArrayList
 
         Try
@@ -490,7 +490,7 @@ Public Class AccountExpenseDetail
     End Sub
 
     Private Sub ClientDropDown()
-        Dim objClient As New Client
+        Dim objClient As New TTS.Client
         Dim objClients As New Clients
         Dim arlist As New ArrayList
 
@@ -1191,7 +1191,7 @@ Public Class AccountExpenseDetail
     End Sub
 
 
-    Private Sub SaveValuesAccountExpesne(ByVal objAccountExpense As AccountExpense)
+    Private Sub SaveValuesAccountExpesne(ByVal objAccountExpense As TTS.AccountExpense)
 
         Try
             objAccountExpense = objAccountExpenses.Save(objAccountExpense, True, True)
@@ -1288,7 +1288,7 @@ Public Class AccountExpenseDetail
                 dg.DataBind()
                 dg.RenderControl(hw)
                 Dim sr As New StringReader(sw.ToString())
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, objResponse.OutputStream)
                 pdfDoc.Open()
@@ -1423,7 +1423,7 @@ Public Class AccountExpenseDetail
             Dim objCurrencyExchangeRates As New CurrencyExchangeRates
             arlist = objCurrencyExchangeRates.GetCurrencyExchangeRates(True, "", Nothing, ddCurrency.SelectedValue, Nothing, #1/1/1900#, #1/1/1900#, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", "", "")
             If arlist.Count > 0 Then
-                Dim objCurrencyExchangeRate As New CurrencyExchangeRate()
+                Dim objCurrencyExchangeRate As New TTS.CurrencyExchangeRate()
                 objCurrencyExchangeRate = arlist(0)
                 Dim dcUSDAmount As Decimal = dcNetAmount / objCurrencyExchangeRate.ExchangeRate
 
@@ -1597,7 +1597,7 @@ Public Class AccountExpenseDetail
         End If
     End Sub
 
-    Private Sub AddApprovalRecord(ByVal objAccountExpense As AccountExpense)
+    Private Sub AddApprovalRecord(ByVal objAccountExpense As TTS.AccountExpense)
         Dim objAccountExpenseDetail As New TTS.AccountExpenseDetail
         Dim objAccountExpenseDetailApprovals As AccountExpenseDetailApprovals
 
@@ -1605,13 +1605,13 @@ Public Class AccountExpenseDetail
         Dim arlist As New ArrayList()
         Dim objApprovalDetials As New ApprovalDetials
         objAccountExpenseDetailApprovals = New AccountExpenseDetailApprovals
-        Dim objApprovalDetial As ApprovalDetial
+        Dim objApprovalDetial As TTS.ApprovalDetial
         Dim objAccountExpenseDetailApproval As AccountExpenseDetailApproval
         Dim arlist2 As ArrayList
         Try
             arlist = objAccountExpenseDetails.GetAccountExpenseDetails(True, "", objAccountExpense.AccountExpenseId.ToString, "", "", "", "", "", #1/1/1900#, Nothing, "", "", Nothing, "", Nothing, Nothing, "", Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", objAccountExpense.AccountId.ToString(), Nothing, "", "", "", "", "", "", "", "", "", "")
             For Each objAccountExpenseDetail In arlist
-                objApprovalDetial = New ApprovalDetial
+                objApprovalDetial = New TTS.ApprovalDetial
                 arlist2 = New ArrayList
                 arlist2 = objApprovalDetials.GetApprovalDetials(True, "", objAccountExpenseDetail.Project.ExpenseApprovalTypeId.ToString(), "", _
                                                                 "", "", Nothing, "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", objAccountExpenseDetail.AccountId.ToString(), "", "", "", "", "", "")
@@ -1662,7 +1662,7 @@ Public Class AccountExpenseDetail
 
     End Sub
 
-    Private Sub DeleteApprovalRecord(ByVal objAccountExpense As AccountExpense)
+    Private Sub DeleteApprovalRecord(ByVal objAccountExpense As TTS.AccountExpense)
         Dim objAccountExpenseDetailApproval As New AccountExpenseDetailApproval
         Dim objAccountExpenseDetailApprovals As New AccountExpenseDetailApprovals
         Dim arlist As New ArrayList()
@@ -1679,8 +1679,8 @@ Public Class AccountExpenseDetail
 
     End Sub
 
-    Private Sub DeleteAuditRecord(ByVal objAccountExpense As AccountExpense)
-        Dim objAccountExpenseAudit As New AccountExpenseAudit
+    Private Sub DeleteAuditRecord(ByVal objAccountExpense As TTS.AccountExpense)
+        Dim objAccountExpenseAudit As New TTS.AccountExpenseAudit
         Dim objAccountExpenseAudits As New AccountExpenseAudits
         Dim arlist As New ArrayList()
         Try

@@ -24,7 +24,7 @@ Public Partial Class AccountExpenseDetailAttachment
     Dim bSetStatusEnabeDisable As Boolean = True
 
 
-    Dim objAccountExpenseDetail As New AccountExpenseDetail
+    Dim objAccountExpenseDetail As New TTS.AccountExpenseDetail
     Dim objAccountExpenseDetails As New AccountExpenseDetails
 
     Dim dt As New DataTable
@@ -111,11 +111,11 @@ Public Partial Class AccountExpenseDetailAttachment
     End Sub
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arrStatus As New ArrayList
 
         Try
-            arrStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            arrStatus = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
         Catch exp As Exception
             Session("ses_objException") = exp
             Response.Redirect("ErrorPage.aspx")
@@ -579,7 +579,7 @@ Public Partial Class AccountExpenseDetailAttachment
 
 
                 Dim sr As New StringReader(sw.ToString())
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, resp.OutputStream)
                 pdfDoc.Open()

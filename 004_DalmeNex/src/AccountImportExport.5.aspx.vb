@@ -46,7 +46,7 @@ Partial Public Class AccountImportExport
                 Headers = reader.GetFieldHeaders()
                 'Read Next Record
                 While reader.ReadNextRecord()
-                    Dim objProject As New Project
+                    Dim objProject As New TTS.Project
                     objProject.AccountId = Session("ses_objEmployee").AccountId
                     objProject.CreatedById = Session("ses_objEmployee").EmployeeId
                     objProject.CreationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
@@ -133,7 +133,7 @@ Partial Public Class AccountImportExport
                 Headers = reader.GetFieldHeaders()
                 'Read Next Record
                 While reader.ReadNextRecord()
-                    Dim objTask As New Task
+                    Dim objTask As New TTS.Task
                     objTask.AccountId = Session("ses_objEmployee").AccountId
                     objTask.CreatedById = Session("ses_objEmployee").EmployeeId
                     objTask.CreationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
@@ -198,11 +198,11 @@ Partial Public Class AccountImportExport
                                 ' The billing-rate dates are copied from the task dates, and both
                                 ' rates start at zero. They are only set when these columns are
                                 ' present, and the history entry below reads them.
-                                objTask.StartDate = If(reader(Col) = vbNullString, #1/1/1900#, Convert.ToDateTime(reader(Col).ToString))
+                                objTask.StartDate = If(reader(Col) = vbNullString, #1/1/1900#, System.Convert.ToDateTime(reader(Col).ToString))
                                 objTask.BillingRateStartDate = objTask.StartDate
                                 objTask.EmployeeRate = 0.0
                             Case "TaskDueDate"
-                                objTask.DueDate = If(reader(Col) = vbNullString, #1/1/1900#, Convert.ToDateTime(reader(Col).ToString))
+                                objTask.DueDate = If(reader(Col) = vbNullString, #1/1/1900#, System.Convert.ToDateTime(reader(Col).ToString))
                                 objTask.BillingRateEndDate = objTask.DueDate
                                 objTask.BillingRate = 0.0
                             Case "ParentTaskName"
@@ -224,7 +224,7 @@ Partial Public Class AccountImportExport
                         ' The saved task is taken back from Save because its TaskId is needed for
                         ' the history entry.
                         objTask = objTasks.Save(objTask, True, True)
-                        Dim objTaskBillingRateHistory As New TaskBillingRateHistory
+                        Dim objTaskBillingRateHistory As New TTS.TaskBillingRateHistory
                         objTaskBillingRateHistory.AccountId = Session("ses_objEmployee").AccountId
                         objTaskBillingRateHistory.CreatedById = Session("ses_objEmployee").EmployeeId
                         objTaskBillingRateHistory.CreationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))

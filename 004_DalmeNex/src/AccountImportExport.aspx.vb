@@ -17,12 +17,12 @@ Partial Public Class AccountImportExport
     Protected WithEvents panelUpdateProgress As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents UpdateProg1 As Global.System.Web.UI.UpdateProgress
     Protected WithEvents ModalProgress As Global.AjaxControlToolkit.ModalPopupExtender
-    Protected WithEvents tagStartTags As Global.StartTags
-    Protected WithEvents tagMenu As Global.MenuTag
-    Protected WithEvents tagLeftMenu1 As Global.LeftMenu
-    Protected WithEvents tagHeader As Global.HeaderTag
-    Protected WithEvents tagNavigation As Global.NavigationTag
-    Protected WithEvents tagFormA As Global.FormTagA
+    Protected WithEvents tagStartTags As Global.DalmeNex.StartTags
+    Protected WithEvents tagMenu As Global.DalmeNex.MenuTag
+    Protected WithEvents tagLeftMenu1 As Global.DalmeNex.LeftMenu
+    Protected WithEvents tagHeader As Global.DalmeNex.HeaderTag
+    Protected WithEvents tagNavigation As Global.DalmeNex.NavigationTag
+    Protected WithEvents tagFormA As Global.DalmeNex.FormTagA
     Protected WithEvents labImportExport As Global.System.Web.UI.WebControls.Label
     Protected WithEvents radImportExport As Global.System.Web.UI.WebControls.RadioButtonList
     Protected WithEvents labFileType As Global.System.Web.UI.WebControls.Label
@@ -63,7 +63,7 @@ Partial Public Class AccountImportExport
     Protected WithEvents RegularExpressionValidator2 As Global.System.Web.UI.WebControls.RegularExpressionValidator
     Protected WithEvents btnProceed As Global.System.Web.UI.WebControls.Button
     Protected WithEvents LabUpdate As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents tagFormB As Global.FormTagB
+    Protected WithEvents tagFormB As Global.DalmeNex.FormTagB
 
     Dim text As String = ""
     Dim objProjectforMS As New TTS.Project

@@ -425,7 +425,7 @@ Public Class AccountType
                 dg.RenderControl(hw)
                 Dim sr As New StringReader(sw.ToString())
                 ' The margins are left, right, top and bottom in points, with no bottom margin.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 ' The PDF bytes go straight to the output stream, and closing the document
                 ' finishes them.

@@ -49,7 +49,7 @@ Public Class AllClientsReport
         tag3.strHeader = "All Clients Report"
     End Sub
     Private Sub ClientDropDown()
-        Dim client1 As New Client
+        Dim client1 As New TTS.Client
         Dim clients As New Clients
         Dim arr As New ArrayList
         arr = clients.GetClients(True, "", 0, "", "", "", "", "", "", "", "", "", "", "", "", 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "")
@@ -63,9 +63,9 @@ Public Class AllClientsReport
         ddClients.DataBind()
     End Sub
     Private Sub FillStatusStatusRadioList()
-        Dim status1 As New Status
-        Dim status2 As New Status
-        Dim status3 As New Status
+        Dim status1 As New TTS.Status
+        Dim status2 As New TTS.Status
+        Dim status3 As New TTS.Status
         Dim arr As New ArrayList
         status1.StatusId = New Guid("00000000-0000-0000-0000-000000000000")
         status1.Name = "Both"

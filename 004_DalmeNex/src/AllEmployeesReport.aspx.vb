@@ -75,7 +75,7 @@ Public Class AllEmployeesReport
 
     Private Sub LocationDropDown()
 
-        Dim objLocation As New Location
+        Dim objLocation As New TTS.Location
         Dim objLocations As New Locations
         Dim ocol As New ArrayList
         ' Needs ses_objEmployee in session. Only ses_object_type is checked above.
@@ -114,7 +114,7 @@ Public Class AllEmployeesReport
 
     Private Sub DepartmentDropDown()
 
-        Dim objDepartment As New Department
+        Dim objDepartment As New TTS.Department
         Dim objDepartments As New Departments
         Dim ocol As New ArrayList
         ocol = objDepartments.GetDepartments(True, "", 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "")
@@ -132,9 +132,9 @@ Public Class AllEmployeesReport
 
     Private Sub FillStatusStatusRadioList()
 
-        Dim objStatus As New Status
-        Dim objStatus1 As New Status
-        Dim objStatus2 As New Status
+        Dim objStatus As New TTS.Status
+        Dim objStatus1 As New TTS.Status
+        Dim objStatus2 As New TTS.Status
         Dim ocol As New ArrayList
 
         objStatus.StatusId = New Guid("00000000-0000-0000-0000-000000000000")

@@ -1,7 +1,7 @@
 Imports System
-Imports MigraDoc.DocumentObjectModel
-Imports MigraDoc.Rendering
-Imports MigraDoc.DocumentObjectModel.Styles
+Imports MigraDocCore.DocumentObjectModel
+Imports MigraDocCore.Rendering
+Imports MigraDocCore.DocumentObjectModel.Styles
 Imports System.Web
 Imports Microsoft.Reporting.WebForms
 Imports System.Data.SqlClient

@@ -326,7 +326,7 @@ Public Class Approval
                 Dim sr As New StringReader(sw.ToString())
 
                 ' The page is A4 with 10pt left, right and top margins and no bottom margin.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 ' The writer must be attached before Open, so the PDF is written directly to the
                 ' response stream.

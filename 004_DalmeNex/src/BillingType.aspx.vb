@@ -111,10 +111,10 @@ Partial Public Class BillingType
 #Region "Status"
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arrStatus As New ArrayList
         Try
-            arrStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            arrStatus = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -597,7 +597,7 @@ Partial Public Class BillingType
 
                 ' The page is A4 with 10-point margins on the left, right and top, and no bottom
                 ' margin.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, Response.OutputStream)
 

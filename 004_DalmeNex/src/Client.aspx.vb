@@ -778,7 +778,7 @@ Public Class Client
 
                 Dim sr As StringReader = New StringReader(sw.ToString())
                 ' A4 page with 10-point left, right and top margins and no bottom margin.
-                Dim pdfDoc As Document = New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As Document = New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As HTMLWorker = New HTMLWorker(pdfDoc)
                 ' The writer must be attached to the output stream before Open, so the parsed
                 ' content goes straight into the response.

@@ -584,7 +584,7 @@ Partial Class ClientContact
 
                 Dim sr As StringReader = New StringReader(sw.ToString())
 
-                Dim doc As Document = New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim doc As Document = New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
 
                 Dim htmlparser As New iTextSharp.text.html.simpleparser.HTMLWorker(doc)
 

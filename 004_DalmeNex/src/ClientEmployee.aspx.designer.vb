@@ -65,7 +65,7 @@ Partial Public Class ClientEmployee
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagStartTags As Global.StartTags
+    Protected WithEvents tagStartTags As Global.DalmeNex.StartTags
 
     '''<summary>
     '''tagMenu control.
@@ -74,7 +74,7 @@ Partial Public Class ClientEmployee
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagMenu As Global.MenuTag
+    Protected WithEvents tagMenu As Global.DalmeNex.MenuTag
 
     '''<summary>
     '''tagLeftMenu1 control.
@@ -83,7 +83,7 @@ Partial Public Class ClientEmployee
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagLeftMenu1 As Global.LeftMenu
+    Protected WithEvents tagLeftMenu1 As Global.DalmeNex.LeftMenu
 
     '''<summary>
     '''tagHeader control.
@@ -92,7 +92,7 @@ Partial Public Class ClientEmployee
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagHeader As Global.HeaderTag
+    Protected WithEvents tagHeader As Global.DalmeNex.HeaderTag
 
     '''<summary>
     '''tagNavigation control.
@@ -101,7 +101,7 @@ Partial Public Class ClientEmployee
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagNavigation As Global.NavigationTag
+    Protected WithEvents tagNavigation As Global.DalmeNex.NavigationTag
 
     '''<summary>
     '''upAdd control.
@@ -128,7 +128,7 @@ Partial Public Class ClientEmployee
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormA As Global.FormTagA
+    Protected WithEvents tagFormA As Global.DalmeNex.FormTagA
 
     '''<summary>
     '''LabPrefix control.
@@ -452,7 +452,7 @@ Partial Public Class ClientEmployee
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormB As Global.FormTagB
+    Protected WithEvents tagFormB As Global.DalmeNex.FormTagB
 
     '''<summary>
     '''tagFormC control.
@@ -461,7 +461,7 @@ Partial Public Class ClientEmployee
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormC As Global.FormTagC
+    Protected WithEvents tagFormC As Global.DalmeNex.FormTagC
 
     '''<summary>
     '''upSearch control.
@@ -578,5 +578,5 @@ Partial Public Class ClientEmployee
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents FormTagD As Global.FormTagD
+    Protected WithEvents FormTagD As Global.DalmeNex.FormTagD
 End Class

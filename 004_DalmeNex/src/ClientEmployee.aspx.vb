@@ -257,11 +257,11 @@ Public Class ClientEmployee
 
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arrGetStatus As New ArrayList
 
         Try
-            arrGetStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            arrGetStatus = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -327,7 +327,7 @@ Public Class ClientEmployee
     End Sub
 
     Private Sub ClientDropDown()
-        Dim objClient As New Client
+        Dim objClient As New TTS.Client
         Dim objClients As New Clients
         Dim arrGetClients As New ArrayList
 
@@ -813,14 +813,14 @@ Public Class ClientEmployee
         objResponse.ContentEncoding = System.Text.Encoding.Unicode
         objResponse.BinaryWrite(System.Text.Encoding.Unicode.GetPreamble())
         Dim objPDF As PDFform = New PDFform(objClientEmployees.GetClientEmployeeDataTable(True, "", "", "", "", "", "", "", "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", strFieldWithoutId, strJoin))
-        Dim doc As MigraDoc.DocumentObjectModel.Document = objPDF.CreateDocument()
+        Dim doc As MigraDocCore.DocumentObjectModel.Document = objPDF.CreateDocument()
         doc.UseCmykColor = True
 
         ' The Unicode renderer is needed for Cyrillic names to render.
         Const unicode As Boolean = True
 
 
-        Dim pdfRenderer As MigraDoc.Rendering.PdfDocumentRenderer = New MigraDoc.Rendering.PdfDocumentRenderer(unicode)
+        Dim pdfRenderer As MigraDocCore.Rendering.PdfDocumentRenderer = New MigraDocCore.Rendering.PdfDocumentRenderer(unicode)
         pdfRenderer.Document = doc
         pdfRenderer.RenderDocument()
 

@@ -9,7 +9,7 @@ Partial Class ClientEmployeeChangePassword
 
     Private objEmployee As New Employee
     Private objEmployees As New Employees
-    Private objClientEmployee As New ClientEmployee
+    Private objClientEmployee As New TTS.ClientEmployee
     Private objClientEmployees As New ClientEmployees
     Private objEncryption As New Encryption.RijndaelEnhancedEncryptionForPassword
 
@@ -28,7 +28,7 @@ Partial Class ClientEmployeeChangePassword
             If Session.Item("ses_object_type") = 1 Then
                 objEmployee = CType(Session.Item("ses_objEmployee"), Employee)
             ElseIf Session.Item("ses_object_type") = 2 Then
-                objClientEmployee = DirectCast(Session.Item("ses_objClientEmployee"), ClientEmployee)
+                objClientEmployee = DirectCast(Session.Item("ses_objClientEmployee"), TTS.ClientEmployee)
             End If
         Catch ex As Exception
             Session.Add("ses_objException", ex)

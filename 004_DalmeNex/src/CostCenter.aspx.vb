@@ -500,7 +500,7 @@ Partial Public Class CostCenter
 
                 Dim sr As New StringReader(sw.ToString())
                 ' A4 with 10-point margins on left, right and top, and no bottom margin.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 ' The PDF bytes go straight to the output stream as the document is written, so
                 ' the response was cleared first.

@@ -10,8 +10,8 @@ Imports System.Web.UI.WebControls
 Imports System.Text
 
 
-Imports MigraDoc.DocumentObjectModel
-Imports MigraDoc.Rendering
+Imports MigraDocCore.DocumentObjectModel
+Imports MigraDocCore.Rendering
 Imports System.Threading
 Imports System.Globalization
 
@@ -201,7 +201,7 @@ Public Class Department
     ''' </summary>
     Private Sub FillStatusRadioList()
         Dim aryTemp As ArrayList
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
 
         ' For status, filter by status table, component = Department, active
         aryTemp = New ArrayList()
@@ -685,7 +685,7 @@ Public Class Department
         Response.AddHeader("content-disposition", "attachment;filename=GridViewExport.pdf")
         Response.ContentEncoding = Encoding.Unicode
         Response.BinaryWrite(Encoding.Unicode.GetPreamble())
-        ' Create a MigraDoc document
+        ' Create a MigraDocCore document
         Dim objReportName As New PDFform(objDepartments.GetDepartmentDataTable(True, "", 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", strFieldWithoutId, strJoin))
         Dim doc As Document = objReportName.CreateDocument()
         doc.UseCmykColor = True

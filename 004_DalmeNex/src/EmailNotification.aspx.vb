@@ -422,7 +422,7 @@ Public Class EmailNotification
                 dg.RenderControl(hw)
 
                 Dim sr As New StringReader(sw.ToString())
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
 
                 PdfWriter.GetInstance(pdfDoc, response1.OutputStream)

@@ -10,13 +10,13 @@ Public Class EmployeeAbsenceDetailReport
     Protected WithEvents panelUpdateProgress As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents UpdateProg1 As Global.System.Web.UI.UpdateProgress
     Protected WithEvents ModalProgress As Global.AjaxControlToolkit.ModalPopupExtender
-    Protected WithEvents tagStartTags As Global.StartTags
-    Protected WithEvents tagMenu As Global.MenuTag
-    Protected WithEvents tagLeftMenu1 As Global.LeftMenu
-    Protected WithEvents tagHeader As Global.HeaderTag
-    Protected WithEvents tagNavigation As Global.NavigationTag
+    Protected WithEvents tagStartTags As Global.DalmeNex.StartTags
+    Protected WithEvents tagMenu As Global.DalmeNex.MenuTag
+    Protected WithEvents tagLeftMenu1 As Global.DalmeNex.LeftMenu
+    Protected WithEvents tagHeader As Global.DalmeNex.HeaderTag
+    Protected WithEvents tagNavigation As Global.DalmeNex.NavigationTag
     Protected WithEvents upAdd As Global.System.Web.UI.UpdatePanel
-    Protected WithEvents tagFormA As Global.FormTagA
+    Protected WithEvents tagFormA As Global.DalmeNex.FormTagA
     Protected WithEvents ddEmployee As Global.System.Web.UI.WebControls.DropDownList
     Protected WithEvents txtStartDate As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents CalendarExtender_txtStartDate As Global.AjaxControlToolkit.CalendarExtender
@@ -28,10 +28,10 @@ Public Class EmployeeAbsenceDetailReport
     Protected WithEvents btnsearch As Global.System.Web.UI.WebControls.Button
     Protected WithEvents btnCancel As Global.System.Web.UI.WebControls.Button
     Protected WithEvents btnback As Global.System.Web.UI.WebControls.Button
-    Protected WithEvents tagFormB As Global.FormTagB
-    Protected WithEvents tagFormC As Global.FormTagC
+    Protected WithEvents tagFormB As Global.DalmeNex.FormTagB
+    Protected WithEvents tagFormC As Global.DalmeNex.FormTagC
     Protected WithEvents rv As Global.Microsoft.Reporting.WebForms.ReportViewer
-    Protected WithEvents FormTagD As Global.FormTagD
+    Protected WithEvents FormTagD As Global.DalmeNex.FormTagD
     ''' <summary>
     ''' These fields start fresh on every request and are only filled by SetValue during a search
     ''' click.

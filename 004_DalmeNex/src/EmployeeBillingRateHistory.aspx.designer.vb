@@ -64,7 +64,7 @@ Partial Public Class EmployeeBillingRateHistory
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagStartTags As Global.StartTags
+    Protected WithEvents tagStartTags As Global.DalmeNex.StartTags
     
     '''<summary>
     '''tagMenu control.
@@ -73,7 +73,7 @@ Partial Public Class EmployeeBillingRateHistory
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagMenu As Global.MenuTag
+    Protected WithEvents tagMenu As Global.DalmeNex.MenuTag
     
     '''<summary>
     '''tagLeftMenu1 control.
@@ -82,7 +82,7 @@ Partial Public Class EmployeeBillingRateHistory
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagLeftMenu1 As Global.LeftMenu
+    Protected WithEvents tagLeftMenu1 As Global.DalmeNex.LeftMenu
     
     '''<summary>
     '''tagHeader control.
@@ -91,7 +91,7 @@ Partial Public Class EmployeeBillingRateHistory
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagHeader As Global.HeaderTag
+    Protected WithEvents tagHeader As Global.DalmeNex.HeaderTag
     
     '''<summary>
     '''tagNavigation control.
@@ -100,7 +100,7 @@ Partial Public Class EmployeeBillingRateHistory
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagNavigation As Global.NavigationTag
+    Protected WithEvents tagNavigation As Global.DalmeNex.NavigationTag
     
     '''<summary>
     '''upAdd control.
@@ -127,7 +127,7 @@ Partial Public Class EmployeeBillingRateHistory
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormA As Global.FormTagA
+    Protected WithEvents tagFormA As Global.DalmeNex.FormTagA
     
     '''<summary>
     '''txtBillingRate control.
@@ -307,7 +307,7 @@ Partial Public Class EmployeeBillingRateHistory
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormB As Global.FormTagB
+    Protected WithEvents tagFormB As Global.DalmeNex.FormTagB
     
     '''<summary>
     '''tagFormC control.
@@ -316,7 +316,7 @@ Partial Public Class EmployeeBillingRateHistory
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormC As Global.FormTagC
+    Protected WithEvents tagFormC As Global.DalmeNex.FormTagC
     
     '''<summary>
     '''upSearch control.
@@ -433,5 +433,5 @@ Partial Public Class EmployeeBillingRateHistory
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents FormTagD As Global.FormTagD
+    Protected WithEvents FormTagD As Global.DalmeNex.FormTagD
 End Class

@@ -129,7 +129,7 @@ Partial Public Class EmployeeBillingRateHistory
 #Region "Create and Save"
 
     Private Sub FillStatusRadioList()
-        Dim ObjBase As New Status
+        Dim ObjBase As New TTS.Status
         Dim al As New ArrayList
 
         Try
@@ -511,7 +511,7 @@ Partial Public Class EmployeeBillingRateHistory
                 ds.RenderControl(hw)
 
                 Dim sr As New StringReader(sw.ToString())
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, response.OutputStream)
                 pdfDoc.Open()

@@ -65,7 +65,7 @@ Partial Public Class EmployeeGantt
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagStartTags As Global.StartTags
+    Protected WithEvents tagStartTags As Global.DalmeNex.StartTags
 
     '''<summary>
     '''tagMenu control.
@@ -74,7 +74,7 @@ Partial Public Class EmployeeGantt
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagMenu As Global.MenuTag
+    Protected WithEvents tagMenu As Global.DalmeNex.MenuTag
 
     '''<summary>
     '''tagHeader control.
@@ -83,7 +83,7 @@ Partial Public Class EmployeeGantt
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagHeader As Global.HeaderTag
+    Protected WithEvents tagHeader As Global.DalmeNex.HeaderTag
 
     '''<summary>
     '''tagNavigation control.
@@ -92,7 +92,7 @@ Partial Public Class EmployeeGantt
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagNavigation As Global.NavigationTag
+    Protected WithEvents tagNavigation As Global.DalmeNex.NavigationTag
 
     '''<summary>
     '''tagFormC control.
@@ -101,7 +101,7 @@ Partial Public Class EmployeeGantt
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormC As Global.FormTagC
+    Protected WithEvents tagFormC As Global.DalmeNex.FormTagC
 
     '''<summary>
     '''btnback control.
@@ -119,5 +119,5 @@ Partial Public Class EmployeeGantt
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents FormTagD As Global.FormTagD
+    Protected WithEvents FormTagD As Global.DalmeNex.FormTagD
 End Class

@@ -7,7 +7,7 @@ Public Class EmployeeGantt
 
     Private objTask As New TTS.Task
     Private objTasks As New Tasks
-    Private objProject As New Project
+    Private objProject As New TTS.Project
     Private objProjects As New Projects
     Private strProjectId As String = ""
     Private objTaskTeams As New TaskTeams

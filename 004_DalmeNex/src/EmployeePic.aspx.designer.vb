@@ -11,7 +11,7 @@ Partial Public Class EmployeePic
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents StartTags As Global.StartTags
+    Protected WithEvents StartTags As Global.DalmeNex.StartTags
 
     '''<summary>
     '''form1 control.

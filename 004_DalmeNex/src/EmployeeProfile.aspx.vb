@@ -6,7 +6,7 @@ Public Class EmployeeProfile
 
     Dim objEmployee As New Employee
     Dim objEmployees As New Employees
-    Dim objEmployeePic As New EmployeePic
+    Dim objEmployeePic As New TTS.EmployeePic
     Dim objEmployeePics As New EmployeePics
 
 

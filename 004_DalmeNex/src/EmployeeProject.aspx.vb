@@ -9,7 +9,7 @@ Public Class EmployeeProject
     Inherits System.Web.UI.Page
     Private GeneralPreferences As New GeneralPreferences
     Private GeneralPreferencess As New GeneralPreferencess
-    Private objProject As New Project
+    Private objProject As New TTS.Project
     Public ShowCompeted As Boolean = False
     Public ShowDisable As Boolean = False
     Dim objProjects As New Projects
@@ -144,7 +144,7 @@ Public Class EmployeeProject
     End Sub
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim aryList As ArrayList = New ArrayList
 
         ' On failure, the exception is stored for ErrorPage.aspx. Response.Redirect ends the
@@ -181,7 +181,7 @@ Public Class EmployeeProject
         Next
     End Sub
     Private Sub ProjectTypeDropDown()
-        Dim objProjectType As New ProjectType
+        Dim objProjectType As New TTS.ProjectType
         Dim objProjectTypes As New ProjectTypes
         Dim aryList As ArrayList = New ArrayList
         Try
@@ -221,7 +221,7 @@ Public Class EmployeeProject
         End If
     End Sub
     Private Sub ClientDropDown()
-        Dim objClient As New Client
+        Dim objClient As New TTS.Client
         Dim objClients As New Clients
         Dim aryList As ArrayList = New ArrayList
         Try
@@ -255,7 +255,7 @@ Public Class EmployeeProject
         End If
     End Sub
     Private Sub ClientContactDropDown()
-        Dim objClientContact As New ClientContact
+        Dim objClientContact As New TTS.ClientContact
         Dim objClientContacts As New ClientContacts
         Dim aryList As ArrayList = New ArrayList
         Try
@@ -291,7 +291,7 @@ Public Class EmployeeProject
         End If
     End Sub
     Private Sub ClientDepartmentDropDown()
-        Dim objClientDepartment As New ClientDepartment
+        Dim objClientDepartment As New TTS.ClientDepartment
         Dim objClientDepartments As New ClientDepartments
         Dim aryList As ArrayList = New ArrayList
         Try
@@ -331,7 +331,7 @@ Public Class EmployeeProject
         Dim strYear As String = "", strPrefix As String = "", strVal As String = ""
         Dim intCode As Integer = 0
         aryProjectCode = objProjects.GetAllProjectCode(Session("ses_objEmployee").AccountId.ToString)
-        For Each objProject As Project In aryProjectCode
+        For Each objProject As TTS.Project In aryProjectCode
             strVal = objProject.ProjectCode
             strVal = strVal.Substring(strVal.IndexOf("-") + 1)
             strVal = strVal.Substring(strVal.IndexOf("-") + 1)
@@ -350,7 +350,7 @@ Public Class EmployeeProject
         txtProjectCode.Text = IIf(Not strPrefix = "", strPrefix + "-", "") + IIf(Not strYear = "", strYear + "-", "") + intCode.ToString
     End Sub
     Private Sub ProjectStatusDropDown()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim objStatuss As New Statuss
         Dim aryList As ArrayList = New ArrayList
         Try
@@ -390,7 +390,7 @@ Public Class EmployeeProject
                                                     "", DateTime.MinValue, DateTime.MinValue, False, "", "", "", 0, "", 0, DateTime.MinValue, DateTime.MinValue,
                                                     "", False, "", "", "", DateTime.MinValue, "", DateTime.MinValue, "", "",
                                                     "", "", "", "", "", "", "", "", "", "", "", "",
-                                                    "", "", "", "", ""
+                                                    "", "", "", ""
                 )
         Catch ex As Exception
             Session("ses_objException") = ex
@@ -427,7 +427,7 @@ Public Class EmployeeProject
                                                     "", DateTime.MinValue, DateTime.MinValue, False, "", "", "", 0, "", 0, DateTime.MinValue, DateTime.MinValue,
                                                     "", False, "", "", "", DateTime.MinValue, "", DateTime.MinValue, "", "",
                                                     "", "", "", "", "", "", "", "", "", "", "", "",
-                                                    "", "", "", "", ""
+                                                    "", "", "", ""
                 )
         Catch ex As Exception
             Session("ses_objException") = ex
@@ -452,7 +452,7 @@ Public Class EmployeeProject
         End If
     End Sub
     Private Sub TimesheetApprovalTypeDropDown()
-        Dim objApproval As New Approval
+        Dim objApproval As New TTS.Approval
         Dim objApprovals As New Approvals
         Dim aryList As ArrayList = New ArrayList
         Try
@@ -485,7 +485,7 @@ Public Class EmployeeProject
         End If
     End Sub
     Private Sub ExpenseApprovalTypeDropDown()
-        Dim objApproval As New Approval
+        Dim objApproval As New TTS.Approval
         Dim objApprovals As New Approvals
         Dim aryList As ArrayList = New ArrayList
         Try
@@ -1199,7 +1199,7 @@ Public Class EmployeeProject
 
     Private Sub UpdateDefaultValue(Optional ByVal IsNew As Boolean = True)
         If IsNew AndAlso ddClient.Items.Count > 0 Then
-            Dim objClient As New Client
+            Dim objClient As New TTS.Client
             Dim objClients As New Clients
 
             objClient = objClients.GetById(ddClient.SelectedItem.Value)

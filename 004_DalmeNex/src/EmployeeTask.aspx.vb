@@ -12,10 +12,10 @@ Partial Public Class EmployeeTask
     Dim GeneralPreferences As New GeneralPreferences
     Dim GeneralPreferencess As New GeneralPreferencess
 
-    Dim objTask As New Task
+    Dim objTask As New TTS.Task
     Dim objTasks As New Tasks
     Dim bSetStatusEnabeDisable As Boolean = True
-    Dim objProject As New Project
+    Dim objProject As New TTS.Project
     Dim objProjects As New Projects
     Dim objTaskTeams As New TaskTeams
     Dim objTaskTeam As TaskTeam
@@ -153,7 +153,7 @@ Partial Public Class EmployeeTask
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arrStatus As New ArrayList
         Try
             arrStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
@@ -188,7 +188,7 @@ Partial Public Class EmployeeTask
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub MilestoneDropDown()
-        Dim objProjectMilestone As New ProjectMilestone
+        Dim objProjectMilestone As New TTS.ProjectMilestone
         Dim objProjectMilestones As New ProjectMilestones
         Dim arr As New ArrayList
         Try
@@ -288,7 +288,7 @@ Partial Public Class EmployeeTask
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub TaskStatusDropDown()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim objStatuss As New Statuss
         Dim arr As New ArrayList
         Try
@@ -325,7 +325,7 @@ Partial Public Class EmployeeTask
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub PriorityDropDown()
-        Dim objTaskPriority As New Priority
+        Dim objTaskPriority As New TTS.Priority
         Dim objTaskPrioritys As New Prioritys
         Dim arr As New ArrayList
         Try
@@ -428,7 +428,7 @@ Partial Public Class EmployeeTask
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub WorkTypeDropDown()
-        Dim objWorkType As New WorkingType
+        Dim objWorkType As New TTS.WorkingType
         Dim objWorkTypes As New WorkingTypes
         Dim arr As New ArrayList
         Try
@@ -1495,9 +1495,9 @@ Partial Public Class EmployeeTask
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub CheckDate()
-        Dim objProject As New Project
-        Dim objProjectMilestone As New ProjectMilestone
-        Dim objCheckTask As New Task
+        Dim objProject As New TTS.Project
+        Dim objProjectMilestone As New TTS.ProjectMilestone
+        Dim objCheckTask As New TTS.Task
         Dim objProjects As New Projects
         Dim objProjectMilestones As New ProjectMilestones
         Dim objTasks As New Tasks

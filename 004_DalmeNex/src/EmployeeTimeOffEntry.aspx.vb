@@ -111,7 +111,7 @@ Public Class EmployeeTimeOffEntry
         Dim objStatus As New TTS.Status
         Dim arStatus As New ArrayList()
         Try
-            arStatus = Utilities.GetStatus("", True, False, "3f14fbfe-3c8d-4ee1-8edb-f2397adf9aff")
+            arStatus = TTS.Utilities.GetStatus("", True, False, "3f14fbfe-3c8d-4ee1-8edb-f2397adf9aff")
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -591,7 +591,7 @@ Public Class EmployeeTimeOffEntry
                 Grid.RenderControl(hw)
 
                 Dim sr As New StringReader(sw.ToString())
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, resp.OutputStream)
                 pdfDoc.Open()

@@ -8,10 +8,10 @@ Imports System.IO
 Imports System.Data
 Imports TTS
 Imports System.Drawing
-Imports MigraDoc.DocumentObjectModel
-Imports MigraDoc.DocumentObjectModel.Tables
-Imports MigraDoc.Rendering
-Imports MigraDoc.DocumentObjectModel.Styles
+Imports MigraDocCore.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel.Tables
+Imports MigraDocCore.Rendering
+Imports MigraDocCore.DocumentObjectModel.Styles
 Imports System.Resources
 Imports System.Globalization
 Imports System.Threading
@@ -612,7 +612,7 @@ Public Class EmployeeType
         Dim pdfDoc As Document = pdfForm.CreateDocument
         pdfDoc.UseCmykColor = True
         ' True makes the renderer embed Unicode fonts, which Cyrillic text needs.
-        Dim pdfRenderer As MigraDoc.Rendering.PdfDocumentRenderer = New PdfDocumentRenderer(True)
+        Dim pdfRenderer As MigraDocCore.Rendering.PdfDocumentRenderer = New PdfDocumentRenderer(True)
         pdfRenderer.Document = pdfDoc
         pdfRenderer.RenderDocument()
         Dim memStream As New MemoryStream()

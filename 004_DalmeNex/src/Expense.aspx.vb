@@ -81,7 +81,7 @@ Partial Public Class Expense
     End Sub
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim vaStatus As ArrayList = New ArrayList
 
         Try
@@ -110,7 +110,7 @@ Partial Public Class Expense
         Next
     End Sub
     Private Sub ExpenseTypeDropDown()
-        Dim objExpenseType As New ExpenseType
+        Dim objExpenseType As New TTS.ExpenseType
         Dim objExpenseTypes As New ExpenseTypes
         Dim vaExpenseTypes As New ArrayList
         Try

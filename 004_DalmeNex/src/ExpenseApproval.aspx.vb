@@ -15,10 +15,10 @@ Imports System.Drawing.Printing
 Imports iTextSharp
 Imports iTextSharp.text.pdf
 Imports iTextSharp.text
-Imports MigraDoc
-Imports MigraDoc.DocumentObjectModel
-Imports MigraDoc.DocumentObjectModel.Styles
-Imports MigraDoc.DocumentObjectModel.Tables
+Imports MigraDocCore
+Imports MigraDocCore.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel.Styles
+Imports MigraDocCore.DocumentObjectModel.Tables
 
 ''' <summary>
 ''' Lists pending expense approvals for the signed-in employee or client employee, and saves approve

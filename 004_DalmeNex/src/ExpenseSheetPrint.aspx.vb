@@ -4,7 +4,7 @@ Public Class ExpenseSheetPrint
     Inherits System.Web.UI.Page
 
 
-    Private objAccountExpense As New AccountExpense()
+    Private objAccountExpense As New TTS.AccountExpense()
     Private objAccountExpenses As New AccountExpenses()
     Private objAccountExpenseDetail As DataTable
     Private objAccountExpensesDetails As New AccountExpenseDetails()
@@ -19,7 +19,7 @@ Public Class ExpenseSheetPrint
     Public objExpenseSetup As New ExpenseSetup()
     Public objExpenseSetups As New ExpenseSetups()
 
-    Private objEmployeePic As New EmployeePic()
+    Private objEmployeePic As New TTS.EmployeePic()
     Private objEmployeesPics As New EmployeePics()
 
     Private strField As String() = {"tblAccountExpenseDetail.AccountExpenseDetailId", "tblAccountExpenseDetail.ID", "LEFT(CONVERT(VARCHAR,tblAccountExpenseDetail.ExpenseEntryDate, 107), 12) as ExpenseEntryDate", "tblProject.ProjectName as ProjectName", "tblExpense.Name as ExpenseName", "tblAccountExpenseDetail.Description", "(tblCurrency.Symbol + ' ' + dbo.F_AddThousandSeparators(tblAccountExpenseDetail.Amount)) as  Amount", "tblStatus.Name as StatusName"}

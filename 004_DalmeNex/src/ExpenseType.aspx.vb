@@ -87,7 +87,7 @@ Public Class ExpenseType
         Dim objStatus As New TTS.Status
         Dim aryStatus As New ArrayList
         Try
-            aryStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            aryStatus = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -486,7 +486,7 @@ Public Class ExpenseType
                 dtgrid.DataBind()
                 dtgrid.RenderControl(htmlWriter)
                 Dim sr As New StringReader(writer.ToString())
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 ' The PDF is written straight to the response stream. The grid's HTML is parsed
                 ' onto A4 pages with 10-point margins and no bottom margin.

@@ -461,7 +461,7 @@ Public Class Feature
 
                 Dim sr As New StringReader(sw.ToString())
                 ' A4 with 10-point left, right and top margins and no bottom margin.
-                Dim pdfDoc As New iTextSharp.text.Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New iTextSharp.text.Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
 
                 ' The writer has to be attached to the output stream before Open. Close writes the

@@ -432,7 +432,7 @@ Public Class HoliDay
                 dg.DataBind()
                 dg.RenderControl(htw)
                 Dim sr As New StringReader(sw.ToString())
-                Dim pdoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdoc)
                 ' PdfWriter writes straight into the response stream, and the file is only
                 ' complete once pdoc.Close runs.

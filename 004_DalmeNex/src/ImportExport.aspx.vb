@@ -32,7 +32,7 @@ Partial Public Class AccountImportExport
         Dim objTask As TTS.Task
 
 
-        Dim objTaskBillingHistory As TaskBillingRateHistory
+        Dim objTaskBillingHistory As TTS.TaskBillingRateHistory
 
         Dim strStartDate As String
         Dim strEndDate As String
@@ -206,7 +206,7 @@ Partial Public Class AccountImportExport
                         ' history needs the returned TaskId.
                         objTask = objTasks.Save(objTask, True, True)
 
-                        objTaskBillingHistory = New TaskBillingRateHistory
+                        objTaskBillingHistory = New TTS.TaskBillingRateHistory
                         objTaskBillingHistory.AccountId = Session("ses_objEmployee").AccountId
                         objTaskBillingHistory.BillingRate = 0D
                         objTaskBillingHistory.CreatedById = Session("ses_objEmployee").EmployeeId
@@ -272,7 +272,7 @@ Partial Public Class AccountImportExport
                         obj_Task = objTasks.Save(obj_Task, True, True)
 
 
-                        Dim objTaskBillingHistory1 As New TaskBillingRateHistory
+                        Dim objTaskBillingHistory1 As New TTS.TaskBillingRateHistory
                         objTaskBillingHistory1.AccountId = Session("ses_objEmployee").AccountId
                         objTaskBillingHistory1.BillingRate = 0D
                         objTaskBillingHistory1.CreatedById = Session("ses_objEmployee").EmployeeId

@@ -368,7 +368,7 @@ Public Class Invoice
     ''' </summary>
     Public Function GetReciveAmount(ByVal gudInvoiveId As Guid, ByVal gudAccountId As Guid) As Decimal
 
-        Dim TTSReceiveAmount As New InvoiceReceivable
+        Dim TTSReceiveAmount As New TTS.InvoiceReceivable
         TTSReceiveAmount = objInvoiceReceivables.GetInvoiceReceivable(gudInvoiveId.ToString, gudAccountId.ToString)
         Return TTSReceiveAmount.ReceiveAmount
     End Function
@@ -408,7 +408,7 @@ Public Class Invoice
 
             'For Change status of invioce Expeses
             TTSexpes = TTSexpesss.GetInvoiceExpenses(True, "", Grd.DataKeys(gvrDelete.RowIndex).Value.ToString, "", "", "", "", Nothing, "", "", Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "")
-            For Each objExpense As InvoiceExpense In TTSexpes
+            For Each objExpense As TTS.InvoiceExpense In TTSexpes
                 objExpense.StatusId = Guid.Parse("30c0ecbb-ef4c-405f-96c1-e18f5be92439")
                 objExpense.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                 TTSexpesss.Save(objExpense, False, True)
@@ -416,7 +416,7 @@ Public Class Invoice
 
             'For Change status of invioce TimeSheets
             TTSTimeSheets = TTSTimeSheetss.GetInvoiceTimesheets(True, "", Grd.DataKeys(gvrDelete.RowIndex).Value.ToString, "", "", "", Nothing, Nothing, Nothing, Nothing, "", "", Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", #1/1/1900#, "", "", "", "", "", "", "", "")
-            For Each objTimesheet As InvoiceTimesheet In TTSTimeSheets
+            For Each objTimesheet As TTS.InvoiceTimesheet In TTSTimeSheets
                 objTimesheet.StatusId = Guid.Parse("30c0ecbb-ef4c-405f-96c1-e18f5be92439")
                 objTimesheet.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                 TTSexpesss.Save(objTimesheet, False, True)

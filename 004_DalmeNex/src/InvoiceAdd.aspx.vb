@@ -122,7 +122,7 @@ Partial Public Class InvoiceAdd
 
     Private Sub ClientDropDown()
         Try
-            Dim Client As New Client
+            Dim Client As New TTS.Client
             Dim Clients As New Clients
             ' Only the account id argument comes from the page; every other argument is a fixed
             ' value.
@@ -141,7 +141,7 @@ Partial Public Class InvoiceAdd
     End Sub
     Private Sub ProjectDropDown()
         Try
-            Dim Project As New Project
+            Dim Project As New TTS.Project
             Dim Projects As New Projects
             Dim arrProjectList As New ArrayList
             'Populates the dropdown with project based on the parent id.
@@ -164,7 +164,7 @@ Partial Public Class InvoiceAdd
     End Sub
     Private Sub ProjectTaskDropDown()
         Try
-            Dim Task As New Task
+            Dim Task As New TTS.Task
             Dim Tasks As New Tasks
             Dim arrTaskList As New ArrayList
             'Populates the dropdown with task that are created just under the project.
@@ -186,7 +186,7 @@ Partial Public Class InvoiceAdd
 
     Private Sub CurrencyDropDown()
         Try
-            Dim Currency As New Currency
+            Dim Currency As New TTS.Currency
             Dim Currencys As New Currencys
             Dim arrCurrencyList As New ArrayList
             'Populates the dropdown for Currencys
@@ -372,7 +372,7 @@ Partial Public Class InvoiceAdd
     ''' </summary>
     Protected Sub ddGridExpenseNameFunction(ByRef ddGridExpenseName As DropDownList)
         Try
-            Dim Expense As New Expense
+            Dim Expense As New TTS.Expense
             Dim Expenses As New Expenses
             Dim arrExpenseList As New ArrayList
             arrExpenseList = Expenses.GetExpenses(1, "", Nothing, "", "", Nothing, Nothing, Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "")
@@ -396,7 +396,7 @@ Partial Public Class InvoiceAdd
     ''' </summary>
     Protected Sub ddGridExpenseTypeFunction(ByRef ddGridExpenseType As DropDownList)
         Try
-            Dim ExpenseType As New ExpenseType
+            Dim ExpenseType As New TTS.ExpenseType
             Dim ExpenseTypes As New ExpenseTypes
             Dim arrExpenseTypelist As New ArrayList
             arrExpenseTypelist = ExpenseTypes.GetExpenseTypes(1, "", Nothing, "", "", Nothing, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "")
@@ -423,7 +423,7 @@ Partial Public Class InvoiceAdd
         Try
             ' Called once per row in both grids, so tax codes are queried twice per row on every
             ' populate.
-            Dim Taxcode As New TaxCode
+            Dim Taxcode As New TTS.TaxCode
             Dim Taxcodes As New TaxCodes
             Dim arrTaxcode As New ArrayList
             arrTaxcode = Taxcodes.GetTaxCodes(1, "", Nothing, "", "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "")
@@ -445,7 +445,7 @@ Partial Public Class InvoiceAdd
     Protected Sub ddGridTax2Function(ByRef ddGridTax2 As DropDownList)
         'This populates Tax2 Dropdown menus
         Try
-            Dim Taxcode As New TaxCode
+            Dim Taxcode As New TTS.TaxCode
             Dim Taxcodes As New TaxCodes
             Dim arrTaxcode As New ArrayList
             arrTaxcode = Taxcodes.GetTaxCodes(1, "", Nothing, "", "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "")
@@ -476,7 +476,7 @@ Partial Public Class InvoiceAdd
     Protected Sub ddGridProjectNameFunction(ByRef ddGridProjectName As DropDownList)
         Try
             Dim DTTimeSheet As DataTable = CType(ViewState("DataTableForGrid"), DataTable)
-            Dim Project As New Project
+            Dim Project As New TTS.Project
             Dim Projects As New Projects
             Dim arrProjectList As New ArrayList
 
@@ -510,7 +510,7 @@ Partial Public Class InvoiceAdd
             Dim DTExpense As DataTable = CType(ViewState("DataTableForGridExpense"), DataTable)
             Dim Projects As New Projects
             Dim arrProjectList As New ArrayList
-            Dim Project As Project
+            Dim Project As TTS.Project
             arrProjectList = Projects.GetProjects(1, "", Nothing, "", ddClientName.SelectedValue.ToString, "", "", "", "", "", #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", Nothing, Nothing, Nothing, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "")
             ddGridProjectName.DataSource = arrProjectList
 
@@ -539,7 +539,7 @@ Partial Public Class InvoiceAdd
     ''' </summary>
     Protected Sub ddGridTaskNameFunction(ByRef ddGridTaskName As DropDownList)
         Try
-            Dim Task As New Task
+            Dim Task As New TTS.Task
             Dim Tasks As New Tasks
             Dim arrTaskList As New ArrayList
             'if project is none, get all task
@@ -652,7 +652,7 @@ Partial Public Class InvoiceAdd
         Try
 
 
-            Dim Task As New Task
+            Dim Task As New TTS.Task
             Dim Tasks As New Tasks
             Dim arrTaskList As New ArrayList
             Dim ddGridTaskName As DropDownList = CType(grdTimeSheetBillingList.Rows(row.RowIndex).FindControl("ddGridTaskName"), DropDownList)
@@ -968,7 +968,7 @@ Partial Public Class InvoiceAdd
     ''' </summary>
     Public Sub DownGridBilledAmountChangeFucntionForTax1()
         Try
-            Dim TaxCode As New TaxCode
+            Dim TaxCode As New TTS.TaxCode
             Dim TaxCodes As New TaxCodes
             Dim TotalTax As Decimal = 0
             If rblReport.SelectedValue = "3" Or rblReport.SelectedValue = "1" Then
@@ -1046,7 +1046,7 @@ Partial Public Class InvoiceAdd
     ''' </summary>
     Public Sub DownGridBilledAmountChangeFunctionForTax2()
         Try
-            Dim TaxCode As New TaxCode
+            Dim TaxCode As New TTS.TaxCode
             Dim TaxCodes As New TaxCodes
             Dim TotalTax As Decimal = 0
             If rblReport.SelectedValue = "3" Or rblReport.SelectedValue = "1" Then
@@ -1115,7 +1115,7 @@ Partial Public Class InvoiceAdd
             Dim ddTax1 As DropDownList = DirectCast(sender, DropDownList)
             Dim ddTax1Grid As GridViewRow = DirectCast(ddTax1.NamingContainer, GridViewRow)
 
-            Dim TaxCode As New TaxCode
+            Dim TaxCode As New TTS.TaxCode
             Dim TaxCodes As New TaxCodes
             Dim TotalTax As Decimal = 0
 
@@ -1179,7 +1179,7 @@ Partial Public Class InvoiceAdd
             Dim ddTax1 As DropDownList = DirectCast(sender, DropDownList)
             Dim ddTax1Grid As GridViewRow = DirectCast(ddTax1.NamingContainer, GridViewRow)
 
-            Dim taxcode As New TaxCode
+            Dim taxcode As New TTS.TaxCode
             Dim taxcodes As New TaxCodes
             Dim totaltax As Decimal = 0
 
@@ -1243,7 +1243,7 @@ Partial Public Class InvoiceAdd
             Dim ddTax2 As DropDownList = DirectCast(sender, DropDownList)
             Dim ddTax2Grid As GridViewRow = DirectCast(ddTax2.NamingContainer, GridViewRow)
 
-            Dim TaxCode As New TaxCode
+            Dim TaxCode As New TTS.TaxCode
             Dim TaxCodes As New TaxCodes
             Dim TotalTax As Decimal = 0
 
@@ -1308,7 +1308,7 @@ Partial Public Class InvoiceAdd
             Dim DDTAX2 As DropDownList = DirectCast(sender, DropDownList)
             Dim ddTax2Grid As GridViewRow = DirectCast(DDTAX2.NamingContainer, GridViewRow)
 
-            Dim taxcode As New TaxCode
+            Dim taxcode As New TTS.TaxCode
             Dim taxcodes As New TaxCodes
             Dim totaltax As Decimal = 0
 
@@ -1377,7 +1377,7 @@ Partial Public Class InvoiceAdd
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 'INSERT INTO TABLE Invoice
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-                Dim Invoice As New Invoice
+                Dim Invoice As New TTS.Invoice
                 Dim ObjInvoiceTimesheets As New InvoiceTimesheets
                 Dim ObjInvoiceExpenses As New InvoiceExpenses
                 ' Initial status for the invoice and all of its rows. The same literal appears in
@@ -1423,7 +1423,7 @@ Partial Public Class InvoiceAdd
                     ' One Save call per rendered grid row, reading whatever its controls hold at
                     ' click time.
                     For i As Integer = 0 To grdTimeSheetBillingList.Rows.Count - 1
-                        Dim ObjInvoiceTimeSheetBilling As New InvoiceTimesheet
+                        Dim ObjInvoiceTimeSheetBilling As New TTS.InvoiceTimesheet
                         Dim ddGridProjectName As DropDownList = CType(grdTimeSheetBillingList.Rows(i).FindControl("ddGridProjectName"), DropDownList)
                         Dim ddGridTaskName As DropDownList = CType(grdTimeSheetBillingList.Rows(i).FindControl("ddGridTaskName"), DropDownList)
                         Dim txtGridDescription As TextBox = CType(grdTimeSheetBillingList.Rows(i).FindControl("txtGridDescription"), TextBox)
@@ -1475,7 +1475,7 @@ Partial Public Class InvoiceAdd
                     ' One Save call per rendered expense row, made only when rblReport includes
                     ' expenses.
                     For i As Integer = 0 To grdExpenseBillingList.Rows.Count - 1
-                        Dim ObjInvoiceExpenseBilling As New InvoiceExpense
+                        Dim ObjInvoiceExpenseBilling As New TTS.InvoiceExpense
                         Dim ddGridExpenseProjectName As DropDownList = CType(grdExpenseBillingList.Rows(i).FindControl("ddGridExpenseProjectName"), DropDownList)
                         Dim ddGridExpenseName As DropDownList = CType(grdExpenseBillingList.Rows(i).FindControl("ddGridExpenseName"), DropDownList)
                         Dim ddGridExpenseType As DropDownList = CType(grdExpenseBillingList.Rows(i).FindControl("ddGridExpenseType"), DropDownList)
@@ -1579,7 +1579,7 @@ Partial Public Class InvoiceAdd
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''' 
                 'INSERT INTO TABLE Invoice 
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-                Dim Invoice As New Invoice
+                Dim Invoice As New TTS.Invoice
                 Dim ObjInvoiceTimesheets As New InvoiceTimesheets
                 Dim ObjInvoiceExpenses As New InvoiceExpenses
                 ' Must match InitialStatusId in btnSave_Click.
@@ -1612,7 +1612,7 @@ Partial Public Class InvoiceAdd
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 If rblReport.SelectedValue = "3" Or rblReport.SelectedValue = "1" Then
                     For i As Integer = 0 To grdTimeSheetBillingList.Rows.Count - 1
-                        Dim ObjInvoiceTimeSheetBilling As New InvoiceTimesheet
+                        Dim ObjInvoiceTimeSheetBilling As New TTS.InvoiceTimesheet
                         Dim ddGridProjectName As DropDownList = CType(grdTimeSheetBillingList.Rows(i).FindControl("ddGridProjectName"), DropDownList)
                         Dim ddGridTaskName As DropDownList = CType(grdTimeSheetBillingList.Rows(i).FindControl("ddGridTaskName"), DropDownList)
                         Dim txtGridDescription As TextBox = CType(grdTimeSheetBillingList.Rows(i).FindControl("txtGridDescription"), TextBox)
@@ -1653,7 +1653,7 @@ Partial Public Class InvoiceAdd
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 If rblReport.SelectedValue = "3" Or rblReport.SelectedValue = "2" Then
                     For i As Integer = 0 To grdExpenseBillingList.Rows.Count - 1
-                        Dim ObjInvoiceExpenseBilling As New InvoiceExpense
+                        Dim ObjInvoiceExpenseBilling As New TTS.InvoiceExpense
                         Dim ddGridExpenseProjectName As DropDownList = CType(grdExpenseBillingList.Rows(i).FindControl("ddGridExpenseProjectName"), DropDownList)
                         Dim ddGridExpenseName As DropDownList = CType(grdExpenseBillingList.Rows(i).FindControl("ddGridExpenseName"), DropDownList)
                         Dim ddGridExpenseType As DropDownList = CType(grdExpenseBillingList.Rows(i).FindControl("ddGridExpenseType"), DropDownList)

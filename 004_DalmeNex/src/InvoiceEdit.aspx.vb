@@ -692,7 +692,7 @@ Public Class InvoiceEdit
 
     Public Sub DownGridBilledAmountChangeFucntionForTax1()
         Try
-            Dim objTaxCode As New TaxCode
+            Dim objTaxCode As New TTS.TaxCode
             Dim objTaxCodes As New TaxCodes
             Dim intOutOfGridTax As Decimal = 0
             For i As Integer = 0 To grdTimeSheetBillingList.Rows.Count - 1
@@ -736,7 +736,7 @@ Public Class InvoiceEdit
 
     Public Sub DownGridBilledAmountChangeFunctionForTax2()
         Try
-            Dim objTaxCode As New TaxCode
+            Dim objTaxCode As New TTS.TaxCode
             Dim objTaxCodes As New TaxCodes
             Dim intOutOfGridTax As Decimal = 0
             For i As Integer = 0 To grdTimeSheetBillingList.Rows.Count - 1
@@ -783,7 +783,7 @@ Public Class InvoiceEdit
         Try
             Dim drpsender As DropDownList = sender
             Dim row As GridViewRow = drpsender.NamingContainer
-            Dim objTaxCode As New TaxCode
+            Dim objTaxCode As New TTS.TaxCode
             Dim objTaxCodes As New TaxCodes
             Dim decOutOfGridTax1 As Decimal = 0
             If drpsender.SelectedItem.Text.ToString <> "None" Then
@@ -832,7 +832,7 @@ Public Class InvoiceEdit
         Try
             Dim drpsender As DropDownList = sender
             Dim row As GridViewRow = drpsender.NamingContainer
-            Dim objTaxCode As New TaxCode
+            Dim objTaxCode As New TTS.TaxCode
             Dim objTaxCodes As New TaxCodes
             Dim decOutOfGridTax1 As Decimal = 0
             If drpsender.SelectedItem.Text.ToString <> "None" Then
@@ -883,7 +883,7 @@ Public Class InvoiceEdit
         Try
             Dim drpsender As DropDownList = sender
             Dim row As GridViewRow = drpsender.NamingContainer
-            Dim objTaxCode As New TaxCode
+            Dim objTaxCode As New TTS.TaxCode
             Dim objTaxCodes As New TaxCodes
             Dim decOutOfGridTax1 As Decimal = 0
             If drpsender.SelectedItem.Text.ToString <> "None" Then
@@ -930,7 +930,7 @@ Public Class InvoiceEdit
         Try
             Dim drpsender As DropDownList = sender
             Dim row As GridViewRow = drpsender.NamingContainer
-            Dim objTaxCode As New TaxCode
+            Dim objTaxCode As New TTS.TaxCode
             Dim objTaxCodes As New TaxCodes
             Dim decOutOfGridTax1 As Decimal = 0
             If drpsender.SelectedItem.Text.ToString <> "None" Then
@@ -1006,7 +1006,7 @@ Public Class InvoiceEdit
 
                 objInvoice = objInvoices.Save(objInvoice, True, True)
                 For grdRowCount As Integer = 0 To grdTimeSheetBillingList.Rows.Count - 1
-                    objInvoiceTimesheet = New InvoiceTimesheet
+                    objInvoiceTimesheet = New TTS.InvoiceTimesheet
                     objInvoiceTimesheet = objInvoiceTimesheets.GetById(grdTimeSheetBillingList.DataKeys(grdRowCount).Value.ToString)
                     Dim ddGridProjectName As DropDownList = grdTimeSheetBillingList.Rows(grdRowCount).FindControl("ddGridProjectName")
                     Dim ddGridTaskName As DropDownList = grdTimeSheetBillingList.Rows(grdRowCount).FindControl("ddGridTaskName")
@@ -1044,7 +1044,7 @@ Public Class InvoiceEdit
 
                 Next
                 For grdRowCount As Integer = 0 To grdExpenseBillingList.Rows.Count - 1
-                    objInvoiceExpense = New InvoiceExpense
+                    objInvoiceExpense = New TTS.InvoiceExpense
                     objInvoiceExpense = objInvoiceExpenses.GetById(grdExpenseBillingList.DataKeys(grdRowCount).Value.ToString)
                     Dim ddGridExpenseProjectName As DropDownList = grdExpenseBillingList.Rows(grdRowCount).FindControl("ddGridExpenseProjectName")
                     Dim ddGridExpenseName As DropDownList = grdExpenseBillingList.Rows(grdRowCount).FindControl("ddGridExpenseName")

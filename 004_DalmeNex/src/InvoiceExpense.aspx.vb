@@ -291,7 +291,7 @@ Public Class InvoiceExpense
                 Dim sr As New StringReader(sw.ToString())
                 ' A4 page with 10-point margins on the left, right and top, and none at the
                 ' bottom.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
 
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 ' The writer is attached to the response stream before Open, so PDF output goes

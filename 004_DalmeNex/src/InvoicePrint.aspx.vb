@@ -1,9 +1,9 @@
 Imports TTS
 Public Class InvoicePrint
     Inherits System.Web.UI.Page
-    Dim objInvoice As New Invoice
+    Dim objInvoice As New TTS.Invoice
     Dim objInvoices As New Invoices
-    Dim objInvoiceClient As New Client
+    Dim objInvoiceClient As New TTS.Client
     Dim objInvoiceClients As New Clients
     Public objGeneralPreference As New GeneralPreferences
     Public objGeneralPreferences As New GeneralPreferencess
@@ -11,7 +11,7 @@ Public Class InvoicePrint
     Public objOrganizations As New Organizations
     Public objInvoiceSetup As New InvoiceSetup
     Public objInvoiceSetups As New InvoiceSetups
-    Dim objEmployeePic As New EmployeePic
+    Dim objEmployeePic As New TTS.EmployeePic
     Dim objEmployeesPics As New EmployeePics
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Session("ses_object_type") Is Nothing Then

@@ -42,7 +42,7 @@ Public Class LicenseExecution
 
     End Function
     'checks number of Employees allows
-    Public Function NumberOFEmployeeCreatationAllow(ByVal objAccount As Account) As Boolean
+    Public Function NumberOFEmployeeCreatationAllow(ByVal objAccount As TTS.Account) As Boolean
         Dim blnValidate As Boolean = False
         Dim lstEmployee As New ArrayList
         Dim objEmployees As New Employees
@@ -59,7 +59,7 @@ Public Class LicenseExecution
     End Function
     ' check for number of employee create permit when user try to login and in that case no user created in system then also 
     ' allow that user to get login
-    Public Function NumberOFEmployeeCreatationAllowForLogin(ByVal objAccount As Account) As Boolean
+    Public Function NumberOFEmployeeCreatationAllowForLogin(ByVal objAccount As TTS.Account) As Boolean
         Dim blnValidate As Boolean = False
         Dim lstEmployee As New ArrayList
         Dim objEmployees As New Employees

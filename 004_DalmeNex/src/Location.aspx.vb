@@ -677,10 +677,10 @@ Public Class Location
         Response.BinaryWrite(System.Text.Encoding.Unicode.GetPreamble())
 
         Dim _PdfPageEvent As New PDFform(objLocations.GetLocationDataTable(True, "", 0, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", strFieldWithoutId, strJoin))
-        Dim pdfDoc As MigraDoc.DocumentObjectModel.Document = _PdfPageEvent.CreateDocument()
+        Dim pdfDoc As MigraDocCore.DocumentObjectModel.Document = _PdfPageEvent.CreateDocument()
         pdfDoc.UseCmykColor = True
         ' True asks for Unicode rendering so that Cyrillic text is kept.
-        Dim pdfRenderer As New MigraDoc.Rendering.PdfDocumentRenderer(True)
+        Dim pdfRenderer As New MigraDocCore.Rendering.PdfDocumentRenderer(True)
         pdfRenderer.Document = pdfDoc
         pdfRenderer.RenderDocument()
         Dim stream As New System.IO.MemoryStream()

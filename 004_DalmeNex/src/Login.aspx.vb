@@ -115,7 +115,7 @@ Public Class Login
         End If
     End Sub
     Private Sub LoginClienttVerification()
-        Dim objClientEmployee As New ClientEmployee
+        Dim objClientEmployee As New TTS.ClientEmployee
         Dim objClientEmployees As New ClientEmployees
         Dim blnAccountExpired As Boolean = False
         objClientEmployee = objClientEmployees.LoginVerify(strLoginId, strPassword, blnAccountExpired)
@@ -174,7 +174,7 @@ Public Class Login
         Dim strFinalKey As String = ""
         Dim strMacAddress As String = ""
 
-        Dim objAccount As New Account
+        Dim objAccount As New TTS.Account
         Dim objAccounts As New Accounts
         Dim objEmployee As New Employee
         Try
@@ -229,7 +229,7 @@ Public Class Login
         End If
     End Sub
     Private Function SaveAccount(ByRef dtAccount As DataTable) As Employee
-        Dim objAccount As New Account
+        Dim objAccount As New TTS.Account
         Dim objAccounts As New Accounts
         Dim objemployee As New Employee
         objAccount.AccountId = dtAccount.Rows(0)("AccountId")
@@ -293,13 +293,13 @@ Public Class Login
     End Sub
     Private Function GetMAC() As String
         Dim strMac As String = ""
-        Dim nics() As Net.NetworkInformation.NetworkInterface
-        Dim nic As Net.NetworkInformation.NetworkInterface
+        Dim nics() As System.Net.NetworkInformation.NetworkInterface
+        Dim nic As System.Net.NetworkInformation.NetworkInterface
         Dim i As Integer
-        nics = Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces()
+        nics = System.Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces()
         For i = 0 To (nics.Length) - 1
             nic = nics(i)
-            If nic.OperationalStatus = Net.NetworkInformation.OperationalStatus.Up Then
+            If nic.OperationalStatus = System.Net.NetworkInformation.OperationalStatus.Up Then
                 strMac = strMac + nic.GetPhysicalAddress.ToString()
                 Exit For
             End If

@@ -465,7 +465,7 @@ Partial Class MenuGroup
                 objGrid.RenderControl(hw)
                 Dim sr As New StringReader(sw.ToString())
                 ' The margins are 10 points on the left, right and top, and 0 at the bottom.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 ' PdfWriter writes straight to the response stream. The document is complete only
                 ' after pdfDoc.Close().

@@ -122,11 +122,11 @@ Public Class PaymentMethod
 
     Private Sub FillStatusRadioList()
 
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arrStatus As New ArrayList
 
         Try
-            arrStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            arrStatus = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
 
         Catch ex As Exception
             ' Response.Redirect ends the request, so the binding below does not run after a
@@ -636,7 +636,7 @@ Public Class PaymentMethod
                 dg.RenderControl(hw)
                 Dim sr = New StringReader(sw.ToString())
                 ' The page is A4 with 10 point left, right and top margins and no bottom margin.
-                Dim pdfDoc = New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc = New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser = New HTMLWorker(pdfDoc)
                 ' The PDF is written straight to the response stream. Closing the document
                 ' finishes the file.

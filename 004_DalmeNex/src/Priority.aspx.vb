@@ -510,7 +510,7 @@ Public Class Priority
                 Dim sr As New StringReader(StringWriter.ToString)
                 ' This uses A4 with 10-point margins and no bottom margin. HTMLWorker turns the
                 ' rendered table into PDF content written straight to the output stream.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, Response.OutputStream)
                 pdfDoc.Open()

@@ -91,10 +91,10 @@ Public Class ProjectAttachment
     End Sub
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arrStatus As New ArrayList()
         Try
-            arrStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            arrStatus = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -305,7 +305,7 @@ Public Class ProjectAttachment
             SaveValues()
             Dim attachmentFile As FileInfo = New FileInfo(folder & objProjectAttachment.ProjectAttachmentId.ToString & objProjectAttachment.FileName)
             If attachmentFile.Exists Then
-                File.Delete(folder & objProjectAttachment.ProjectAttachmentId.ToString & objProjectAttachment.FileName)
+                System.IO.File.Delete(folder & objProjectAttachment.ProjectAttachmentId.ToString & objProjectAttachment.FileName)
             End If
             ClearValue()
             upAddIn.Visible = False
@@ -421,7 +421,7 @@ Public Class ProjectAttachment
                 Dim strTargetPath As String = folder & objProjectAttachment.ProjectAttachmentId.ToString & Path.GetFileName(objProjectAttachment.FileName)
                 Dim attachmentFile As FileInfo = New FileInfo(strTargetPath)
                 If attachmentFile.Exists Then
-                    File.Delete(strTargetPath)
+                    System.IO.File.Delete(strTargetPath)
                 End If
                 Session("ses_afufile").SaveAs(strTargetPath)
             Catch ex As Exception
@@ -505,7 +505,7 @@ Public Class ProjectAttachment
                 grdExport.RenderControl(hw)
 
                 Dim sr As New StringReader(sw.ToString())
-                Dim pdfdoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfdoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfdoc)
                 PdfWriter.GetInstance(pdfdoc, httpResponse.OutputStream)
                 pdfdoc.Open()

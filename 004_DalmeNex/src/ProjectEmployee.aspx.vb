@@ -32,7 +32,7 @@ Public Class ProjectEmployee
     Private objEmployees As New Employees()
     Private bSetStatusEnabeDisable As Boolean = True
 
-    Private objProject As New Project()
+    Private objProject As New TTS.Project()
     Private objProjects As New Projects()
 
     Private dt As New DataTable
@@ -388,7 +388,7 @@ Public Class ProjectEmployee
                 datagridview.RenderControl(htmlTextWriter)
 
                 Dim stringReader As New StringReader(stringBuilders.ToString())
-                Dim document As New iTextSharp.text.Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim document As New iTextSharp.text.Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlWorker As New HTMLWorker(document)
 
                 PdfWriter.GetInstance(document, objResponse.OutputStream)
@@ -506,7 +506,7 @@ Public Class ProjectEmployee
                     Dim objTasks As New ArrayList()
                     Dim objTasksif As New Tasks()
                     objTasks = objTasksif.GetTasks(True, "", 0, strProjectId, "", "", "", "", "", "", 0, 0, #1/1/1900#, #1/1/1900#, "", "", False, False, False, False, False, 0, 0, 0, "", "", 0, "", 0, #1/1/1900#, #1/1/1900#, "ac0122d5-3eb2-4d37-adc4-ec6210805968", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "", "", "", "", "")
-                    For Each objTask As Task In objTasks
+                    For Each objTask As TTS.Task In objTasks
                         Dim objTaskTeam As New TaskTeam()
                         objTaskTeam.AccountId = New Guid(Session("ses_objEmployee").AccountId.ToString)
                         objTaskTeam.CreatedById = New Guid(Session("ses_objEmployee").EmployeeId.ToString)

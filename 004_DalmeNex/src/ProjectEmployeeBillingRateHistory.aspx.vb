@@ -137,10 +137,10 @@ Public Class ProjectEmployeeBillingRateHistory
 
     Private Sub FillStatusRadioList()
         Dim alList As ArrayList
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         alList = New ArrayList
         Try
-            alList = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            alList = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
         Catch exc As Exception
             Session("ses_objException") = exc
             Response.Redirect("ErrorPage.aspx")
@@ -591,7 +591,7 @@ Public Class ProjectEmployeeBillingRateHistory
 
                 Dim sr As New StringReader(sw.ToString())
 
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 ' The writer sends the PDF straight into the response stream; Close finishes the
                 ' document and writes its last bytes there.

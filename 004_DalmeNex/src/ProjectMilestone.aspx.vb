@@ -95,7 +95,7 @@ Public Class ProjectMilestone
         Dim objStatus As New TTS.Status
         Dim arrStatus As New ArrayList
         Try
-            arrStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            arrStatus = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
         Catch exception As Exception
             Session("ses_objException") = exception
             Response.Redirect("ErrorPage.aspx")
@@ -510,7 +510,7 @@ Public Class ProjectMilestone
                 Dim sr As New StringReader(sw.ToString())
                 ' A4 with 10-point margins on three sides and none at the bottom. HTMLWorker turns
                 ' the rendered table into PDF content written straight to the output stream.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, objResponse.OutputStream)
                 pdfDoc.Open()

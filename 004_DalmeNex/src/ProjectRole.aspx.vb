@@ -11,8 +11,8 @@ Imports System.data.sqlclient
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
-Imports MigraDoc.DocumentObjectModel
-Imports MigraDoc.Rendering
+Imports MigraDocCore.DocumentObjectModel
+Imports MigraDocCore.Rendering
 Imports System.Text
 
 Public Class ProjectRole
@@ -153,13 +153,13 @@ Public Class ProjectRole
         End If
     End Sub
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim al As New ArrayList
         Try
             ' Response.Redirect ends the request, so the code after this Catch never runs with an
             ' unfilled list. The same holds for every Catch in this page that redirects to
             ' ErrorPage.aspx.
-            al = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            al = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -553,7 +553,7 @@ Public Class ProjectRole
         response.AddHeader("content-disposition", "attachment;filename=GridViewExport.pdf")
         response.ContentEncoding = System.Text.Encoding.Unicode
         response.BinaryWrite(System.Text.Encoding.Unicode.GetPreamble())
-        Dim document As MigraDoc.DocumentObjectModel.Document
+        Dim document As MigraDocCore.DocumentObjectModel.Document
         Dim pdfFormObj As New PDFform(objProjectRoles.GetProjectRoleDataTable(True, "", "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", strFieldWithoutId, strJoin))
         document = pdfFormObj.CreateDocument()
         document.UseCmykColor = True

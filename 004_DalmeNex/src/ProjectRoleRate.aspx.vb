@@ -12,7 +12,7 @@ Public Class ProjectRoleRate
     Dim bSetStatusEnabeDisable As Boolean = True
     Dim dt As New DataTable
     Dim strProjectId As String = ""
-    Dim objProjectRole As New ProjectRole
+    Dim objProjectRole As New TTS.ProjectRole
     Dim objProjectRoles As New ProjectRoles
     Dim colProjectRoles As New ArrayList
     Dim objProjectRoleRateDetails As New ProjectRoleRateDetails
@@ -98,7 +98,7 @@ Public Class ProjectRoleRate
 
     Private Sub WorkTypeDropDown()
 
-        Dim objWorkingType As New WorkingType
+        Dim objWorkingType As New TTS.WorkingType
         Dim objWorkingTypes As New WorkingTypes
 
         Dim colWorkingTypes As New ArrayList

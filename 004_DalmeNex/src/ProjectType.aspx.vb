@@ -84,7 +84,7 @@ Public Class ProjectType
         Dim objStatus As New TTS.Status
         Dim arrStatus As New ArrayList
         Try
-            arrStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
+            arrStatus = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -487,7 +487,7 @@ Public Class ProjectType
                 ' A4 with 10-point left, right and top margins and no bottom margin. The HTML
                 ' table is parsed into the document, which is written straight to the output
                 ' stream.
-                Dim pdfDoc As New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As New HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, myResponse.OutputStream)
                 pdfDoc.Open()

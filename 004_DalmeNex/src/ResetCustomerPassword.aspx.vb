@@ -13,7 +13,7 @@ Public Class ResetCustomerPassword
     Inherits System.Web.UI.Page
     Private GeneralPreferences As New GeneralPreferences
     Private GeneralPreferencess As New GeneralPreferencess
-    Private objClientEmployee As New ClientEmployee
+    Private objClientEmployee As New TTS.ClientEmployee
     Private objClientEmployees As New ClientEmployees
     Dim Encryption As New Encryption.RijndaelEnhancedEncryptionForPassword
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -19,9 +19,9 @@ Public Class Task
     Dim objTask As New TTS.Task
     Dim objTasks As New Tasks
     Dim bSetStatusEnabeDisable As Boolean = True
-    Dim objProject As New Project
+    Dim objProject As New TTS.Project
     Dim objProjects As New Projects
-    Dim objTaskBillingRateHistory As New TaskBillingRateHistory
+    Dim objTaskBillingRateHistory As New TTS.TaskBillingRateHistory
     Dim objTaskBillingRateHistorys As New TaskBillingRateHistorys
     Dim objTaskTeams As New TaskTeams
     Dim objTaskTeam As TaskTeam
@@ -141,7 +141,7 @@ Public Class Task
     End Sub
     Private Sub FillStatusRadioList()
 
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arylstStatus As New ArrayList
         Try
             arylstStatus = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
@@ -169,7 +169,7 @@ Public Class Task
 #Region "Milestone"
     Private Sub MilestoneDropDown()
 
-        Dim objProjectMilestone As New ProjectMilestone
+        Dim objProjectMilestone As New TTS.ProjectMilestone
         Dim objProjectMilestones As New ProjectMilestones
         Dim arylstProjectMilestone As New ArrayList
         Try
@@ -241,7 +241,7 @@ Public Class Task
 #Region "TaskStatus"
     Private Sub TaskStatusDropDown()
 
-        Dim objtaskStatus As New Status
+        Dim objtaskStatus As New TTS.Status
         Dim objtaskStatuss As New Statuss
         Dim arylsttaskStatus As New ArrayList
         Try
@@ -273,7 +273,7 @@ Public Class Task
 #Region "Priority"
     Private Sub PriorityDropDown()
 
-        Dim objPriority As New Priority
+        Dim objPriority As New TTS.Priority
         Dim objPrioritys As New Prioritys
         Dim arylstPriority As New ArrayList
         Try
@@ -344,7 +344,7 @@ Public Class Task
 #Region "WorkType"
     Private Sub WorkTypeDropDown()
 
-        Dim objWorkingType As New WorkingType
+        Dim objWorkingType As New TTS.WorkingType
         Dim objWorkingTypes As New WorkingTypes
         Dim arylstWorkingType As New ArrayList
         Try
@@ -838,7 +838,7 @@ Public Class Task
                                    & HttpUtility.JavaScriptStringEncode(objTask.TaskName) & " ?')")
     End Sub
     Private Sub SetTaskRates(ByVal objTask As TTS.Task)
-        Dim objBillingRateHistory As New TaskBillingRateHistory
+        Dim objBillingRateHistory As New TTS.TaskBillingRateHistory
         Dim objBillingRateHistorys As New TaskBillingRateHistorys
         Dim arylstBillingRateHistory As New ArrayList
         arylstBillingRateHistory = objBillingRateHistorys.GetTaskBillingRateHistorys(True, "", 0, 0, #1/1/1900#, #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
@@ -1111,7 +1111,7 @@ Public Class Task
     End Sub
 
     Private Sub SaveTaskBillingRateHistory()
-        Dim objBillingRateHistory As New TaskBillingRateHistory
+        Dim objBillingRateHistory As New TTS.TaskBillingRateHistory
         Dim objBillingRateHistorys As New TaskBillingRateHistorys
         objBillingRateHistory.AccountId = objTask.AccountId
         objBillingRateHistory.BillingRate = objTask.BillingRate
@@ -1128,7 +1128,7 @@ Public Class Task
     End Sub
 
     Private Sub GetTaskOwnRates()
-        Dim objBillingRateHistory As New TaskBillingRateHistory
+        Dim objBillingRateHistory As New TTS.TaskBillingRateHistory
         Dim objBillingRateHistorys As New TaskBillingRateHistorys
         objBillingRateHistory.TaskId = objTask.TaskId
         objBillingRateHistory.BillingRate = objTask.BillingRate
@@ -1141,8 +1141,8 @@ Public Class Task
 
     Private Sub CheckDate()
         Dim strDueDate As String = txtDueDate.Text
-        Dim objProject As New Project
-        Dim objProjectMilestone As New ProjectMilestone
+        Dim objProject As New TTS.Project
+        Dim objProjectMilestone As New TTS.ProjectMilestone
         Dim objTaskParent As New TTS.Task
         Dim objTasks As New Tasks
         Dim objProjects As New Projects
@@ -1379,7 +1379,7 @@ Public Class Task
                 dg.RenderControl(hw)
 
                 Dim sr As StringReader = New StringReader(sw.ToString())
-                Dim pdfDoc As Document = New Document(PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
+                Dim pdfDoc As Document = New Document(iTextSharp.text.PageSize.A4, 10.0F, 10.0F, 10.0F, 0.0F)
                 Dim htmlparser As html.simpleparser.HTMLWorker = New html.simpleparser.HTMLWorker(pdfDoc)
                 PdfWriter.GetInstance(pdfDoc, objResponse.OutputStream)
                 pdfDoc.Open()
@@ -1482,7 +1482,7 @@ Public Class Task
         Try
             Dim dtStart As Date = CDate(txtStartDate.Text)
             Dim Days As Decimal = CDec(txtDuration.Text)
-            Dim Rt As New Holiday
+            Dim Rt As New TTS.Holiday
             Dim Rts As New Holidays
             Dim NoSat As Integer = 0
             Dim NoSun As Integer = 0

@@ -78,7 +78,7 @@ Partial Class TaskBillingRateHistory
 
 #Region "CRUD"
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim tblStatus As New ArrayList
 
         Try

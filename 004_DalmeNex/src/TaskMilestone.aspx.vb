@@ -7,9 +7,9 @@ Imports System.Web.UI.WebControls
 Public Class TaskMilestone : Inherits System.Web.UI.Page
     Dim GeneralPreferences As New GeneralPreferences
     Dim GeneralPreferencess As New GeneralPreferencess
-    Dim objProjectMilestone As New ProjectMilestone
+    Dim objProjectMilestone As New TTS.ProjectMilestone
     Dim objProjectMilestones As New ProjectMilestones
-    Dim objProject As New Project
+    Dim objProject As New TTS.Project
     Dim objProjects As New Projects
     Dim strProjectId As String = ""
     Dim strProjectMilestoneId As String = ""
@@ -84,7 +84,7 @@ Public Class TaskMilestone : Inherits System.Web.UI.Page
     End Sub
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim listStatus As New Collections.ArrayList
         Try
             listStatus = Utilities.GetStatus("", True, True, "")

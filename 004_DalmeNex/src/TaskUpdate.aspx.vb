@@ -10,8 +10,8 @@ Partial Public Class TaskUpdate
     Dim GeneralPreferences As New GeneralPreferences
     Dim GeneralPreferencess As New GeneralPreferencess
 
-    Dim objTask As New Task
-    Dim objOldTask As New Task
+    Dim objTask As New TTS.Task
+    Dim objOldTask As New TTS.Task
     Dim objTasks As New Tasks
 
     Dim bSetStatusEnabeDisable As Boolean = True
@@ -98,7 +98,7 @@ Partial Public Class TaskUpdate
 
     Private Sub FillStatusRadioList()
 
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim objStatuss As Statuss
         Dim arlStatuss As New ArrayList
 
@@ -131,7 +131,7 @@ Partial Public Class TaskUpdate
 #End Region
     Private Sub MilestoneDropDown()
 
-        Dim objProjectMilestone As New ProjectMilestone
+        Dim objProjectMilestone As New TTS.ProjectMilestone
         Dim objProjectMilestones As New ProjectMilestones
         Dim arlProjectMilestones As New ArrayList
 
@@ -207,7 +207,7 @@ Partial Public Class TaskUpdate
 
     Private Sub TaskStatusDropDown()
 
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim objStatuss As New Statuss
         Dim arlStatuss As New ArrayList
 
@@ -245,7 +245,7 @@ Partial Public Class TaskUpdate
 
     Private Sub PriorityDropDown()
 
-        Dim objPriority As New Priority
+        Dim objPriority As New TTS.Priority
         Dim objPrioritys As New Prioritys
         Dim arlPrioritys As New ArrayList
 
@@ -283,7 +283,7 @@ Partial Public Class TaskUpdate
 
     Private Sub EstimatedCostCurrencyDropDown()
 
-        Dim objCurrency As New Currency
+        Dim objCurrency As New TTS.Currency
         Dim objCurrencys As New Currencys
         Dim arlCurrencys As New ArrayList
 
@@ -321,7 +321,7 @@ Partial Public Class TaskUpdate
 
     Private Sub WorkTypeDropDown()
 
-        Dim objWorkingType As New WorkingType
+        Dim objWorkingType As New TTS.WorkingType
         Dim objWorkingTypes As New WorkingTypes
         Dim arlWorkingTypes As New ArrayList
 
@@ -359,7 +359,7 @@ Partial Public Class TaskUpdate
 
     Private Sub EmployeeRateCurrencyDropDown()
 
-        Dim objCurrency As New Currency
+        Dim objCurrency As New TTS.Currency
         Dim objCurrencys As New Currencys
         Dim arlCurrencys As New ArrayList
 
@@ -397,7 +397,7 @@ Partial Public Class TaskUpdate
 
     Private Sub BillingRateCurrencyDropDown()
 
-        Dim objCurrency As New Currency
+        Dim objCurrency As New TTS.Currency
         Dim objCurrencys As New Currencys
         Dim arlCurrencys As New ArrayList
 

@@ -61,7 +61,7 @@ Partial Public Class TaxCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagStartTags As Global.StartTags
+    Protected WithEvents tagStartTags As Global.DalmeNex.StartTags
 
     '''<summary>
     '''tagMenu control.
@@ -70,7 +70,7 @@ Partial Public Class TaxCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagMenu As Global.MenuTag
+    Protected WithEvents tagMenu As Global.DalmeNex.MenuTag
 
     '''<summary>
     '''tagLeftMenu1 control.
@@ -79,7 +79,7 @@ Partial Public Class TaxCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagLeftMenu1 As Global.LeftMenu
+    Protected WithEvents tagLeftMenu1 As Global.DalmeNex.LeftMenu
 
     '''<summary>
     '''tagHeader control.
@@ -88,7 +88,7 @@ Partial Public Class TaxCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagHeader As Global.HeaderTag
+    Protected WithEvents tagHeader As Global.DalmeNex.HeaderTag
 
     '''<summary>
     '''tagNavigation control.
@@ -97,7 +97,7 @@ Partial Public Class TaxCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagNavigation As Global.NavigationTag
+    Protected WithEvents tagNavigation As Global.DalmeNex.NavigationTag
 
     '''<summary>
     '''upAdd control.
@@ -124,7 +124,7 @@ Partial Public Class TaxCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormA As Global.FormTagA
+    Protected WithEvents tagFormA As Global.DalmeNex.FormTagA
 
     '''<summary>
     '''txtID control.
@@ -286,7 +286,7 @@ Partial Public Class TaxCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormB As Global.FormTagB
+    Protected WithEvents tagFormB As Global.DalmeNex.FormTagB
 
     '''<summary>
     '''tagFormC control.
@@ -295,7 +295,7 @@ Partial Public Class TaxCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormC As Global.FormTagC
+    Protected WithEvents tagFormC As Global.DalmeNex.FormTagC
 
     '''<summary>
     '''upSearch control.
@@ -412,5 +412,5 @@ Partial Public Class TaxCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents FormTagD As Global.FormTagD
+    Protected WithEvents FormTagD As Global.DalmeNex.FormTagD
 End Class

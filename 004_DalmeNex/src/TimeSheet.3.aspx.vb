@@ -58,7 +58,7 @@ Partial Public Class Timesheet
     Private Sub FillTimesheetStatusRadioList()
 
 
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim objStatuses As New ArrayList
 
         Try

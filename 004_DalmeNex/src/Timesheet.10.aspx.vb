@@ -73,7 +73,7 @@ Partial Public Class Timesheet
         For n As Integer = 0 To Grd.Rows.Count - 1
             If SaveGridValidation(n) Then
                 If n < Grd.Rows.Count - 3 Then
-                    Dim objTimeSheetDtl As New TimesheetDetail
+                    Dim objTimeSheetDtl As New TTS.TimesheetDetail
                     Dim strclientId As String = CType(Grd.Rows(n).FindControl("ddClient"), DropDownList).SelectedValue
                     Dim strProjectId As String = CType(Grd.Rows(n).FindControl("ddProject"), DropDownList).SelectedValue
                     Dim strTaskId As String = CType(Grd.Rows(n).FindControl("ddTask"), DropDownList).SelectedValue
@@ -157,7 +157,7 @@ Partial Public Class Timesheet
                     objTimeSheetDtl.AbsenceTypeId = New Guid("00000000-0000-0000-0000-000000000000")
                     'save it without checking.. save only time. and accounting values.. no need to check. previous record was already checked..
                     Try
-                        Dim objbasr As New BaseTable(New TimesheetDetail)
+                        Dim objbasr As New BaseTable(New TTS.TimesheetDetail)
                         objbasr.Save(objTimeSheetDtl, False, True)
                     Catch ex As TSException
                         Session("ses_objException") = ex
@@ -165,7 +165,7 @@ Partial Public Class Timesheet
                     End Try
 
                 ElseIf n = Grd.Rows.Count - 3 Or n = Grd.Rows.Count - 2 Then
-                    Dim objTimeSheetDtl As New TimesheetDetail
+                    Dim objTimeSheetDtl As New TTS.TimesheetDetail
                     Dim strclientId As String = CType(Grd.Rows(n).FindControl("ddClient"), DropDownList).SelectedValue
                     Dim strAbsenceRequest As String = CType(Grd.Rows(n).FindControl("ddTimeOff"), DropDownList).SelectedValue
                     Dim strTimesheetDetailId As String = CType(Grd.Rows(n).FindControl("LabTimesheetDetailId"), Label).Text
@@ -215,7 +215,7 @@ Partial Public Class Timesheet
                     End If
                     'save it without checking.. save only time. and accounting values.. no need to check. previous record was already checked..
                     Try
-                        Dim objbasr As New BaseTable(New TimesheetDetail)
+                        Dim objbasr As New BaseTable(New TTS.TimesheetDetail)
                         objbasr.Save(objTimeSheetDtl, False, True)
                     Catch ex As TSException
                         Session("ses_objException") = ex
@@ -264,7 +264,7 @@ Partial Public Class Timesheet
     Private Sub UpdateEmployeeTimeOffStatus(ByVal objEmployeeTimeOff As EmployeeTimeOff, ByVal OldLeave As Integer)
         Dim objStatuss As New EmployeeTimeOffStatuss
         Dim alStatuss As New ArrayList
-        Dim objstatus As EmployeeTimeOffStatus
+        Dim objstatus As TTS.EmployeeTimeOffStatus
         Try
             ' Balances are looked up by employee, time-off type and account. Every returned status
             ' row gets the same adjustment.

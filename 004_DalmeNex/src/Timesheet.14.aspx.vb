@@ -255,10 +255,10 @@ Partial Public Class Timesheet
 
     Private Sub AddTimesheetDetail(ByVal strTimesheetId As String)
 
-        Dim objTimesheetDetail As TimesheetDetail
+        Dim objTimesheetDetail As TTS.TimesheetDetail
         Try
 
-            objTimesheetDetail = New TimesheetDetail
+            objTimesheetDetail = New TTS.TimesheetDetail
             objTimesheetDetail.AbsenceTypeId = New Guid("00000000-0000-0000-0000-000000000000")
             objTimesheetDetail.AccountId = Session("ses_objEmployee").AccountId
             objTimesheetDetail.BillableHours = 0
@@ -293,7 +293,7 @@ Partial Public Class Timesheet
         If txtCopyDate.Text.Length > 0 Then
 
             Dim objTimesheetCopy As New TTS.Timesheet
-            objTimesheetCopy = objTimesheets.GetTimesheetByDate(txtCopyDate.Text, Session("ses_objEmployee").AccountId.ToString, ddEmployee.SelectedValue.ToString)
+            objTimesheetCopy = objTimesheets.GetTimesheetByDate(CDate(txtCopyDate.Text), Session("ses_objEmployee").AccountId.ToString, ddEmployee.SelectedValue.ToString)
             If objTimesheetCopy.TimesheetId.ToString <> "00000000-0000-0000-0000-000000000000" Then
 
                 ' Values are cleared before the copy, and DateRange runs after it.
@@ -315,7 +315,7 @@ Partial Public Class Timesheet
     End Sub
 
     Private Sub CopyTimesheet(ByVal objTimesheetCopy As TTS.Timesheet)
-        Dim objTimesheetDetailCopy As TimesheetDetail
+        Dim objTimesheetDetailCopy As TTS.TimesheetDetail
         Dim objTimesheetDetailTime As TimesheetDetailTime
         Dim objTimesheetDetailTimeCopy As TimesheetDetailTime
         Dim arlTimesheetDetailTime As ArrayList
@@ -365,12 +365,12 @@ Partial Public Class Timesheet
             For rowcounter = 0 To arlTimesheetTimeDetails.Count - 1
 
                 'Create a timsheetdetail for each
-                objTimesheetDetailCopy = New TimesheetDetail
+                objTimesheetDetailCopy = New TTS.TimesheetDetail
                 arlTimesheetDetailTime = New ArrayList
 
                 ' Times are loaded by the source detail id before the copy gets its new id.
-                arlTimesheetDetailTime = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", CType(arlTimesheetTimeDetails(rowcounter), TimesheetDetail).TimesheetDetailId.ToString, 0, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", CType(arlTimesheetTimeDetails(rowcounter), TimesheetDetail).AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
-                objTimesheetDetailCopy = CType(arlTimesheetTimeDetails(rowcounter), TimesheetDetail).Copy(True)
+                arlTimesheetDetailTime = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", CType(arlTimesheetTimeDetails(rowcounter), TTS.TimesheetDetail).TimesheetDetailId.ToString, 0, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", CType(arlTimesheetTimeDetails(rowcounter), TTS.TimesheetDetail).AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
+                objTimesheetDetailCopy = CType(arlTimesheetTimeDetails(rowcounter), TTS.TimesheetDetail).Copy(True)
                 objTimesheetDetailCopy.TimesheetDetailId = Guid.NewGuid
                 ' Each copied detail is linked to the new timesheet, not to the source.
                 objTimesheetDetailCopy.TimesheetId = objTimesheetNew.TimesheetId

@@ -76,7 +76,7 @@ Partial Public Class Timesheet
                 ' Must not be Nothing even for unsaved rows. IIf evaluates both branches, so
                 ' ClientId, ProjectId and the other fields are read whether or not the row has
                 ' a saved detail.
-                Dim objTimesheetDetail As New TimesheetDetail
+                Dim objTimesheetDetail As New TTS.TimesheetDetail
 
                 If Grd.DataKeys(i)("TimesheetDetailId").ToString.Length > 0 Then
                     objTimesheetDetail = objTimesheetDetails.GetById(Grd.DataKeys(i)("TimesheetDetailId").ToString)

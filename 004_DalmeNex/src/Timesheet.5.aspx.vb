@@ -8,8 +8,7 @@ Imports TTS.WSTimesheet
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.Web.UI.HtmlControls
 Imports System.Web
-Imports MigraDoc.DocumentObjectModel
-Imports MigraDoc.Rendering
+Imports MigraDocCore.Rendering
 
 Partial Public Class Timesheet
     Inherits System.Web.UI.Page

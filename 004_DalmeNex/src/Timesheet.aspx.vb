@@ -14,11 +14,11 @@ Partial Public Class Timesheet
     Protected WithEvents panelUpdateProgress As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents UpdateProg1 As Global.System.Web.UI.UpdateProgress
     Protected WithEvents ModalProgress As Global.AjaxControlToolkit.ModalPopupExtender
-    Protected WithEvents tagStartTags As Global.StartTags
-    Protected WithEvents tagMenu As Global.MenuTag
-    Protected WithEvents tagLeftMenu1 As Global.LeftMenu
-    Protected WithEvents tagHeader As Global.HeaderTag
-    Protected WithEvents tagNavigation As Global.NavigationTag
+    Protected WithEvents tagStartTags As Global.DalmeNex.StartTags
+    Protected WithEvents tagMenu As Global.DalmeNex.MenuTag
+    Protected WithEvents tagLeftMenu1 As Global.DalmeNex.LeftMenu
+    Protected WithEvents tagHeader As Global.DalmeNex.HeaderTag
+    Protected WithEvents tagNavigation As Global.DalmeNex.NavigationTag
     Protected WithEvents upAdd As Global.System.Web.UI.UpdatePanel
     Protected WithEvents btnDayView As Global.System.Web.UI.WebControls.Button
     Protected WithEvents btnPeriods As Global.System.Web.UI.WebControls.Button

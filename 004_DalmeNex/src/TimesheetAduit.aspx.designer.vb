@@ -61,7 +61,7 @@ Partial Public Class TimesheetAduit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagStartTags As Global.StartTags
+    Protected WithEvents tagStartTags As Global.DalmeNex.StartTags
     
     '''<summary>
     '''tagMenu control.
@@ -70,7 +70,7 @@ Partial Public Class TimesheetAduit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagMenu As Global.MenuTag
+    Protected WithEvents tagMenu As Global.DalmeNex.MenuTag
     
     '''<summary>
     '''tagLeftMenu1 control.
@@ -79,7 +79,7 @@ Partial Public Class TimesheetAduit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagLeftMenu1 As Global.LeftMenu
+    Protected WithEvents tagLeftMenu1 As Global.DalmeNex.LeftMenu
     
     '''<summary>
     '''tagHeader control.
@@ -88,7 +88,7 @@ Partial Public Class TimesheetAduit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagHeader As Global.HeaderTag
+    Protected WithEvents tagHeader As Global.DalmeNex.HeaderTag
     
     '''<summary>
     '''tagNavigation control.
@@ -97,7 +97,7 @@ Partial Public Class TimesheetAduit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagNavigation As Global.NavigationTag
+    Protected WithEvents tagNavigation As Global.DalmeNex.NavigationTag
     
     '''<summary>
     '''tagFormC control.
@@ -106,7 +106,7 @@ Partial Public Class TimesheetAduit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents tagFormC As Global.FormTagC
+    Protected WithEvents tagFormC As Global.DalmeNex.FormTagC
     
     '''<summary>
     '''upSearch control.
@@ -214,7 +214,7 @@ Partial Public Class TimesheetAduit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents FormTagD As Global.FormTagD
+    Protected WithEvents FormTagD As Global.DalmeNex.FormTagD
     
     '''<summary>
     '''FormTagC1 control.
@@ -223,7 +223,7 @@ Partial Public Class TimesheetAduit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents FormTagC1 As Global.FormTagC
+    Protected WithEvents FormTagC1 As Global.DalmeNex.FormTagC
     
     '''<summary>
     '''UpdatePanel1 control.
@@ -331,5 +331,5 @@ Partial Public Class TimesheetAduit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents FormTagD1 As Global.FormTagD
+    Protected WithEvents FormTagD1 As Global.DalmeNex.FormTagD
 End Class

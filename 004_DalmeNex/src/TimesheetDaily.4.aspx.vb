@@ -59,9 +59,9 @@ Partial Public Class TimesheetDaily
                     If strSeclectedValue = "00000000-0000-0000-0000-000000000000" Then
                         ' With no TimesheetId in ViewState, a fixed filter value is passed. An
                         ' existing timesheet passes none.
-                        alData = task.GetTasks(, , , CType(Grd.Rows(nRow).FindControl("ddProject"), DropDownList).SelectedValue, , , , , , , , , , , , , , , , , , , , , , , , , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
+                        alData = task.GetTasks(, , , CType(Grd.Rows(nRow).FindControl("ddProject"), DropDownList).SelectedValue, , , , , , , , , , , , , , , , , , , , , , , , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
                     Else
-                        alData = task.GetTasks(, , , strSeclectedValue, , , , , , , , , , , , , , , , , , , , , , , , , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
+                        alData = task.GetTasks(, , , strSeclectedValue, , , , , , , , , , , , , , , , , , , , , , , , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
                     End If
                     drp.DataValueField = "TaskId"
                     drp.DataTextField = "TaskName"
@@ -73,7 +73,7 @@ Partial Public Class TimesheetDaily
 
             Case "LabCostCenterId"
                 Dim costcenter As New CostCenters
-                Dim cc As New CostCenter
+                Dim cc As New TTS.CostCenter
                 alData = costcenter.GetCostCenters(, , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , )
                 cc.Name = "<None>"
                 cc.CostCenterId = New Guid("00000000-0000-0000-0000-000000000000")
@@ -85,7 +85,7 @@ Partial Public Class TimesheetDaily
 
             Case "LabWorkTypeId"
                 Dim workigtype As New WorkingTypes
-                Dim wt As New WorkingType
+                Dim wt As New TTS.WorkingType
                 alData = workigtype.GetWorkingTypes(, , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , )
                 wt.Name = "<None>"
                 wt.WorkingTypeId = New Guid("00000000-0000-0000-0000-000000000000")
@@ -120,7 +120,7 @@ Partial Public Class TimesheetDaily
 
             ' Sets the row's client to the chosen project's client so the two lists agree.
             If strSelectFieldName = "LabProjectId" Then
-                Dim pro As New Project
+                Dim pro As New TTS.Project
                 Dim ps As New Projects
                 If drp.SelectedIndex <> -1 Then
                     pro = ps.GetById(drp.SelectedValue)

@@ -15,7 +15,7 @@ Partial Public Class TimesheetDaily
                 ' A row with no detail id is left blank.
                 If (CType(Grd.Rows(i).FindControl("LabTimesheetDetailId"), Label).Text <> "") Then
 
-                    Dim objTimesheetDetailNew As New TimesheetDetail
+                    Dim objTimesheetDetailNew As New TTS.TimesheetDetail
                     Dim objTimesheetDetailTimeNews As New ArrayList
 
                     objTimesheetDetailNew = objTimesheetDetails.GetById(CType(Grd.Rows(i).FindControl("LabTimesheetDetailId"), Label).Text)
@@ -38,7 +38,7 @@ Partial Public Class TimesheetDaily
                     For Each objTimesheetDetailTime As TimesheetDetailTime In objTimesheetDetailTimeNews
                         ' When Days is 0 this loop makes no pass, and nothing from the record is
                         ' shown or totalled.
-                        For day = 1 To Days
+                        For day As Integer = 1 To Days
                             If (objTimesheetDetailNew.Timesheet.StartDate.AddDays(day - 1) = objTimesheetDetailTime.TimesheetDate) Then
                                 If objTimesheetSetup.ShowClockStartEnd Then
                                     CType(Grd.Rows(i).FindControl("txtDay1In"), TextBox).Text = objTimesheetDetailTime.TimeIn.ToString("HH:mm")
@@ -87,7 +87,7 @@ Partial Public Class TimesheetDaily
                 ' Time-off rows set only client and absence type, with no project, task or clock
                 ' times.
                 If (CType(Grd.Rows(i).FindControl("LabTimesheetDetailId"), Label).Text <> "") Then
-                    Dim objTimesheetDetailNew As New TimesheetDetail
+                    Dim objTimesheetDetailNew As New TTS.TimesheetDetail
                     Dim objTimesheetDetailTimeNews As New ArrayList
 
                     objTimesheetDetailNew = objTimesheetDetails.GetById(CType(Grd.Rows(i).FindControl("LabTimesheetDetailId"), Label).Text)
@@ -98,7 +98,7 @@ Partial Public Class TimesheetDaily
                     objTimesheetDetailTimeNews = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetailNew.TimesheetDetailId.ToString, 0, "", "", labDate.Text, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session.Item("ses_objEmployee").AccountId.ToString, "", "", "", "", "TimesheetDate", "", True, "", 0, 0)
 
                     For Each objTimesheetDetailTime As TimesheetDetailTime In objTimesheetDetailTimeNews
-                        For day = 1 To Days
+                        For day As Integer = 1 To Days
                             If (objTimesheetDetailNew.Timesheet.StartDate.AddDays(day - 1) = objTimesheetDetailTime.TimesheetDate) Then
                                 Dim stringDuration As String = objTimesheetDetailTime.Duration
                                 Dim stringResults As String() = stringDuration.Split(".")

@@ -30,7 +30,7 @@ Partial Public Class TimesheetDaily
                 ' third- and second-last are time-off rows, and the last row is never saved. With
                 ' 10 rows, rows 0 to 6 are project rows, 7 and 8 are time off, and 9 is skipped.
                 If (count < Grd.Rows.Count - 3) Then
-                    Dim objTimesheetDetail As New TimesheetDetail
+                    Dim objTimesheetDetail As New TTS.TimesheetDetail
                     Dim strClientId As String = CType(Grd.Rows(count).FindControl("ddClient"), DropDownList).SelectedValue
                     Dim strProjectId As String = CType(Grd.Rows(count).FindControl("ddProject"), DropDownList).SelectedValue
                     Dim strTaskId As String = CType(Grd.Rows(count).FindControl("ddTask"), DropDownList).SelectedValue
@@ -91,7 +91,7 @@ Partial Public Class TimesheetDaily
                         ' This first save returns the stored detail, and that object is what
                         ' SaveTimesheetDetailTime receives. The hours it returns are written by
                         ' the second save further down, so the two saves must stay in this order.
-                        objTimesheetDetail = DirectCast((objTimesheetDetails.Save(objTimesheetDetail, True, True)), TimesheetDetail)
+                        objTimesheetDetail = DirectCast((objTimesheetDetails.Save(objTimesheetDetail, True, True)), TTS.TimesheetDetail)
                     Catch ex As TSException
                         Session("ses_objException") = ex
                         Response.Redirect("ErrorPage.aspx")
@@ -112,8 +112,8 @@ Partial Public Class TimesheetDaily
                     ' from a dropdown.
                     objTimesheetDetail.AbsenceTypeId = New Guid("00000000-0000-0000-0000-000000000000")
                     Try
-                        Dim objBaseTable As New BaseTable(New TimesheetDetail)
-                        objTimesheetDetail = DirectCast((objTimesheetDetails.Save(objTimesheetDetail, True, True)), TimesheetDetail)
+                        Dim objBaseTable As New BaseTable(New TTS.TimesheetDetail)
+                        objTimesheetDetail = DirectCast((objTimesheetDetails.Save(objTimesheetDetail, True, True)), TTS.TimesheetDetail)
                         ' This recomputes the hours from every stored time entry of the detail and
                         ' saves again. Its figures replace the ones set just above.
                         UpdateTotalHoursOfTimesheetDetail(objTimesheetDetail)
@@ -122,7 +122,7 @@ Partial Public Class TimesheetDaily
                         Response.Redirect("ErrorPage.aspx")
                     End Try
                 ElseIf count = Grd.Rows.Count - 3 Or count = Grd.Rows.Count - 2 Then
-                    Dim objTimesheetDetail As New TimesheetDetail
+                    Dim objTimesheetDetail As New TTS.TimesheetDetail
                     Dim strClientId As String = CType(Grd.Rows(count).FindControl("ddClient"), DropDownList).SelectedValue
                     Dim strTimeOffId As String = CType(Grd.Rows(count).FindControl("ddTimeOff"), DropDownList).SelectedValue
                     Dim strTimesheetDetailId As String = CType(Grd.Rows(count).FindControl("LabTimesheetDetailId"), Label).Text
@@ -154,7 +154,7 @@ Partial Public Class TimesheetDaily
                     End If
 
                     Try
-                        objTimesheetDetail = DirectCast((objTimesheetDetails.Save(objTimesheetDetail, True, True)), TimesheetDetail)
+                        objTimesheetDetail = DirectCast((objTimesheetDetails.Save(objTimesheetDetail, True, True)), TTS.TimesheetDetail)
                     Catch ex As TSException
                         Session("ses_objException") = ex
                         Response.Redirect("ErrorPage.aspx")
@@ -169,7 +169,7 @@ Partial Public Class TimesheetDaily
                         objTimesheetDetail.TotalDuration = Utilities.ConvertDecimalIntoHours(objTimesheetDetail.NonBillableHours)
                     End If
                     Try
-                        Dim objBaseTable As New BaseTable(New TimesheetDetail)
+                        Dim objBaseTable As New BaseTable(New TTS.TimesheetDetail)
                         objTimesheetDetail = objTimesheetDetails.Save(objTimesheetDetail, True, True)
                         UpdateTotalHoursOfTimesheetDetail(objTimesheetDetail)
                     Catch ex As TSException
@@ -190,7 +190,7 @@ Partial Public Class TimesheetDaily
     ''' Sums the TimeHours of all stored time entries of one detail and saves the detail with that
     ''' total. For entries of 1.5 and 2.25 hours, the total is 3.75.
     ''' </summary>
-    Private Sub UpdateTotalHoursOfTimesheetDetail(ByRef objTimesheetDetail As TimesheetDetail)
+    Private Sub UpdateTotalHoursOfTimesheetDetail(ByRef objTimesheetDetail As TTS.TimesheetDetail)
 
         Dim objTimesheetDetailTimes As New TimesheetDetailTimes
         Dim arrTimesheetDetailTimes As New ArrayList
@@ -231,7 +231,7 @@ Partial Public Class TimesheetDaily
         Dim arrTimesheetDetails As New ArrayList
         arrTimesheetDetails = objTimesheetDetails.GetTimesheetDetails(True, "", objTimesheet.TimesheetId.ToString, "", "", "", "", "", 0.0, 0.0, 0.0, 0.0, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", "", "", "", "", "", "", "", "")
         Dim decTotalDuration As Decimal
-        For Each objTimesheetDetail As TimesheetDetail In arrTimesheetDetails
+        For Each objTimesheetDetail As TTS.TimesheetDetail In arrTimesheetDetails
             arrTimesheetDetailTimes = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString(), 0.0, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", "", "", "", "", True, "", 0.0, 0.0)
             For Each objTimesheetDetailTimeLoopVariable As TimesheetDetailTime In arrTimesheetDetailTimes
                 decTotalDuration += objTimesheetDetailTimeLoopVariable.TimeHours
@@ -240,7 +240,7 @@ Partial Public Class TimesheetDaily
         objTimesheet.TotalDuration = Utilities.ConvertDecimalIntoHours(decTotalDuration)
 
         Try
-            objTimesheet = DirectCast(objTimesheets.Save(objTimesheet, True, True), Timesheet)
+            objTimesheet = DirectCast(objTimesheets.Save(objTimesheet, True, True), TTS.Timesheet)
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -301,7 +301,7 @@ Partial Public Class TimesheetDaily
             ' the first.
             arrEmployeeTimeOffStatuss = objEmployeeTimeOffStatuss.GetEmployeeTimeOffStatuss(True, "", objEmployeeTimeOff.EmployeeId.ToString(), objEmployeeTimeOff.TimeOffTypeId.ToString(), 0, 0, 0, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", "", "")
 
-            For Each objEmployeeTimeOffStatus As EmployeeTimeOffStatus In arrEmployeeTimeOffStatuss
+            For Each objEmployeeTimeOffStatus As TTS.EmployeeTimeOffStatus In arrEmployeeTimeOffStatuss
                 ' CInt rounds half to even, so fractional hours do not carry into the balance
                 ' exactly. A Consumed of 10 plus 2.5 hours is stored as 12.
                 objEmployeeTimeOffStatus.Consumed = CInt(objEmployeeTimeOffStatus.Consumed + objEmployeeTimeOff.HoursOff)

@@ -14,7 +14,7 @@ Partial Public Class TimesheetDaily
     ''' Hours box still holds the "__:__" mask. Rows below Count-3 are work rows, Count-3 and
     ''' Count-2 are time-off rows, and the last row is never saved here.
     ''' </summary>
-    Private Function SaveTimesheetDetailTime(ByVal nRow As Integer, ByVal objTimesheetDetail As TimesheetDetail) As Decimal
+    Private Function SaveTimesheetDetailTime(ByVal nRow As Integer, ByVal objTimesheetDetail As TTS.TimesheetDetail) As Decimal
         Dim decReturn As Decimal = 0
         Dim nDay As Integer = 1
 
@@ -192,7 +192,7 @@ Partial Public Class TimesheetDaily
     ''' </summary>
     Protected Sub ddProject_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
         Dim ddProject As DropDownList
-        Dim objProject As New Project
+        Dim objProject As New TTS.Project
         Dim objProjects As New Projects()
         ddProject = CType(sender, DropDownList)
         ' The naming container is the grid row, whose RowIndex selects that row's lists.

@@ -1,4 +1,4 @@
-Imports MigraDoc.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel
 
 Partial Public Class TimesheetDaily
     Inherits System.Web.UI.Page

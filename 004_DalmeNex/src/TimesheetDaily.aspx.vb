@@ -6,9 +6,9 @@ Partial Public Class TimesheetDaily
 
     Dim GeneralPreferences As New GeneralPreferences
     Dim GeneralPreferencess As New GeneralPreferencess
-    Dim objTimesheet As New Timesheet
+    Dim objTimesheet As New TTS.Timesheet
     Dim objTimesheets As New Timesheets
-    Dim objTimesheetDetail As New TimesheetDetail
+    Dim objTimesheetDetail As New TTS.TimesheetDetail
     Dim objTimesheetDetails As New TimesheetDetails
     Dim objTimesheetSetup As New TimesheetSetup
     Dim objTimesheetSetups As New TimesheetSetups

@@ -81,7 +81,7 @@ Partial Public Class Timesheet
 
             Case "LabCostCenterId"
                 Dim objBusiness As New CostCenters
-                Dim costCenter As New CostCenter
+                Dim costCenter As New TTS.CostCenter
 
                 collection = objBusiness.GetCostCenters(True, "", 0, "", "", 0, IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "")
 
@@ -94,7 +94,7 @@ Partial Public Class Timesheet
                 dropdown.DataTextField = "Name"
             Case "LabWorkTypeId"
                 Dim objWorkingTypes As New WorkingTypes
-                Dim objWorkingType As New WorkingType
+                Dim objWorkingType As New TTS.WorkingType
 
                 collection = objWorkingTypes.GetWorkingTypes(True, "", 0, "", "", 0, IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "")
                 objWorkingType.Name = "<None>"
@@ -126,7 +126,7 @@ Partial Public Class Timesheet
         Try
             dropdown.DataBind()
             If strSelectFieldName = "LabProjectId" Then
-                Dim objProject As New Project
+                Dim objProject As New TTS.Project
                 Dim objProjects As New Projects
 
                 ' Shows the client of the chosen project in the row's ddClient. That client must

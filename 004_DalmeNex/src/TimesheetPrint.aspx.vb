@@ -58,7 +58,7 @@ Public Class TimesheetPrint
         End If
 
 
-        Dim currentTimesheet As New Timesheet
+        Dim currentTimesheet As New TTS.Timesheet
         Dim timesheetList As New Timesheets
 
         currentTimesheet = timesheetList.GetById(strTimesheetId)
@@ -698,7 +698,7 @@ Public Class TimesheetPrint
 
             Else
 
-                Dim MyTimeSheeetDetail As New TimesheetDetail
+                Dim MyTimeSheeetDetail As New TTS.TimesheetDetail
                 Dim MyTimesheetDetailTimes As New ArrayList
 
                 MyTimeSheeetDetail = objTimesheetDetails.GetById(CType(Grd.Rows(i).FindControl("LabTimesheetDetailId"), Label).Text)

@@ -5,7 +5,7 @@ Partial Public Class TimesheetStartTimer
     Dim GeneralPreferences As GeneralPreferences = New GeneralPreferences
     Dim GeneralPreferencess As GeneralPreferencess = New GeneralPreferencess
 
-    Dim objTimesheet As New Timesheet
+    Dim objTimesheet As New TTS.Timesheet
     Dim objTimesheets As New Timesheets
     Dim objTimesheetDetails As New TimesheetDetails
     Dim objTimesheetDetailTimes As New TimesheetDetailTimes
@@ -167,7 +167,7 @@ Partial Public Class TimesheetStartTimer
 
             If (objTimesheetDetailss.Count > 0) Then
 
-                For Each objTimesheetDetail As TimesheetDetail In objTimesheetDetailss
+                For Each objTimesheetDetail As TTS.TimesheetDetail In objTimesheetDetailss
 
                     If (objTimesheetDetail.StatusId.ToString() <> "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36") Then
 
@@ -254,7 +254,7 @@ Partial Public Class TimesheetStartTimer
 
                 Dim arrTime As String() = txtTotalTime.Text.Split(":"c)
 
-                Dim objTimesheetDetail As New TimesheetDetail
+                Dim objTimesheetDetail As New TTS.TimesheetDetail
 
                 objTimesheetDetail.AbsenceTypeId = New Guid("00000000-0000-0000-0000-000000000000")
                 objTimesheetDetail.WorkTypeId = New Guid("00000000-0000-0000-0000-000000000000")
@@ -325,7 +325,7 @@ Partial Public Class TimesheetStartTimer
         End Try
 
     End Sub
-    Private Function SaveTimesheetDetail(ByVal objTimesheetDetail As TimesheetDetail) As TimesheetDetail
+    Private Function SaveTimesheetDetail(ByVal objTimesheetDetail As TTS.TimesheetDetail) As TTS.TimesheetDetail
 
         Try
 
@@ -343,7 +343,7 @@ Partial Public Class TimesheetStartTimer
         Return objTimesheetDetail
 
     End Function
-    Private Sub UpdateTotalHoursOfTimesheetDetail(ByRef objTimesheetDetail As TimesheetDetail)
+    Private Sub UpdateTotalHoursOfTimesheetDetail(ByRef objTimesheetDetail As TTS.TimesheetDetail)
 
         Dim objTimesheetDetailTimes As New TimesheetDetailTimes
         Dim objTimesheetDetailTimess As New ArrayList
@@ -411,7 +411,7 @@ Partial Public Class TimesheetStartTimer
 
         Dim totalHours As Decimal
 
-        For Each objTimesheetDetail As TimesheetDetail In objTimesheetDetailss
+        For Each objTimesheetDetail As TTS.TimesheetDetail In objTimesheetDetailss
 
             objTimesheetDetailTimess = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString(), 0, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", "", "", "", "", True, "", 0, 0)
 

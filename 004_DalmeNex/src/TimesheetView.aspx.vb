@@ -5,8 +5,8 @@ Imports System.Web.UI.WebControls
 Imports System.Data
 Imports System.Data.SqlClient
 Imports TTS
-Imports MigraDoc.Rendering
-Imports MigraDoc.DocumentObjectModel.Tables
+Imports MigraDocCore.Rendering
+Imports MigraDocCore.DocumentObjectModel.Tables
 Imports LumenWorks.Framework.IO.Csv
 Imports PdfSharp
 Imports PdfSharp.Pdf

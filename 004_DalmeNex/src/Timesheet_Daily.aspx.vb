@@ -138,9 +138,9 @@ Partial Public Class TimesheetDaily
     ''' Nothing. Both dates use the employee's time zone.
     ''' </summary>
     Private Sub AddTimesheetDetail(strTimesheetId As String)
-        Dim objTimesheetDetail As TimesheetDetail
+        Dim objTimesheetDetail As TTS.TimesheetDetail
         Try
-            objTimesheetDetail = New TimesheetDetail
+            objTimesheetDetail = New TTS.TimesheetDetail
             objTimesheetDetail.AbsenceTypeId = New Guid("00000000-0000-0000-0000-000000000000")
             objTimesheetDetail.AccountId = Session("ses_objEmployee").AccountId
             objTimesheetDetail.BillableHours = Nothing
@@ -388,7 +388,7 @@ Partial Public Class TimesheetDaily
 
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim arrStatus As New ArrayList
         Try
             arrStatus = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")

@@ -74,7 +74,7 @@ Public Class WorkingType
     End Sub
 
     Private Sub FillStatusRadioList()
-        Dim objStatus As New Status
+        Dim objStatus As New TTS.Status
         Dim GetArray As New ArrayList
         Try
             GetArray = Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
