@@ -175,7 +175,7 @@ Public Class ResultColumn
             Case "time"
                 If bNull Then w.B(0) : Return
                 Dim iLen As Integer = TimeLength(Type.Scale)
-                w.B(CByte(iLen)) : WriteTime(w, DirectCast(v, TimeSpan), Type.Scale, iLen)
+                w.B(CByte(iLen)) : WriteTime(w, If(TypeOf v Is TimeOnly, DirectCast(v, TimeOnly).ToTimeSpan(), DirectCast(v, TimeSpan)), Type.Scale, iLen)
             Case "decimal", "numeric", "money", "smallmoney"
                 If bNull Then w.B(0) : Return
                 Dim d As Decimal = Math.Round(Convert.ToDecimal(v), ScaleOf(), MidpointRounding.AwayFromZero)
