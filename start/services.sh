@@ -43,10 +43,10 @@ else
   echo "SQL Server stand-in listening on 127.0.0.1,$PORT (log $LOG)"
 fi
 
-# the application's database, made by its own script
+# the application's database, made by its own script (not with SERVICES_NO_DB=1: 002 makes it then)
 SCRIPT="$ROOT/004_DalmeNex/src/App_Data/BraveTraDataBaseScript.sql"
 STAMP="$ROOT/stubs/SqlServer/bin/BraveTraV2.sha256"
-if [ -f "$SCRIPT" ]; then
+if [ -f "$SCRIPT" ] && [ -z "${SERVICES_NO_DB:-}" ]; then
   SUM=$(sha256sum "$SCRIPT" | cut -d' ' -f1)
   HAVE=$(runuser -u postgres -- psql -tAXc "SELECT 1 FROM pg_database WHERE datname = 'bravetrav2'")
   if [ "$HAVE" != "1" ] || [ "$(cat "$STAMP" 2>/dev/null)" != "$SUM" ]; then
