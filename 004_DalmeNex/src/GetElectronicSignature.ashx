@@ -1,0 +1,1 @@
+<%@ WebHandler Language="C#" CodeBehind="GetElectronicSignature.ashx.vb" Class="DalmeNex.GetElectronicSignature" %>

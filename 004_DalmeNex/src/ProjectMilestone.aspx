@@ -1,0 +1,86 @@
+<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="ProjectMilestone.aspx.vb" Inherits="DalmeNex.ProjectMilestone" %>
+<%@ Register Assembly="AjaxControlToolkit" Namespace="AjaxControlToolkit" TagPrefix="ajaxToolkit" %>
+<%@ Register Src="~/FormTagA.ascx" TagName="FormTagA" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagB.ascx" TagName="FormTagB" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagC.ascx" TagName="FormTagC" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagD.ascx" TagName="FormTagD" TagPrefix="uc" %>
+<%@ Register Src="~/HeaderTag.ascx" TagName="HeaderTag" TagPrefix="uc" %>
+<%@ Register Src="~/LeftMenu.ascx" TagName="LeftMenu" TagPrefix="uc" %>
+<%@ Register Src="~/MenuTag.ascx" TagName="MenuTag" TagPrefix="uc" %>
+<%@ Register Src="~/NavigationTag.ascx" TagName="NavigationTag" TagPrefix="uc" %>
+<%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
+<!DOCTYPE html>
+<html>
+<head id="hd" runat="server"><title>Project Milestone</title></head>
+<body>
+<form id="frm" runat="server">
+<ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />
+<asp:Panel ID="panelUpdateProgress" runat="server"></asp:Panel>
+<asp:UpdateProgress ID="UpdateProg1" runat="server"><ProgressTemplate></ProgressTemplate></asp:UpdateProgress>
+<ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
+<uc:StartTags ID="tagStartTags" runat="server" />
+<uc:MenuTag ID="tagMenu" runat="server" />
+<uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<uc:HeaderTag ID="tagHeader" runat="server" />
+<uc:NavigationTag ID="tagNavigation" runat="server" />
+<asp:UpdatePanel ID="upAdd" runat="server" UpdateMode="Always"><ContentTemplate>
+<asp:UpdatePanel ID="upAddIn" runat="server" UpdateMode="Always"><ContentTemplate>
+<uc:FormTagA ID="tagFormA" runat="server" />
+<br /><span class="caption">ID</span>
+<asp:TextBox ID="txtID" runat="server" AutoPostBack="True" OnTextChanged="txtID_TextChanged" />
+<asp:RequiredFieldValidator ID="rfvID" runat="server" ControlToValidate="txtID" ErrorMessage="*" Display="Dynamic" />
+<asp:CompareValidator ID="CvID" runat="server" ControlToValidate="txtID" ErrorMessage="*" Display="Dynamic" Operator="DataTypeCheck" Type="String" />
+<asp:Label ID="LabID" runat="server" Text="ID already exists" Visible="False" ForeColor="Red" />
+<br /><span class="caption">Milestone Date</span>
+<asp:TextBox ID="txtMilestoneDate" runat="server" />
+<ajaxToolkit:CalendarExtender ID="CalendarExtender_MilestoneDate" runat="server" TargetControlID="txtMilestoneDate" />
+<asp:RequiredFieldValidator ID="rfvMilestoneDate" runat="server" ControlToValidate="txtMilestoneDate" ErrorMessage="*" Display="Dynamic" />
+<asp:CompareValidator ID="cvMilestoneDate" runat="server" ControlToValidate="txtMilestoneDate" ErrorMessage="*" Display="Dynamic" Operator="DataTypeCheck" Type="Date" />
+<br /><span class="caption">Milestone Description</span>
+<asp:TextBox ID="txtMilestoneDescription" runat="server" />
+<asp:RequiredFieldValidator ID="rfvMilestoneDescription" runat="server" ControlToValidate="txtMilestoneDescription" ErrorMessage="*" Display="Dynamic" />
+<br /><span class="caption">Completed</span>
+<asp:CheckBox ID="chkCompleted" runat="server" />
+<br /><span class="caption">Comments</span>
+<asp:TextBox ID="txtComments" runat="server" />
+<br /><span class="caption">Status</span>
+<asp:RadioButtonList ID="radStatus" runat="server" RepeatDirection="Horizontal" />
+<asp:RequiredFieldValidator ID="rfvStatusId" runat="server" ControlToValidate="radStatus" ErrorMessage="*" Display="Dynamic" />
+<asp:Button ID="btnSaveMore" runat="server" Text="Save &amp; add more" />
+<asp:Button ID="imgSave" runat="server" Text="Save" />
+<asp:Button ID="imgupdate" runat="server" Text="Update" />
+<asp:Button ID="imgDelete" runat="server" Text="Delete" CausesValidation="False" />
+<asp:Button ID="btnCancel" runat="server" Text="Cancel" CausesValidation="False" />
+<uc:FormTagB ID="tagFormB" runat="server" />
+</ContentTemplate></asp:UpdatePanel>
+</ContentTemplate></asp:UpdatePanel>
+<uc:FormTagC ID="tagFormC" runat="server" />
+<asp:UpdatePanel ID="upSearch" runat="server" UpdateMode="Always"><ContentTemplate>
+<asp:TextBox ID="txtSearch" runat="server" />
+<asp:Button ID="btnSearch" runat="server" Text="Search" CausesValidation="False" />
+<asp:ImageButton ID="btnExcel" runat="server" ImageUrl="~/images/blank.png" AlternateText="Excel" CausesValidation="False" />
+<asp:ImageButton ID="btnWord" runat="server" ImageUrl="~/images/blank.png" AlternateText="Word" CausesValidation="False" />
+<asp:ImageButton ID="btnPDF" runat="server" ImageUrl="~/images/blank.png" AlternateText="PDF" CausesValidation="False" />
+<asp:ImageButton ID="btnCSV" runat="server" ImageUrl="~/images/blank.png" AlternateText="CSV" CausesValidation="False" />
+</ContentTemplate></asp:UpdatePanel>
+<asp:UpdatePanel ID="upGrid" runat="server" UpdateMode="Always"><ContentTemplate>
+<asp:GridView ID="Grd" runat="server" CssClass="grid" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyNames="ProjectMilestoneId">
+  <Columns>
+    <asp:BoundField DataField="ProjectMilestoneId" HeaderText="Project Milestone Id" SortExpression="ProjectMilestoneId" Visible="False" />
+    <asp:BoundField DataField="ID" HeaderText="ID" SortExpression="ID" />
+    <asp:BoundField DataField="MilestoneDate" HeaderText="Milestone Date" SortExpression="MilestoneDate" />
+    <asp:BoundField DataField="MilestoneDescription" HeaderText="Milestone" SortExpression="MilestoneDescription" />
+    <asp:BoundField DataField="Comments" HeaderText="Comments" SortExpression="Comments" />
+    <asp:BoundField DataField="Completed" HeaderText="Completed" SortExpression="Completed" />
+    <asp:BoundField DataField="StatusName" HeaderText="Status" SortExpression="StatusName" />
+    <asp:CommandField ShowSelectButton="True" SelectText="Edit" ButtonType="Link" />
+  </Columns>
+</asp:GridView>
+<asp:Label ID="lblNoRecordMessage" runat="server" Text="" Visible="False" ForeColor="Red" />
+<asp:Button ID="btnback" runat="server" Text="Back" CausesValidation="False" />
+<asp:Button ID="btnAdd" runat="server" Text="Add New" CausesValidation="False" />
+</ContentTemplate></asp:UpdatePanel>
+<uc:FormTagD ID="FormTagD" runat="server" />
+</form>
+</body>
+</html>

@@ -1,0 +1,1 @@
+<%@ WebHandler Language="C#" CodeBehind="ShowCompanyLogo.ashx.vb" Class="DalmeNex.ShowCompanyLogo" %>
