@@ -1,0 +1,77 @@
+<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="ApprovalDetial.aspx.vb" Inherits="DalmeNex.ApprovalDetial" %>
+<%@ Register Assembly="AjaxControlToolkit" Namespace="AjaxControlToolkit" TagPrefix="ajaxToolkit" %>
+<%@ Register Src="~/FormTagA.ascx" TagName="FormTagA" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagB.ascx" TagName="FormTagB" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagC.ascx" TagName="FormTagC" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagD.ascx" TagName="FormTagD" TagPrefix="uc" %>
+<%@ Register Src="~/HeaderTag.ascx" TagName="HeaderTag" TagPrefix="uc" %>
+<%@ Register Src="~/LeftMenu.ascx" TagName="LeftMenu" TagPrefix="uc" %>
+<%@ Register Src="~/MenuTag.ascx" TagName="MenuTag" TagPrefix="uc" %>
+<%@ Register Src="~/NavigationTag.ascx" TagName="NavigationTag" TagPrefix="uc" %>
+<%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
+<!DOCTYPE html>
+<html>
+<head id="hd" runat="server"><title>Approval Detial</title></head>
+<body>
+<form id="frm" runat="server">
+<ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />
+<asp:Panel ID="panelUpdateProgress" runat="server"></asp:Panel>
+<asp:UpdateProgress ID="UpdateProg1" runat="server"><ProgressTemplate></ProgressTemplate></asp:UpdateProgress>
+<ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
+<uc:StartTags ID="tagStartTags" runat="server" />
+<uc:MenuTag ID="tagMenu" runat="server" />
+<uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<uc:HeaderTag ID="tagHeader" runat="server" />
+<uc:NavigationTag ID="tagNavigation" runat="server" />
+<asp:UpdatePanel ID="UpdatePanel1" runat="server" UpdateMode="Always"><ContentTemplate>
+<uc:FormTagA ID="FormTagA1" runat="server" />
+<br /><span class="caption">Name</span> <asp:TextBox ID="txtName" runat="server" />
+<asp:RequiredFieldValidator ID="rfvName" runat="server" ControlToValidate="txtName" ErrorMessage="*" Display="Dynamic" />
+<br /><asp:CheckBox ID="chkIsTimeOff" runat="server" Text="Is Time Off" />
+<asp:Button ID="btnUpdateApproval" runat="server" Text="Update Approval" />
+<asp:Label ID="LabUpdateApproval" runat="server" Text="Update Approval" />
+<uc:FormTagB ID="FormTagB1" runat="server" />
+</ContentTemplate></asp:UpdatePanel>
+<uc:FormTagA ID="tagFormA" runat="server" />
+<br /><asp:DropDownList ID="ddApprovalType" runat="server" AutoPostBack="True" />
+<asp:RequiredFieldValidator ID="rfvApprovalType" runat="server" ControlToValidate="ddApprovalType" ErrorMessage="*" Display="Dynamic" />
+<asp:UpdatePanel ID="UpdatePanel2" runat="server" UpdateMode="Always"><ContentTemplate>
+<br /><span class="caption">Specfic Employee</span> <asp:DropDownList ID="ddSpecficEmployee" runat="server" />
+</ContentTemplate></asp:UpdatePanel>
+<asp:UpdatePanel ID="UpdatePanel3" runat="server" UpdateMode="Always"><ContentTemplate>
+<br /><span class="caption">Specific Client EMployee</span> <asp:DropDownList ID="ddSpecificClientEMployee" runat="server" />
+<br /><span class="caption">Sequence Order</span> <asp:TextBox ID="txtSequenceOrder" runat="server" />
+<asp:RequiredFieldValidator ID="rfvSequenceOrder" runat="server" ControlToValidate="txtSequenceOrder" ErrorMessage="*" Display="Dynamic" />
+<asp:CompareValidator ID="CvSequenceOrder" runat="server" ControlToValidate="txtSequenceOrder" ErrorMessage="*" Display="Dynamic" Operator="DataTypeCheck" Type="String" />
+<asp:Button ID="imgSave" runat="server" Text="Save" />
+<asp:Button ID="imgupdate" runat="server" Text="Update" />
+<asp:Button ID="imgDelete" runat="server" Text="Delete" />
+<asp:Button ID="btnCancel" runat="server" Text="Cancel" />
+<asp:Label ID="LabApprovalType" runat="server" Text="Approval Type" />
+<uc:FormTagB ID="tagFormB" runat="server" />
+</ContentTemplate></asp:UpdatePanel>
+<uc:FormTagC ID="tagFormC" runat="server" />
+<asp:UpdatePanel ID="upSearch" runat="server" UpdateMode="Always"><ContentTemplate>
+<br /><span class="caption">Search</span> <asp:TextBox ID="txtSearch" runat="server" />
+<asp:Button ID="btnSearch" runat="server" Text="Search" />
+<asp:ImageButton ID="btnExcel" runat="server" ImageUrl="~/images/blank.png" AlternateText="Excel" />
+<asp:ImageButton ID="btnWord" runat="server" ImageUrl="~/images/blank.png" AlternateText="Word" />
+<asp:ImageButton ID="btnPDF" runat="server" ImageUrl="~/images/blank.png" AlternateText="PDF" />
+<asp:ImageButton ID="btnCSV" runat="server" ImageUrl="~/images/blank.png" AlternateText="CSV" />
+</ContentTemplate></asp:UpdatePanel>
+<asp:UpdatePanel ID="upGrid" runat="server" UpdateMode="Always"><ContentTemplate>
+<asp:GridView ID="Grd" runat="server" CssClass="grid" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyNames="ApprovalDetialId">
+  <Columns>
+    <asp:BoundField DataField="ApprovalDetialId" HeaderText="Approval Detial Id" SortExpression="ApprovalDetialId" Visible="False" />
+    <asp:BoundField DataField="ApprovalTypeName" HeaderText="Approval Type Name" SortExpression="ApprovalTypeName" />
+    <asp:BoundField DataField="SequenceOrder" HeaderText="Sequence Order" SortExpression="SequenceOrder" />
+    <asp:CommandField ShowSelectButton="True" SelectText="Edit" ButtonType="Link" />
+  </Columns>
+</asp:GridView>
+<asp:Label ID="lblNoRecordMessage" runat="server" Text="No record found" />
+<asp:Button ID="btnback" runat="server" Text="Back" />
+</ContentTemplate></asp:UpdatePanel>
+<uc:FormTagD ID="FormTagD" runat="server" />
+</form>
+</body>
+</html>

@@ -1,0 +1,75 @@
+<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="EmailTagList.aspx.vb" Inherits="DalmeNex.EmailTag" %>
+<%@ Register Assembly="AjaxControlToolkit" Namespace="AjaxControlToolkit" TagPrefix="ajaxToolkit" %>
+<%@ Register Src="~/FormTagA.ascx" TagName="FormTagA" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagB.ascx" TagName="FormTagB" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagC.ascx" TagName="FormTagC" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagD.ascx" TagName="FormTagD" TagPrefix="uc" %>
+<%@ Register Src="~/HeaderTag.ascx" TagName="HeaderTag" TagPrefix="uc" %>
+<%@ Register Src="~/LeftMenu.ascx" TagName="LeftMenu" TagPrefix="uc" %>
+<%@ Register Src="~/MenuTag.ascx" TagName="MenuTag" TagPrefix="uc" %>
+<%@ Register Src="~/NavigationTag.ascx" TagName="NavigationTag" TagPrefix="uc" %>
+<%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
+<!DOCTYPE html>
+<html>
+<head id="hd" runat="server"><title>Email Tag List</title></head>
+<body>
+<form id="frm" runat="server">
+<ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />
+<asp:Panel ID="panelUpdateProgress" runat="server"></asp:Panel>
+<asp:UpdateProgress ID="UpdateProg1" runat="server"><ProgressTemplate></ProgressTemplate></asp:UpdateProgress>
+<ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
+<uc:StartTags ID="tagStartTags" runat="server" />
+<uc:MenuTag ID="tagMenu" runat="server" />
+<uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<uc:HeaderTag ID="tagHeader" runat="server" />
+<uc:NavigationTag ID="tagNavigation" runat="server" />
+<asp:UpdatePanel ID="upAdd" runat="server" UpdateMode="Always"><ContentTemplate>
+<asp:UpdatePanel ID="upAddIn" runat="server" UpdateMode="Always"><ContentTemplate>
+<uc:FormTagA ID="tagFormA" runat="server" />
+<br /><span class="caption">Name</span> <asp:TextBox ID="txtName" runat="server" />
+<asp:RequiredFieldValidator ID="rfvName" runat="server" ControlToValidate="txtName" ErrorMessage="*" Display="Dynamic" />
+<br /><span class="caption">Recipient Type</span> <asp:DropDownList ID="ddRecipientType" runat="server" />
+<asp:RequiredFieldValidator ID="rfvRecipientType" runat="server" ControlToValidate="ddRecipientType" ErrorMessage="*" Display="Dynamic" />
+<br /><span class="caption">Table Name</span> <asp:TextBox ID="txtTableName" runat="server" />
+<asp:RequiredFieldValidator ID="rfvTableName" runat="server" ControlToValidate="txtTableName" ErrorMessage="*" Display="Dynamic" />
+<br /><span class="caption">Field Name</span> <asp:TextBox ID="txtFieldName" runat="server" />
+<asp:RequiredFieldValidator ID="rfvFieldName" runat="server" ControlToValidate="txtFieldName" ErrorMessage="*" Display="Dynamic" />
+<br /><span class="caption">Status</span> <asp:RadioButtonList ID="radStatus" runat="server" RepeatDirection="Horizontal" />
+<asp:RequiredFieldValidator ID="rfvStatusId" runat="server" ControlToValidate="radStatus" ErrorMessage="*" Display="Dynamic" />
+<asp:Button ID="btnSaveMore" runat="server" Text="Save &amp; add more" />
+<asp:Button ID="imgSave" runat="server" Text="Save" />
+<asp:Button ID="imgupdate" runat="server" Text="Update" />
+<asp:Button ID="imgDelete" runat="server" Text="Delete" />
+<asp:Button ID="btnCancel" runat="server" Text="Cancel" />
+<uc:FormTagB ID="tagFormB" runat="server" />
+</ContentTemplate></asp:UpdatePanel>
+</ContentTemplate></asp:UpdatePanel>
+<uc:FormTagC ID="tagFormC" runat="server" />
+<asp:UpdatePanel ID="upSearch" runat="server" UpdateMode="Always"><ContentTemplate>
+<br /><span class="caption">Search</span> <asp:TextBox ID="txtSearch" runat="server" />
+<asp:Button ID="btnSearch" runat="server" Text="Search" />
+<asp:ImageButton ID="btnExcel" runat="server" ImageUrl="~/images/blank.png" AlternateText="Excel" />
+<asp:ImageButton ID="btnWord" runat="server" ImageUrl="~/images/blank.png" AlternateText="Word" />
+<asp:ImageButton ID="btnPDF" runat="server" ImageUrl="~/images/blank.png" AlternateText="PDF" />
+<asp:ImageButton ID="btnCSV" runat="server" ImageUrl="~/images/blank.png" AlternateText="CSV" />
+</ContentTemplate></asp:UpdatePanel>
+<asp:UpdatePanel ID="upGrid" runat="server" UpdateMode="Always"><ContentTemplate>
+<asp:GridView ID="Grd" runat="server" CssClass="grid" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyNames="EmailTagId">
+  <Columns>
+    <asp:BoundField DataField="EmailTagId" HeaderText="Email Tag Id" SortExpression="EmailTagId" Visible="False" />
+    <asp:BoundField DataField="Name" HeaderText="Name" SortExpression="Name" />
+    <asp:BoundField DataField="RecipientTypeName" HeaderText="Recipient Type Name" SortExpression="RecipientTypeName" />
+    <asp:BoundField DataField="TableName" HeaderText="Table Name" SortExpression="TableName" />
+    <asp:BoundField DataField="FieldName" HeaderText="Field Name" SortExpression="FieldName" />
+    <asp:BoundField DataField="StatusName" HeaderText="Status" SortExpression="StatusName" />
+    <asp:CommandField ShowSelectButton="True" SelectText="Edit" ButtonType="Link" />
+  </Columns>
+</asp:GridView>
+<asp:Label ID="lblNoRecordMessage" runat="server" Text="No record found" />
+<asp:Button ID="btnback" runat="server" Text="Back" />
+<asp:Button ID="btnAdd" runat="server" Text="Add New" />
+</ContentTemplate></asp:UpdatePanel>
+<uc:FormTagD ID="FormTagD" runat="server" />
+</form>
+</body>
+</html>

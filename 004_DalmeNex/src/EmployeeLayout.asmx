@@ -1,0 +1,1 @@
+<%@ WebService Language="C#" CodeBehind="EmployeeLayout.asmx.vb" Class="DalmeNex.EmployeeLayout" %>

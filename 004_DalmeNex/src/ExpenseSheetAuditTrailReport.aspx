@@ -1,0 +1,47 @@
+<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="ExpenseSheetAuditTrailReport.aspx.vb" Inherits="DalmeNex.ExpenseSheetAuditTrailReport" %>
+<%@ Register Assembly="AjaxControlToolkit" Namespace="AjaxControlToolkit" TagPrefix="ajaxToolkit" %>
+<%@ Register Assembly="Microsoft.ReportViewer.WebForms" Namespace="Microsoft.Reporting.WebForms" TagPrefix="rsweb" %>
+<%@ Register Src="~/FormTagA.ascx" TagName="FormTagA" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagB.ascx" TagName="FormTagB" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagC.ascx" TagName="FormTagC" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagD.ascx" TagName="FormTagD" TagPrefix="uc" %>
+<%@ Register Src="~/HeaderTag.ascx" TagName="HeaderTag" TagPrefix="uc" %>
+<%@ Register Src="~/LeftMenu.ascx" TagName="LeftMenu" TagPrefix="uc" %>
+<%@ Register Src="~/MenuTag.ascx" TagName="MenuTag" TagPrefix="uc" %>
+<%@ Register Src="~/NavigationTag.ascx" TagName="NavigationTag" TagPrefix="uc" %>
+<%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
+<!DOCTYPE html>
+<html>
+<head id="hd" runat="server"><title>Expense Sheet Audit Trail Report</title></head>
+<body>
+<form id="frm" runat="server">
+<ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />
+<asp:Panel ID="panelUpdateProgress" runat="server"></asp:Panel>
+<asp:UpdateProgress ID="UpdateProg1" runat="server"><ProgressTemplate></ProgressTemplate></asp:UpdateProgress>
+<ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
+<uc:StartTags ID="tagStartTags" runat="server" />
+<uc:MenuTag ID="tagMenu" runat="server" />
+<uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<uc:HeaderTag ID="tagHeader" runat="server" />
+<uc:NavigationTag ID="tagNavigation" runat="server" />
+<asp:UpdatePanel ID="upAdd" runat="server" UpdateMode="Always"><ContentTemplate>
+<uc:FormTagA ID="tagFormA" runat="server" />
+<br /><span class="caption">Employee</span> <asp:DropDownList ID="ddEmployee" runat="server" />
+<br /><span class="caption">Start Date</span> <asp:TextBox ID="txtStartDate" runat="server" />
+<ajaxToolkit:CalendarExtender ID="CalendarExtender_txtStartDate" runat="server" TargetControlID="txtStartDate" />
+<asp:CompareValidator ID="cv_txtStartDate" runat="server" ControlToValidate="txtStartDate" ErrorMessage="*" Display="Dynamic" Operator="DataTypeCheck" Type="Date" />
+<br /><span class="caption">End Date</span> <asp:TextBox ID="TxtEndDate" runat="server" />
+<ajaxToolkit:CalendarExtender ID="CalendarExtender_TxtEndDate" runat="server" TargetControlID="TxtEndDate" />
+<asp:CompareValidator ID="cv_TxtEndDate" runat="server" ControlToValidate="TxtEndDate" ErrorMessage="*" Display="Dynamic" Operator="DataTypeCheck" Type="Date" />
+<asp:CompareValidator ID="cvToDate" runat="server" ControlToValidate="TxtEndDate" ControlToCompare="txtStartDate" Operator="GreaterThanEqual" Type="Date" ErrorMessage="End date must not be before start date" Display="Dynamic" />
+<asp:Button ID="btnsearch" runat="server" Text="Search" />
+<asp:Button ID="btnCancel" runat="server" Text="Cancel" />
+<asp:Button ID="btnback" runat="server" Text="Back" />
+<uc:FormTagB ID="tagFormB" runat="server" />
+</ContentTemplate><Triggers><asp:PostBackTrigger ControlID="btnsearch" /></Triggers></asp:UpdatePanel>
+<uc:FormTagC ID="tagFormC" runat="server" />
+<rsweb:ReportViewer ID="rv" runat="server" Width="100%" />
+<uc:FormTagD ID="FormTagD" runat="server" />
+</form>
+</body>
+</html>

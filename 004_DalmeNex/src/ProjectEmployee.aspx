@@ -1,0 +1,60 @@
+<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="ProjectEmployee.aspx.vb" Inherits="DalmeNex.ProjectEmployee" %>
+<%@ Register Assembly="AjaxControlToolkit" Namespace="AjaxControlToolkit" TagPrefix="ajaxToolkit" %>
+<%@ Register Src="~/FormTagC.ascx" TagName="FormTagC" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagD.ascx" TagName="FormTagD" TagPrefix="uc" %>
+<%@ Register Src="~/HeaderTag.ascx" TagName="HeaderTag" TagPrefix="uc" %>
+<%@ Register Src="~/LeftMenu.ascx" TagName="LeftMenu" TagPrefix="uc" %>
+<%@ Register Src="~/MenuTag.ascx" TagName="MenuTag" TagPrefix="uc" %>
+<%@ Register Src="~/NavigationTag.ascx" TagName="NavigationTag" TagPrefix="uc" %>
+<%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
+<!DOCTYPE html>
+<html>
+<head id="hd" runat="server"><title>Project Employee</title></head>
+<body>
+<form id="frm" runat="server">
+<ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />
+<asp:Panel ID="panelUpdateProgress" runat="server"></asp:Panel>
+<asp:UpdateProgress ID="UpdateProg1" runat="server"><ProgressTemplate></ProgressTemplate></asp:UpdateProgress>
+<ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
+<uc:StartTags ID="tagStartTags" runat="server" />
+<uc:MenuTag ID="tagMenu" runat="server" />
+<uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<uc:HeaderTag ID="tagHeader" runat="server" />
+<uc:NavigationTag ID="tagNavigation" runat="server" />
+<uc:FormTagC ID="tagFormC" runat="server" />
+<asp:UpdatePanel ID="upSearch" runat="server" UpdateMode="Always"><ContentTemplate>
+<br /><span class="caption">Search</span> <asp:TextBox ID="txtSearch" runat="server" />
+<asp:Button ID="btnSearch" runat="server" Text="Search" />
+<asp:ImageButton ID="btnExcel" runat="server" ImageUrl="~/images/blank.png" AlternateText="Excel" />
+<asp:ImageButton ID="btnWord" runat="server" ImageUrl="~/images/blank.png" AlternateText="Word" />
+<asp:ImageButton ID="btnPDF" runat="server" ImageUrl="~/images/blank.png" AlternateText="PDF" />
+<asp:ImageButton ID="btnCSV" runat="server" ImageUrl="~/images/blank.png" AlternateText="CSV" />
+</ContentTemplate></asp:UpdatePanel>
+<asp:UpdatePanel ID="upGrid" runat="server" UpdateMode="Always"><ContentTemplate>
+<asp:GridView ID="Grd" runat="server" CssClass="grid" AllowSorting="True" AutoGenerateColumns="False" DataKeyNames="ProjectId">
+  <Columns>
+    <asp:BoundField DataField="ProjectId" HeaderText="Project Id" SortExpression="ProjectId" Visible="False" />
+    <asp:BoundField DataField="ID" HeaderText="ID" SortExpression="ID" />
+    <asp:BoundField DataField="ProjectCode" HeaderText="Project Code" SortExpression="ProjectCode" />
+    <asp:BoundField DataField="ProjectName" HeaderText="Project Name" SortExpression="ProjectName" />
+    <asp:BoundField DataField="ClientName" HeaderText="Client Name" SortExpression="ClientName" />
+    <asp:BoundField DataField="StartDate" HeaderText="Start Date" SortExpression="StartDate" />
+    <asp:BoundField DataField="ProjectStatusName" HeaderText="Project Status Name" SortExpression="ProjectStatusName" />
+    <asp:BoundField DataField="DepartmentName" HeaderText="Department Name" SortExpression="DepartmentName" />
+    <asp:TemplateField HeaderText="In Project"><ItemTemplate>
+      <asp:Label ID="lblProjectId" runat="server" Text='<%# Eval("ProjectId") %>' Visible="False" />
+      <asp:CheckBox ID="chkProject" runat="server" Checked='<%# IsMappedWithProject((Guid)Eval("ProjectId")) %>' />
+    </ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="All Tasks"><ItemTemplate>
+      <asp:CheckBox ID="chkAllTask" runat="server" Checked='<%# IsMappedWithTask((Guid)Eval("ProjectId")) %>' />
+    </ItemTemplate></asp:TemplateField>
+  </Columns>
+</asp:GridView>
+<asp:Label ID="lblNoRecordMessage" runat="server" Text="No record found" />
+<asp:Button ID="btnback" runat="server" Text="Back" />
+<asp:Button ID="btnAssign" runat="server" Text="Assign" />
+</ContentTemplate></asp:UpdatePanel>
+<uc:FormTagD ID="FormTagD" runat="server" />
+</form>
+</body>
+</html>

@@ -1,0 +1,42 @@
+<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="SendMail.aspx.vb" Inherits="DalmeNex.SentMail" %>
+<%@ Register Assembly="AjaxControlToolkit" Namespace="AjaxControlToolkit" TagPrefix="ajaxToolkit" %>
+<%@ Register Src="~/FormTagC.ascx" TagName="FormTagC" TagPrefix="uc" %>
+<%@ Register Src="~/FormTagD.ascx" TagName="FormTagD" TagPrefix="uc" %>
+<%@ Register Src="~/HeaderTag.ascx" TagName="HeaderTag" TagPrefix="uc" %>
+<%@ Register Src="~/LeftMenu.ascx" TagName="LeftMenu" TagPrefix="uc" %>
+<%@ Register Src="~/MenuTag.ascx" TagName="MenuTag" TagPrefix="uc" %>
+<%@ Register Src="~/NavigationTag.ascx" TagName="NavigationTag" TagPrefix="uc" %>
+<%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
+<!DOCTYPE html>
+<html>
+<head id="hd" runat="server"><title>Send Mail</title></head>
+<body>
+<form id="frm" runat="server">
+<ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />
+<asp:Panel ID="panelUpdateProgress" runat="server"></asp:Panel>
+<asp:UpdateProgress ID="UpdateProg1" runat="server"><ProgressTemplate></ProgressTemplate></asp:UpdateProgress>
+<ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
+<uc:StartTags ID="tagStartTags" runat="server" />
+<uc:MenuTag ID="tagMenu" runat="server" />
+<uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<uc:HeaderTag ID="tagHeader" runat="server" />
+<uc:NavigationTag ID="tagNavigation" runat="server" />
+<uc:FormTagC ID="tagFormC" runat="server" />
+<asp:UpdatePanel ID="upSearch" runat="server" UpdateMode="Always"><ContentTemplate>
+<br /><span class="caption">Search</span> <asp:TextBox ID="txtSearch" runat="server" />
+<asp:Button ID="btnSearch" runat="server" Text="Search" />
+<asp:ImageButton ID="btnExcel" runat="server" ImageUrl="~/images/blank.png" AlternateText="Excel" />
+<asp:ImageButton ID="btnWord" runat="server" ImageUrl="~/images/blank.png" AlternateText="Word" />
+<asp:ImageButton ID="btnPDF" runat="server" ImageUrl="~/images/blank.png" AlternateText="PDF" />
+<asp:ImageButton ID="btnCSV" runat="server" ImageUrl="~/images/blank.png" AlternateText="CSV" />
+</ContentTemplate></asp:UpdatePanel>
+<asp:UpdatePanel ID="upGrid" runat="server" UpdateMode="Always"><ContentTemplate>
+<asp:GridView ID="Grd" runat="server" CssClass="grid" AutoGenerateColumns="True" />
+<asp:Label ID="lblNoRecordMessage" runat="server" Text="No record found" />
+<asp:Button ID="btnback" runat="server" Text="Back" />
+<asp:Button ID="btnAdd" runat="server" Text="Add New" />
+</ContentTemplate></asp:UpdatePanel>
+<uc:FormTagD ID="FormTagD" runat="server" />
+</form>
+</body>
+</html>
