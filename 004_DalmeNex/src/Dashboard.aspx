@@ -1,4 +1,9 @@
 <%@ Page Language="C#" AutoEventWireup="false" CodeBehind="Dashboard.aspx.vb" Inherits="DalmeNex.Dashboard" %>
+<%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
+<%@ Register Src="~/MenuTag.ascx" TagName="MenuTag" TagPrefix="uc" %>
+<%@ Register Src="~/LeftMenu.ascx" TagName="LeftMenu" TagPrefix="uc" %>
+<%@ Register Src="~/HeaderTag.ascx" TagName="HeaderTag" TagPrefix="uc" %>
+<%@ Register Src="~/NavigationTag.ascx" TagName="NavigationTag" TagPrefix="uc" %>
 <!DOCTYPE html>
 <html>
 <head runat="server">

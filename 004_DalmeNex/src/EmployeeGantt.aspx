@@ -8,7 +8,7 @@
 <%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
 <!DOCTYPE html>
 <html>
-<head id="hd" runat="server"><title>Employee Gantt</title><script type="text/javascript" src="Scripts/gantt.js"></script></head>
+<head id="hd" runat="server"><title>Employee Gantt</title><link href="Styles/site.css" rel="stylesheet" type="text/css" /><script src="Scripts/site.js" type="text/javascript"></script><script type="text/javascript" src="Scripts/gantt.js"></script></head>
 <body>
 <form id="frm" runat="server">
 <ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />

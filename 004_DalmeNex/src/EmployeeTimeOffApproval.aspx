@@ -9,7 +9,7 @@
 <%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
 <!DOCTYPE html>
 <html>
-<head id="hd" runat="server"><title>Employee Time Off Approval</title></head>
+<head id="hd" runat="server"><title>Employee Time Off Approval</title><link href="Styles/site.css" rel="stylesheet" type="text/css" /><script src="Scripts/site.js" type="text/javascript"></script></head>
 <body>
 <form id="frm" runat="server">
 <ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />

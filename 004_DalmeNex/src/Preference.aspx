@@ -9,7 +9,7 @@
 <%@ Register Src="~/StartTags.ascx" TagName="StartTags" TagPrefix="uc" %>
 <!DOCTYPE html>
 <html>
-<head id="hd" runat="server"><title>Preference</title><script type="text/javascript">function showTab_Timesheetsetup() { var e = document.getElementById("secTimesheet"); if (e) e.scrollIntoView(); }</script></head>
+<head id="hd" runat="server"><title>Preference</title><link href="Styles/site.css" rel="stylesheet" type="text/css" /><script src="Scripts/site.js" type="text/javascript"></script><script type="text/javascript">function showTab_Timesheetsetup() { var e = document.getElementById("secTimesheet"); if (e) e.scrollIntoView(); }</script></head>
 <body>
 <form id="frm" runat="server">
 <ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />

@@ -1,0 +1,3 @@
+<%@ Control Language="C#" AutoEventWireup="false" CodeBehind="FormTagD.ascx.vb" Inherits="DalmeNex.FormTagD" %>
+</div>
+</div>

@@ -1,0 +1,1 @@
+<%@ Control Language="C#" AutoEventWireup="false" CodeBehind="StartTags.ascx.vb" Inherits="DalmeNex.StartTags" %>
