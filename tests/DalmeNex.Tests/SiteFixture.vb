@@ -1,10 +1,11 @@
-' Serves a test copy of the site on 127.0.0.1:8082 through start/web.sh. The copy is the site
+' Serves a test copy of the site on 127.0.0.1:8082 (or $DALMENEX_TEST_PORT) through start/web.sh. The copy is the site
 ' as it is plus TestSession.ashx and this assembly in its bin (nothing of it goes into the
 ' product), and an account with its first employee made by Accounts.SaveDownload.
 Public Class SiteFixture
     Implements IDisposable
 
-    Public Const strBase As String = "http://127.0.0.1:8082/"
+    Public Shared ReadOnly strPort As String = If(Environment.GetEnvironmentVariable("DALMENEX_TEST_PORT"), "8082")
+    Public Shared ReadOnly strBase As String = "http://127.0.0.1:" & strPort & "/"
     Public ReadOnly strRoot As String
     Public ReadOnly objEmployee As TTS.Employee
 
@@ -13,8 +14,8 @@ Public Class SiteFixture
         Do Until System.IO.File.Exists(Path.Combine(strRoot, "DalmeNex.slnx"))
             strRoot = Path.GetDirectoryName(strRoot.TrimEnd("/"c))
         Loop
-        Dim strSite As String = Path.Combine(Path.GetTempPath(), "DalmeNex.TestSite")
-        RunWeb("stop --port 8082")
+        Dim strSite As String = Path.Combine(Path.GetTempPath(), "DalmeNex.TestSite" & strPort)
+        RunWeb("stop --port " & strPort)
         If Directory.Exists(strSite) Then Directory.Delete(strSite, True)
         CopyFolder(Path.Combine(strRoot, "004_DalmeNex/src"), strSite)
         System.IO.File.WriteAllText(Path.Combine(strSite, "TestSession.ashx"), "<%@ WebHandler Language=""C#"" Class=""DalmeNex.Tests.TestSession"" %>")
@@ -22,7 +23,7 @@ Public Class SiteFixture
             Dim strTarget As String = Path.Combine(strSite, "bin", Path.GetFileName(strDll))
             If Not System.IO.File.Exists(strTarget) Then System.IO.File.Copy(strDll, strTarget)
         Next
-        RunWeb("--site " & strSite & " --port 8082")
+        RunWeb("--site " & strSite & " --port " & strPort)
         objEmployee = MakeAccount()
     End Sub
 
@@ -71,7 +72,7 @@ Public Class SiteFixture
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        RunWeb("stop --port 8082")
+        RunWeb("stop --port " & strPort)
     End Sub
 End Class
 
