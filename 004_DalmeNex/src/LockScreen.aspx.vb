@@ -65,8 +65,7 @@ Public Class LockScreen
         End Try
 
         If Not objEmployee.EmployeeId = Nothing Then
-            objEmployee.Password = Encryption.PerformDecryption(objEmployee.Password)
-            If InStr(strPassword, objEmployee.Password, CompareMethod.Binary) = 1 Then
+            If InStr(strPassword, Encryption.PerformDecryption(objEmployee.Password), CompareMethod.Binary) = 1 Then
                 Session("ses_object_type") = CByte(1)
                 Session("ses_objEmployee") = objEmployee
                 Session("ses_Lock") = False
@@ -106,8 +105,7 @@ Public Class LockScreen
         End Try
 
         If Not objClientEmployee.ClientEmployeeId = Nothing Then
-            objClientEmployee.Password = Encryption.PerformDecryption(objClientEmployee.Password)
-            If InStr(strPassword, objClientEmployee.Password, CompareMethod.Binary) = 1 Then
+            If InStr(strPassword, Encryption.PerformDecryption(objClientEmployee.Password), CompareMethod.Binary) = 1 Then
                 Session("ses_object_type") = CByte(2)
                 Session("ses_objClientEmployee") = objClientEmployee
                 Session("ses_Lock") = False

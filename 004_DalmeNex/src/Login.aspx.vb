@@ -76,8 +76,7 @@ Public Class Login
                     If objLicenseExecution.GetMac(objEmployee.AccountId.ToString) = GetMAC() Then
                         If objLicenseExecution.NumberOFEmployeeCreatationAllowForLogin(objEmployee.Account) Then
                             Dim objDecrpt As New Encryption.RijndaelEnhancedEncryptionForPassword()
-                            objEmployee.Password = objDecrpt.PerformDecryption(objEmployee.Password.ToString)
-                            If String.Equals(strPassword, objEmployee.Password, StringComparison.Ordinal) Then
+                            If String.Equals(strPassword, objDecrpt.PerformDecryption(objEmployee.Password.ToString), StringComparison.Ordinal) Then
                                 Session("ses_object_type") = 1
                                 Session("ses_objEmployee") = objEmployee
                                 Session("ses_Language_Culture") = objEmployee.Account.Language.Culture
@@ -126,8 +125,7 @@ Public Class Login
                 If objLicenseExecution.GetMac(objClientEmployee.AccountId.ToString) = GetMAC() Then
                     If objLicenseExecution.NumberOFEmployeeCreatationAllow(objClientEmployee.Account) Then
                         Dim objDecrpt As New Encryption.RijndaelEnhancedEncryptionForPassword()
-                        objClientEmployee.Password = objDecrpt.PerformDecryption(objClientEmployee.Password.ToString)
-                        If String.Equals(strPassword, objClientEmployee.Password, StringComparison.Ordinal) Then
+                        If String.Equals(strPassword, objDecrpt.PerformDecryption(objClientEmployee.Password.ToString), StringComparison.Ordinal) Then
 
                             Session("ses_object_type") = 2
                             Session("ses_objClientEmployee") = objClientEmployee

@@ -1,0 +1,231 @@
+Imports System.Web
+Imports System.Web.SessionState
+
+' Dashboard, own profile, employees and clients jobs over HTTP (issue 13).
+<Collection("site")>
+Public Class ProfileClientJobsTests
+    Private ReadOnly objSite As SiteFixture
+    Private Shared ReadOnly gudActive As New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
+    Private Shared ReadOnly objCrypt As New Encryption.RijndaelEnhancedEncryptionForPassword
+
+    Public Sub New(ByVal objSite As SiteFixture)
+        Me.objSite = objSite
+    End Sub
+
+    ' The page's form as a browser posts it (text, checked boxes, selected options), with the given fields replacing.
+    Private Shared Function Form(ByVal strPage As String, ByVal ParamArray arSet As String()) As String()
+        Dim colFields As New Specialized.OrderedDictionary
+        For Each objMatch As Match In Regex.Matches(strPage, "<input([^>]*)>")
+            Dim strTag As String = objMatch.Groups(1).Value
+            Dim strType As String = Regex.Match(strTag, "type=""(\w+)""").Groups(1).Value
+            Dim strName As String = Regex.Match(strTag, "name=""([^""]+)""").Groups(1).Value
+            If strName = "" OrElse "hidden submit image button file".Contains(strType) Then Continue For
+            If (strType = "checkbox" Or strType = "radio") And Not strTag.Contains("checked") Then Continue For
+            Dim strValue As String = Regex.Match(strTag, "value=""([^""]*)""").Groups(1).Value
+            colFields(strName) = If(strType = "checkbox" And strValue = "", "on", WebUtility.HtmlDecode(strValue))
+        Next
+        For Each objMatch As Match In Regex.Matches(strPage, "(?s)<select[^>]*name=""([^""]+)""[^>]*>(.*?)</select>")
+            Dim objOption As Match = Regex.Match(objMatch.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
+            If Not objOption.Success Then objOption = Regex.Match(objMatch.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
+            If objOption.Success Then colFields(objMatch.Groups(1).Value) = WebUtility.HtmlDecode(objOption.Groups(1).Value)
+        Next
+        For i As Integer = 0 To arSet.Length - 1 Step 2
+            If arSet(i + 1) Is Nothing Then colFields.Remove(arSet(i)) Else colFields(arSet(i)) = arSet(i + 1)
+        Next
+        Dim arOut As New List(Of String)
+        For Each strKey As String In colFields.Keys
+            arOut.Add(strKey) : arOut.Add(CStr(colFields(strKey)))
+        Next
+        Return arOut.ToArray()
+    End Function
+
+    Private Shared Function Post(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal ParamArray arSet As String()) As String
+        Return objBrowser.PostBack(strUrl, Form(objBrowser.strPage, arSet))
+    End Function
+
+    Private Shared Function Shown(ByVal strPage As String, ByVal strId As String) As String
+        Return Regex.Match(strPage, "<span id=""" & strId & """[^>]*>([^<]*)<").Groups(1).Value
+    End Function
+
+    Private Shared Function LogIn(ByVal objEmployee As TTS.Employee) As Browser
+        Dim objBrowser As New Browser()
+        objBrowser.Get("TestSession.ashx?EmployeeId=" & objEmployee.EmployeeId.ToString())
+        Return objBrowser
+    End Function
+
+    ' A second administrator of the fixture's account with the password "secret" stored encrypted, as Login expects.
+    Private Function MakeEmployee() As TTS.Employee
+        Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(objSite.objEmployee.EmployeeId.ToString())
+        objEmployee.EmployeeId = Guid.NewGuid() : objEmployee.ID = New TTS.Employees().IDCheck(objEmployee.AccountId.ToString()) + 1
+        objEmployee.LoginId = "p" & DateTime.Now.Ticks & "@example.test" : objEmployee.Password = objCrypt.PerformEncryption("secret")
+        Call New TTS.Employees().Save(objEmployee, False, True)
+        Call New TTS.EmployeeRoles().Save(New TTS.EmployeeRole With {.AccountId = objEmployee.AccountId, .EmployeeId = objEmployee.EmployeeId, .RoleId = New Guid("40660cae-ea8f-420c-966f-eb0d1eb4a023")})
+        Return objEmployee
+    End Function
+
+    Private Shared Function Reload(ByVal objEmployee As TTS.Employee) As TTS.Employee
+        Return New TTS.Employees().GetById(objEmployee.EmployeeId.ToString())
+    End Function
+
+    Private Function MakeClient() As TTS.Client
+        Dim objClient As New TTS.Client With {.ClientId = Guid.NewGuid(), .ClientName = "Cl" & DateTime.Now.Ticks, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = objSite.objEmployee.AccountId}
+        Call New TTS.Clients().Save(objClient, False, True)
+        Return objClient
+    End Function
+
+    <Fact>
+    Public Sub SeeDashboardAndUpdateATaskFromIt()
+        Dim objEmployee As TTS.Employee = MakeEmployee()
+        Dim objProject As New TTS.Project With {.AccountId = objEmployee.AccountId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ProjectCode = "D1", .ProjectName = "Dash project", .ProjectDescription = "", .StartDate = Today, .DueDate = Today.AddMonths(1), .TeamLeadId = objEmployee.EmployeeId}
+        objProject = New TTS.Projects().Save(objProject, True, True)
+        Call New TTS.ProjectTeams().Save(New TTS.ProjectTeam With {.AccountId = objEmployee.AccountId, .EmployeeId = objEmployee.EmployeeId, .ProjectId = objProject.ProjectId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now}, True, True)
+        Dim objTask As New TTS.Task With {.AccountId = objEmployee.AccountId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ProjectId = objProject.ProjectId, .ID = 1, .TaskCode = "T1", .TaskName = "Dash task", .TaskDesciption = "d", .StartDate = Today, .DueDate = Today.AddDays(10), .BillingRateStartDate = Today, .BillingRateEndDate = Today, .Duration = 8}
+        objTask = New TTS.Tasks().Save(objTask, True, True)
+        Call New TTS.TaskTeams().Save(New TTS.TaskTeam With {.AccountId = objEmployee.AccountId, .EmployeeId = objEmployee.EmployeeId, .TaskId = objTask.TaskId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now}, False, True)
+        Dim objBrowser As Browser = LogIn(objEmployee)
+        Dim strPage As String = objBrowser.Get("Dashboard.aspx")
+        Assert.Contains("TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString(), strPage)
+        objBrowser.Get("TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString())
+        strPage = Post(objBrowser, "TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString(), "txtTaskName", "Dash task renamed", "txtCompletedPersentage", "40", "imgupdate", "Update")
+        Assert.Contains("<span id=""tagHeader_labHeader"">Dashboard</span>", strPage)
+        Assert.Contains("Dash task renamed", strPage)
+        Assert.Equal("Dash task renamed", New TTS.Tasks().GetById(objTask.TaskId.ToString()).TaskName)
+    End Sub
+    <Fact>
+    Public Sub KeepMyProfilePasswordAndLayout()
+        Dim objEmployee As TTS.Employee = MakeEmployee()
+        Dim objBrowser As Browser = LogIn(objEmployee)
+        objBrowser.Get("EmployeeProfile.aspx")
+        Assert.Equal("Record updated", Shown(Post(objBrowser, "EmployeeProfile.aspx", "txtEmployeeId", "77", "txtCity", "Springfield", "imgupdate", "Update"), "labupdate"))
+        Assert.Equal("Springfield", Reload(objEmployee).City)
+        ' an employee number that another active employee has is refused
+        Assert.Contains("LabEmployeeId", Post(objBrowser, "EmployeeProfile.aspx", "txtEmployeeId", objSite.objEmployee.ID.ToString(), "imgupdate", "Update"))
+        Assert.Equal(77, Reload(objEmployee).ID)
+        objBrowser.Get("ChangePassword.aspx")
+        Assert.Contains("LabCurrent", Post(objBrowser, "ChangePassword.aspx", "txtCurrentPassword", "wrong", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"))
+        Assert.Equal("Record updated", Shown(Post(objBrowser, "ChangePassword.aspx", "txtCurrentPassword", "secret", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"), "labupdate"))
+        Assert.Equal("new1", objCrypt.PerformDecryption(Reload(objEmployee).Password))
+        Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & "EmployeeLayout.asmx/GetColor"), HttpWebRequest)
+        objRequest.Method = "POST" : objRequest.ContentType = "application/json"
+        Dim bytBody As Byte() = Encoding.UTF8.GetBytes("{""sColor"":""teal"",""nEmployeeId"":""" & objEmployee.EmployeeId.ToString() & """}")
+        objRequest.GetRequestStream().Write(bytBody, 0, bytBody.Length)
+        objRequest.GetResponse().Close()
+        Assert.Equal("teal", Reload(objEmployee).Color)
+    End Sub
+
+    <Fact>
+    Public Sub LockTheScreenThenSignOut()
+        Dim objEmployee As TTS.Employee = MakeEmployee()
+        Dim objBrowser As Browser = LogIn(objEmployee)
+        Const strLock As String = "LockScreen.aspx?PageName=EmployeeProfile&Query="
+        objBrowser.Get(strLock)
+        Assert.Contains("id=""txtPassword""", objBrowser.Get("Dashboard.aspx"))
+        objBrowser.Get(strLock)
+        Assert.Contains("labInvalidLogin", Post(objBrowser, strLock, "txtPassword", "wrong", "btnLogin", "Login"))
+        Assert.Contains("tagHeader_labHeader"">Employee Profile<", Post(objBrowser, strLock, "txtPassword", "secret", "btnLogin", "Login"))
+        ' after unlocking, the session still holds the stored password, so saving the profile keeps it
+        Post(objBrowser, "EmployeeProfile.aspx", "imgupdate", "Update")
+        Assert.Equal("secret", objCrypt.PerformDecryption(Reload(objEmployee).Password))
+        objBrowser.Get("SignOut.aspx")
+        Assert.Contains("id=""btnLogin""", objBrowser.Get("Dashboard.aspx"))
+    End Sub
+
+    <Fact>
+    Public Sub GiveAnEmployeeProjectsRolesAndRates()
+        Dim objBrowser As Browser = LogIn(MakeEmployee())
+        Dim strLogin As String = "n" & DateTime.Now.Ticks & "@example.test"
+        objBrowser.Get("Employees.aspx")
+        Post(objBrowser, "Employees.aspx", "btnAdd", "Add New")
+        Dim strPage As String = Post(objBrowser, "Employees.aspx", "txtFirstName", "Nina", "txtLastName", "New", "txtLoginId", strLogin, "txtPassword", "pw", "imgSave", "Save")
+        Dim objNew As TTS.Employee = CType(New TTS.Employees().GetEmployees(strLoginId:=strLogin)(0), TTS.Employee)
+        Assert.Contains("EmployeeRoles.aspx?EmployeeId=" & objNew.EmployeeId.ToString(), strPage)
+        Assert.Equal("pw", objCrypt.PerformDecryption(objNew.Password))
+        ' the same number or login again is refused
+        Post(objBrowser, "Employees.aspx", "btnAdd", "Add New")
+        strPage = Post(objBrowser, "Employees.aspx", "txtID", objNew.ID.ToString(), "txtFirstName", "Nina", "txtLoginId", strLogin, "txtPassword", "pw", "imgSave", "Save")
+        Assert.Contains("ID already exists", strPage)
+        Assert.Contains("Login already in use", strPage)
+        Dim strId As String = objNew.EmployeeId.ToString()
+        strPage = objBrowser.Get("EmployeeRoles.aspx?EmployeeId=" & strId)
+        Dim strBox As String = Regex.Match(strPage, "<td>Manager</td>.*?name=""([^""]+)""", RegexOptions.Singleline).Groups(1).Value
+        Assert.Contains("Nina New", Post(objBrowser, "EmployeeRoles.aspx?EmployeeId=" & strId, strBox, "on", "imgupdate", "Update"))
+        Assert.True(objNew.IsEmployeeHaveRole("3134980e-432f-4fda-a0b3-8a4196c02d0f", ""))
+        Dim objProject As New TTS.Project With {.AccountId = objNew.AccountId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ProjectCode = "PE", .ProjectName = "Team project", .ProjectDescription = "", .StartDate = Today, .DueDate = Today.AddMonths(1)}
+        objProject = New TTS.Projects().Save(objProject, True, True)
+        strPage = objBrowser.Get("ProjectEmployee.aspx?EmployeeId=" & strId)
+        strBox = Regex.Match(strPage, "Team project.*?name=""([^""]+chkProject)""", RegexOptions.Singleline).Groups(1).Value
+        Post(objBrowser, "ProjectEmployee.aspx?EmployeeId=" & strId, strBox, "on", "btnAssign", "Assign")
+        Assert.Equal(1, New TTS.ProjectTeams().GetProjectTeams(gudProjectId:=objProject.ProjectId.ToString(), gudEmployeeId:=strId).Count)
+        Dim strUrl As String = "EmployeeBillingRateHistory.aspx?EmployeeId=" & strId
+        objBrowser.Get(strUrl) : Post(objBrowser, strUrl, "btnAdd", "Add New")
+        strPage = Post(objBrowser, strUrl, "txtBillingRate", "55", "txtEmployeeRate", "35", "txtStartDate", "01/01/2026", "txtEnadDate", "12/31/2026", "radStatus", gudActive.ToString(), "imgSave", "Save")
+        Assert.Contains("55.00", strPage)
+    End Sub
+
+    <Fact>
+    Public Sub ManageClientsContactsAndDepartments()
+        Dim objBrowser As Browser = LogIn(objSite.objEmployee)
+        Dim strName As String = "Acme" & DateTime.Now.Ticks
+        objBrowser.Get("Client.aspx")
+        Post(objBrowser, "Client.aspx", "btnAdd", "Add New")
+        Dim strPage As String = Post(objBrowser, "Client.aspx", "txtClientName", strName, "txtEmailAddress", "a@acme.test", "radStatus", gudActive.ToString(), "imgSave", "Save")
+        Dim strClientId As String = Regex.Match(strPage, strName & ".*?ClientContact.aspx\?ClientId=([0-9a-f-]+)", RegexOptions.Singleline).Groups(1).Value
+        Assert.Equal(strName, New TTS.Clients().GetById(strClientId).ClientName)
+        Dim strUrl As String = "ClientContact.aspx?ClientId=" & strClientId
+        objBrowser.Get(strUrl) : Post(objBrowser, strUrl, "btnAdd", "Add New")
+        Assert.Contains("Carla", Post(objBrowser, strUrl, "txtFirstName", "Carla", "txtLastName", "Contact", "radStatus", gudActive.ToString(), "imgSave", "Save"))
+        strUrl = "ClientDepartment.aspx?ClientId=" & strClientId
+        objBrowser.Get(strUrl) : Post(objBrowser, strUrl, "btnAdd", "Add New")
+        Assert.Contains("Buying", Post(objBrowser, strUrl, "txtDepartmentCode", "B1", "txtDepartmentName", "Buying", "radStatus", gudActive.ToString(), "imgSave", "Save"))
+        Dim objDepartment As TTS.ClientDepartment = CType(New TTS.ClientDepartments().GetClientDepartments(gudClientId:=strClientId)(0), TTS.ClientDepartment)
+        Assert.Equal("Buying", objDepartment.DepartmentName)
+    End Sub
+
+    <Fact>
+    Public Sub ManageClientEmployeesAndResetTheirPasswords()
+        Dim objClient As TTS.Client = MakeClient()
+        Dim objBrowser As Browser = LogIn(objSite.objEmployee)
+        Dim strLogin As String = "ce" & DateTime.Now.Ticks & "@example.test"
+        objBrowser.Get("ClientEmployee.aspx")
+        Post(objBrowser, "ClientEmployee.aspx", "btnAdd", "Add New")
+        Dim strPage As String = Post(objBrowser, "ClientEmployee.aspx", "txtFirstName", "Olga", "txtLastName", "Outside", "ddClient", objClient.ClientId.ToString(), "txtLoginId", strLogin, "txtPassword", "pw1", "txtRePassword", "pw1", "radStatus", gudActive.ToString(), "imgSave", "Save")
+        Assert.Contains(strLogin, strPage)
+        Dim objCE As TTS.ClientEmployee = CType(New TTS.ClientEmployees().GetClientEmployees(strLoginId:=strLogin)(0), TTS.ClientEmployee)
+        Assert.Equal("pw1", objCrypt.PerformDecryption(objCE.Password))
+        Dim strCE As String = objCE.ClientEmployeeId.ToString()
+        objBrowser.Get("ResetCustomerPassword.aspx")
+        strPage = Post(objBrowser, "ResetCustomerPassword.aspx", "ddClientEmployee", strCE, "TxtNewPassword", "pw2", "TxtConfirmNewPassword", "pw2", "imgupdate", "Update")
+        Assert.Equal("Olga Outside password has been successfully changed.", Shown(strPage, "labupdate"))
+        Assert.Equal("pw2", objCrypt.PerformDecryption(New TTS.ClientEmployees().GetById(strCE).Password))
+        ' the client employee keeps its own profile and password
+        System.IO.File.WriteAllText(Path.Combine(Path.GetTempPath(), "DalmeNex.TestSite" & SiteFixture.strPort, "ClientSession.ashx"), "<%@ WebHandler Language=""C#"" Class=""DalmeNex.Tests.ClientSession"" %>")
+        objBrowser = New Browser()
+        objBrowser.Get("ClientSession.ashx?ClientEmployeeId=" & strCE)
+        objBrowser.Get("ClientEmployeeProfile.aspx")
+        Assert.Equal("Record updated", Shown(Post(objBrowser, "ClientEmployeeProfile.aspx", "txtLastName", "Outsider", "imgupdate", "Update"), "labupdate"))
+        Assert.Equal("Outsider", New TTS.ClientEmployees().GetById(strCE).LastName)
+        objBrowser.Get("ClientEmployeeChangePassword.aspx")
+        Assert.Contains("LabCurrent", Post(objBrowser, "ClientEmployeeChangePassword.aspx", "txtCurrentPassword", "pw1", "TxtNewPassword", "pw3", "TxtConfirmNewPassword", "pw3", "imgupdate", "Update"))
+        Post(objBrowser, "ClientEmployeeChangePassword.aspx", "txtCurrentPassword", "pw2", "TxtNewPassword", "pw3", "TxtConfirmNewPassword", "pw3", "imgupdate", "Update")
+        Assert.Equal("pw3", objCrypt.PerformDecryption(New TTS.ClientEmployees().GetById(strCE).Password))
+    End Sub
+End Class
+
+' Tests only: puts a client employee into the session as Login does after its checks (served as ClientSession.ashx from the test site).
+Public Class ClientSession
+    Implements IHttpHandler, IRequiresSessionState
+
+    Public ReadOnly Property IsReusable As Boolean Implements IHttpHandler.IsReusable
+        Get
+            Return False
+        End Get
+    End Property
+
+    Public Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
+        Dim objClientEmployee As TTS.ClientEmployee = New TTS.ClientEmployees().GetById(context.Request.QueryString("ClientEmployeeId"))
+        context.Session("ses_object_type") = 2
+        context.Session("ses_objClientEmployee") = objClientEmployee
+        context.Session("ses_Language_Culture") = objClientEmployee.Account.Language.Culture
+        context.Response.Write(objClientEmployee.LoginId)
+    End Sub
+End Class
