@@ -29,9 +29,9 @@
 <br /><span class="caption">Invoice No</span> <asp:TextBox ID="txtInvoiceNo" runat="server" AutoPostBack="True" OnTextChanged="txtInvoiceNo_TextChanged" />
 <asp:RequiredFieldValidator ID="rfvInvoiceNo" runat="server" ControlToValidate="txtInvoiceNo" ErrorMessage="*" Display="Dynamic" />
 <asp:CompareValidator ID="CvInvoiceNo" runat="server" ControlToValidate="txtInvoiceNo" ErrorMessage="*" Display="Dynamic" Operator="DataTypeCheck" Type="String" />
-<asp:Label ID="lblinvoiceno" runat="server" Text="Invoiceno" />
+<asp:Label ID="lblinvoiceno" runat="server" Text="Invoice No already exists" Visible="False" CssClass="error" />
 <br /><span class="caption">PONumber</span> <asp:TextBox ID="txtPONumber" runat="server" AutoPostBack="True" OnTextChanged="txtPONumber_TextChanged" />
-<asp:Label ID="lblPO" runat="server" Text="PO" />
+<asp:Label ID="lblPO" runat="server" Text="PO Number already exists" Visible="False" CssClass="error" />
 <br /><span class="caption">Invoice Date</span> <asp:TextBox ID="txtInvoiceDate" runat="server" />
 <ajaxToolkit:CalendarExtender ID="CalendarExtender_InvoiceDate" runat="server" TargetControlID="txtInvoiceDate" />
 <asp:CompareValidator ID="cv_InvoiceDate" runat="server" ControlToValidate="txtInvoiceDate" ErrorMessage="*" Display="Dynamic" Operator="DataTypeCheck" Type="Date" />
@@ -71,23 +71,6 @@
     <asp:TemplateField HeaderText="Tax 1"><ItemTemplate><asp:DropDownList ID="ddGridTax1" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridTax1_SelectedIndexChanged" /></ItemTemplate></asp:TemplateField>
     <asp:TemplateField HeaderText="Tax 2"><ItemTemplate><asp:DropDownList ID="ddGridTax2" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridTax2_SelectedIndexChanged" /></ItemTemplate></asp:TemplateField>
     <asp:TemplateField HeaderText="Total Amount"><ItemTemplate><asp:TextBox ID="txtGridTotalAmount" runat="server" ReadOnly="True" /></ItemTemplate></asp:TemplateField>
-  </Columns>
-</asp:GridView>
-      <asp:DropDownList ID="ddGridTaskName" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridTaskName_SelectedIndexChanged" />
-      <asp:TextBox ID="txtGridDescription" runat="server" />
-      <asp:TextBox ID="txtGridActualBillingRate" runat="server" />
-      <asp:TextBox ID="txtGridBillingRate" runat="server" AutoPostBack="True" OnTextChanged="txtGridBillingRate_TextChanged" />
-      <asp:TextBox ID="txtGridActualHours" runat="server" />
-      <asp:TextBox ID="txtGridBillingHours" runat="server" AutoPostBack="True" OnTextChanged="txtGridBillingHours_TextChanged" />
-      <asp:DropDownList ID="ddGridTax1" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridTax1_SelectedIndexChanged" />
-      <asp:DropDownList ID="ddGridTax2" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridTax2_SelectedIndexChanged" />
-      <asp:TextBox ID="txtGridTotalAmount" runat="server" />
-      <asp:DropDownList ID="ddGridExpenseProjectName" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridExpenseProjectName_SelectedIndexChanged" />
-      <asp:DropDownList ID="ddGridExpenseName" runat="server" />
-      <asp:DropDownList ID="ddGridExpenseType" runat="server" />
-      <asp:TextBox ID="txtGridActualAmount" runat="server" />
-      <asp:TextBox ID="txtGridBilledAmount" runat="server" AutoPostBack="True" OnTextChanged="txtGridBilledAmount_TextChanged" />
-    </ItemTemplate></asp:TemplateField>
   </Columns>
 </asp:GridView>
 </ContentTemplate></asp:UpdatePanel>

@@ -71,24 +71,6 @@
     <asp:TemplateField HeaderText="Total Amount"><ItemTemplate><asp:TextBox ID="txtGridTotalAmount" runat="server" ReadOnly="True" /></ItemTemplate></asp:TemplateField>
   </Columns>
 </asp:GridView>
-      <asp:DropDownList ID="ddGridTaskName" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridTaskName_SelectedIndexChanged" />
-      <asp:TextBox ID="txtGridDescription" runat="server" />
-      <asp:TextBox ID="txtGridActualBillingRate" runat="server" />
-      <asp:TextBox ID="txtGridBillingRate" runat="server" AutoPostBack="True" OnTextChanged="txtGridBillingRate_TextChanged" />
-      <asp:TextBox ID="txtGridActualHours" runat="server" />
-      <asp:TextBox ID="txtGridBillingHours" runat="server" AutoPostBack="True" OnTextChanged="txtGridBillingHours_TextChanged" />
-      <asp:DropDownList ID="ddGridTax1" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridTax1_SelectedIndexChanged" />
-      <asp:DropDownList ID="ddGridTax2" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridTax2_SelectedIndexChanged" />
-      <asp:TextBox ID="txtGridTotalAmount" runat="server" />
-      <asp:DropDownList ID="ddGridExpenseProjectName" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridExpenseProjectName_SelectedIndexChanged" />
-      <asp:DropDownList ID="ddGridExpenseName" runat="server" />
-      <asp:DropDownList ID="ddGridExpenseType" runat="server" />
-      <asp:TextBox ID="txtGridActualAmount" runat="server" />
-      <asp:TextBox ID="txtGridBilledAmount" runat="server" AutoPostBack="True" OnTextChanged="txtGridBilledAmount_TextChanged" />
-      <asp:DropDownList ID="ddGridRateType" runat="server" AutoPostBack="True" OnSelectedIndexChanged="ddGridRateType_SelectedIndexChanged" />
-    </ItemTemplate></asp:TemplateField>
-  </Columns>
-</asp:GridView>
 </ContentTemplate></asp:UpdatePanel>
 <asp:UpdatePanel ID="DownGrid" runat="server" UpdateMode="Always"><ContentTemplate>
 <asp:GridView ID="grdExpenseBillingList" runat="server" CssClass="grid" AutoGenerateColumns="False" DataKeyNames="InvoiceExpenseBillingId">

@@ -120,8 +120,8 @@ Public Class InvoiceExpense
 #Region "Grid Event"
     Private Sub Grd_SelectedIndexChanging(sender As Object, e As GridViewSelectEventArgs) Handles Grd.SelectedIndexChanging
 
-        Dim InvoiceId As String = ""
-        Response.Redirect("InvoiceDetail.aspx?InvoiceExpenseId=" & InvoiceId)
+        Dim InvoiceId As String = objInvoiceExpenses.GetById(Grd.DataKeys(e.NewSelectedIndex).Value.ToString).InvoiceId.ToString
+        Response.Redirect("InvoiceEdit.aspx?InvoiceId=" & InvoiceId)
     End Sub
     Private Sub Grd_PageIndexChanging(sender As Object, e As GridViewPageEventArgs) Handles Grd.PageIndexChanging
         Grd.PageIndex = e.NewPageIndex
@@ -210,7 +210,7 @@ Public Class InvoiceExpense
         Grd.DataBind()
     End Sub
     Private Sub btnUpdate_Click(sender As Object, e As EventArgs) Handles btnUpdate.Click
-        Response.Redirect("InvoiceDetail.aspx")
+        Response.Redirect("InvoiceEdit.aspx")
     End Sub
 #Region "Export to Word"
     Private Sub btnWord_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnWord.Click

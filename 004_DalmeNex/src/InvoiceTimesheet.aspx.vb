@@ -154,9 +154,9 @@ Public Class InvoiceTimesheet
     End Sub
 
     Private Sub Grd_SelectedIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewSelectEventArgs) Handles Grd.SelectedIndexChanging
-        Dim UserName As String = ""
+        Dim UserName As String = objInvoiceTimesheets.GetById(Grd.DataKeys(e.NewSelectedIndex).Value.ToString).InvoiceId.ToString
 
-        Response.Redirect("InvoiceDetail.aspx?InvoiceTimesheetId=" + UserName)
+        Response.Redirect("InvoiceEdit.aspx?InvoiceId=" + UserName)
     End Sub
 
     Private Sub Grd_PageIndexChanging(sender As Object, e As GridViewPageEventArgs) Handles Grd.PageIndexChanging
@@ -285,7 +285,7 @@ Public Class InvoiceTimesheet
     End Sub
 
     Private Sub btnUpdate_Click(sender As Object, e As EventArgs) Handles btnUpdate.Click
-        Response.Redirect("InvoiceDetail.aspx")
+        Response.Redirect("InvoiceEdit.aspx")
     End Sub
 
     Private Sub btnWord_Click(sender As Object, e As ImageClickEventArgs) Handles btnWord.Click

@@ -122,8 +122,11 @@ Public Module Rewriter
                 While j < s.Length AndAlso IsWordChar(s(j)) : j += 1 : End While
                 lst.Add(New Tok(TokKind.Word, s.Substring(i, j - i)))
             Else
-                Dim two As String = If(j < s.Length, s.Substring(i, 2), "")
-                If two = "<>" OrElse two = "!=" OrElse two = ">=" OrElse two = "<=" OrElse two = "!<" OrElse two = "!>" OrElse two = "::" Then j += 1
+                ' SQL Server also reads "> =", "< >", "! =" … (blanks between the two characters) as one operator.
+                Dim k2 As Integer = j
+                While "<>!".IndexOf(c) >= 0 AndAlso k2 < s.Length AndAlso Char.IsWhiteSpace(s(k2)) : k2 += 1 : End While
+                Dim two As String = If(k2 < s.Length, c & s(k2), "")
+                If two = "<>" OrElse two = "!=" OrElse two = ">=" OrElse two = "<=" OrElse two = "!<" OrElse two = "!>" OrElse two = "::" Then j = k2 + 1 : lst.Add(New Tok(TokKind.Op, two)) : i = j : Continue While
                 lst.Add(New Tok(TokKind.Op, s.Substring(i, j - i)))
             End If
             i = j
@@ -300,6 +303,8 @@ Public Module Rewriter
                 Case TokKind.Str
                     Dim s As String = t.Text
                     If prv IsNot Nothing AndAlso (prv.IsOp("=") OrElse prv.IsOp("<>") OrElse prv.IsOp("!=")) AndAlso Not (nxt IsNot Nothing AndAlso nxt.IsOp("+")) Then s = s.TrimEnd(" "c)
+                    ' a time of day alone ("12:00:00 AM", as a client writes a date of 1/1/0001) is that time on 1900-01-01 for SQL Server's datetime
+                    If Regex.IsMatch(s, "^\d{1,2}:\d{2}:\d{2} [AP]M$") Then s = "1900-01-01 " & s
                     sb.Append("'").Append(s.Replace("'", "''")).Append("'")
                 Case TokKind.QIdent
                     sb.Append(QuoteName(t.Text))
