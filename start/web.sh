@@ -3,6 +3,7 @@
 #  - start/services.sh: PostgreSQL, the SQL Server stand-in and, on first start, the database
 #    BraveTraV2 made by SQLCMD from App_Data/BraveTraDataBaseScript.sql,
 #  - the licence server's stand-in stubs/Activation on 127.0.0.1:8091 (always refuses),
+#  - the mail server's stand-in stubs/SmtpPickup on 127.0.0.1:25 (writes each message into /tmp/DalmeNex/mail),
 #  - fastcgi-mono-server4 for the site on 127.0.0.1:(PORT+1000), MONO_IOMAP=all,
 #  - nginx on 127.0.0.1:PORT (default 8080) with its own configuration under /tmp/DalmeNex/PORT,
 # then prints the URL. Builds DalmeNex.dll and the stand-in first when they are missing or older
@@ -53,6 +54,7 @@ build_if_needed() { # project file, output file (SKIP_BUILD=1: use what is built
 }
 build_if_needed "$ROOT/004_DalmeNex/src/DalmeNex.vbproj" "$ROOT/004_DalmeNex/src/bin/DalmeNex.dll"
 build_if_needed "$ROOT/stubs/Activation/Activation.vbproj" "$ROOT/stubs/Activation/bin/Debug/net10.0/Activation.dll"
+build_if_needed "$ROOT/stubs/SmtpPickup/SmtpPickup.vbproj" "$ROOT/stubs/SmtpPickup/bin/Debug/net10.0/SmtpPickup.dll"
 
 mkdir -p "$RUN/tmp" "$RUN/logs" /tmp/DalmeNex/mail "$SITE/App_Data/Upload"
 chmod 1777 "$RUN/tmp" /tmp/DalmeNex/mail
@@ -63,6 +65,13 @@ if ! port_open "$ACT_PORT"; then
     >> /tmp/DalmeNex/activation.log 2>&1 < /dev/null &
   echo $! > /tmp/DalmeNex/activation.pid
   for i in $(seq 1 30); do port_open "$ACT_PORT" && break; sleep 0.5; done
+fi
+
+# the mail server's stand-in: SMTP on 127.0.0.1:25 into the pickup folder Web.config names
+if ! port_open 25; then
+  setsid nohup dotnet "$ROOT/stubs/SmtpPickup/bin/Debug/net10.0/SmtpPickup.dll" 25 /tmp/DalmeNex/mail \
+    >> /tmp/DalmeNex/smtp.log 2>&1 < /dev/null &
+  for i in $(seq 1 30); do port_open 25 && break; sleep 0.5; done
 fi
 
 # Mono's ASP.NET behind FastCGI

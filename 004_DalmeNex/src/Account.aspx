@@ -32,7 +32,7 @@
 <asp:RequiredFieldValidator ID="Requiredfieldvalidator2" runat="server" ControlToValidate="txtActivationKey" ErrorMessage="*" Display="Dynamic" />
 <asp:Button ID="btnUpdate" runat="server" Text="Update" />
 <asp:Button ID="btnDisable" runat="server" Text="Disable" OnClick="btnDisble_Click" OnClientClick="return confirm('Disable this account?');" />
-<asp:Label ID="labExpireAccount" runat="server" Text="Expire Account" />
+<asp:Label ID="labExpireAccount" runat="server" Text="Expire Account" Visible="False" CssClass="error" />
 <uc:FormTagB ID="tagFormB" runat="server" />
 </ContentTemplate></asp:UpdatePanel>
 </ContentTemplate></asp:UpdatePanel>

@@ -144,7 +144,7 @@ Public Class Account
         End Try
 
         'Save account
-        If obj_FinalActivationKey.Length > 0 Then
+        If Not String.IsNullOrEmpty(obj_FinalActivationKey) Then
             ' Data is stored only when the reply holds exactly two tables and both tblAccount and
             ' tblLicense have exactly one row.
             If ds.Tables.Count = 2 Then
@@ -263,7 +263,8 @@ Public Class Account
 
     Private Sub btnUpdate_Click(sender As Object, e As EventArgs) Handles btnUpdate.Click
         SaveData()
-        ' The redirect reloads the page, so Page_Load refills the fields from session.
-        Response.Redirect("Account.aspx")
+        ' The redirect reloads the page, so Page_Load refills the fields from session. A refused
+        ' key stays on the page with its message.
+        If Not labExpireAccount.Visible Then Response.Redirect("Account.aspx")
     End Sub
 End Class

@@ -47,7 +47,7 @@
 <asp:Button ID="imgupdate" runat="server" Text="Update" />
 <asp:Button ID="imgDelete" runat="server" Text="Delete" />
 <asp:Button ID="btnCancel" runat="server" Text="Cancel" />
-<asp:Label ID="LabApprovalType" runat="server" Text="Approval Type" />
+<asp:Label ID="LabApprovalType" runat="server" Text="This approval type is already in the list" />
 <uc:FormTagB ID="tagFormB" runat="server" />
 </ContentTemplate></asp:UpdatePanel>
 <uc:FormTagC ID="tagFormC" runat="server" />

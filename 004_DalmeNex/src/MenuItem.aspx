@@ -57,7 +57,7 @@
     <asp:BoundField DataField="Name" HeaderText="Name" SortExpression="Name" />
     <asp:BoundField DataField="Description" HeaderText="Description" SortExpression="Description" />
     <asp:BoundField DataField="SequenceOrder" HeaderText="Sequence Order" SortExpression="SequenceOrder" />
-    <asp:BoundField DataField="B where tblmenuitem.parentMenuItemid = b.MenuItemId),'') as ParentName" HeaderText="B where tblmenuitem.parent Menu Itemid = b.Menu Item Id),'') as Parent Name" SortExpression="B where tblmenuitem.parentMenuItemid = b.MenuItemId),'') as ParentName" />
+    <asp:BoundField DataField="ParentName" HeaderText="Parent Name" SortExpression="ParentName" />
     <asp:BoundField DataField="FileName" HeaderText="File Name" SortExpression="FileName" />
     <asp:CommandField ShowSelectButton="True" SelectText="Edit" ButtonType="Link" />
   </Columns>

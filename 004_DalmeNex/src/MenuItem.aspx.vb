@@ -57,7 +57,7 @@ Public Class MenuItem
 
         If String.IsNullOrEmpty(strMenuGroup) Then
             Response.Write(" You are not authorize to view this page, please contact you application administrator ")
-            Response.Redirect("Info.aspx")
+            Response.Redirect("InfoPage.aspx")
             Response.End()
         End If
 

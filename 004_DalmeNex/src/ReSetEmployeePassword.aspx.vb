@@ -83,7 +83,7 @@ Public Class ReSetEmployeePassword
         Dim arrEmployee As New ArrayList
 
         ' The only non-empty filter is the signed-in employee's account id.
-        arrEmployee = objEmployees.GetEmployees(True, "", "", "", "", "", "", "", "", "", "", New Date, "", "", "", "", "", "", Session("ses_objEmployee").AccountId.ToString, 0, "", "", "", "", "", "", "", "", "", "", "", New Date, New Date, False, "", "", "", 0, "", 0, New Date, New Date, "", False, "", "", "", New Date, "", New Date, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "")
+        arrEmployee = objEmployees.GetEmployees(True, "", "", "", "", "", "", "", "", "", "", #1/1/1900#, "", "", "", "", "", "", Session("ses_objEmployee").AccountId.ToString, 0, "", "", "", "", "", "", "", "", "", "", "", #1/1/1900#, #1/1/1900#, False, "", "", "", 0, "", 0, #1/1/1900#, #1/1/1900#, "", False, "", "", "", #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "")
 
         ddEmployee.DataSource = arrEmployee
         ddEmployee.DataValueField = "EmployeeId"

@@ -2808,7 +2808,7 @@ GO
 
 INSERT INTO [dbo].[tblRecipientType] ([RecipientTypeId], [Name]) VALUES
 	('fdfc3c2d-4923-4502-91c4-e0a70b78ffae', 'Employee'),
-	('d9a37912-284f-4efb-bd12-51e8fedd7190', 'Client Employee')
+	('d9a37912-284f-4efb-bd12-51e8fedd7190', 'ClientEmployee')
 GO
 
 INSERT INTO [dbo].[tblEmailNotification] ([EmailNotificationId], [Name]) VALUES
@@ -2933,6 +2933,7 @@ INSERT INTO [dbo].[tblFile] ([FileId], [FileName], [Description]) VALUES
 	('eb7d299b-b603-50c7-a6a3-09b476a520d0', 'EmployeeTimeOffEntry.aspx', 'Employee Time Off Entry'),
 	('0ff0208a-606d-5dcd-9482-373bd5c9f212', 'EmployeeTimeOffStatus.aspx', 'Employee Time Off Status'),
 	('7de64509-980b-5d22-93af-81b085bd1bc7', 'EmployeeType.aspx', 'Employee Type'),
+	('9c105142-8cd6-435b-97ba-e1d52afa7068', 'Employees.aspx', 'Employees'),
 	('f71fd8b8-16f9-5533-9b58-1e2678b58941', 'ErrorPage.aspx', 'Error Page'),
 	('c15d08bd-200a-5926-9914-50ffcbb4a247', 'Expense.aspx', 'Expense'),
 	('957fb7c6-2cdf-5479-b650-73486e36ce1f', 'ExpenseApproval.aspx', 'Expense Approval'),
@@ -2943,6 +2944,7 @@ INSERT INTO [dbo].[tblFile] ([FileId], [FileName], [Description]) VALUES
 	('955af592-5e42-565f-b4bd-c919912231f7', 'ForgetPasswords.aspx', 'Forget Passwords'),
 	('21b82a21-c042-567f-abfd-ac45ca2e1022', 'Gantt.aspx', 'Gantt'),
 	('cae2b0de-a462-5a99-9266-c636fe56f341', 'Holiday.aspx', 'Holiday'),
+	('7d3f0c1e-5b2a-4c6e-9f41-2a8b6c0d9e11', 'Holidaytype.aspx', 'Holiday Type'),
 	('f3754f12-9966-589e-ac26-dbaaa6fbc9ec', 'Invoice.aspx', 'Invoice'),
 	('ddc3c7ce-1f79-59a6-8e3b-749f86cd7239', 'InvoiceAdd.aspx', 'Invoice Add'),
 	('861c7936-a502-59da-8f55-79d6b1ea0b34', 'InvoiceEdit.aspx', 'Invoice Edit'),
@@ -3018,7 +3020,7 @@ INSERT INTO [dbo].[tblMenuItem] ([MenuItemId], [ruName], [ruDescription], [Paren
 	('c9359a71-8008-4000-aa28-9a76d766cbd2', N'Утверждение расходов', N'Утверждение расходов', 'c3d4c6eb-9b29-4a01-ab57-a5ff9091eaa1', 'Expense Approval', 'Expense Approval', 62, '318b650a-47c3-4b39-9c6d-0bc758f25a3b', '957fb7c6-2cdf-5479-b650-73486e36ce1f'),
 	('820a68e3-c484-4f2c-bab9-aa7c21a08d16', N'Утверждение отгулов', N'Утверждение отгулов', 'c3d4c6eb-9b29-4a01-ab57-a5ff9091eaa1', 'TimeOff Approval', 'TimeOff Approval', 63, '318b650a-47c3-4b39-9c6d-0bc758f25a3b', '3077aa5b-b965-52ef-80d9-17e5e74dae9a'),
 	('561f339b-2567-593c-8230-1003bc1818dc', N'Клиенты', N'Клиенты', '00000000-0000-0000-0000-000000000000', 'Clients', 'Clients', 10, 'f07577ad-5e6d-49cc-a2e8-c4545860786f', '80fa81b9-9f91-5376-b21c-f283d12a0857'),
-	('8dc1e455-5ba3-5159-8ba9-a5af6d71cbf4', N'Сотрудники', N'Сотрудники', '00000000-0000-0000-0000-000000000000', 'Employee', 'Employee', 20, 'f07577ad-5e6d-49cc-a2e8-c4545860786f', 'cabe7c41-8445-505b-983c-e2fff2e71f19'),
+	('8dc1e455-5ba3-5159-8ba9-a5af6d71cbf4', N'Сотрудники', N'Сотрудники', '00000000-0000-0000-0000-000000000000', 'Employee', 'Employee', 20, 'f07577ad-5e6d-49cc-a2e8-c4545860786f', '9c105142-8cd6-435b-97ba-e1d52afa7068'),
 	('ba514c43-2ce2-5d3d-89d5-4f0c9451bdd6', N'Проекты', N'Проекты', '00000000-0000-0000-0000-000000000000', 'Project', 'Project', 30, 'f07577ad-5e6d-49cc-a2e8-c4545860786f', 'b4686da2-8b51-52ff-866f-0453a1351d10'),
 	('bcb029f0-f9bb-5c00-bbcc-7d87555a5a48', N'Счета', N'Счета', '00000000-0000-0000-0000-000000000000', 'Billing Invoice', 'Billing Invoice', 40, 'f07577ad-5e6d-49cc-a2e8-c4545860786f', 'f3754f12-9966-589e-ac26-dbaaa6fbc9ec'),
 	('ec0caec7-36ee-52c7-9b61-ae51c694f117', N'Счета по табелям', N'Счета по табелям', 'bcb029f0-f9bb-5c00-bbcc-7d87555a5a48', 'Invoice Timesheet', 'Invoice Timesheet', 41, 'f07577ad-5e6d-49cc-a2e8-c4545860786f', '8f7fb4c0-d7fd-5e05-b84a-2214c6a98fa5'),
@@ -3061,7 +3063,7 @@ INSERT INTO [dbo].[tblMenuItem] ([MenuItemId], [ruName], [ruDescription], [Paren
 	('ed8242d8-ca99-5abd-9225-6c10b50edef7', N'Настройка табелей', N'Настройка табелей', '00000000-0000-0000-0000-000000000000', 'Timesheet Setup', 'Timesheet Setup', 40, 'b4bd36ad-78d6-4efb-a97b-3130a279136e', '00000000-0000-0000-0000-000000000000'),
 	('7bb6859d-df09-4c93-85cb-011192247f0d', N'Периоды табелей', N'Периоды табелей', 'ed8242d8-ca99-5abd-9225-6c10b50edef7', 'Timesheet Period Type', 'Timesheet Period Type', 41, 'b4bd36ad-78d6-4efb-a97b-3130a279136e', '3e70ddec-7ac4-5dc2-91a2-f0749a4fdd2b'),
 	('c02d40c6-0e0c-4ff1-b1bd-33a441322f9a', N'Виды работ', N'Виды работ', 'ed8242d8-ca99-5abd-9225-6c10b50edef7', 'Working Type', 'Working Type', 42, 'b4bd36ad-78d6-4efb-a97b-3130a279136e', 'b8eed5aa-94b5-57f3-b0f1-9cb52b8dff17'),
-	('5169188b-bea5-4f67-a87a-28ad84c321bf', N'Праздники', N'Праздники', 'ed8242d8-ca99-5abd-9225-6c10b50edef7', 'Holiday Type', 'Holiday Type', 43, 'b4bd36ad-78d6-4efb-a97b-3130a279136e', 'cae2b0de-a462-5a99-9266-c636fe56f341'),
+	('5169188b-bea5-4f67-a87a-28ad84c321bf', N'Праздники', N'Праздники', 'ed8242d8-ca99-5abd-9225-6c10b50edef7', 'Holiday Type', 'Holiday Type', 43, 'b4bd36ad-78d6-4efb-a97b-3130a279136e', '7d3f0c1e-5b2a-4c6e-9f41-2a8b6c0d9e11'),
 	('e6725d9a-7d2d-4539-919d-7204da274667', N'Центры затрат', N'Центры затрат', 'ed8242d8-ca99-5abd-9225-6c10b50edef7', 'Cost Center', 'Cost Center', 44, 'b4bd36ad-78d6-4efb-a97b-3130a279136e', 'aff4e0ad-30b7-5b36-96e2-0899e6c0b9b6'),
 	('6ea21979-3b4b-4435-b337-d8314d663266', N'Утверждение', N'Утверждение', 'ed8242d8-ca99-5abd-9225-6c10b50edef7', 'Approval', 'Approval', 45, 'b4bd36ad-78d6-4efb-a97b-3130a279136e', '29aa90c8-8563-50a4-be51-70f8b5760430'),
 	('3878bb51-1960-5888-a5df-27d8fdfed859', N'Настройка отгулов', N'Настройка отгулов', '00000000-0000-0000-0000-000000000000', 'Time Off Setup', 'Time Off Setup', 50, 'b4bd36ad-78d6-4efb-a97b-3130a279136e', '00000000-0000-0000-0000-000000000000'),
@@ -3283,6 +3285,8 @@ INSERT INTO [dbo].[tblRoleMenuItem] ([RoleMenuItemId], [MenuItemId], [RoleId]) V
 GO
 
 INSERT INTO [dbo].[tblRoleFile] ([RoleFileId], [RoleId], [FileId]) VALUES
+	('0e2cb24a-febe-439f-a8c3-212033629128', '40660cae-ea8f-420c-966f-eb0d1eb4a023', '9c105142-8cd6-435b-97ba-e1d52afa7068'),
+	('5b7d2c8e-3f1a-4e6b-9d2c-7a1e0f3b4c55', '3134980e-432f-4fda-a0b3-8a4196c02d0f', '9c105142-8cd6-435b-97ba-e1d52afa7068'),
 	('d7a9e734-2572-5a45-bf83-908501f84541', '40660cae-ea8f-420c-966f-eb0d1eb4a023', '27ae2557-443e-5024-af71-8a1cbd90721f'),
 	('3e35f881-001a-5415-a54c-d0d268249424', '40660cae-ea8f-420c-966f-eb0d1eb4a023', '0c563306-753b-5b35-b107-b91c09ca5e3a'),
 	('54c04bac-61e9-5ca0-ab63-facb00f89337', '40660cae-ea8f-420c-966f-eb0d1eb4a023', '3002b7d4-f0af-5343-ba1f-5bfaef9ba6fe'),
@@ -3344,6 +3348,7 @@ INSERT INTO [dbo].[tblRoleFile] ([RoleFileId], [RoleId], [FileId]) VALUES
 	('20281fac-d675-5045-9461-0ca7be371c5d', '40660cae-ea8f-420c-966f-eb0d1eb4a023', '955af592-5e42-565f-b4bd-c919912231f7'),
 	('0dfa2dab-9349-5706-97a6-bd4c4a83f109', '40660cae-ea8f-420c-966f-eb0d1eb4a023', '21b82a21-c042-567f-abfd-ac45ca2e1022'),
 	('6698dd91-31a3-5aba-a4eb-19a15835743d', '40660cae-ea8f-420c-966f-eb0d1eb4a023', 'cae2b0de-a462-5a99-9266-c636fe56f341'),
+	('8e4a1d2f-6c3b-4d7f-a052-3b9c7d1eaf22', '40660cae-ea8f-420c-966f-eb0d1eb4a023', '7d3f0c1e-5b2a-4c6e-9f41-2a8b6c0d9e11'),
 	('cc624e71-332b-5c0f-a352-65568316f059', '40660cae-ea8f-420c-966f-eb0d1eb4a023', 'f3754f12-9966-589e-ac26-dbaaa6fbc9ec'),
 	('b26021a0-ce89-531e-b314-c05a66d0d584', '40660cae-ea8f-420c-966f-eb0d1eb4a023', 'ddc3c7ce-1f79-59a6-8e3b-749f86cd7239'),
 	('5e16dc4d-5568-5a47-be6b-f494111c8305', '40660cae-ea8f-420c-966f-eb0d1eb4a023', '861c7936-a502-59da-8f55-79d6b1ea0b34'),

@@ -1,0 +1,218 @@
+' Set-up, administration, account and import/export jobs, run over HTTP through the test site.
+<Collection("site")>
+Public Class SetupAdminJobsTests
+    Private ReadOnly objSite As SiteFixture
+    Private Const strActive As String = "ac0122d5-3eb2-4d37-adc4-ec6210805968"
+    Private Const strCsv As String = "92ee277e-7818-42e3-8590-9443f3fdfffd"
+    Private Const strCsvDepartment As String = "e86f82ea-072d-4138-a16c-0ecf784c891f"
+    Private ReadOnly objCookies As New CookieContainer
+
+    Public Sub New(ByVal objSite As SiteFixture)
+        Me.objSite = objSite
+    End Sub
+
+    Private ReadOnly Property strAccountId As String
+        Get
+            Return objSite.objEmployee.AccountId.ToString()
+        End Get
+    End Property
+
+    Private Function Open(ByVal strPage As String) As Browser
+        Dim objBrowser As New Browser()
+        objBrowser.Get("TestSession.ashx?EmployeeId=" & objSite.objEmployee.EmployeeId.ToString())
+        objBrowser.Get(strPage)
+        Return objBrowser
+    End Function
+
+    ' Add New, fill the form, Save: the page as it comes back.
+    Private Function AddRecord(ByVal strPage As String, ByVal ParamArray arFields As String()) As String
+        Dim objBrowser As Browser = Open(strPage)
+        objBrowser.PostBack(strPage, "btnAdd", "Add New")
+        Return objBrowser.PostBack(strPage, arFields.Concat({"imgSave", "Save"}).ToArray())
+    End Function
+
+    ' A browser of its own for file uploads (multipart/form-data postbacks).
+    Private Function Fetch(ByVal strUrl As String, Optional ByVal bytBody As Byte() = Nothing, Optional ByVal strType As String = "") As String
+        Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & strUrl), HttpWebRequest)
+        objRequest.CookieContainer = objCookies
+        If bytBody IsNot Nothing Then
+            objRequest.Method = "POST"
+            objRequest.ContentType = strType
+            Using objStream As Stream = objRequest.GetRequestStream()
+                objStream.Write(bytBody, 0, bytBody.Length)
+            End Using
+        End If
+        Using objReader As New StreamReader(objRequest.GetResponse().GetResponseStream())
+            Return objReader.ReadToEnd()
+        End Using
+    End Function
+
+    Private Function Upload(ByVal strPage As String, ByVal strLast As String, ByVal strFileField As String, ByVal strFileName As String, ByVal bytFile As Byte(), ByVal ParamArray arFields As String()) As String
+        Dim strBoundary As String = "----b" & DateTime.Now.Ticks
+        Dim objBody As New MemoryStream()
+        Dim Add = Sub(strText As String)
+                      Dim bytText As Byte() = Encoding.UTF8.GetBytes(strText)
+                      objBody.Write(bytText, 0, bytText.Length)
+                  End Sub
+        Dim lstFields As New List(Of String)
+        For Each objMatch As Match In Regex.Matches(strLast, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
+            lstFields.Add(objMatch.Groups(1).Value) : lstFields.Add(WebUtility.HtmlDecode(objMatch.Groups(2).Value))
+        Next
+        lstFields.AddRange(arFields)
+        For i As Integer = 0 To lstFields.Count - 1 Step 2
+            Add("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & lstFields(i) & """" & vbCrLf & vbCrLf & lstFields(i + 1) & vbCrLf)
+        Next
+        Add("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & strFileField & """; filename=""" & strFileName & """" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
+        objBody.Write(bytFile, 0, bytFile.Length)
+        Add(vbCrLf & "--" & strBoundary & "--" & vbCrLf)
+        Return Fetch(strPage, objBody.ToArray(), "multipart/form-data; boundary=" & strBoundary)
+    End Function
+
+    Private Function StartUpload(ByVal strPage As String) As String
+        Fetch("TestSession.ashx?EmployeeId=" & objSite.objEmployee.EmployeeId.ToString())
+        Return Fetch(strPage)
+    End Function
+
+    Private Shared Function Png() As Byte()
+        Using objBitmap As New System.Drawing.Bitmap(8, 8), objStream As New MemoryStream()
+            objBitmap.Save(objStream, System.Drawing.Imaging.ImageFormat.Png)
+            Return objStream.ToArray()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub OrganisationAndPreferencesWithLogo()
+        Dim strPage As String = StartUpload("Preference.aspx")
+        strPage = Upload("Preference.aspx", strPage, "afuLogoPicture", "logo.png", Png())
+        strPage = Upload("Preference.aspx", strPage, "x", "none.txt", {}, "txtSessionTimeOut", "45", "btnGeneralPreferences", "Save")
+        Assert.Contains("id=""LabGeneralPreferences""", strPage)
+        Dim objPreferences As TTS.GeneralPreferences = New TTS.GeneralPreferencess().GetById(strAccountId)
+        Assert.Equal(45, CInt(objPreferences.SessionTimeOut))
+        Assert.NotEmpty(objPreferences.Logo)
+        Assert.Contains("<td>Sales</td>", AddRecord("Department.aspx", "txtID", "7", "txtCode", "SL", "txtName", "Sales", "radStatus", strActive))
+        Assert.Contains("<td>Paris</td>", AddRecord("Location.aspx", "txtID", "7", "txtName", "Paris", "radStatus", strActive))
+        Assert.Equal(1, New TTS.Departments().GetDepartmentDataTable(strName:="Sales", gudAccountId:=strAccountId).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub DepartmentExportsPdf()
+        Dim objBrowser As Browser = Open("Department.aspx")
+        ' the page writes a UTF-16 byte order mark before the PDF, so the reader took it for text
+        Assert.Contains("%PDF-", Encoding.ASCII.GetString(Encoding.Unicode.GetBytes(objBrowser.PostBack("Department.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))))
+    End Sub
+
+    <Fact>
+    Public Sub HolidaysOfAHolidayType()
+        Dim objBrowser As Browser = Open("Holidaytype.aspx")
+        Dim strHolidayTypeId As String = Regex.Match(objBrowser.strPage, "Holiday.aspx\?HolidayTypeId=([0-9a-f-]+)").Groups(1).Value
+        Dim strUrl As String = "Holiday.aspx?HolidayTypeId=" & strHolidayTypeId
+        Assert.Contains("Dec 24, 2026", AddRecord(strUrl, "txtDate", "12/24/2026", "txtDescription", "Christmas Eve"))
+        Assert.Single(New TTS.Holidays().GetHolidays(strDescription:="Christmas Eve", gudAccountId:=strAccountId))
+        ' the same date again: the page says so and stores nothing
+        Assert.Matches("<span id=""labDataExits""[^>]*>", AddRecord(strUrl, "txtDate", "12/24/2026", "txtDescription", "Again"))
+        Assert.Empty(New TTS.Holidays().GetHolidays(strDescription:="Again", gudAccountId:=strAccountId))
+    End Sub
+
+    <Fact>
+    Public Sub ApprovalWorkflowRefusesARepeatedStep()
+        Dim intSteps As Integer = New TTS.ApprovalDetials().GetApprovalDetials(gudAccountId:=strAccountId).Count
+        Dim objBrowser As Browser = Open("Approval.aspx")
+        objBrowser.PostBack("Approval.aspx", "btnAdd", "Add New")
+        objBrowser.PostBack("ApprovalDetial.aspx", "ddApprovalType", "b626ac64-a426-47b6-b119-b73d3a57c36d", "txtSequenceOrder", "1", "imgSave", "Save")
+        objBrowser.PostBack("ApprovalDetial.aspx", "ddApprovalType", "85d172c0-6afc-4f13-bae7-740c6be51f18", "txtSequenceOrder", "2", "imgSave", "Save")
+        Assert.Contains("<td>Project Manager</td>", objBrowser.strPage)
+        Dim strPage As String = objBrowser.PostBack("ApprovalDetial.aspx", "ddApprovalType", "b626ac64-a426-47b6-b119-b73d3a57c36d", "txtSequenceOrder", "3", "imgSave", "Save")
+        Assert.Contains("This approval type is already in the list", strPage)
+        Assert.Equal(intSteps + 2, New TTS.ApprovalDetials().GetApprovalDetials(gudAccountId:=strAccountId).Count)
+    End Sub
+
+    <Fact>
+    Public Sub TimesheetListsAndProjectLists()
+        Assert.Contains("<td>Onsite</td>", AddRecord("WorkingType.aspx", "txtID", "9", "txtCode", "ON", "txtName", "Onsite", "txtSortOrder", "1", "radStatus", strActive))
+        Assert.Contains("<td>Operations</td>", AddRecord("CostCenter.aspx", "txtID", "9", "txtCode", "OP", "txtName", "Operations", "txtSortOrder", "1", "radStatus", strActive))
+        Assert.Contains("<td>Fixed price</td>", AddRecord("ProjectType.aspx", "txtID", "9", "txtName", "Fixed price", "radStatus", strActive))
+        Assert.Contains("<td>Top urgent</td>", AddRecord("Priority.aspx", "txtID", "9", "txtName", "Top urgent", "txtPriorityOrder", "1", "radStatus", strActive))
+        Assert.Equal(1, New TTS.Prioritys().GetPriorityDataTable(strName:="Top urgent", gudAccountId:=strAccountId).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub BillingExpensesAndTaxes()
+        Assert.Contains("<td>Sales tax 9</td>", AddRecord("TaxCode.aspx", "txtID", "9", "txtName", "Sales tax 9", "txtFormula", "20", "ddTaxZone", "d9e6c1f5-f3b3-438a-a2a6-695805d08856", "radStatus", strActive))
+        Assert.Contains("<td>Taxi</td>", AddRecord("Expense.aspx", "txtID", "9", "txtName", "Taxi", "ddExpenseType", "417a1cd3-0af8-4944-8341-1eb34e5f75a8", "txtDefaultExpenseRate", "12.5", "radStatus", strActive))
+        Assert.Contains("<td>Cheque</td>", AddRecord("PaymentMethod.aspx", "txtID", "9", "txtName", "Cheque", "radStatus", strActive))
+        Assert.Equal(1, New TTS.TaxCodes().GetTaxCodeDataTable(strName:="Sales tax 9", gudAccountId:=strAccountId).Rows.Count)
+        ' a required field left empty is refused in the browser by its validator
+        Assert.Contains("id=""rfvName""", Open("TaxCode.aspx").PostBack("TaxCode.aspx", "btnAdd", "Add New"))
+    End Sub
+
+    <Fact>
+    Public Sub EmailSetUpAndNotificationLandsInPickupFolder()
+        Dim objBrowser As Browser = Open("EmailServerInfo.aspx")
+        Assert.Contains("Record updated", objBrowser.PostBack("EmailServerInfo.aspx", "txtSMTPServerName", "127.0.0.1", "txtAdministratorEmailAddress", "admin@localhost", "txtRequestMailTo", "admin@localhost", "chkAllowEmail", "on", "txtSMTPPort", "25", "imgupdate", "Update"))
+        Dim strFolder As String = "/tmp/DalmeNex/mail"
+        Dim intBefore As Integer = Directory.GetFiles(strFolder).Length
+        Dim objMessage As New TTS.OutgoingMessage
+        objMessage.EmailTemplateId = New Guid("68da25e7-d620-4086-abca-5353bbf02fe2")
+        objMessage.RecipientId = objSite.objEmployee.EmployeeId
+        objMessage.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
+        objMessage.SendTime = Now
+        objMessage.ParameterString = "<Parameter><Name>Lead</Name><TaskName>Move desks</TaskName><ProjectName>Office</ProjectName></Parameter>"
+        TTS.eLib.Process(objMessage, strAccountId)
+        For i As Integer = 1 To 40
+            If Directory.GetFiles(strFolder).Length > intBefore Then Exit For
+            Threading.Thread.Sleep(250)
+        Next
+        Assert.Contains(Directory.GetFiles(strFolder).Select(Function(f) System.IO.File.ReadAllText(f)), Function(s) s.Contains(objSite.objEmployee.LoginId))
+    End Sub
+
+    <Fact>
+    Public Sub AdministerMenusAndPasswords()
+        Dim strPage As String = AddRecord("MenuGroup.aspx", "txtName", "Tools", "txtDescription", "Tools menu", "txtSequenceOrder", "99")
+        Dim strGroupId As String = Regex.Match(strPage, "<td>Tools</td>.*?MenuItem.aspx\?MenuGroupId=([0-9a-f-]+)", RegexOptions.Singleline).Groups(1).Value
+        Assert.Contains("<td>Tool box</td>", AddRecord("MenuItem.aspx?MenuGroupId=" & strGroupId, "txtName", "Tool box", "txtDescription", "d", "txtSequenceOrder", "1"))
+        Dim objBrowser As Browser = Open("MenuItem.aspx")
+        Assert.Contains("No access", objBrowser.strPage)
+        strPage = Open("ReSetEmployeePassword.aspx").PostBack("ReSetEmployeePassword.aspx", "ddEmployee", objSite.objEmployee.EmployeeId.ToString(), "TxtNewPassword", "secret", "TxtConfirmNewPassword", "secret", "imgupdate", "Update")
+        Assert.Contains("password has been successfully changed", strPage)
+        Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(objSite.objEmployee.EmployeeId.ToString())
+        Assert.Equal("secret", New Encryption.RijndaelEnhancedEncryptionForPassword().PerformDecryption(objEmployee.Password))
+    End Sub
+
+    <Fact>
+    Public Sub LicenceRenewalIsRefused()
+        Dim objAccounts As New TTS.Accounts
+        Dim objAccount As TTS.Account = objAccounts.GetById(strAccountId)
+        ' as first-run activation stores it: a package and the encrypted password
+        objAccount.PackageId = New Guid("a8007e3f-8fea-40cf-9a53-53f1b35398ba")
+        objAccount.Password = New Encryption.RijndaelEnhancedEncryptionForPassword().PerformEncryption("secret")
+        objAccounts.Save(objAccount, False, True)
+        Dim strPage As String = Open("Account.aspx").PostBack("Account.aspx", "txtActivationKey", "KEY-1234-5678", "btnUpdate", "Update")
+        Assert.Contains("Invalid Activation Key", strPage)
+        Assert.Equal(objAccount.ExpiryDate, CType(objAccounts.GetById(strAccountId), TTS.Account).ExpiryDate)
+    End Sub
+
+    <Fact>
+    Public Sub CsvExportImportRoundTrip()
+        AddRecord("Department.aspx", "txtID", "8", "txtCode", "RT", "txtName", "Round trip", "radStatus", strActive)
+        Dim objBrowser As Browser = Open("AccountImportExport.aspx")
+        objBrowser.PostBack("AccountImportExport.aspx", "radImportExport", "Export", "radFileType", strCsv)
+        Dim strCsvText As String = objBrowser.PostBack("AccountImportExport.aspx", "radImportExport", "Export", "radFileType", strCsv, "ddDataSource", strCsvDepartment, "btnProceed", "Proceed")
+        Assert.StartsWith("ID,Code,Name,DepartmentStatus", strCsvText)
+        Assert.Contains(",RT,Round trip,Enable", strCsvText)
+        Dim strPage As String = StartUpload("AccountImportExport.aspx")
+        strPage = Upload("AccountImportExport.aspx", strPage, "x", "none.txt", {}, "radImportExport", "Import")
+        strPage = Upload("AccountImportExport.aspx", strPage, "x", "none.txt", {}, "radImportExport", "Import", "radFileType", strCsv)
+        strPage = Upload("AccountImportExport.aspx", strPage, "FileUpload2", "departments.csv", Encoding.UTF8.GetBytes(strCsvText.Replace("Round trip", "Imported")), "radImportExport", "Import", "radFileType", strCsv, "ddDataSource", strCsvDepartment, "btnProceed", "Proceed")
+        Assert.Contains("<span id=""LabUpdate"">", strPage)
+        Assert.Equal(1, New TTS.Departments().GetDepartmentDataTable(strName:="Imported", gudAccountId:=strAccountId).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub MsProjectPlanImport()
+        Dim strPage As String = StartUpload("AccountImportExport.aspx")
+        strPage = Upload("AccountImportExport.aspx", strPage, "x", "none.txt", {}, "radImportExport", "Import")
+        strPage = Upload("AccountImportExport.aspx", strPage, "FileUpload", "plan.mpp", Encoding.UTF8.GetBytes("ID,Name,OutlineLevel,Start,Finish,Duration" & vbLf & "0,Office move,0,2026-03-02,2026-03-27,20d" & vbLf & "1,Planning,1,2026-03-02,2026-03-06,5d" & vbLf), "radImportExport", "Import", "radFileType", "170ab591-ab34-4e56-b445-cd4ac47230a2", "ddDataSource", "45724f01-a4b0-41a9-920e-b3e848646b0a", "btnProceed", "Proceed")
+        Assert.Contains("<span id=""LabUpdate"">", strPage)
+        Assert.Single(New TTS.Tasks().GetTasks(strTaskName:="Planning", gudAccountId:=strAccountId))
+    End Sub
+End Class
