@@ -20,6 +20,7 @@ Public Module Catalog
     Public PgConnectionString As String = "Host=127.0.0.1;Port=5432;Username=postgres;Password=postgres"
     Private Const TEMPLATE As String = "tds_template"
     Private ReadOnly m_colTables As New ConcurrentDictionary(Of String, TableInfo)
+    Private ReadOnly m_colKeys As New ConcurrentDictionary(Of String, List(Of String()))
     Private ReadOnly m_objLock As New Object()
 
     Public Function PgName(strDb As String) As String
@@ -107,7 +108,31 @@ Public Module Catalog
     ''' <summary>After DDL: table shapes may have changed.</summary>
     Public Sub Forget()
         m_colTables.Clear()
+        m_colKeys.Clear()
     End Sub
+
+    ''' <summary>Primary key columns of a table in key order: {name, "uuid" or other PostgreSQL type}; empty when none.</summary>
+    Public Function KeyColumns(cn As NpgsqlConnection, strTable As String) As List(Of String())
+        Dim strKey As String = cn.Database & "/" & strTable.ToLowerInvariant()
+        Dim lst As List(Of String()) = Nothing
+        If m_colKeys.TryGetValue(strKey, lst) Then Return lst
+        lst = New List(Of String())
+        Const SQL As String = "SELECT a.attname::text, format_type(a.atttypid, NULL) FROM pg_index i " &
+            "JOIN pg_class c ON c.oid = i.indrelid AND c.relkind = 'r' " &
+            "CROSS JOIN LATERAL unnest(i.indkey::int2[]) WITH ORDINALITY k(attnum, n) " &
+            "JOIN pg_attribute a ON a.attrelid = i.indrelid AND a.attnum = k.attnum " &
+            "WHERE i.indrelid = to_regclass($1) AND i.indisprimary ORDER BY k.n"
+        Using cmd As New NpgsqlCommand(SQL, cn)
+            cmd.Parameters.Add(New NpgsqlParameter With {.Value = Rewriter.QuoteName(strTable)})
+            Using rd As NpgsqlDataReader = cmd.ExecuteReader()
+                While rd.Read()
+                    lst.Add({rd.GetString(0), rd.GetString(1)})
+                End While
+            End Using
+        End Using
+        m_colKeys(strKey) = lst
+        Return lst
+    End Function
 
     ''' <summary>Keeps the declared types and name case of a table created through the stand-in.</summary>
     Public Sub Record(cn As NpgsqlConnection, strTable As String, colColumns As List(Of Rewriter.DeclaredColumn))

@@ -21,8 +21,13 @@ CREATE OR REPLACE FUNCTION dbo.bool_eq_int(boolean, integer) RETURNS boolean LAN
 CREATE OR REPLACE FUNCTION dbo.bool_ne_int(boolean, integer) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1 <> ($2 <> 0)';
 CREATE OR REPLACE FUNCTION dbo.int_eq_bool(integer, boolean) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT ($1 <> 0) = $2';
 CREATE OR REPLACE FUNCTION dbo.txt_plus(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT $1 || $2';
-CREATE OR REPLACE FUNCTION dbo.uuid_larger(a uuid, b uuid) RETURNS uuid LANGUAGE sql IMMUTABLE AS 'SELECT CASE WHEN a IS NULL OR b > a THEN b ELSE a END';
-CREATE OR REPLACE FUNCTION dbo.uuid_smaller(a uuid, b uuid) RETURNS uuid LANGUAGE sql IMMUTABLE AS 'SELECT CASE WHEN a IS NULL OR b < a THEN b ELSE a END';
+-- uniqueidentifier ordered as SQL Server compares it (bytes of the GUID's byte array 10-15, 8-9, 6-7, 4-5, 0-3,
+-- the first three groups stored low byte first): the key a plain one-table SELECT is ordered by (its primary key).
+CREATE OR REPLACE FUNCTION dbo.tds_guid_key(uuid) RETURNS bytea LANGUAGE sql IMMUTABLE STRICT AS
+  $$SELECT substr(b, 11, 6) || substr(b, 9, 2) || substr(b, 8, 1) || substr(b, 7, 1) || substr(b, 6, 1) || substr(b, 5, 1)
+    || substr(b, 4, 1) || substr(b, 3, 1) || substr(b, 2, 1) || substr(b, 1, 1) FROM (SELECT uuid_send($1) AS b) s$$;
+CREATE OR REPLACE FUNCTION dbo.uuid_larger(a uuid, b uuid) RETURNS uuid LANGUAGE sql IMMUTABLE AS 'SELECT CASE WHEN a IS NULL OR dbo.tds_guid_key(b) > dbo.tds_guid_key(a) THEN b ELSE a END';
+CREATE OR REPLACE FUNCTION dbo.uuid_smaller(a uuid, b uuid) RETURNS uuid LANGUAGE sql IMMUTABLE AS 'SELECT CASE WHEN a IS NULL OR dbo.tds_guid_key(b) < dbo.tds_guid_key(a) THEN b ELSE a END';
 DO $$ BEGIN
   CREATE OPERATOR dbo.= (LEFTARG = boolean, RIGHTARG = integer, FUNCTION = dbo.bool_eq_int);
   CREATE OPERATOR dbo.<> (LEFTARG = boolean, RIGHTARG = integer, FUNCTION = dbo.bool_ne_int);
@@ -30,6 +35,19 @@ DO $$ BEGIN
   CREATE OPERATOR dbo.+ (LEFTARG = text, RIGHTARG = text, FUNCTION = dbo.txt_plus);
   CREATE AGGREGATE dbo.max(uuid) (SFUNC = dbo.uuid_larger, STYPE = uuid);
   CREATE AGGREGATE dbo.min(uuid) (SFUNC = dbo.uuid_smaller, STYPE = uuid);
+EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL;
+END $$;
+
+-- Strings compare as on SQL Server: case-insensitively (citext) and without trailing blanks ('x ' = 'x'); LIKE keeps citext's.
+CREATE OR REPLACE FUNCTION dbo.tds_ci_eq(public.citext, public.citext) RETURNS boolean LANGUAGE sql IMMUTABLE STRICT AS
+  $$SELECT public.citext_eq(rtrim($1::text, ' ')::public.citext, rtrim($2::text, ' ')::public.citext)$$;
+CREATE OR REPLACE FUNCTION dbo.tds_ci_ne(public.citext, public.citext) RETURNS boolean LANGUAGE sql IMMUTABLE STRICT AS
+  $$SELECT public.citext_ne(rtrim($1::text, ' ')::public.citext, rtrim($2::text, ' ')::public.citext)$$;
+DO $$ BEGIN
+  CREATE OPERATOR dbo.= (LEFTARG = public.citext, RIGHTARG = public.citext, FUNCTION = dbo.tds_ci_eq,
+    COMMUTATOR = OPERATOR(dbo.=), NEGATOR = OPERATOR(dbo.<>), RESTRICT = eqsel, JOIN = eqjoinsel);
+  CREATE OPERATOR dbo.<> (LEFTARG = public.citext, RIGHTARG = public.citext, FUNCTION = dbo.tds_ci_ne,
+    COMMUTATOR = OPERATOR(dbo.<>), NEGATOR = OPERATOR(dbo.=), RESTRICT = neqsel, JOIN = neqjoinsel);
 EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL;
 END $$;
 

@@ -280,9 +280,58 @@ Public Class Session
                 End If
             Next
         End If
-        Dim strPg As String = Rewriter.Translate(st, colNumbers)
+        Dim strPg As String = Rewriter.Translate(KeyOrder(st), colNumbers)
         RunQuery(st, strPg, lstValues, bDone, iMore)
     End Sub
+
+    Private Shared ReadOnly s_colAggregates As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
+        "COUNT", "COUNT_BIG", "SUM", "MAX", "MIN", "AVG", "STDEV", "STDEVP", "VAR", "VARP", "STRING_AGG", "CHECKSUM_AGG", "GROUPING"}
+
+    ''' <summary>SQL Server reads a plain SELECT from one table (no ORDER BY, GROUP BY, aggregate, DISTINCT, UNION, JOIN)
+    ''' in clustered-index order, which is the primary key's: the same statement with ORDER BY the key.</summary>
+    Private Function KeyOrder(st As Statement) As Statement
+        If Not st.Toks(0).IsWord("SELECT") Then Return st
+        Dim iDepth As Integer = 0, iFrom As Integer = -1
+        Dim colSub As New Stack(Of Boolean)   ' per open '(': does a subquery start there
+        For i As Integer = 1 To st.Toks.Count - 1
+            Dim t As Tok = st.Toks(i)
+            If t.IsOp("(") Then
+                If Not colSub.Contains(True) AndAlso s_colAggregates.Contains(st.Toks(i - 1).Text) Then Return st
+                colSub.Push(i + 1 < st.Toks.Count AndAlso st.Toks(i + 1).IsWord("SELECT"))
+                iDepth += 1
+            ElseIf t.IsOp(")") Then
+                If colSub.Count > 0 Then colSub.Pop()
+                iDepth -= 1
+            ElseIf iDepth = 0 Then
+                If t.IsWord("ORDER", "GROUP", "HAVING", "UNION", "EXCEPT", "INTERSECT", "DISTINCT", "JOIN", "INTO", "FOR", "OPTION", "OVER", "PERCENT", "TIES", "APPLY", "PIVOT", "COMPUTE") Then Return st
+                If t.IsWord("FROM") Then
+                    If iFrom >= 0 Then Return st
+                    iFrom = i
+                End If
+                If iFrom >= 0 AndAlso t.IsOp(",") Then Return st
+            End If
+        Next
+        If iFrom < 0 OrElse iFrom + 1 >= st.Toks.Count OrElse st.Toks(iFrom + 1).Ident Is Nothing Then Return st
+        Dim j As Integer = iFrom + 1
+        While j + 2 < st.Toks.Count AndAlso st.Toks(j + 1).IsOp(".") AndAlso st.Toks(j + 2).Ident IsNot Nothing
+            j += 2
+        End While
+        Dim strTable As String = st.Toks(j).Text, strQualifier As String = strTable
+        Dim k As Integer = j + 1
+        If k < st.Toks.Count AndAlso st.Toks(k).IsWord("AS") Then k += 1
+        If k < st.Toks.Count AndAlso st.Toks(k).Ident IsNot Nothing AndAlso Not st.Toks(k).IsWord("WHERE") Then strQualifier = st.Toks(k).Text : k += 1
+        If k < st.Toks.Count AndAlso Not st.Toks(k).IsWord("WHERE") Then Return st
+        Dim lstKey As List(Of String()) = Catalog.KeyColumns(m_objPg, strTable)
+        If lstKey.Count = 0 Then Return st
+        Dim lst As New List(Of Tok)(st.Toks) From {New Tok(TokKind.Word, "ORDER"), New Tok(TokKind.Word, "BY")}
+        For Each arrCol As String() In lstKey
+            If lst.Count > st.Toks.Count + 2 Then lst.Add(New Tok(TokKind.Op, ","))
+            If arrCol(1) = "uuid" Then lst.Add(New Tok(TokKind.Word, "tds_guid_key")) : lst.Add(New Tok(TokKind.Op, "("))
+            lst.Add(New Tok(TokKind.QIdent, strQualifier)) : lst.Add(New Tok(TokKind.Op, ".")) : lst.Add(New Tok(TokKind.QIdent, arrCol(0)))
+            If arrCol(1) = "uuid" Then lst.Add(New Tok(TokKind.Op, ")"))
+        Next
+        Return New Statement With {.Toks = lst}
+    End Function
 
     ''' <summary>DDL with T-SQL shapes; False = let the generic path translate it.</summary>
     Private Function DataDefinition(st As Statement) As Boolean
