@@ -24,8 +24,13 @@ Public Class SeedTests
         Assert.Single(arrRoles)
         Assert.Equal(New Guid(TTS.Utilities.role_client_employee), CType(arrRoles(0), TTS.Role).RoleId)
 
-        ' The frame's menu: four groups, and each item that opens a page names a tblFile row.
-        Assert.Equal(4, New TTS.MenuGroups().GetMenuGroups().Count)
+        ' The frame's menu: the four seeded groups (tests of the site may add more), and each item
+        ' that opens a page names a tblFile row.
+        Dim colGroups As New List(Of String)
+        For Each objGroup As TTS.MenuGroup In New TTS.MenuGroups().GetMenuGroups()
+            colGroups.Add(objGroup.Name)
+        Next
+        Assert.Subset(New HashSet(Of String)(colGroups), New HashSet(Of String)({"My Work", "Management", "Reports", "Administration"}))
         Dim objApproval As TTS.MenuItem = Nothing
         For Each objItem As TTS.MenuItem In New TTS.MenuItems().GetEmployeeMenuItems("", True)
             If objItem.MenuItemId = New Guid(TTS.Utilities.menu_mywork_timesheet_approva1) Then objApproval = objItem
