@@ -74,6 +74,16 @@ if ! port_open 25; then
   for i in $(seq 1 30); do port_open 25 && break; sleep 0.5; done
 fi
 
+# time zones: the code names the Windows id "AUS Eastern Standard Time", which Mono looks up as a
+# zoneinfo file; a zoneinfo folder with that name beside Debian's (TZDIR) lets the lookup find it
+TZDIR=/tmp/DalmeNex/zoneinfo
+if [ ! -e "$TZDIR/AUS Eastern Standard Time" ]; then
+  mkdir -p "$TZDIR"
+  for f in /usr/share/zoneinfo/*; do ln -sfn "$f" "$TZDIR/$(basename "$f")"; done
+  ln -sfn /usr/share/zoneinfo/Australia/Sydney "$TZDIR/AUS Eastern Standard Time"
+fi
+export TZDIR
+
 # Mono's ASP.NET behind FastCGI
 if ! port_open "$FCGI_PORT"; then
   setsid nohup fastcgi-mono-server4 "/applications=/:$SITE/" "/socket=tcp:127.0.0.1:$FCGI_PORT" \

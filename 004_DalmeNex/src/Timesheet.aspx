@@ -73,7 +73,7 @@
         <asp:TextBox ID="txtDay1Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay1Out" runat="server" TargetControlID="txtDay1Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay1Out" runat="server" ControlToValidate="txtDay1Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay1Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay1Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay1Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay1Per" runat="server" ControlToValidate="txtDay1Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription1" runat="server" Width="90px" ToolTip="Description" />
@@ -89,7 +89,7 @@
         <asp:TextBox ID="txtDay2Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay2Out" runat="server" TargetControlID="txtDay2Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay2Out" runat="server" ControlToValidate="txtDay2Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay2Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay2Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay2Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay2Per" runat="server" ControlToValidate="txtDay2Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription2" runat="server" Width="90px" ToolTip="Description" />
@@ -105,7 +105,7 @@
         <asp:TextBox ID="txtDay3Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay3Out" runat="server" TargetControlID="txtDay3Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay3Out" runat="server" ControlToValidate="txtDay3Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay3Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay3Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay3Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay3Per" runat="server" ControlToValidate="txtDay3Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription3" runat="server" Width="90px" ToolTip="Description" />
@@ -121,7 +121,7 @@
         <asp:TextBox ID="txtDay4Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay4Out" runat="server" TargetControlID="txtDay4Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay4Out" runat="server" ControlToValidate="txtDay4Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay4Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay4Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay4Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay4Per" runat="server" ControlToValidate="txtDay4Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription4" runat="server" Width="90px" ToolTip="Description" />
@@ -137,7 +137,7 @@
         <asp:TextBox ID="txtDay5Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay5Out" runat="server" TargetControlID="txtDay5Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay5Out" runat="server" ControlToValidate="txtDay5Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay5Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay5Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay5Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay5Per" runat="server" ControlToValidate="txtDay5Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription5" runat="server" Width="90px" ToolTip="Description" />
@@ -153,7 +153,7 @@
         <asp:TextBox ID="txtDay6Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay6Out" runat="server" TargetControlID="txtDay6Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay6Out" runat="server" ControlToValidate="txtDay6Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay6Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay6Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay6Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay6Per" runat="server" ControlToValidate="txtDay6Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription6" runat="server" Width="90px" ToolTip="Description" />
@@ -169,7 +169,7 @@
         <asp:TextBox ID="txtDay7Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay7Out" runat="server" TargetControlID="txtDay7Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay7Out" runat="server" ControlToValidate="txtDay7Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay7Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay7Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay7Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay7Per" runat="server" ControlToValidate="txtDay7Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription7" runat="server" Width="90px" ToolTip="Description" />
@@ -185,7 +185,7 @@
         <asp:TextBox ID="txtDay8Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay8Out" runat="server" TargetControlID="txtDay8Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay8Out" runat="server" ControlToValidate="txtDay8Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay8Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay8Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay8Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay8Per" runat="server" ControlToValidate="txtDay8Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription8" runat="server" Width="90px" ToolTip="Description" />
@@ -201,7 +201,7 @@
         <asp:TextBox ID="txtDay9Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay9Out" runat="server" TargetControlID="txtDay9Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay9Out" runat="server" ControlToValidate="txtDay9Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay9Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay9Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay9Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay9Per" runat="server" ControlToValidate="txtDay9Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription9" runat="server" Width="90px" ToolTip="Description" />
@@ -217,7 +217,7 @@
         <asp:TextBox ID="txtDay10Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay10Out" runat="server" TargetControlID="txtDay10Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay10Out" runat="server" ControlToValidate="txtDay10Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay10Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay10Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay10Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay10Per" runat="server" ControlToValidate="txtDay10Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription10" runat="server" Width="90px" ToolTip="Description" />
@@ -233,7 +233,7 @@
         <asp:TextBox ID="txtDay11Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay11Out" runat="server" TargetControlID="txtDay11Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay11Out" runat="server" ControlToValidate="txtDay11Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay11Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay11Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay11Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay11Per" runat="server" ControlToValidate="txtDay11Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription11" runat="server" Width="90px" ToolTip="Description" />
@@ -249,7 +249,7 @@
         <asp:TextBox ID="txtDay12Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay12Out" runat="server" TargetControlID="txtDay12Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay12Out" runat="server" ControlToValidate="txtDay12Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay12Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay12Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay12Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay12Per" runat="server" ControlToValidate="txtDay12Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription12" runat="server" Width="90px" ToolTip="Description" />
@@ -265,7 +265,7 @@
         <asp:TextBox ID="txtDay13Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay13Out" runat="server" TargetControlID="txtDay13Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay13Out" runat="server" ControlToValidate="txtDay13Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay13Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay13Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay13Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay13Per" runat="server" ControlToValidate="txtDay13Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription13" runat="server" Width="90px" ToolTip="Description" />
@@ -281,7 +281,7 @@
         <asp:TextBox ID="txtDay14Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay14Out" runat="server" TargetControlID="txtDay14Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay14Out" runat="server" ControlToValidate="txtDay14Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay14Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay14Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay14Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay14Per" runat="server" ControlToValidate="txtDay14Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription14" runat="server" Width="90px" ToolTip="Description" />

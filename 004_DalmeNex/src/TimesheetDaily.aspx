@@ -74,7 +74,7 @@
         <asp:TextBox ID="txtDay1Out" runat="server" Width="45px" ToolTip="Out" />
         <ajaxToolkit:MaskedEditExtender ID="MEE_txtDay1Out" runat="server" TargetControlID="txtDay1Out" Mask="99:99" MaskType="Time" />
         <asp:RegularExpressionValidator ID="rev_txtDay1Out" runat="server" ControlToValidate="txtDay1Out" ValidationExpression="^(([01]?[0-9]|2[0-3]):[0-5][0-9]|__:__)$" ErrorMessage="hh:mm" Display="Dynamic" />
-        <asp:TextBox ID="txtDay1Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" />
+        <asp:TextBox ID="txtDay1Hours" runat="server" Width="45px" CssClass="hours" ToolTip="Hours (hh:mm)" Text="__:__" />
         <asp:TextBox ID="txtDay1Per" runat="server" Width="35px" ToolTip="% completed" />
         <asp:RangeValidator ID="rv_txtDay1Per" runat="server" ControlToValidate="txtDay1Per" Type="Double" MinimumValue="0" MaximumValue="100" ErrorMessage="0-100" Display="Dynamic" />
         <asp:TextBox ID="txtDescription1" runat="server" Width="90px" ToolTip="Description" />

@@ -130,16 +130,16 @@ Public Class ApprovalDetials
         If gudStatusId.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
-        If dtStatusChangeDate <> #1/1/1900# Then
+        If dtStatusChangeDate <> #1/1/1900# AndAlso dtStatusChangeDate <> Nothing Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
-        If dtCreationDate <> #1/1/1900# Then
+        If dtCreationDate <> #1/1/1900# AndAlso dtCreationDate <> Nothing Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".CreationDate = '" & dtCreationDate & "'"
         End If
-        If dtModificationDate <> #1/1/1900# Then
+        If dtModificationDate <> #1/1/1900# AndAlso dtModificationDate <> Nothing Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ModificationDate = '" & dtModificationDate & "'"
         End If
         If gudModifyById.Length > 0 Then

@@ -24,8 +24,8 @@ Public Class TimesheetDetailApprovals
         & " where  " _
         & " tblTimesheet.StatusId = '12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5' and " _
         & " tblTimesheetDetailApproval.AccountId = '" & Replace(strAccountId, "'", "''") & "' and " _
-        & " tblTimesheetDetailApproval.SequenceOrder = " & intSequence & " and " _
-        & " tblTimesheetDetailApproval.StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439' " _
+        & " tblTimesheetDetailApproval.SequenceOrder < " & intSequence & " and " _
+        & " tblTimesheetDetailApproval.StatusId  = 'ac0122d5-3eb2-4d37-adc4-ec6210805968' " _
         & " and tblTimesheetDetailApproval.TimesheetId = '" & Replace(strTimesheetId, "'", "''") & "' " _
         & "Group By tblTimesheetDetailApproval.sequenceOrder"
         dt = BaseTable.GetDataSet(sSQL).Tables(0)

@@ -140,22 +140,22 @@ Public Class TimesheetDetailTimes
         If gudAbsenceTypeId.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".AbsenceTypeId = '" & SqlEncode(gudAbsenceTypeId) & "'"
         End If
-        If dtTimesheetDate <> Nothing Then
+        If dtTimesheetDate <> Nothing AndAlso dtTimesheetDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimesheetDate = '" & dtTimesheetDate & "'"
         End If
         If gudStatusId.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".StatusId = '" & SqlEncode(gudStatusId) & "'"
         End If
-        If dtStatusChangeDate <> Nothing Then
+        If dtStatusChangeDate <> Nothing AndAlso dtStatusChangeDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
         End If
-        If dtCreationDate <> Nothing Then
+        If dtCreationDate <> Nothing AndAlso dtCreationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".CreationDate = '" & dtCreationDate & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".CreatedById = '" & SqlEncode(gudCreatedById) & "'"
         End If
-        If dtModificationDate <> Nothing Then
+        If dtModificationDate <> Nothing AndAlso dtModificationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".ModificationDate = '" & dtModificationDate & "'"
         End If
         If gudModifyById.Length > 0 Then

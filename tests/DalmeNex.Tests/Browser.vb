@@ -14,10 +14,10 @@ Public Class Browser
     Public Function PostBack(ByVal strUrl As String, ByVal ParamArray arFields As String()) As String
         Dim sbBody As New StringBuilder
         For Each objMatch As Match In Regex.Matches(strPage, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
-            sbBody.Append(objMatch.Groups(1).Value & "=" & Uri.EscapeDataString(WebUtility.HtmlDecode(objMatch.Groups(2).Value)) & "&")
+            sbBody.Append(objMatch.Groups(1).Value & "=" & WebUtility.UrlEncode(WebUtility.HtmlDecode(objMatch.Groups(2).Value)) & "&")
         Next
         For i As Integer = 0 To arFields.Length - 1 Step 2
-            sbBody.Append(arFields(i) & "=" & Uri.EscapeDataString(arFields(i + 1)) & "&")
+            sbBody.Append(arFields(i) & "=" & WebUtility.UrlEncode(arFields(i + 1)) & "&")
         Next
         Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & strUrl), HttpWebRequest)
         objRequest.CookieContainer = objCookies

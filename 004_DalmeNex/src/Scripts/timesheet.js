@@ -148,3 +148,9 @@ function EndTimerFunction() {
     if (tsTimerHandle !== null) { window.clearInterval(tsTimerHandle); tsTimerHandle = null; }
     if (flag) { flag.value = "ended"; }
 }
+
+/* The pages disable txtTotalHours (read-only for the user); the total the script put there is posted with the form. */
+window.addEventListener("load", function () {
+    var form = document.forms[0];
+    if (form) { form.addEventListener("submit", function () { var box = tsById("txtTotalHours"); if (box) { box.disabled = false; } }); }
+});

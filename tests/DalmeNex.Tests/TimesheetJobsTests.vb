@@ -1,0 +1,258 @@
+' Timesheet and attendance jobs over HTTP: weekly and daily timesheets, attendance, review/audit/print,
+' approval as an employee and as a client employee.
+<Collection("site")>
+Public Class TimesheetJobsTests
+    Private ReadOnly objSite As SiteFixture
+    Private Shared ReadOnly gudActive As New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
+    Private Shared ReadOnly gudSubmitted As New Guid("12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5")
+
+    Public Sub New(ByVal objSite As SiteFixture)
+        Me.objSite = objSite
+    End Sub
+
+    ' A client's project with tasks A and B, the employee on every team, stored as Project.aspx and Task.aspx store them.
+    Private Function MakeTasks(ByVal objEmployee As TTS.Employee, ByVal strName As String, Optional ByVal gudApprovalId As Guid = Nothing) As ArrayList
+        Dim gudAccountId As Guid = objEmployee.AccountId, gudId As Guid = objEmployee.EmployeeId
+        Dim objClient As New TTS.Client With {.ClientId = Guid.NewGuid(), .ClientName = "Client " & strName, .ClientNick = "", .EmailAddress = "", .Address1 = "", .Address2 = "", .State = "", .City = "", .Zipcode = "", .Telephone1 = "", .Telephone2 = "", .Fax = "", .Website = "", .Description = "", .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .CreatedById = gudId, .AccountId = gudAccountId}
+        Call New TTS.Clients().Save(objClient, False, True)
+        Dim objProject As New TTS.Project With {.ProjectId = Guid.NewGuid(), .ClientId = objClient.ClientId, .ProjectCode = strName, .ProjectName = "Project " & strName, .ProjectDescription = "", .StartDate = Today.AddMonths(-1), .DueDate = Today.AddMonths(1),
+            .TimesheetApprovalTypeId = gudApprovalId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .CreatedById = gudId, .AccountId = gudAccountId}
+        Call New TTS.Projects().Save(objProject, False, True)
+        Call New TTS.ProjectTeams().Save(New TTS.ProjectTeam With {.ProjectTeamId = Guid.NewGuid(), .ProjectId = objProject.ProjectId, .EmployeeId = gudId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .CreatedById = gudId, .AccountId = gudAccountId}, False, True)
+        Dim colTasks As New ArrayList
+        For Each strTask As String In {"A", "B"}
+            Dim objTask As New TTS.Task With {.TaskId = Guid.NewGuid(), .ProjectId = objProject.ProjectId, .TaskCode = strName & strTask, .TaskName = "Task " & strName & strTask, .TaskDesciption = "", .Billable = True,
+                .StartDate = objProject.StartDate, .DueDate = objProject.DueDate, .BillingRateStartDate = objProject.StartDate, .BillingRateEndDate = objProject.StartDate,
+                .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .CreatedById = gudId, .AccountId = gudAccountId}
+            Call New TTS.Tasks().Save(objTask, False, True)
+            Call New TTS.TaskTeams().Save(New TTS.TaskTeam With {.TaskTeamId = Guid.NewGuid(), .TaskId = objTask.TaskId, .EmployeeId = gudId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .CreatedById = gudId, .AccountId = gudAccountId}, False, True)
+            colTasks.Add(objTask)
+        Next
+        Return colTasks
+    End Function
+
+    Private Function LogIn(ByVal objEmployee As TTS.Employee) As FormBrowser
+        Dim objBrowser As New FormBrowser()
+        objBrowser.Get("TestSession.ashx?EmployeeId=" & objEmployee.EmployeeId.ToString())
+        Return objBrowser
+    End Function
+
+    ' Weeks back from this one (0 = this week) on Timesheet.aspx: task A 08:00 on day 1, task B 04:30 on day 2.
+    Private Function FillWeek(ByVal objBrowser As FormBrowser, ByVal intWeeksBack As Integer, ByVal colTasks As ArrayList, ByVal bSubmit As Boolean) As String
+        objBrowser.Get("Timesheet.aspx")
+        For i As Integer = 1 To intWeeksBack
+            objBrowser.Post("Timesheet.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
+        Next
+        objBrowser.Post("Timesheet.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "08:00", _
+                        "Grd$ctl03$ddTask", colTasks(1).TaskId.ToString, "Grd$ctl03$txtDay2Hours", "04:30", "txtTotalHours", "12:30", "btnSave", "Save")
+        If bSubmit Then objBrowser.Post("Timesheet.aspx", "btnSubmit", "Submit")
+        Return objBrowser.strPage
+    End Function
+
+    ' Job: a week with two rows; first one day over the working-day maximum (refused), then right; totals; submit.
+    <Fact>
+    Public Sub FillAndSubmitWeeklyTimesheet()
+        Dim colTasks As ArrayList = MakeTasks(objSite.objEmployee, "W" & DateTime.Now.Ticks Mod 100000)
+        Dim objBrowser As FormBrowser = LogIn(objSite.objEmployee)
+        objBrowser.Get("Timesheet.aspx")
+        Dim strPage As String = objBrowser.Post("Timesheet.aspx", "Grd$ctl02$txtDay1Hours", "25:00", "btnSave", "Save")
+        Assert.Contains("Maximum Hours should be 24", strPage)
+        Assert.DoesNotContain("_LabTimesheetDetailId"" style=""display:none;"">", strPage.Replace("""></span>", ""))
+        strPage = FillWeek(objBrowser, 0, colTasks, False)
+        Assert.Contains("value=""8:0"" name=""Grd$ctl07$txtDay1Hours""", strPage)
+        Assert.Contains("value=""4:30"" name=""Grd$ctl07$txtDay2Hours""", strPage)
+        Assert.Contains("value=""12:30"" name=""txtTotalHours""", strPage)
+        strPage = objBrowser.Post("Timesheet.aspx", "btnSubmit", "Submit")
+        Assert.Matches("<option selected=""selected"" value=""[^""]+"">Submitted</option>", strPage)
+        Dim objTimesheet As TTS.Timesheet = Detail(strPage, 2).Timesheet()
+        Assert.Equal(gudSubmitted, objTimesheet.StatusId)
+        Assert.Equal(12.5D, objTimesheet.TotalHours)
+        Assert.Equal(gudSubmitted, Detail(strPage, 3).StatusId)
+        Assert.Equal(4.5D, Detail(strPage, 3).BillableHours)
+        strPage = objBrowser.Get("TimesheetStartTimer.aspx?TimesheetId=" & objTimesheet.TimesheetId.ToString & "&Color=&EmployeeId=" & objSite.objEmployee.EmployeeId.ToString & "&AccountId=" & objSite.objEmployee.AccountId.ToString)
+        Assert.Contains(">" & colTasks(1).TaskName & "<", strPage)
+        Assert.Contains("id=""mapPoint""", objBrowser.Get("MapView.aspx?cord=-33.86$151.2"))
+    End Sub
+
+    ' Job: last week's same day on TimesheetDaily.aspx, hours for task A, attendance in and out; a second attendance is refused.
+    <Fact>
+    Public Sub FillDailyTimesheetAndClockAttendance()
+        Dim colTasks As ArrayList = MakeTasks(objSite.objEmployee, "D" & DateTime.Now.Ticks Mod 100000)
+        Dim objBrowser As FormBrowser = LogIn(objSite.objEmployee)
+        objBrowser.Get("TimesheetDaily.aspx")
+        For i As Integer = 1 To 7
+            objBrowser.Post("TimesheetDaily.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
+        Next
+        Dim strPage As String = objBrowser.Post("TimesheetDaily.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "07:15", "btnSave", "Save")
+        Assert.Contains("value=""7:15"" name=""Grd$ctl02$txtDay1Hours""", strPage)
+        Assert.Equal(7.25D, Detail(strPage, 2).BillableHours)
+        strPage = objBrowser.Post("TimesheetDaily.aspx", "txtAttendanceIn", "09:00", "txtAttendanceOut", "17:30", "radStatus", gudActive.ToString, "imgSave", "Save")
+        Assert.Contains("9:00:00 AM 5:30:00 PM Present Enable", Regex.Replace(strPage, "<[^>]+>|\s+", " ").Replace("   ", " ").Replace("  ", " "))
+        Dim objAttendance As TTS.EmployeeAttendance = New TTS.EmployeeAttendances().GetEmployeeAttendances(True, "", objSite.objEmployee.EmployeeId.ToString, Today.AddDays(-7))(0)
+        Assert.Equal(New TimeSpan(17, 30, 0), objAttendance.AttendanceOut.TimeOfDay)
+        objBrowser.Post("TimesheetDaily.aspx", "btnAdd", "Add New")
+        strPage = objBrowser.Post("TimesheetDaily.aspx", "txtAttendanceIn", "18:00", "imgSave", "Save")
+        Assert.Contains("id=""lblMoreThanOneRecord""", strPage)
+    End Sub
+
+    ' A client employee and a timesheet approval in two steps: 1 this employee, 2 that client employee.
+    Private Function MakeApproval(ByRef objClientEmployee As TTS.ClientEmployee) As Guid
+        Dim gudAccountId As Guid = objSite.objEmployee.AccountId
+        objClientEmployee = New TTS.ClientEmployee With {.ClientEmployeeId = Guid.NewGuid(), .FirstName = "Carl", .MiddleInitial = "", .LastName = "Client", .ClientId = Guid.NewGuid(), .TimesZoneId = objSite.objEmployee.TimezoneId, .LoginId = "ts" & DateTime.Now.Ticks & "@example.test", .Password = "secret", .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId, .LayoutLeft = "", .Color = "", .Layout = "", .EmailAddress = "", .LayoutTop = ""}
+        Call New TTS.ClientEmployees().Save(objClientEmployee, False, True)
+        Call New TTS.ClientEmployeeRoles().Save(New TTS.ClientEmployeeRole With {.ClientEmployeeRoleId = Guid.NewGuid(), .ClientEmployeeId = objClientEmployee.ClientEmployeeId, .RoleId = New Guid("aaa2552d-ac40-45a1-be0c-0a4afec8ceda"), .AccountId = gudAccountId}, False, True)
+        Dim objApproval As New TTS.Approval With {.ApprovalId = Guid.NewGuid(), .Name = "Timesheet steps", .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId}
+        Call New TTS.Approvals().Save(objApproval, False, True)
+        For i As Integer = 1 To 2
+            Call New TTS.ApprovalDetials().Save(New TTS.ApprovalDetial With {.ApprovalDetialId = Guid.NewGuid(), .ApprovalId = objApproval.ApprovalId, .SequenceOrder = i,
+                .ApprovalTypeId = New Guid(If(i = 1, "9d0d9ba4-a49d-4c53-89a9-d3df4137a3d3", "2fc7a72f-3c2e-4839-94b4-a9852bbbe776")),
+                .ApprovalBySpecficEmployee = If(i = 1, objSite.objEmployee.EmployeeId, Guid.Empty), .ApprovalbyClientEmployee = If(i = 1, Guid.Empty, objClientEmployee.ClientEmployeeId),
+                .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId}, False, True)
+        Next
+        Return objApproval.ApprovalId
+    End Function
+
+    ' Job: a submitted week (two weeks back) goes through the queue: the employee approves step 1 of both rows, the client
+    ' employee sees step 2 (not before), views the timesheet and rejects one row: the timesheet is rejected.
+    <Fact>
+    Public Sub ApproveAndRejectTimesheets()
+        Dim objClientEmployee As TTS.ClientEmployee = Nothing
+        Dim colTasks As ArrayList = MakeTasks(objSite.objEmployee, "A" & DateTime.Now.Ticks Mod 100000, MakeApproval(objClientEmployee))
+        Dim objClient As New FormBrowser()
+        System.IO.File.WriteAllText(Path.Combine(Path.GetTempPath(), "DalmeNex.TestSite" & SiteFixture.strPort, "TimesheetClientSession.ashx"), "<%@ WebHandler Language=""C#"" Class=""DalmeNex.Tests.TimesheetClientSession"" %>")
+        objClient.Get("TimesheetClientSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString)
+        Dim objBrowser As FormBrowser = LogIn(objSite.objEmployee)
+        Dim objDetail As TTS.TimesheetDetail = Detail(FillWeek(objBrowser, 2, colTasks, True), 2)
+        Assert.Contains("(No Timesheet", objClient.Get("TimesheetApproval.aspx"))
+        Dim strPage As String = objBrowser.Get("TimesheetApproval.aspx")
+        Assert.Equal(2, Regex.Matches(strPage, "value=""rbApproved""").Count)
+        Assert.Contains("08:00", objBrowser.Get(Regex.Match(strPage, "href=""(TimesheetView.aspx[^""]+)""").Groups(1).Value.Replace("&amp;", "&")))
+        objBrowser.Get("TimesheetApproval.aspx")
+        objBrowser.Post("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbApproved", "Grd$ctl03$Approval", "rbApproved", "btnUpdate", "Update")
+        Assert.Equal(gudSubmitted, New TTS.Timesheets().GetById(objDetail.TimesheetId.ToString).StatusId)
+        strPage = objClient.Get("TimesheetApproval.aspx")
+        Assert.Contains("TimesheetView.aspx?TimesheetId=" & objDetail.TimesheetId.ToString, strPage)
+        strPage = objClient.Post("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbRejected", "Grd$ctl02$txtApprovalComment", "Wrong task", "btnUpdate", "Update")
+        Assert.Equal(New Guid("8acad98c-b189-40fc-9448-625495d14b75"), New TTS.Timesheets().GetById(objDetail.TimesheetId.ToString).StatusId)
+    End Sub
+
+    ' Job: a submitted week (three weeks back): the periods list, the audit trail with its PDF, the print page.
+    <Fact>
+    Public Sub ReviewAuditAndPrintMyTimesheets()
+        Dim colTasks As ArrayList = MakeTasks(objSite.objEmployee, "R" & DateTime.Now.Ticks Mod 100000)
+        Dim bytImage As Byte() = Convert.FromBase64String("R0lGODlhAQABAIAAAP///wAAACwAAAAAAQABAAACAkQBADs=")
+        Dim objPreferences As TTS.GeneralPreferences = New TTS.GeneralPreferencess().GetById(objSite.objEmployee.AccountId.ToString)
+        objPreferences.Logo = bytImage
+        Call New TTS.GeneralPreferencess().Save(objPreferences, False, True)
+        Call New TTS.EmployeePics().Save(New TTS.EmployeePic With {.EmployeeId = objSite.objEmployee.EmployeeId, .AccountId = objSite.objEmployee.AccountId, .Signature = bytImage}, False)
+        Dim objBrowser As FormBrowser = LogIn(objSite.objEmployee)
+        Dim strTimesheetId As String = Detail(FillWeek(objBrowser, 3, colTasks, True), 2).TimesheetId.ToString
+        Dim strPage As String = objBrowser.Post("Timesheet.aspx", "btnPeriods", "Periods")
+        Assert.Matches(Today.AddDays(-21 - (Today.DayOfWeek + 6) Mod 7).ToString("MMM dd, yyyy") & " - [^<]*</td><td>12.50</td><td>Submitted</td>", strPage)
+        objBrowser.Get("Timesheet.aspx?TimesheetId=" & strTimesheetId)
+        strPage = objBrowser.Post("Timesheet.aspx", "btnAudit", "Audit")
+        Assert.Contains("TimesheetAduit.aspx?TimesheetId=" & strTimesheetId, objBrowser.strLastUrl)
+        Assert.Contains("Submitted", strPage)
+        Assert.StartsWith("%PDF", objBrowser.Post(objBrowser.strLastUrl.Replace(SiteFixture.strBase, ""), "btnPDFDetail.x", "1", "btnPDFDetail.y", "1"))
+        objBrowser.Get("Timesheet.aspx?TimesheetId=" & strTimesheetId)
+        strPage = objBrowser.Post("Timesheet.aspx", "btnPrint", "Print")
+        Assert.Contains("TimesheetPrint.aspx", objBrowser.strLastUrl)
+        Assert.Contains("12.50", strPage)
+        For Each strHandler As String In {"ShowCompanyLogo", "GetElectronicSignature"}
+            Assert.Contains(strHandler & ".ashx?ID=", strPage)
+            Assert.StartsWith("GIF89a", objBrowser.Get(Regex.Match(strPage, "src=""(" & strHandler & ".ashx\?ID=[^""]+)""").Groups(1).Value))
+        Next
+    End Sub
+
+    ' The saved detail of grid row n (Grd_ctl0n) of the page.
+    Private Function Detail(ByVal strPage As String, ByVal intRow As Integer) As TTS.TimesheetDetail
+        Return New TTS.TimesheetDetails().GetById(Regex.Match(strPage, "<span id=""Grd_ctl0" & intRow & "_LabTimesheetDetailId""[^>]*>([^<]+)<").Groups(1).Value)
+    End Function
+End Class
+
+' Browser.PostBack escapes with Uri.EscapeDataString, which Mono limits to 32766 characters: the timesheet
+' pages' view state is longer. This one posts the whole form of the last page (every field as a browser
+' sends it), with the given changes.
+Friend Class FormBrowser
+    Private ReadOnly objCookies As New CookieContainer
+    Public strPage As String = ""
+
+    Public Function [Get](ByVal strUrl As String) As String
+        Return Send(strUrl, Nothing)
+    End Function
+
+    Public Function Post(ByVal strUrl As String, ByVal ParamArray arChanges As String()) As String
+        Dim colFields As New Specialized.NameValueCollection
+        For Each objMatch As Match In Regex.Matches(strPage, "<input([^>]*)>|<select[^>]*name=""([^""]+)""[^>]*>(.*?)</select>|<textarea[^>]*name=""([^""]+)""[^>]*>(.*?)</textarea>", RegexOptions.Singleline)
+            If objMatch.Groups(2).Success Then
+                Dim objOption As Match = Regex.Match(objMatch.Groups(3).Value, "<option selected=""selected"" value=""([^""]*)""")
+                If Not objOption.Success Then objOption = Regex.Match(objMatch.Groups(3).Value, "<option[^>]*value=""([^""]*)""")
+                If objOption.Success Then colFields(objMatch.Groups(2).Value) = WebUtility.HtmlDecode(objOption.Groups(1).Value)
+            ElseIf objMatch.Groups(4).Success Then
+                colFields(objMatch.Groups(4).Value) = WebUtility.HtmlDecode(objMatch.Groups(5).Value)
+            Else
+                Dim strInput As String = objMatch.Groups(1).Value
+                Dim strType As String = Regex.Match(strInput, "type=""([^""]*)""").Groups(1).Value
+                Dim strName As String = Regex.Match(strInput, "name=""([^""]*)""").Groups(1).Value
+                If strName = "" OrElse {"submit", "image", "button"}.Contains(strType) OrElse strInput.Contains("disabled=") Then Continue For
+                If (strType = "checkbox" OrElse strType = "radio") AndAlso Not strInput.Contains("checked") Then Continue For
+                colFields(strName) = WebUtility.HtmlDecode(Regex.Match(strInput, "value=""([^""]*)""").Groups(1).Value)
+            End If
+        Next
+        For i As Integer = 0 To arChanges.Length - 1 Step 2
+            colFields(arChanges(i)) = arChanges(i + 1)
+        Next
+        Dim sbBody As New StringBuilder
+        For Each strKey As String In colFields.AllKeys
+            sbBody.Append(WebUtility.UrlEncode(strKey) & "=" & WebUtility.UrlEncode(colFields(strKey)) & "&")
+        Next
+        Return Send(strUrl, Encoding.UTF8.GetBytes(sbBody.ToString()))
+    End Function
+
+    Private Function Send(ByVal strUrl As String, ByVal bytBody As Byte()) As String
+        Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & strUrl), HttpWebRequest)
+        objRequest.CookieContainer = objCookies
+        objRequest.Timeout = 300000
+        If bytBody IsNot Nothing Then
+            objRequest.Method = "POST"
+            objRequest.ContentType = "application/x-www-form-urlencoded"
+            Using objStream As Stream = objRequest.GetRequestStream()
+                objStream.Write(bytBody, 0, bytBody.Length)
+            End Using
+        End If
+        Dim objResponse As HttpWebResponse
+        Try
+            objResponse = CType(objRequest.GetResponse(), HttpWebResponse)
+        Catch ex As WebException When ex.Response IsNot Nothing
+            objResponse = CType(ex.Response, HttpWebResponse)
+        End Try
+        Using objResponse
+            strLastUrl = objResponse.ResponseUri.ToString()
+            Using objReader As New StreamReader(objResponse.GetResponseStream())
+                strPage = objReader.ReadToEnd()
+            End Using
+        End Using
+        Return strPage
+    End Function
+
+    Public strLastUrl As String = ""
+End Class
+
+' Tests only: a client employee in the session as Login puts one there after its checks (served from the test copy of the site).
+Public Class TimesheetClientSession
+    Implements System.Web.IHttpHandler, System.Web.SessionState.IRequiresSessionState
+
+    Public ReadOnly Property IsReusable As Boolean Implements System.Web.IHttpHandler.IsReusable
+        Get
+            Return False
+        End Get
+    End Property
+
+    Public Sub ProcessRequest(ByVal context As System.Web.HttpContext) Implements System.Web.IHttpHandler.ProcessRequest
+        Dim objClientEmployee As TTS.ClientEmployee = New TTS.ClientEmployees().GetById(context.Request.QueryString("ClientEmployeeId"))
+        context.Session("ses_object_type") = 2
+        context.Session("ses_objClientEmployee") = objClientEmployee
+        context.Session("ses_Language_Culture") = objClientEmployee.Account.Language.Culture
+        context.Response.Write(objClientEmployee.LoginId)
+    End Sub
+End Class
