@@ -189,7 +189,7 @@ Public Class EmployeeProject
             ' editing, an empty string is passed instead. The other lookups do the same.
             aryList = objProjectTypes.GetProjectTypes(True, "", 0, "",
                                                         IIf(ViewState("IDExpr") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""),
-                                                        DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                        #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                         Session("ses_objEmployee").AccountId.ToString,
                                                         "", ""
             )
@@ -228,7 +228,7 @@ Public Class EmployeeProject
             aryList = objClients.GetClients(True, "", 0, "", "", "", "", "", "",
                                                 "", "", "", "", "", "", 0, "", "",
                                                 IIf(ViewState("IDExpr") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""),
-                                                DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                 Session("ses_objEmployee").AccountId.ToString,
                                                 "", "", "", ""
             )
@@ -263,7 +263,7 @@ Public Class EmployeeProject
                 aryList = objClientContacts.GetClientContacts(True, "", 0, "", "", "", "", "", "", "", "", "",
                                                                 "", "", "", "", "", ddClient.SelectedItem.Value,
                                                                 IIf(ViewState("IDExpr") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""),
-                                                                DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                                #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                                 Session("ses_objEmployee").AccountId.ToString,
                                                                 "", "", "", "", ""
                 )
@@ -299,7 +299,7 @@ Public Class EmployeeProject
                 aryList = objClientDepartments.GetClientDepartments(True, "", 0, "", "", "",
                                                                     ddClient.SelectedItem.Value,
                                                                     IIf(ViewState("IDExpr") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""),
-                                                                    DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                                    #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                                     Session("ses_objEmployee").AccountId.ToString,
                                                                     "", "", ""
                 )
@@ -384,11 +384,11 @@ Public Class EmployeeProject
         Try
             aryList = objEmployees.GetEmployees(True, "", "", "", "", "", "", "", "", "",
                                                     IIf(ViewState("IDExpr") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""),
-                                                    DateTime.MinValue, "", "", "", "", "", "",
+                                                    #1/1/1900#, "", "", "", "", "", "",
                                                     Session("ses_objEmployee").AccountId.ToString,
                                                     0, "", "", "", "", "", "", "", "", "", "",
-                                                    "", DateTime.MinValue, DateTime.MinValue, False, "", "", "", 0, "", 0, DateTime.MinValue, DateTime.MinValue,
-                                                    "", False, "", "", "", DateTime.MinValue, "", DateTime.MinValue, "", "",
+                                                    "", #1/1/1900#, #1/1/1900#, False, "", "", "", 0, "", 0, #1/1/1900#, #1/1/1900#,
+                                                    "", False, "", "", "", #1/1/1900#, "", #1/1/1900#, "", "",
                                                     "", "", "", "", "", "", "", "", "", "", "", "",
                                                     "", "", "", ""
                 )
@@ -421,11 +421,11 @@ Public Class EmployeeProject
         Try
             aryList = objEmployees.GetEmployees(True, "", "", "", "", "", "", "", "", "",
                                                     IIf(ViewState("IDExpr") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""),
-                                                    DateTime.MinValue, "", "", "", "", "", "",
+                                                    #1/1/1900#, "", "", "", "", "", "",
                                                     Session("ses_objEmployee").AccountId.ToString,
                                                     0, "", "", "", "", "", "", "", "", "", "",
-                                                    "", DateTime.MinValue, DateTime.MinValue, False, "", "", "", 0, "", 0, DateTime.MinValue, DateTime.MinValue,
-                                                    "", False, "", "", "", DateTime.MinValue, "", DateTime.MinValue, "", "",
+                                                    "", #1/1/1900#, #1/1/1900#, False, "", "", "", 0, "", 0, #1/1/1900#, #1/1/1900#,
+                                                    "", False, "", "", "", #1/1/1900#, "", #1/1/1900#, "", "",
                                                     "", "", "", "", "", "", "", "", "", "", "", "",
                                                     "", "", "", ""
                 )
@@ -458,7 +458,7 @@ Public Class EmployeeProject
         Try
             aryList = objApprovals.GetApprovals(True, "", False, "",
                                                 IIf(ViewState("IDExpr") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""),
-                                                DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                 Session("ses_objEmployee").AccountId.ToString,
                                                 "", ""
             )
@@ -491,7 +491,7 @@ Public Class EmployeeProject
         Try
             aryList = objApprovals.GetApprovals(True, "", False, "",
                                                     IIf(ViewState("IDExpr") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""),
-                                                    DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                    #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                     Session("ses_objEmployee").AccountId.ToString,
                                                     "", ""
                 )
@@ -578,9 +578,9 @@ Public Class EmployeeProject
         Try
             dt = objProjects.GetProjectDataTable(True, "", 0, "",
                                                         "", "", "", "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", "", "", "", "", "", 0,
+                                                        #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0,
                                                         False, 0, "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                        #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                         Session("ses_objEmployee").AccountId.ToString,
                                                         "", "", "", "", "", "", "", "", "", "", "", "", "", "",
                                                         strField, strJoin, Session("ses_objEmployee").EmployeeId.ToString,
@@ -669,9 +669,9 @@ Public Class EmployeeProject
         Try
             dt = objProjects.GetProjectDataTable(True, "", 0, "",
                                                         "", "", "", "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", "", "", "", "", "", 0,
+                                                        #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0,
                                                         False, 0, "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                        #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                         Session("ses_objEmployee").AccountId.ToString,
                                                         "", "", "", "", "", "", "", "", "", "", "", "", "", "",
                                                         strField, strJoin, Session("ses_objEmployee").EmployeeId.ToString,
@@ -698,9 +698,9 @@ Public Class EmployeeProject
         Try
             dt = objProjects.GetProjectDataTable(True, "", 0, "",
                                                             "", "", "", "", "", "",
-                                                            DateTime.MinValue, DateTime.MinValue, "", "", "", "", "", "", 0,
+                                                            #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0,
                                                             False, 0, "", "", "",
-                                                            DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                            #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                             Session("ses_objEmployee").AccountId.ToString,
                                                             "", "", "", "", "", "", "", "", "", "", "", "", "", "",
                                                             strField, strJoin, Session("ses_objEmployee").EmployeeId.ToString,
@@ -1051,9 +1051,9 @@ Public Class EmployeeProject
                 Try
                     dataGrid1.DataSource = objProjects.GetProjectDataTable(True, "", 0, "",
                                                         "", "", "", "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", "", "", "", "", "", 0,
+                                                        #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0,
                                                         False, 0, "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                        #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                         Session("ses_objEmployee").AccountId.ToString,
                                                         "", "", "", "", "", "", "", "", "", "", "", "", "", "",
                                                         strFieldWithoutId, strJoin, Session("ses_objEmployee").EmployeeId.ToString,
@@ -1083,9 +1083,9 @@ Public Class EmployeeProject
                 Try
                     dataGrid1.DataSource = objProjects.GetProjectDataTable(True, "", 0, "",
                                                         "", "", "", "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", "", "", "", "", "", 0,
+                                                        #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0,
                                                         False, 0, "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                        #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                         Session("ses_objEmployee").AccountId.ToString,
                                                         "", "", "", "", "", "", "", "", "", "", "", "", "", "",
                                                         strFieldWithoutId, strJoin, Session("ses_objEmployee").EmployeeId.ToString,
@@ -1114,9 +1114,9 @@ Public Class EmployeeProject
                 Try
                     dataGrid1.DataSource = objProjects.GetProjectDataTable(True, "", 0, "",
                                                         "", "", "", "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", "", "", "", "", "", 0,
+                                                        #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0,
                                                         False, 0, "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                        #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                         Session("ses_objEmployee").AccountId.ToString,
                                                         "", "", "", "", "", "", "", "", "", "", "", "", "", "",
                                                         strFieldWithoutId, strJoin, Session("ses_objEmployee").EmployeeId.ToString,
@@ -1159,9 +1159,9 @@ Public Class EmployeeProject
         Try
             dt = objProjects.GetProjectDataTable(True, "", 0, "",
                                                         "", "", "", "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", "", "", "", "", "", 0,
+                                                        #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0,
                                                         False, 0, "", "", "",
-                                                        DateTime.MinValue, DateTime.MinValue, "", DateTime.MinValue, "",
+                                                        #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "",
                                                         Session("ses_objEmployee").AccountId.ToString,
                                                         "", "", "", "", "", "", "", "", "", "", "", "", "", "",
                                                         strFieldWithoutId, strJoin, Session("ses_objEmployee").EmployeeId.ToString,

@@ -1273,7 +1273,7 @@ Partial Public Class EmployeeTask
         Dim objProjectTeam As New ProjectTeam
         Dim objProjectTeams As New ProjectTeams
         Dim arramount As New ArrayList
-        arramount = objProjectTeams.GetProjectTeams(True, "", objTask.ProjectId.ToString, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "")
+        arramount = objProjectTeams.GetProjectTeams(True, "", IIf(strProjectId = Nothing, objTask.ProjectId.ToString, strProjectId), "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "")
         Dim li As ListItem
         For Each objProjectTeam In arramount
             li = New ListItem
@@ -1502,6 +1502,8 @@ Partial Public Class EmployeeTask
         Dim objProjectMilestones As New ProjectMilestones
         Dim objTasks As New Tasks
         Dim strDueDate As String = txtDueDate.Text
+        ' A new task (add) has no stored dates to shift the project by.
+        If objTask.TaskId = Guid.Empty Then Exit Sub
         objProject = objTask.Project
         If objTask.Milestone.ProjectMilestoneId <> Guid.Parse("00000000-0000-0000-0000-000000000000") Then
             objProjectMilestone = objTask.Milestone

@@ -472,7 +472,7 @@ Public Class ProjectEmployeeRate
     Protected Sub linkbutton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             If Me.strProjectId <> "" Then
-                Response.Redirect("ProjectEmployeeBillingRateHistory.aspx?ProjectId=" + Me.strProjectId.ToString())
+                Response.Redirect("ProjectEmployeeBillingRateHistory.aspx?ProjectId=" + Me.strProjectId.ToString() + "&EmployeeId=" + CType(grdProjectEmployee.Items(0).FindControl("labEmployeeId"), Label).Text + "&WorkTypeId=" + ddWorkType.SelectedValue)
             Else
                 Response.Redirect("ErrorPage.aspx")
             End If

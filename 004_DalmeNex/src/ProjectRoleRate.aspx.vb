@@ -485,7 +485,7 @@ Public Class ProjectRoleRate
     Protected Sub linkbutton_Click(sender As Object, e As EventArgs)
         Try
             If ViewState("IDExpr").ToString <> Nothing Then
-                Response.Redirect("ProjectRoleBillingRateHistory.aspx?ProjectId=" & ViewState("IDExpr").ToString)
+                Response.Redirect("ProjectRoleBillingRateHistory.aspx?ProjectId=" & strProjectId & "&ProjectRoleId=" & CType(grdProjectRole.Items(0).FindControl("labProjectRoleId"), Label).Text & "&WorkTypeId=" & ddWorkType.SelectedValue)
             Else
                 Response.Redirect("ErrorPage.aspx")
             End If

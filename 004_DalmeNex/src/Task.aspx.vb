@@ -1147,6 +1147,8 @@ Public Class Task
         Dim objTasks As New Tasks
         Dim objProjects As New Projects
         Dim objProjectMilestones As New ProjectMilestones
+        ' A new task (add) has no stored dates to shift the project by.
+        If objTask.TaskId = Guid.Empty Then Exit Sub
         objProject = objTask.Project
         If objTask.Milestone.ProjectMilestoneId <> New System.Guid("00000000-0000-0000-0000-000000000000") Then
             objProjectMilestone = objTask.Milestone

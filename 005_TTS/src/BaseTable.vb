@@ -505,6 +505,8 @@ Public Class BaseTable
         Dim strRecipientId As String = objOutgoingMessage.RecipientId.ToString
         If strAllTagsAsString <> "" Then
             strAllTagsAsString = ", " & strAllTagsAsString
+        Else
+            strAllTagsAsString = " From " & objBaseRecord.GetTableName()
         End If
         strTagsList = " Select EmailAddress" & strAllTagsAsString
 

@@ -183,10 +183,10 @@ Public Class TaskTypes
         Optional ByVal intID As Integer = 0, _
         Optional ByVal strName As String = "", _
         Optional ByVal gudStatusId As String = "", _
-        Optional ByVal dtStatusChangeDate As System.DateTime = #12/30/1899#, _
-        Optional ByVal dtCreationDate As System.DateTime = #12/30/1899#, _
+        Optional ByVal dtStatusChangeDate As System.DateTime = #1/1/1900#, _
+        Optional ByVal dtCreationDate As System.DateTime = #1/1/1900#, _
         Optional ByVal gudCreatedById As String = "", _
-        Optional ByVal dtModificationDate As System.DateTime = #12/30/1899#, _
+        Optional ByVal dtModificationDate As System.DateTime = #1/1/1900#, _
         Optional ByVal gudModifyById As String = "", Optional ByVal gudAccountId As String = "", Optional ByVal strStatus As String = "", Optional ByVal strAccount As String = "", _
             Optional ByVal strfield() As String = Nothing, Optional ByVal strJoin() As String = Nothing) As DataTable
 
@@ -249,14 +249,14 @@ Public Class TaskTypes
 
         'StatusChangeDate
 
-        If dtStatusChangeDate <> #12/30/1899# Then
+        If dtStatusChangeDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
             strWhere &= " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
         End If
 
         'CreationDate
 
-        If dtCreationDate <> #12/30/1899# Then
+        If dtCreationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
             strWhere &= " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
         End If
@@ -270,7 +270,7 @@ Public Class TaskTypes
 
         'ModificationDate
 
-        If dtModificationDate <> #12/30/1899# Then
+        If dtModificationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
             strWhere &= " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
         End If
@@ -318,10 +318,10 @@ Public Class TaskTypes
         Optional ByVal intID As Integer = 0, _
         Optional ByVal strName As String = "", _
         Optional ByVal gudStatusId As String = "", _
-        Optional ByVal dtStatusChangeDate As System.DateTime = #12/30/1899#, _
-        Optional ByVal dtCreationDate As System.DateTime = #12/30/1899#, _
+        Optional ByVal dtStatusChangeDate As System.DateTime = #1/1/1900#, _
+        Optional ByVal dtCreationDate As System.DateTime = #1/1/1900#, _
         Optional ByVal gudCreatedById As String = "", _
-        Optional ByVal dtModificationDate As System.DateTime = #12/30/1899#, _
+        Optional ByVal dtModificationDate As System.DateTime = #1/1/1900#, _
         Optional ByVal gudModifyById As String = "", Optional ByVal gudAccountId As String = "", Optional ByVal strStatus As String = "", Optional ByVal strAccount As String = "") As ArrayList
 
         'Get strSQL
@@ -361,14 +361,14 @@ Public Class TaskTypes
 
         'StatusChangeDate
 
-        If dtStatusChangeDate <> #12/30/1899# Then
+        If dtStatusChangeDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
             strWhere &= " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
         End If
 
         'CreationDate
 
-        If dtCreationDate <> #12/30/1899# Then
+        If dtCreationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
             strWhere &= " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
         End If
@@ -382,7 +382,7 @@ Public Class TaskTypes
 
         'ModificationDate
 
-        If dtModificationDate <> #12/30/1899# Then
+        If dtModificationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
             strWhere &= " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
         End If

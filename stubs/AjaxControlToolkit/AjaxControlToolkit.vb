@@ -237,6 +237,12 @@ Namespace AjaxControlToolkit
 
         Private bRaised As Boolean
 
+        Public ReadOnly Property ContentType As String
+            Get
+                Return If(PostedFile Is Nothing, "", PostedFile.ContentType)
+            End Get
+        End Property
+
         Protected Overrides Sub OnInit(e As EventArgs)
             MyBase.OnInit(e)
             If Page IsNot Nothing Then Page.RegisterRequiresPostBack(Me)

@@ -1,0 +1,203 @@
+' Jobs of issue 12: projects (milestones, files, Gantt), project billing rates and role staffing,
+' the tasks of a project, my projects / my tasks, project export; run over HTTP behind the licence check.
+<Collection("site")>
+Public Class ProjectJobsTests
+    Private Shared objMine As TTS.Employee
+    Private ReadOnly objEmployee As TTS.Employee
+
+    ' An account of these tests' own (the fixture's way), so that others' data (e.g. project codes
+    ' that are not numbers, which code generation refuses) stays out of these jobs.
+    Public Sub New(ByVal objSite As SiteFixture)
+        If objMine Is Nothing Then objMine = CType(GetType(SiteFixture).GetMethod("MakeAccount", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(objSite, Nothing), TTS.Employee)
+        objEmployee = objMine
+    End Sub
+
+    Private Function LoggedIn() As Browser
+        Dim objBrowser As New Browser()
+        objBrowser.Get("TestSession.ashx?EmployeeId=" & objEmployee.EmployeeId.ToString())
+        Return objBrowser
+    End Function
+
+    ' The href of the first link whose text is strText.
+    Private Shared Function Link(ByVal strPage As String, ByVal strText As String) As String
+        Return WebUtility.HtmlDecode(Regex.Match(strPage, "href=""([^""]+)"">" & Regex.Escape(strText) & "</a>").Groups(1).Value)
+    End Function
+
+    ' Posts the last page back as multipart/form-data with one file (raises UploadedComplete).
+    Private Shared Function PostFile(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strFileField As String, ByVal strFileName As String, ByVal strContent As String, ByVal ParamArray arFields As String()) As String
+        Dim strBoundary As String = "----b" & DateTime.Now.Ticks
+        Dim sbBody As New StringBuilder
+        Dim colFields As New List(Of String)
+        For Each objMatch As Match In Regex.Matches(objBrowser.strPage, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
+            colFields.Add(objMatch.Groups(1).Value) : colFields.Add(WebUtility.HtmlDecode(objMatch.Groups(2).Value))
+        Next
+        colFields.AddRange(arFields)
+        For i As Integer = 0 To colFields.Count - 1 Step 2
+            sbBody.Append("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & colFields(i) & """" & vbCrLf & vbCrLf & colFields(i + 1) & vbCrLf)
+        Next
+        sbBody.Append("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & strFileField & """; filename=""" & strFileName & """" & vbCrLf & "Content-Type: text/plain" & vbCrLf & vbCrLf & strContent & vbCrLf & "--" & strBoundary & "--" & vbCrLf)
+        Using objClient As New WebClient()
+            objClient.Headers("Content-Type") = "multipart/form-data; boundary=" & strBoundary
+            objClient.Headers("Cookie") = CType(GetType(Browser).GetField("objCookies", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objBrowser), CookieContainer).GetCookieHeader(New Uri(SiteFixture.strBase))
+            objBrowser.strPage = objClient.UploadString(SiteFixture.strBase & strUrl, sbBody.ToString())
+        End Using
+        Return objBrowser.strPage
+    End Function
+
+    ' A client of the test account, made through 005 (the project form needs one).
+    Private Function MakeClient() As TTS.Client
+        Dim objClient As New TTS.Client
+        objClient.ClientName = "Client" & DateTime.Now.Ticks
+        objClient.AccountId = objEmployee.AccountId
+        objClient.StatusId = New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
+        objClient.CountryId = New Guid("6a9e498e-0168-455e-9750-28063d5dc2b4")
+        objClient.BillingRateCurrencyId = New Guid("5b5e4c3c-1a9a-4548-8fc9-4c6e31cb935a")
+        objClient.CreationDate = Now : objClient.StatusChangeDate = Now
+        Return CType(New TTS.Clients().Save(objClient, True, True), TTS.Client)
+    End Function
+
+    Private Const strEnable As String = "ac0122d5-3eb2-4d37-adc4-ec6210805968"
+
+    ' Adds a project through Project.aspx (Add New, fill, Save) and returns it from the database.
+    Private Function AddProject(ByVal objBrowser As Browser, ByVal strName As String) As TTS.Project
+        Dim strClientId As String = MakeClient().ClientId.ToString
+        objBrowser.Get("Project.aspx")
+        Dim strPage As String = objBrowser.PostBack("Project.aspx", "btnAdd", "Add New")
+        objBrowser.PostBack("Project.aspx", "txtID", Regex.Match(strPage, "value=""(\d+)""[^>]*name=""txtID""").Groups(1).Value, "ddClient", strClientId,
+            "txtProjectName", strName, "txtStartDate", "01/06/2025", "txtDueDate", "03/31/2025", "radStatus", strEnable, "chckEmployees$0", objEmployee.EmployeeId.ToString, "imgSave", "Save")
+        Return New TTS.Projects().GetProjects(strProjectName:=strName, gudAccountId:=objEmployee.AccountId.ToString).Cast(Of TTS.Project).Single()
+    End Function
+
+    ' Adds a task to the project through Task.aspx and returns it from the database.
+    Private Function AddTask(ByVal objBrowser As Browser, ByVal objProject As TTS.Project) As TTS.Task
+        Dim strUrl As String = "Task.aspx?ProjectId=" & objProject.ProjectId.ToString
+        objBrowser.Get(strUrl)
+        objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+        objBrowser.PostBack(strUrl, "txtID", "1", "txtTaskName", "Survey", "txtTaskDesciption", "Site survey", "txtStartDate", "01/13/2025", "txtDueDate", "01/24/2025", "txtCompletedPersentage", "40", "txtBillingRate", "90", "txtEmployeeRate", "50", "chkAssignedTo$0", objEmployee.EmployeeId.ToString, "radStatus", strEnable, "imgSave", "Save")
+        Return New TTS.Tasks().GetTasks(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.Task).Single()
+    End Function
+
+    <Fact>
+    Public Sub ManageProjects()
+        Dim objBrowser As Browser = LoggedIn()
+        Dim objProject As TTS.Project = AddProject(objBrowser, "Bridge" & DateTime.Now.Ticks)
+        Assert.Contains("<td>" & objProject.ProjectName & "</td>", objBrowser.strPage)
+        Assert.Equal(#3/31/2025#, objProject.DueDate)
+        Dim strUrl As String = "ProjectMilestone.aspx?ProjectId=" & objProject.ProjectId.ToString & "&FromProject=1"
+        Assert.Contains(WebUtility.HtmlEncode(strUrl), objBrowser.strPage)
+        objBrowser.Get(strUrl)
+        objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+        Assert.Contains("<td>Design done</td>", objBrowser.PostBack(strUrl, "txtID", "2", "txtMilestoneDate", "02/14/2025", "txtMilestoneDescription", "Design done", "radStatus", strEnable, "imgSave", "Save"))
+        Assert.Equal(New String() {"Default", "Design done"}, New TTS.ProjectMilestones().GetProjectMilestones(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.ProjectMilestone).Select(Function(o) o.MilestoneDescription).OrderBy(Function(o) o).ToArray())
+        strUrl = "ProjectAttachment.aspx?ProjectId=" & objProject.ProjectId.ToString
+        objBrowser.Get(strUrl)
+        objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+        PostFile(objBrowser, strUrl, "afufile", "plan.txt", "the plan", "txtID", "1", "txtComments", "Plan", "radStatus", strEnable, "imgSave", "Save")
+        Assert.Equal("plan.txt", New TTS.ProjectAttachments().GetProjectAttachments(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.ProjectAttachment).Single().FileName)
+        Assert.Equal("the plan", objBrowser.Get(Link(objBrowser.strPage, "plan.txt")))
+        AddTask(objBrowser, objProject)
+        Assert.Contains("g.AddTaskDetail(new Task('1/13/2025', '1/24/2025', 'Survey', 'Web Tester',40));g.Draw();", objBrowser.Get("Gantt.aspx?ProjectId=" & objProject.ProjectId.ToString))
+    End Sub
+
+    <Fact>
+    Public Sub ManageTasks()
+        Dim objBrowser As Browser = LoggedIn()
+        Dim objTask As TTS.Task = AddTask(objBrowser, AddProject(objBrowser, "Tasks" & DateTime.Now.Ticks))
+        Assert.Contains("<td>Survey</td>", objBrowser.strPage)
+        Assert.Equal(40, CInt(objTask.CompletedPersentage))
+        Assert.Single(New TTS.TaskTeams().GetTaskTeams(True, "", objTask.TaskId.ToString))
+        Dim strUrl As String = Link(objBrowser.strPage, "Billing history")
+        Assert.Contains("<td>90.00</td>", objBrowser.Get(strUrl))
+        objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+        Assert.Contains("<td>100.00</td>", objBrowser.PostBack(strUrl, "txtBillingRate", "100", "txtEmployeeRate", "60", "txtStartDate", "02/01/2025", "txtEnadDate", "02/28/2025", "radStatus", strEnable, "imgSave", "Save"))
+        Assert.Contains(New TTS.TaskBillingRateHistorys().GetTaskBillingRateHistorys(gudTaskId:=objTask.TaskId.ToString).Cast(Of TTS.TaskBillingRateHistory), Function(o) o.BillingRate = 100D AndAlso o.EnadDate = #2/28/2025#)
+        strUrl = Link(objBrowser.Get("Task.aspx?ProjectId=" & objTask.ProjectId.ToString), "Attachments")
+        objBrowser.Get(strUrl)
+        objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+        Assert.Contains(">spec.txt</a>", PostFile(objBrowser, strUrl, "afufile", "spec.txt", "the spec", "txtID", "1", "txtComments", "Spec", "radStatus", strEnable, "imgSave", "Save"))
+        Assert.Single(New TTS.TaskAttachments().GetTaskAttachments(gudTaskId:=objTask.TaskId.ToString))
+        Assert.Equal("the spec", objBrowser.Get(Link(objBrowser.strPage, "spec.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub SetRatesAndStaffing()
+        Dim objBrowser As Browser = LoggedIn()
+        Dim strProjectId As String = AddProject(objBrowser, "Rates" & DateTime.Now.Ticks).ProjectId.ToString
+        Dim strUrl As String = "ProjectRoleRate.aspx?ProjectId=" & strProjectId
+        Assert.Contains("Administrator", objBrowser.Get(strUrl))
+        Dim strRow As String = "grdProjectRole$ctl01$"
+        Dim strPage As String = objBrowser.PostBack(strUrl, strRow & "txtNumberOfResources", "1", strRow & "txtBillingRate", "120", strRow & "txtEmployeeRate", "70", strRow & "txtStartDate", "01/06/2025", strRow & "txtEndDate", "03/31/2025", strRow & "chkStatus", "on", strRow & "chckUpdate", "on", "imgupdate", "Update")
+        Dim strStaffUrl As String = Regex.Match(strPage, "ProjectEmployeeRole\.aspx\?[^""]+").Value
+        Assert.Contains("ProjectRoleRateId=", strStaffUrl)
+        objBrowser.PostBack(WebUtility.HtmlDecode(strStaffUrl), strRow & "ddEmployeeName", objEmployee.EmployeeId.ToString, strRow & "chkStatus", "on", "imgupdate", "Update")
+        Assert.True(New TTS.ProjectRoleEmployees().GetProjectRoleEmployees(gudProjectId:=strProjectId, gudEmployeeId:=objEmployee.EmployeeId.ToString).Cast(Of TTS.ProjectRoleEmployee).Single().Selected)
+        Dim strHistory As String = WebUtility.HtmlDecode(Regex.Match(objBrowser.Get(strUrl), "href='([^']+)'>History").Groups(1).Value)
+        Assert.Contains("value=""120.00""", objBrowser.strPage)
+        Assert.Contains("<td>120.00</td>", objBrowser.Get(strHistory))
+        objBrowser.PostBack(strHistory, "btnAdd", "Add New")
+        Assert.Contains("<td>130.00</td>", objBrowser.PostBack(strHistory, "txtBillingRate", "130", "txtEmployeeRate", "75", "txtStartDate", "04/01/2025", "txtEnadDate", "04/30/2025", "radStatus", strEnable, "imgSave", "Save"))
+        Assert.Equal(2, New TTS.ProjectRoleBillingRateHistorys().GetProjectRoleBillingRateHistoryDataTable(gudAccountId:=objEmployee.AccountId.ToString, gudProjectId:=strProjectId).Rows.Count)
+        strUrl = "ProjectEmployeeRate.aspx?ProjectId=" & strProjectId
+        Assert.Contains(">Web Tester</span>", objBrowser.Get(strUrl))
+        strRow = "grdProjectEmployee$ctl01$"
+        objBrowser.PostBack(strUrl, strRow & "txtBillingRate", "150", strRow & "txtEmployeeRate", "80", strRow & "txtStartDate", "01/06/2025", strRow & "txtEndDate", "03/31/2025", strRow & "chkStatus", "on", strRow & "chckUpdate", "on", "imgupdate", "Update")
+        strHistory = WebUtility.HtmlDecode(Regex.Match(objBrowser.Get(strUrl), "href='([^']+)'>History").Groups(1).Value)
+        objBrowser.Get(strHistory)
+        objBrowser.PostBack(strHistory, "btnAdd", "Add New")
+        Assert.Contains("<td>160.00</td>", objBrowser.PostBack(strHistory, "txtBillingRate", "160", "txtEmployeeRate", "85", "txtStartDate", "04/01/2025", "txtEnadDate", "04/30/2025", "radStatus", strEnable, "imgSave", "Save"))
+        Assert.Equal(New Decimal() {150D, 160D}, New TTS.ProjectEmployeeBillingRateHistorys().GetProjectEmployeeBillingRateHistorys(gudProjectId:=strProjectId).Cast(Of TTS.ProjectEmployeeBillingRateHistory).Select(Function(o) o.BillingRate).OrderBy(Function(o) o).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub WorkOnMyProjectsAndTasks()
+        Dim objBrowser As Browser = LoggedIn()
+        Dim objProject As TTS.Project = AddProject(objBrowser, "Mine" & DateTime.Now.Ticks)
+        Dim intBlank As Integer = New TTS.Projects().GetProjects(gudAccountId:=Guid.Empty.ToString).Count
+        Dim strUrl As String = "EmployeeTask.aspx?ProjectId=" & objProject.ProjectId.ToString
+        Assert.Contains(strUrl, objBrowser.Get("EmployeeProject.aspx"))
+        objBrowser.Get(strUrl)
+        objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+        objBrowser.PostBack(strUrl, "txtTaskName", "Wiring", "txtTaskDesciption", "Wire the site", "txtStartDate", "02/03/2025", "txtDueDate", "02/14/2025", "txtCompletedPersentage", "25", "chkAssignedTo$0", objEmployee.EmployeeId.ToString, "radStatus", strEnable, "imgSave", "Save")
+        Assert.Contains("<td>Wiring</td>", objBrowser.Get(strUrl))
+        strUrl = Link(objBrowser.strPage, "Milestone")
+        objBrowser.Get(strUrl)
+        Assert.Contains("- Task", objBrowser.PostBack(strUrl, "txtMilestoneDescription", "Wired", "txtMilestoneDate", "02/14/2025", "chkCompleted", "on", "imgupdate", "Update"))
+        Assert.True(New TTS.ProjectMilestones().GetProjectMilestones(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.ProjectMilestone).Single().Completed)
+        Assert.Contains("'Wiring', 'Web Tester',25));", objBrowser.Get("EmployeeGantt.aspx?ProjectId=" & objProject.ProjectId.ToString))
+        Assert.Equal(intBlank, New TTS.Projects().GetProjects(gudAccountId:=Guid.Empty.ToString).Count)
+    End Sub
+
+    <Fact>
+    Public Sub ExportProject()
+        Dim objBrowser As Browser = LoggedIn()
+        Dim objProject As TTS.Project = AddProject(objBrowser, "Export" & DateTime.Now.Ticks)
+        Dim strPage As String = objBrowser.strPage
+        Assert.Contains("," & objProject.ProjectName & ",Client", objBrowser.PostBack("Project.aspx", "btnCSV.x", "3", "btnCSV.y", "3"))
+        objBrowser.strPage = strPage
+        Assert.StartsWith("%PDF", objBrowser.PostBack("Project.aspx", "btnPDF.x", "3", "btnPDF.y", "3"))
+        Assert.Contains("id=""form1""", objBrowser.Get("ProjectExport.aspx?ProjectId=" & objProject.ProjectId.ToString))
+    End Sub
+
+    <Fact>
+    Public Sub ProjectIdThatExistsIsFlagged()
+        Dim objBrowser As Browser = LoggedIn()
+        Dim objProject As TTS.Project = AddProject(objBrowser, "Twice" & DateTime.Now.Ticks)
+        objBrowser.PostBack("Project.aspx", "btnAdd", "Add New")
+        Assert.Contains(">ID already exists</span>", objBrowser.PostBack("Project.aspx", "txtID", objProject.ID.ToString))
+        objBrowser.PostBack("Project.aspx", "btnAdd", "Add New")
+        Assert.DoesNotContain(">ID already exists</span>", objBrowser.PostBack("Project.aspx", "txtID", "9999"))
+    End Sub
+
+    <Fact>
+    Public Sub RoleRateOutsideProjectDatesIsRefused()
+        Dim objBrowser As Browser = LoggedIn()
+        Dim strProjectId As String = AddProject(objBrowser, "Early" & DateTime.Now.Ticks).ProjectId.ToString
+        Dim strUrl As String = "ProjectRoleRate.aspx?ProjectId=" & strProjectId
+        objBrowser.Get(strUrl)
+        Dim strRow As String = "grdProjectRole$ctl01$"
+        Dim strPage As String = objBrowser.PostBack(strUrl, strRow & "txtBillingRate", "120", strRow & "txtStartDate", "01/01/2025", strRow & "txtEndDate", "04/30/2025", strRow & "chckUpdate", "on", "imgupdate", "Update")
+        Assert.Contains(">before project start</span>", strPage)
+        Assert.Contains(">after project due date</span>", strPage)
+        Assert.Empty(New TTS.ProjectRoleRates().GetProjectRoleRates(True, "", strProjectId))
+    End Sub
+End Class
