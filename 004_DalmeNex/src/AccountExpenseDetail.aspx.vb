@@ -1367,7 +1367,7 @@ Public Class AccountExpenseDetail
             End Try
             ViewState("IsShowQuantity") = objExpense.ExpenseType.IsShowQuantity
             objTaxCode = objExpense.ExpenseType.TaxCode
-            ViewState("Formula") = objTaxCode.Formula
+            ViewState("Formula") = IIf(objTaxCode.Formula = "", Nothing, objTaxCode.Formula)
             chkBillable.Checked = objExpense.Billable
         End If
     End Sub

@@ -86,7 +86,7 @@
     <asp:BoundField DataField="StartDate" HeaderText="Start Date" SortExpression="StartDate" />
     <asp:BoundField DataField="EndDate" HeaderText="End Date" SortExpression="EndDate" />
     <asp:BoundField DataField="StatusName" HeaderText="Status" SortExpression="StatusName" />
-    <asp:HyperLinkField Text="Audit" DataNavigateUrlFields="EmployeeTimeOffId" DataNavigateUrlFormatString="TimeOffAudit.aspx?TimeOffId={0}" />
+    <asp:TemplateField><ItemTemplate><asp:HyperLink ID="hlAudit" runat="server" Text="Audit" NavigateUrl='<%# "TimeOffAudit.aspx?TimeOffId=" + Eval("EmployeeTimeOffId") %>' /></ItemTemplate></asp:TemplateField>
     <asp:CommandField ShowSelectButton="True" SelectText="Edit" ButtonType="Link" />
   </Columns>
 </asp:GridView>

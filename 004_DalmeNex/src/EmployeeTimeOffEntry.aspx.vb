@@ -129,7 +129,6 @@ Public Class EmployeeTimeOffEntry
         For i = 0 To ddStatus.Items.Count - 1
             If strStatusId = ddStatus.Items(i).Value Then
                 ddStatus.SelectedIndex = i
-                ddStatus.DataBind()
                 Exit For
             End If
         Next

@@ -90,7 +90,6 @@ Public Class EmployeeTimeOffStatus
         Dim objEmployees As New TTS.Employees()
         Dim arrayEmployeeTimeOffStatus As New ArrayList()
         Dim objEmployeeTimeOffStatuss As New EmployeeTimeOffStatuss()
-        objEmployeeTimeOffCarryFarword = New EmployeeTimeOffCarryFarword()
         objEmployeeTimeOffCarryFarwords = New EmployeeTimeOffCarryFarwords()
 
         Dim objTimeOffPolicy As New TTS.TimeOffPolicy()
@@ -112,6 +111,7 @@ Public Class EmployeeTimeOffStatus
         End With
         arrayTimeOffTypes = objTimeOffTypes.GetTimeOffTypes(True, "", "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "")
         For Each objTimeOffType In arrayTimeOffTypes
+            objEmployeeTimeOffCarryFarword = New EmployeeTimeOffCarryFarword()
             arrayEmployeeTimeOffStatus = objEmployeeTimeOffStatuss.GetEmployeeTimeOffStatuss(True, "", strEmployeeId, objTimeOffType.TimeOffTypeId.ToString, 0, 0, 0, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "")
 
             With objTimeOffPolicyDetials

@@ -21,17 +21,17 @@
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <asp:Image ID="imgLogo" runat="server" />
 <asp:Image ID="img" runat="server" />
-<asp:Label ID="lbl" runat="server" Text="Lbl" />
+<asp:Label ID="lbl" runat="server" Text="Employee Name" />
 <asp:Label ID="labEmployeeName" runat="server" Text="" />
-<asp:Label ID="lbl1" runat="server" Text="1" />
+<asp:Label ID="lbl1" runat="server" Text="Description" />
 <asp:Label ID="labDescription" runat="server" Text="" />
-<asp:Label ID="lbl2" runat="server" Text="2" />
+<asp:Label ID="lbl2" runat="server" Text="Expense Date" />
 <asp:Label ID="labExpenseDate" runat="server" Text="" />
-<asp:Label ID="lbl3" runat="server" Text="3" />
+<asp:Label ID="lbl3" runat="server" Text="Reimbursement Currency" />
 <asp:Label ID="labReimbursementCurrency" runat="server" Text="" />
-<asp:Label ID="lbl4" runat="server" Text="4" />
+<asp:Label ID="lbl4" runat="server" Text="Total Reimbursement" />
 <asp:Label ID="labTotalReimbursement" runat="server" Text="" />
-<asp:Label ID="lbl5" runat="server" Text="5" />
+<asp:Label ID="lbl5" runat="server" Text="Expense Sheet Status" />
 <asp:Label ID="labExpenseSheetStatus" runat="server" Text="" />
 <asp:GridView ID="Grd" runat="server" CssClass="grid" AutoGenerateColumns="False" DataKeyNames="AccountExpenseDetailId">
   <Columns>

@@ -2852,6 +2852,21 @@ INSERT INTO [dbo].[tblEmailNotification] ([EmailNotificationId], [Name]) VALUES
 	('bc17c438-c583-49f1-b384-3254f9d918b4', 'Instant expense approval pending notification client')
 GO
 
+INSERT INTO [dbo].[tblEmailTag] ([EmailTagId], [Name], [RecipientTypeId], [TableName], [FieldName], [StatusId], [StatusChangeDate], [CreationDate], [ModificationDate]) VALUES
+	('5f0a6a52-7d3e-4b8f-9c41-0e6b2d7a1c01', 'EmployeeFirstName', 'fdfc3c2d-4923-4502-91c4-e0a70b78ffae', 'tblEmployee', 'FirstName', 'ac0122d5-3eb2-4d37-adc4-ec6210805968', GETDATE(), GETDATE(), GETDATE()),
+	('5f0a6a52-7d3e-4b8f-9c41-0e6b2d7a1c02', 'ClientEmployeeFirstName', 'd9a37912-284f-4efb-bd12-51e8fedd7190', 'tblClientEmployee', 'FirstName', 'ac0122d5-3eb2-4d37-adc4-ec6210805968', GETDATE(), GETDATE(), GETDATE())
+GO
+
+INSERT INTO [dbo].[tblEmailNotificationTemplate] ([EmailNotificationId], [Subject], [Body], [RecipientTypeId], [RecipientId], [Description], [StatusId], [StatusChangeDate], [CreationDate], [ModificationDate])
+	SELECT [EmailNotificationId], [Name], N'Dear /*EmployeeFirstName*/, ' + [Name] + N'.', 'fdfc3c2d-4923-4502-91c4-e0a70b78ffae', '00000000-0000-0000-0000-000000000000', [Name], 'ac0122d5-3eb2-4d37-adc4-ec6210805968', GETDATE(), GETDATE(), GETDATE()
+	FROM [dbo].[tblEmailNotification] WHERE [Name] NOT LIKE '%client%'
+GO
+
+INSERT INTO [dbo].[tblEmailNotificationTemplate] ([EmailNotificationId], [Subject], [Body], [RecipientTypeId], [RecipientId], [Description], [StatusId], [StatusChangeDate], [CreationDate], [ModificationDate])
+	SELECT [EmailNotificationId], [Name], N'Dear /*ClientEmployeeFirstName*/, ' + [Name] + N'.', 'd9a37912-284f-4efb-bd12-51e8fedd7190', '00000000-0000-0000-0000-000000000000', [Name], 'ac0122d5-3eb2-4d37-adc4-ec6210805968', GETDATE(), GETDATE(), GETDATE()
+	FROM [dbo].[tblEmailNotification] WHERE [Name] LIKE '%client%'
+GO
+
 INSERT INTO [dbo].[tblEmailServerInfo] ([EmailServerInfoId], [SMTPServerName], [AdministratorEmailAddress], [SMTPUserName], [SMTPUserPassword], [RequestMailTo], [AllowEmail], [SMTPPort], [STMPSSL]) VALUES
 	('ffb04aa6-be1b-4ab4-a320-a3ea2cb43566', '127.0.0.1', 'admin@localhost', '', '', 'admin@localhost', 0, 25, 0)
 GO

@@ -1,0 +1,250 @@
+<Collection("site")>
+Public Class ExpenseTimeOffJobsTests
+    Private ReadOnly objSite As SiteFixture
+    Private Shared ReadOnly gudActive As New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968"), gudApproved As New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
+
+    Public Sub New(ByVal objSite As SiteFixture)
+        Me.objSite = objSite
+    End Sub
+
+    Private ReadOnly Property strEmployeeId As String
+        Get
+            Return objSite.objEmployee.EmployeeId.ToString()
+        End Get
+    End Property
+
+    Private Function SignIn() As Browser
+        SignIn = New Browser()
+        SignIn.Get("TestSession.ashx?EmployeeId=" & strEmployeeId)
+    End Function
+
+    ' An approval chain as an administrator makes it (Approval, ApprovalDetial): 1 this employee, 2 the client
+    ' employee if any (an expense chain), else a time-off chain.
+    Private Function MakeApproval(ByVal gudClientEmployeeId As Guid) As Guid
+        Dim objApproval As New TTS.Approval With {.ApprovalId = Guid.NewGuid(), .Name = "Chain", .IsTimeOff = gudClientEmployeeId = Guid.Empty, .StatusId = gudActive, .AccountId = objSite.objEmployee.AccountId}
+        Call New TTS.Approvals().Save(objApproval, False, True)
+        For i As Integer = 1 To If(gudClientEmployeeId = Guid.Empty, 1, 2)
+            Call New TTS.ApprovalDetials().Save(New TTS.ApprovalDetial With {.ApprovalDetialId = Guid.NewGuid(), .ApprovalId = objApproval.ApprovalId, .SequenceOrder = i,
+                .ApprovalTypeId = New Guid(If(i = 1, "9d0d9ba4-a49d-4c53-89a9-d3df4137a3d3", "2fc7a72f-3c2e-4839-94b4-a9852bbbe776")),
+                .ApprovalBySpecficEmployee = If(i = 1, objSite.objEmployee.EmployeeId, Guid.Empty), .ApprovalbyClientEmployee = If(i = 1, Guid.Empty, gudClientEmployeeId), .StatusId = gudActive, .AccountId = objSite.objEmployee.AccountId}, False, True)
+        Next
+        Return objApproval.ApprovalId
+    End Function
+
+    ' A client with one client employee and a project whose expenses that chain approves, made through 005's classes.
+    Private Function MakeProject(ByRef objClientEmployee As TTS.ClientEmployee) As TTS.Project
+        Dim gudAccountId As Guid = objSite.objEmployee.AccountId
+        Dim objClient As New TTS.Client With {.ClientId = Guid.NewGuid(), .ClientName = "Client" & DateTime.Now.Ticks, .StatusId = gudActive, .AccountId = gudAccountId}
+        Call New TTS.Clients().Save(objClient, False, True)
+        objClientEmployee = New TTS.ClientEmployee With {.ClientEmployeeId = Guid.NewGuid(), .FirstName = "Clara", .ClientId = objClient.ClientId, .TimesZoneId = objSite.objEmployee.TimezoneId, .LoginId = "ce" & DateTime.Now.Ticks & "@example.test", .StatusId = gudActive, .AccountId = gudAccountId}
+        Call New TTS.ClientEmployees().Save(objClientEmployee, False, True)
+        Call New TTS.ClientEmployeeRoles().Save(New TTS.ClientEmployeeRole With {.ClientEmployeeRoleId = Guid.NewGuid(), .ClientEmployeeId = objClientEmployee.ClientEmployeeId, .RoleId = New Guid("aaa2552d-ac40-45a1-be0c-0a4afec8ceda"), .AccountId = gudAccountId}, False, True)
+        Dim objProject As New TTS.Project With {.ProjectId = Guid.NewGuid(), .ID = 1, .ClientId = objClient.ClientId, .ProjectCode = "P1", .ProjectName = "Project" & DateTime.Now.Ticks, .StartDate = Today, .DueDate = Today.AddYears(1),
+            .ProjectManagerId = objSite.objEmployee.EmployeeId, .TeamLeadId = objSite.objEmployee.EmployeeId, .ExpenseApprovalTypeId = MakeApproval(objClientEmployee.ClientEmployeeId), .StatusId = gudActive, .AccountId = gudAccountId}
+        Call New TTS.Projects().Save(objProject, False, True)
+        Return objProject
+    End Function
+
+    ' Posts the last page back as multipart/form-data: its hidden fields and the given fields, the last one a file.
+    Private Shared Function PostFile(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal ParamArray arFields As String()) As String
+        Dim sbBody As New StringBuilder
+        Dim lstFields As New List(Of String)
+        For Each objMatch As Match In Regex.Matches(objBrowser.strPage, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
+            lstFields.AddRange({objMatch.Groups(1).Value, WebUtility.HtmlDecode(objMatch.Groups(2).Value)})
+        Next
+        lstFields.AddRange(arFields)
+        For i As Integer = 0 To lstFields.Count - 1 Step 2
+            sbBody.Append("--j11" & vbCrLf & "Content-Disposition: form-data; name=""" & lstFields(i) & """" & If(i = lstFields.Count - 2, "; filename=""receipt.txt""", "") & vbCrLf & vbCrLf & lstFields(i + 1) & vbCrLf)
+        Next
+        Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & strUrl), HttpWebRequest)
+        objRequest.CookieContainer = CType(GetType(Browser).GetField("objCookies", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objBrowser), CookieContainer)
+        objRequest.Method = "POST" : objRequest.ContentType = "multipart/form-data; boundary=j11"
+        Dim bytBody As Byte() = Encoding.UTF8.GetBytes(sbBody.Append("--j11--" & vbCrLf).ToString())
+        Using objStream As Stream = objRequest.GetRequestStream()
+            objStream.Write(bytBody, 0, bytBody.Length)
+        End Using
+        objBrowser.strPage = New StreamReader(objRequest.GetResponse().GetResponseStream()).ReadToEnd()
+        Return objBrowser.strPage
+    End Function
+
+    ' Approves (rbApproved) or rejects (rbRejected) every row of an approval page's grid (or the first row after strRow), then Update.
+    Private Shared Function Decide(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strChoice As String, Optional ByVal strComment As String = "ok", Optional ByVal strRow As String = "") As String
+        Dim lstFields As New List(Of String)
+        For Each objMatch As Match In Regex.Matches(objBrowser.strPage, If(strRow = "", "", strRow & "[\s\S]*?") & "name=""(Grd\$ctl\d+\$)Approval"" value=""rbApproved""")
+            lstFields.AddRange({objMatch.Groups(1).Value & "Approval", strChoice, objMatch.Groups(1).Value & "txtApprovalComment", strComment})
+        Next
+        Assert.NotEmpty(lstFields)
+        lstFields.AddRange({"btnUpdate", "Update"})
+        Return objBrowser.PostBack(strUrl, lstFields.ToArray())
+    End Function
+
+    Private Shared Function FieldValue(ByVal strPage As String, ByVal strName As String) As String
+        Return Regex.Match(strPage, "value=""([^""]*)"" name=""" & strName & """").Groups(1).Value
+    End Function
+
+    Private Shared Function OptionValue(ByVal strPage As String, ByVal strSelect As String, ByVal strText As String) As String
+        Return Regex.Match(strPage, "name=""" & strSelect & """[\s\S]*?<option[^>]*value=""([^""]+)"">" & strText & "<").Groups(1).Value
+    End Function
+
+    ' Job: an expense sheet with two lines (taxi, hotel), an attachment on the first, then submitted. Returns the sheet.
+    Private Function EnterAndSubmitSheet(ByVal objBrowser As Browser, ByVal objProject As TTS.Project) As TTS.AccountExpense
+        Dim strSheet As String = "Trip" & DateTime.Now.Ticks
+        Dim strPage As String = objBrowser.Get("AccountExpenseDetail.aspx")
+        objBrowser.PostBack("AccountExpenseDetail.aspx", "txtDescriptionExpense", strSheet, "txtExpenseDate", "12/01/2026", "ddEmployee", strEmployeeId, "btnAdd", "Add New")
+        For Each strLine As String In {"Taxi|10.50|btnSaveMore", "Hotel|100|imgSave"}
+            Dim arLine As String() = strLine.Split("|"c)
+            strPage = objBrowser.PostBack("AccountExpenseDetail.aspx", "txtDescriptionExpense", strSheet, "txtExpenseDate", "12/01/2026", "ddEmployee", strEmployeeId, "ddReimbursementCurrency", objSite.objEmployee.Account.CurrencyId.ToString(),
+                "txtID", FieldValue(objBrowser.strPage, "txtID"), "ddProject", objProject.ProjectId.ToString(), "ddExpense", OptionValue(objBrowser.strPage, "ddExpense", arLine(0)),
+                "txtDescription", arLine(0) & " line", "txtExpenseEntryDate", "12/01/2026", "chkReimburse", "on", "ddCurrency", objSite.objEmployee.Account.CurrencyId.ToString(), "txtAmount", arLine(1), "radStatus", gudActive.ToString(), arLine(2), "Save")
+        Next
+        Assert.Contains("Taxi line", strPage) : Assert.Contains("Hotel line", strPage)
+        Assert.Equal("110.50", FieldValue(strPage, "txtTotalReimbursement"))
+        Dim objSheet As TTS.AccountExpense = CType(New TTS.AccountExpenses().GetAccountExpenses(True, "", strEmployeeId, strSheet)(0), TTS.AccountExpense)
+        Dim strUrl As String = Regex.Match(strPage, "AccountExpenseDetailAttachment.aspx\?AccountExpenseDetailId=[0-9a-f-]+").Value
+        objBrowser.Get(strUrl)
+        objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+        strPage = PostFile(objBrowser, strUrl, "txtID", "1", "txtComments", "Receipt", "radStatus", gudActive.ToString(), "imgSave", "Save", "afufile", "taxi receipt")
+        Dim strLink As String = WebUtility.HtmlDecode(Regex.Match(strPage, "href=""(AccountExpenseDetailAttachmentDownload[^""]+)""").Groups(1).Value)
+        Assert.Equal("taxi receipt", New Browser().Get(strLink))
+        strUrl = "AccountExpenseDetail.aspx?AccountExpenseId=" & objSheet.AccountExpenseId.ToString()
+        objBrowser.Get(strUrl)
+        Assert.Contains("Submitted", objBrowser.PostBack(strUrl, "btnSubmited", "Submit Expense Sheet"))
+        objSheet = CType(New TTS.AccountExpenses().GetById(objSheet.AccountExpenseId.ToString()), TTS.AccountExpense)
+        Assert.Equal(110.5D, objSheet.TotalReimbursement)
+        Assert.Equal(New Guid("12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5"), objSheet.StatusId)
+        Return objSheet
+    End Function
+
+    <Fact>
+    Public Sub ExpenseSheetWithTwoLinesAndAttachmentIsSubmitted()
+        EnterAndSubmitSheet(SignIn(), MakeProject(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub ExpenseSheetIsAuditedPrintedAndApprovedByEmployeeThenClientEmployee()
+        Dim objClientEmployee As TTS.ClientEmployee = Nothing
+        Dim objBrowser As Browser = SignIn()
+        Dim objSheet As TTS.AccountExpense = EnterAndSubmitSheet(objBrowser, MakeProject(objClientEmployee))
+        Dim strId As String = objSheet.AccountExpenseId.ToString()
+        Assert.Matches("Status\s*</td><td>Not Submitted</td><td>Submitted", objBrowser.Get("AccountExpenseAudit.aspx?AccountExpenseId=" & strId))
+        Dim strPage As String = objBrowser.Get("ExpenseSheetPrint.aspx?AccountExpenseId=" & strId)
+        Assert.Contains("Total Reimbursement", strPage) : Assert.Contains("Hotel line", strPage)
+        Assert.Contains("ExpenseSheetPrint.aspx?AccountExpenseId=" & strId, objBrowser.Get("AccountExpense.aspx"))
+        Assert.StartsWith("%PDF", objBrowser.PostBack("AccountExpense.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
+        ' step 1: the employee; step 2: the client employee
+        System.IO.File.WriteAllText(Path.Combine(Path.GetTempPath(), "DalmeNex.TestSite" & SiteFixture.strPort, "TestClientSession.ashx"), "<%@ WebHandler Language=""C#"" Class=""DalmeNex.Tests.TestClientSession"" %>")
+        Dim objClient As New Browser()
+        objClient.Get("TestClientSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString())
+        ' rule: a decision without a comment is refused
+        objBrowser.Get("ExpenseApproval.aspx")
+        Assert.Contains("Comment required", Decide(objBrowser, "ExpenseApproval.aspx", "rbApproved", ""))
+        Assert.DoesNotContain("Record updated", objBrowser.strPage)
+        For Each objApprover As Browser In {objBrowser, objClient}
+            objApprover.Get("ExpenseApproval.aspx")
+            Assert.Contains("Record updated", Decide(objApprover, "ExpenseApproval.aspx", "rbApproved"))
+        Next
+        Assert.Equal(gudApproved, CType(New TTS.AccountExpenses().GetById(strId), TTS.AccountExpense).StatusId)
+    End Sub
+
+    ' Job: time off requested (Save) and submitted on EmployeeTimeOffEntry, once the administrator gave this
+    ' employee a time-off approval chain. Returns the page after Submit.
+    Private Function RequestTimeOff(ByVal objBrowser As Browser, ByVal strDescription As String, ByVal strStart As String, ByVal strEnd As String) As String
+        Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(strEmployeeId)
+        objEmployee.TimeOffApprovalTypeId = MakeApproval(Guid.Empty)
+        Call New TTS.Employees().Save(objEmployee, False, True)
+        objBrowser.Get("EmployeeTimeOffEntry.aspx")
+        Dim strPage As String = objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "btnAdd", "Add New")
+        objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "ddTimeOffType", OptionValue(strPage, "ddTimeOffType", "Vacation"), "txtStartDate", strStart, "txtEndDate", strEnd, "txtDayOff", "2", "txtHoursOff", "16",
+            "ddProjectName", Guid.Empty.ToString(), "txtDescription", strDescription, "ddStatus", "35dcbd01-8b93-4cfa-9039-8d38370c869a", "imgSave", "Save")
+        Return objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "btnSubmit", "Submit")
+    End Function
+
+    Private Function TimeOff(ByVal strDescription As String) As TTS.EmployeeTimeOff
+        Return CType(New TTS.EmployeeTimeOffs().GetEmployeeTimeOffs(strDescription:=strDescription, gudEmployeeId:=strEmployeeId)(0), TTS.EmployeeTimeOff)
+    End Function
+
+    <Fact>
+    Public Sub TimeOffIsRequestedSubmittedAndAudited()
+        Dim objBrowser As Browser = SignIn()
+        Dim strDescription As String = "Trip" & DateTime.Now.Ticks
+        Assert.Matches(strDescription & "</td><td>Vacation</td><td>16.00</td><td>Dec 21, 2026</td><td>Dec 22, 2026</td><td>Submitted", RequestTimeOff(objBrowser, strDescription, "12/21/2026", "12/22/2026"))
+        Dim objTimeOff As TTS.EmployeeTimeOff = TimeOff(strDescription)
+        Assert.Single(New TTS.EmployeeTimeOffAprovals().GetEmployeeTimeOffAprovals(gudEmployeeTimeOffId:=objTimeOff.EmployeeTimeOffId.ToString(), gudApprovedById:=strEmployeeId))
+        Assert.Matches("Not Submitted</td><td>Submitted", objBrowser.Get("TimeOffAudit.aspx?TimeOffId=" & objTimeOff.EmployeeTimeOffId.ToString()))
+    End Sub
+
+    ' Job: the approver approves one request and rejects another; approval takes the hours from the balance.
+    <Fact>
+    Public Sub TimeOffIsApprovedAndRejected()
+        Dim objBrowser As Browser = SignIn()
+        For Each strChoice As String In {"rbApproved", "rbRejected"}
+            Dim strDescription As String = strChoice & DateTime.Now.Ticks
+            RequestTimeOff(objBrowser, strDescription, "11/02/2026", "11/03/2026")
+            Dim objBalance As TTS.EmployeeTimeOffStatus = Balance(TimeOff(strDescription).TimeOffTypeId)
+            objBrowser.Get(WebUtility.HtmlDecode(Regex.Match(objBrowser.Get("EmployeeTimeOffApproval.aspx"), strDescription & "[\s\S]*?href=""(EmployeeTimeOffEntry.aspx\?[^""]+)""").Groups(1).Value))
+            Assert.Equal(strDescription, FieldValue(objBrowser.strPage, "txtDescription"))
+            objBrowser.Get("EmployeeTimeOffApproval.aspx")
+            Assert.Contains("Record updated", Decide(objBrowser, "EmployeeTimeOffApproval.aspx", strChoice, strRow:=strDescription))
+            Dim objTimeOff As TTS.EmployeeTimeOff = TimeOff(strDescription)
+            Assert.Equal(New Guid(If(strChoice = "rbApproved", gudApproved.ToString(), "8acad98c-b189-40fc-9448-625495d14b75")), objTimeOff.StatusId)
+            Assert.Equal(objBalance.Consumed + If(strChoice = "rbApproved", 16, 0), Balance(objTimeOff.TimeOffTypeId).Consumed)
+        Next
+    End Sub
+
+    Private Function Balance(ByVal gudTimeOffTypeId As Guid) As TTS.EmployeeTimeOffStatus
+        Return CType(New TTS.EmployeeTimeOffStatuss().GetEmployeeTimeOffStatuss(True, "", strEmployeeId, gudTimeOffTypeId.ToString())(0), TTS.EmployeeTimeOffStatus)
+    End Function
+
+    ' Rule: an end date before the start date is flagged by the page's validator (a browser stops the post there).
+    <Fact>
+    Public Sub TimeOffEndingBeforeItStartsIsFlagged()
+        Dim objBrowser As Browser = SignIn()
+        objBrowser.Get("EmployeeTimeOffEntry.aspx")
+        objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "btnAdd", "Add New")
+        Assert.Matches("id=""cvToDate""(?![^>]*display:none)[^>]*>End date before start date", objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "txtStartDate", "12/22/2026", "txtEndDate", "12/21/2026", "txtDescription", "Backwards", "imgSave", "Save"))
+    End Sub
+
+    ' Job: a time-off policy defined on TimeOffPolicies (a row per time-off type), then this employee's
+    ' balances reset on EmployeeTimeOffStatus: what was available is carried forward, nothing consumed.
+    <Fact>
+    Public Sub TimeOffPolicyIsDefinedAndBalanceIsCarriedForward()
+        Dim objBrowser As Browser = SignIn()
+        Dim strPolicy As String = "Policy" & DateTime.Now.Ticks
+        objBrowser.Get("TimeOffPolicies.aspx")
+        Dim lstFields As New List(Of String)({"txtTimeOffPolicy", strPolicy, "radStatus", gudActive.ToString(), "imgSave", "Save"})
+        For Each objMatch As Match In Regex.Matches(objBrowser.PostBack("TimeOffPolicies.aspx", "btnAdd", "Add New"), "name=""(grdTimeOffType\$ctl\d+\$)txtEarnHours""")
+            lstFields.AddRange({objMatch.Groups(1).Value & "txtInitialSetToHours", "40", objMatch.Groups(1).Value & "txtEarnHours", "8", objMatch.Groups(1).Value & "txtMaximumAvailableHour", "80", objMatch.Groups(1).Value & "chkStatus", "on"})
+        Next
+        Assert.Contains(strPolicy, objBrowser.PostBack("TimeOffPolicies.aspx", lstFields.ToArray()))
+        Dim objPolicy As TTS.TimeOffPolicy = CType(New TTS.TimeOffPolicys().GetTimeOffPolicys(True, "", strPolicy)(0), TTS.TimeOffPolicy)
+        Dim colDetails As ArrayList = New TTS.TimeOffPolicyDetials().GetTimeOffPolicyDetials(True, "", objPolicy.TimeOffPolicyId.ToString())
+        Assert.Equal(lstFields.Count \ 8, colDetails.Count)
+        Assert.Equal(40D, CType(colDetails(0), TTS.TimeOffPolicyDetial).InitialSetToHours)
+        Dim gudVacation As New Guid(OptionValue(objBrowser.Get("EmployeeTimeOffEntry.aspx"), "ddTimeOffType", "Vacation"))
+        Dim objBefore As TTS.EmployeeTimeOffStatus = Balance(gudVacation)
+        Dim strUrl As String = "EmployeeTimeOffStatus.aspx?EmployeeId=" & strEmployeeId
+        objBrowser.Get(strUrl)
+        Dim objCarried As DataTable = New TTS.EmployeeTimeOffCarryFarwords().GetEmployeeTimeOffCarryFarwordDataTable("", strEmployeeId)
+        Assert.Contains("Vacation", objBrowser.PostBack(strUrl, "btnResetPolicy", "Reset Policy"))
+        Assert.Equal(objCarried.Rows.Count + lstFields.Count \ 8, New TTS.EmployeeTimeOffCarryFarwords().GetEmployeeTimeOffCarryFarwordDataTable("", strEmployeeId).Rows.Count)
+        Dim objAfter As TTS.EmployeeTimeOffStatus = Balance(gudVacation)
+        Assert.Equal(objBefore.Available, objAfter.CarryForward)
+        Assert.Equal(0D, objAfter.Consumed)
+    End Sub
+End Class
+
+' Tests only, never part of the product: puts a client employee into the session as Login does after
+' its checks (served from the test copy of the site as TestClientSession.ashx).
+Public Class TestClientSession
+    Implements System.Web.IHttpHandler, System.Web.SessionState.IRequiresSessionState
+
+    Public ReadOnly Property IsReusable As Boolean Implements System.Web.IHttpHandler.IsReusable
+
+    Public Sub ProcessRequest(ByVal context As System.Web.HttpContext) Implements System.Web.IHttpHandler.ProcessRequest
+        Dim objClientEmployee As TTS.ClientEmployee = New TTS.ClientEmployees().GetById(context.Request.QueryString("ClientEmployeeId"))
+        context.Session("ses_object_type") = 2
+        context.Session("ses_objClientEmployee") = objClientEmployee
+        context.Session("ses_Language_Culture") = objClientEmployee.Account.Language.Culture
+        context.Response.Write(objClientEmployee.LoginId)
+    End Sub
+End Class
