@@ -1,15 +1,17 @@
 <Collection("site")>
 Public Class ExpenseTimeOffJobsTests
-    Private ReadOnly objSite As SiteFixture
     Private Shared ReadOnly gudActive As New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968"), gudApproved As New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
 
+    Private Shared objMine As TTS.Employee
+
+    ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out.
     Public Sub New(ByVal objSite As SiteFixture)
-        Me.objSite = objSite
+        If objMine Is Nothing Then objMine = objSite.MakeAccount()
     End Sub
 
     Private ReadOnly Property strEmployeeId As String
         Get
-            Return objSite.objEmployee.EmployeeId.ToString()
+            Return objMine.EmployeeId.ToString()
         End Get
     End Property
 
@@ -21,26 +23,26 @@ Public Class ExpenseTimeOffJobsTests
     ' An approval chain as an administrator makes it (Approval, ApprovalDetial): 1 this employee, 2 the client
     ' employee if any (an expense chain), else a time-off chain.
     Private Function MakeApproval(ByVal gudClientEmployeeId As Guid) As Guid
-        Dim objApproval As New TTS.Approval With {.ApprovalId = Guid.NewGuid(), .Name = "Chain", .IsTimeOff = gudClientEmployeeId = Guid.Empty, .StatusId = gudActive, .AccountId = objSite.objEmployee.AccountId}
+        Dim objApproval As New TTS.Approval With {.ApprovalId = Guid.NewGuid(), .Name = "Chain", .IsTimeOff = gudClientEmployeeId = Guid.Empty, .StatusId = gudActive, .AccountId = objMine.AccountId}
         Call New TTS.Approvals().Save(objApproval, False, True)
         For i As Integer = 1 To If(gudClientEmployeeId = Guid.Empty, 1, 2)
             Call New TTS.ApprovalDetials().Save(New TTS.ApprovalDetial With {.ApprovalDetialId = Guid.NewGuid(), .ApprovalId = objApproval.ApprovalId, .SequenceOrder = i,
                 .ApprovalTypeId = New Guid(If(i = 1, "9d0d9ba4-a49d-4c53-89a9-d3df4137a3d3", "2fc7a72f-3c2e-4839-94b4-a9852bbbe776")),
-                .ApprovalBySpecficEmployee = If(i = 1, objSite.objEmployee.EmployeeId, Guid.Empty), .ApprovalbyClientEmployee = If(i = 1, Guid.Empty, gudClientEmployeeId), .StatusId = gudActive, .AccountId = objSite.objEmployee.AccountId}, False, True)
+                .ApprovalBySpecficEmployee = If(i = 1, objMine.EmployeeId, Guid.Empty), .ApprovalbyClientEmployee = If(i = 1, Guid.Empty, gudClientEmployeeId), .StatusId = gudActive, .AccountId = objMine.AccountId}, False, True)
         Next
         Return objApproval.ApprovalId
     End Function
 
     ' A client with one client employee and a project whose expenses that chain approves, made through 005's classes.
     Private Function MakeProject(ByRef objClientEmployee As TTS.ClientEmployee) As TTS.Project
-        Dim gudAccountId As Guid = objSite.objEmployee.AccountId
+        Dim gudAccountId As Guid = objMine.AccountId
         Dim objClient As New TTS.Client With {.ClientId = Guid.NewGuid(), .ClientName = "Client" & DateTime.Now.Ticks, .StatusId = gudActive, .AccountId = gudAccountId}
         Call New TTS.Clients().Save(objClient, False, True)
-        objClientEmployee = New TTS.ClientEmployee With {.ClientEmployeeId = Guid.NewGuid(), .FirstName = "Clara", .ClientId = objClient.ClientId, .TimesZoneId = objSite.objEmployee.TimezoneId, .LoginId = "ce" & DateTime.Now.Ticks & "@example.test", .StatusId = gudActive, .AccountId = gudAccountId}
+        objClientEmployee = New TTS.ClientEmployee With {.ClientEmployeeId = Guid.NewGuid(), .FirstName = "Clara", .ClientId = objClient.ClientId, .TimesZoneId = objMine.TimezoneId, .LoginId = "ce" & DateTime.Now.Ticks & "@example.test", .StatusId = gudActive, .AccountId = gudAccountId}
         Call New TTS.ClientEmployees().Save(objClientEmployee, False, True)
         Call New TTS.ClientEmployeeRoles().Save(New TTS.ClientEmployeeRole With {.ClientEmployeeRoleId = Guid.NewGuid(), .ClientEmployeeId = objClientEmployee.ClientEmployeeId, .RoleId = New Guid("aaa2552d-ac40-45a1-be0c-0a4afec8ceda"), .AccountId = gudAccountId}, False, True)
         Dim objProject As New TTS.Project With {.ProjectId = Guid.NewGuid(), .ID = 1, .ClientId = objClient.ClientId, .ProjectCode = "P1", .ProjectName = "Project" & DateTime.Now.Ticks, .StartDate = Today, .DueDate = Today.AddYears(1),
-            .ProjectManagerId = objSite.objEmployee.EmployeeId, .TeamLeadId = objSite.objEmployee.EmployeeId, .ExpenseApprovalTypeId = MakeApproval(objClientEmployee.ClientEmployeeId), .StatusId = gudActive, .AccountId = gudAccountId}
+            .ProjectManagerId = objMine.EmployeeId, .TeamLeadId = objMine.EmployeeId, .ExpenseApprovalTypeId = MakeApproval(objClientEmployee.ClientEmployeeId), .StatusId = gudActive, .AccountId = gudAccountId}
         Call New TTS.Projects().Save(objProject, False, True)
         Return objProject
     End Function
@@ -93,9 +95,9 @@ Public Class ExpenseTimeOffJobsTests
         objBrowser.PostBack("AccountExpenseDetail.aspx", "txtDescriptionExpense", strSheet, "txtExpenseDate", "12/01/2026", "ddEmployee", strEmployeeId, "btnAdd", "Add New")
         For Each strLine As String In {"Taxi|10.50|btnSaveMore", "Hotel|100|imgSave"}
             Dim arLine As String() = strLine.Split("|"c)
-            strPage = objBrowser.PostBack("AccountExpenseDetail.aspx", "txtDescriptionExpense", strSheet, "txtExpenseDate", "12/01/2026", "ddEmployee", strEmployeeId, "ddReimbursementCurrency", objSite.objEmployee.Account.CurrencyId.ToString(),
+            strPage = objBrowser.PostBack("AccountExpenseDetail.aspx", "txtDescriptionExpense", strSheet, "txtExpenseDate", "12/01/2026", "ddEmployee", strEmployeeId, "ddReimbursementCurrency", objMine.Account.CurrencyId.ToString(),
                 "txtID", FieldValue(objBrowser.strPage, "txtID"), "ddProject", objProject.ProjectId.ToString(), "ddExpense", OptionValue(objBrowser.strPage, "ddExpense", arLine(0)),
-                "txtDescription", arLine(0) & " line", "txtExpenseEntryDate", "12/01/2026", "chkReimburse", "on", "ddCurrency", objSite.objEmployee.Account.CurrencyId.ToString(), "txtAmount", arLine(1), "radStatus", gudActive.ToString(), arLine(2), "Save")
+                "txtDescription", arLine(0) & " line", "txtExpenseEntryDate", "12/01/2026", "chkReimburse", "on", "ddCurrency", objMine.Account.CurrencyId.ToString(), "txtAmount", arLine(1), "radStatus", gudActive.ToString(), arLine(2), "Save")
         Next
         Assert.Contains("Taxi line", strPage) : Assert.Contains("Hotel line", strPage)
         Assert.Equal("110.50", FieldValue(strPage, "txtTotalReimbursement"))
@@ -132,9 +134,8 @@ Public Class ExpenseTimeOffJobsTests
         Assert.Contains("ExpenseSheetPrint.aspx?AccountExpenseId=" & strId, objBrowser.Get("AccountExpense.aspx"))
         Assert.StartsWith("%PDF", objBrowser.PostBack("AccountExpense.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
         ' step 1: the employee; step 2: the client employee
-        System.IO.File.WriteAllText(Path.Combine(Path.GetTempPath(), "DalmeNex.TestSite" & SiteFixture.strPort, "TestClientSession.ashx"), "<%@ WebHandler Language=""C#"" Class=""DalmeNex.Tests.TestClientSession"" %>")
         Dim objClient As New Browser()
-        objClient.Get("TestClientSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString())
+        objClient.Get("TestSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString())
         ' rule: a decision without a comment is refused
         objBrowser.Get("ExpenseApproval.aspx")
         Assert.Contains("Comment required", Decide(objBrowser, "ExpenseApproval.aspx", "rbApproved", ""))
@@ -230,21 +231,5 @@ Public Class ExpenseTimeOffJobsTests
         Dim objAfter As TTS.EmployeeTimeOffStatus = Balance(gudVacation)
         Assert.Equal(objBefore.Available, objAfter.CarryForward)
         Assert.Equal(0D, objAfter.Consumed)
-    End Sub
-End Class
-
-' Tests only, never part of the product: puts a client employee into the session as Login does after
-' its checks (served from the test copy of the site as TestClientSession.ashx).
-Public Class TestClientSession
-    Implements System.Web.IHttpHandler, System.Web.SessionState.IRequiresSessionState
-
-    Public ReadOnly Property IsReusable As Boolean Implements System.Web.IHttpHandler.IsReusable
-
-    Public Sub ProcessRequest(ByVal context As System.Web.HttpContext) Implements System.Web.IHttpHandler.ProcessRequest
-        Dim objClientEmployee As TTS.ClientEmployee = New TTS.ClientEmployees().GetById(context.Request.QueryString("ClientEmployeeId"))
-        context.Session("ses_object_type") = 2
-        context.Session("ses_objClientEmployee") = objClientEmployee
-        context.Session("ses_Language_Culture") = objClientEmployee.Account.Language.Culture
-        context.Response.Write(objClientEmployee.LoginId)
     End Sub
 End Class

@@ -2,15 +2,17 @@
 ' receive payment, review the invoiced lines) and the report pages.
 <Collection("site")>
 Public Class InvoiceReportJobsTests
-    Private ReadOnly objSite As SiteFixture
     Private ReadOnly objEmployee As TTS.Employee
     Private Shared ReadOnly gudEnable As New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
     Private Shared ReadOnly gudApproved As New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
     Private Shared intInvoiceNo As Integer = 100
 
+    Private Shared objMine As TTS.Employee
+
+    ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out.
     Public Sub New(ByVal objSite As SiteFixture)
-        Me.objSite = objSite
-        objEmployee = objSite.objEmployee
+        If objMine Is Nothing Then objMine = objSite.MakeAccount()
+        objEmployee = objMine
     End Sub
 
     Private Function LogIn() As Browser

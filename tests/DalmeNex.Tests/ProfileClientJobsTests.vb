@@ -4,12 +4,14 @@ Imports System.Web.SessionState
 ' Dashboard, own profile, employees and clients jobs over HTTP (issue 13).
 <Collection("site")>
 Public Class ProfileClientJobsTests
-    Private ReadOnly objSite As SiteFixture
     Private Shared ReadOnly gudActive As New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
     Private Shared ReadOnly objCrypt As New Encryption.RijndaelEnhancedEncryptionForPassword
 
+    Private Shared objMine As TTS.Employee
+
+    ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out.
     Public Sub New(ByVal objSite As SiteFixture)
-        Me.objSite = objSite
+        If objMine Is Nothing Then objMine = objSite.MakeAccount()
     End Sub
 
     ' The page's form as a browser posts it (text, checked boxes, selected options), with the given fields replacing.
@@ -55,7 +57,7 @@ Public Class ProfileClientJobsTests
 
     ' A second administrator of the fixture's account with the password "secret" stored encrypted, as Login expects.
     Private Function MakeEmployee() As TTS.Employee
-        Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(objSite.objEmployee.EmployeeId.ToString())
+        Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(objMine.EmployeeId.ToString())
         objEmployee.EmployeeId = Guid.NewGuid() : objEmployee.ID = New TTS.Employees().IDCheck(objEmployee.AccountId.ToString()) + 1
         objEmployee.LoginId = "p" & DateTime.Now.Ticks & "@example.test" : objEmployee.Password = objCrypt.PerformEncryption("secret")
         Call New TTS.Employees().Save(objEmployee, False, True)
@@ -68,7 +70,7 @@ Public Class ProfileClientJobsTests
     End Function
 
     Private Function MakeClient() As TTS.Client
-        Dim objClient As New TTS.Client With {.ClientId = Guid.NewGuid(), .ClientName = "Cl" & DateTime.Now.Ticks, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = objSite.objEmployee.AccountId}
+        Dim objClient As New TTS.Client With {.ClientId = Guid.NewGuid(), .ClientName = "Cl" & DateTime.Now.Ticks, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = objMine.AccountId}
         Call New TTS.Clients().Save(objClient, False, True)
         Return objClient
     End Function
@@ -99,7 +101,7 @@ Public Class ProfileClientJobsTests
         Assert.Equal("Record updated", Shown(Post(objBrowser, "EmployeeProfile.aspx", "txtEmployeeId", "77", "txtCity", "Springfield", "imgupdate", "Update"), "labupdate"))
         Assert.Equal("Springfield", Reload(objEmployee).City)
         ' an employee number that another active employee has is refused
-        Assert.Contains("LabEmployeeId", Post(objBrowser, "EmployeeProfile.aspx", "txtEmployeeId", objSite.objEmployee.ID.ToString(), "imgupdate", "Update"))
+        Assert.Contains("LabEmployeeId", Post(objBrowser, "EmployeeProfile.aspx", "txtEmployeeId", objMine.ID.ToString(), "imgupdate", "Update"))
         Assert.Equal(77, Reload(objEmployee).ID)
         objBrowser.Get("ChangePassword.aspx")
         Assert.Contains("LabCurrent", Post(objBrowser, "ChangePassword.aspx", "txtCurrentPassword", "wrong", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"))
@@ -164,7 +166,7 @@ Public Class ProfileClientJobsTests
 
     <Fact>
     Public Sub ManageClientsContactsAndDepartments()
-        Dim objBrowser As Browser = LogIn(objSite.objEmployee)
+        Dim objBrowser As Browser = LogIn(objMine)
         Dim strName As String = "Acme" & DateTime.Now.Ticks
         objBrowser.Get("Client.aspx")
         Post(objBrowser, "Client.aspx", "btnAdd", "Add New")
@@ -184,7 +186,7 @@ Public Class ProfileClientJobsTests
     <Fact>
     Public Sub ManageClientEmployeesAndResetTheirPasswords()
         Dim objClient As TTS.Client = MakeClient()
-        Dim objBrowser As Browser = LogIn(objSite.objEmployee)
+        Dim objBrowser As Browser = LogIn(objMine)
         Dim strLogin As String = "ce" & DateTime.Now.Ticks & "@example.test"
         objBrowser.Get("ClientEmployee.aspx")
         Post(objBrowser, "ClientEmployee.aspx", "btnAdd", "Add New")
@@ -198,9 +200,8 @@ Public Class ProfileClientJobsTests
         Assert.Equal("Olga Outside password has been successfully changed.", Shown(strPage, "labupdate"))
         Assert.Equal("pw2", objCrypt.PerformDecryption(New TTS.ClientEmployees().GetById(strCE).Password))
         ' the client employee keeps its own profile and password
-        System.IO.File.WriteAllText(Path.Combine(Path.GetTempPath(), "DalmeNex.TestSite" & SiteFixture.strPort, "ClientSession.ashx"), "<%@ WebHandler Language=""C#"" Class=""DalmeNex.Tests.ClientSession"" %>")
         objBrowser = New Browser()
-        objBrowser.Get("ClientSession.ashx?ClientEmployeeId=" & strCE)
+        objBrowser.Get("TestSession.ashx?ClientEmployeeId=" & strCE)
         objBrowser.Get("ClientEmployeeProfile.aspx")
         Assert.Equal("Record updated", Shown(Post(objBrowser, "ClientEmployeeProfile.aspx", "txtLastName", "Outsider", "imgupdate", "Update"), "labupdate"))
         Assert.Equal("Outsider", New TTS.ClientEmployees().GetById(strCE).LastName)
@@ -208,24 +209,5 @@ Public Class ProfileClientJobsTests
         Assert.Contains("LabCurrent", Post(objBrowser, "ClientEmployeeChangePassword.aspx", "txtCurrentPassword", "pw1", "TxtNewPassword", "pw3", "TxtConfirmNewPassword", "pw3", "imgupdate", "Update"))
         Post(objBrowser, "ClientEmployeeChangePassword.aspx", "txtCurrentPassword", "pw2", "TxtNewPassword", "pw3", "TxtConfirmNewPassword", "pw3", "imgupdate", "Update")
         Assert.Equal("pw3", objCrypt.PerformDecryption(New TTS.ClientEmployees().GetById(strCE).Password))
-    End Sub
-End Class
-
-' Tests only: puts a client employee into the session as Login does after its checks (served as ClientSession.ashx from the test site).
-Public Class ClientSession
-    Implements IHttpHandler, IRequiresSessionState
-
-    Public ReadOnly Property IsReusable As Boolean Implements IHttpHandler.IsReusable
-        Get
-            Return False
-        End Get
-    End Property
-
-    Public Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
-        Dim objClientEmployee As TTS.ClientEmployee = New TTS.ClientEmployees().GetById(context.Request.QueryString("ClientEmployeeId"))
-        context.Session("ses_object_type") = 2
-        context.Session("ses_objClientEmployee") = objClientEmployee
-        context.Session("ses_Language_Culture") = objClientEmployee.Account.Language.Culture
-        context.Response.Write(objClientEmployee.LoginId)
     End Sub
 End Class

@@ -8,7 +8,7 @@ Public Class ProjectJobsTests
     ' An account of these tests' own (the fixture's way), so that others' data (e.g. project codes
     ' that are not numbers, which code generation refuses) stays out of these jobs.
     Public Sub New(ByVal objSite As SiteFixture)
-        If objMine Is Nothing Then objMine = CType(GetType(SiteFixture).GetMethod("MakeAccount", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(objSite, Nothing), TTS.Employee)
+        If objMine Is Nothing Then objMine = objSite.MakeAccount()
         objEmployee = objMine
     End Sub
 

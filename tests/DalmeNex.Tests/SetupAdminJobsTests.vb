@@ -1,25 +1,27 @@
 ' Set-up, administration, account and import/export jobs, run over HTTP through the test site.
 <Collection("site")>
 Public Class SetupAdminJobsTests
-    Private ReadOnly objSite As SiteFixture
     Private Const strActive As String = "ac0122d5-3eb2-4d37-adc4-ec6210805968"
     Private Const strCsv As String = "92ee277e-7818-42e3-8590-9443f3fdfffd"
     Private Const strCsvDepartment As String = "e86f82ea-072d-4138-a16c-0ecf784c891f"
     Private ReadOnly objCookies As New CookieContainer
+    Private Shared objMine As TTS.Employee
 
+    ' An account of these tests' own, so that others' data (e.g. project codes that are not
+    ' numbers, which the MS Project import's code generation refuses) stays out of these jobs.
     Public Sub New(ByVal objSite As SiteFixture)
-        Me.objSite = objSite
+        If objMine Is Nothing Then objMine = objSite.MakeAccount()
     End Sub
 
     Private ReadOnly Property strAccountId As String
         Get
-            Return objSite.objEmployee.AccountId.ToString()
+            Return objMine.AccountId.ToString()
         End Get
     End Property
 
     Private Function Open(ByVal strPage As String) As Browser
         Dim objBrowser As New Browser()
-        objBrowser.Get("TestSession.ashx?EmployeeId=" & objSite.objEmployee.EmployeeId.ToString())
+        objBrowser.Get("TestSession.ashx?EmployeeId=" & objMine.EmployeeId.ToString())
         objBrowser.Get(strPage)
         Return objBrowser
     End Function
@@ -69,7 +71,7 @@ Public Class SetupAdminJobsTests
     End Function
 
     Private Function StartUpload(ByVal strPage As String) As String
-        Fetch("TestSession.ashx?EmployeeId=" & objSite.objEmployee.EmployeeId.ToString())
+        Fetch("TestSession.ashx?EmployeeId=" & objMine.EmployeeId.ToString())
         Return Fetch(strPage)
     End Function
 
@@ -153,7 +155,7 @@ Public Class SetupAdminJobsTests
         Dim intBefore As Integer = Directory.GetFiles(strFolder).Length
         Dim objMessage As New TTS.OutgoingMessage
         objMessage.EmailTemplateId = New Guid("68da25e7-d620-4086-abca-5353bbf02fe2")
-        objMessage.RecipientId = objSite.objEmployee.EmployeeId
+        objMessage.RecipientId = objMine.EmployeeId
         objMessage.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
         objMessage.SendTime = Now
         objMessage.ParameterString = "<Parameter><Name>Lead</Name><TaskName>Move desks</TaskName><ProjectName>Office</ProjectName></Parameter>"
@@ -162,7 +164,7 @@ Public Class SetupAdminJobsTests
             If Directory.GetFiles(strFolder).Length > intBefore Then Exit For
             Threading.Thread.Sleep(250)
         Next
-        Assert.Contains(Directory.GetFiles(strFolder).Select(Function(f) System.IO.File.ReadAllText(f)), Function(s) s.Contains(objSite.objEmployee.LoginId))
+        Assert.Contains(Directory.GetFiles(strFolder).Select(Function(f) System.IO.File.ReadAllText(f)), Function(s) s.Contains(objMine.LoginId))
     End Sub
 
     <Fact>
@@ -172,9 +174,9 @@ Public Class SetupAdminJobsTests
         Assert.Contains("<td>Tool box</td>", AddRecord("MenuItem.aspx?MenuGroupId=" & strGroupId, "txtName", "Tool box", "txtDescription", "d", "txtSequenceOrder", "1"))
         Dim objBrowser As Browser = Open("MenuItem.aspx")
         Assert.Contains("No access", objBrowser.strPage)
-        strPage = Open("ReSetEmployeePassword.aspx").PostBack("ReSetEmployeePassword.aspx", "ddEmployee", objSite.objEmployee.EmployeeId.ToString(), "TxtNewPassword", "secret", "TxtConfirmNewPassword", "secret", "imgupdate", "Update")
+        strPage = Open("ReSetEmployeePassword.aspx").PostBack("ReSetEmployeePassword.aspx", "ddEmployee", objMine.EmployeeId.ToString(), "TxtNewPassword", "secret", "TxtConfirmNewPassword", "secret", "imgupdate", "Update")
         Assert.Contains("password has been successfully changed", strPage)
-        Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(objSite.objEmployee.EmployeeId.ToString())
+        Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(objMine.EmployeeId.ToString())
         Assert.Equal("secret", New Encryption.RijndaelEnhancedEncryptionForPassword().PerformDecryption(objEmployee.Password))
     End Sub
 

@@ -28,7 +28,7 @@ Public Class SiteFixture
     End Sub
 
     ' An in-house (download) account and its administrator, as first-run activation stores them.
-    Private Function MakeAccount() As TTS.Employee
+    Public Function MakeAccount() As TTS.Employee
         Dim objAccount As New TTS.Account
         Dim strEmail As String = "web" & DateTime.Now.Ticks & "@example.test"
         objAccount.AccountId = Guid.NewGuid()

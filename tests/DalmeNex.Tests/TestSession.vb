@@ -14,6 +14,15 @@ Public Class TestSession
     End Property
 
     Public Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
+        If context.Request.QueryString("ClientEmployeeId") IsNot Nothing Then
+            ' a client employee, as Login's client branch does
+            Dim objClientEmployee As TTS.ClientEmployee = New TTS.ClientEmployees().GetById(context.Request.QueryString("ClientEmployeeId"))
+            context.Session("ses_object_type") = 2
+            context.Session("ses_objClientEmployee") = objClientEmployee
+            context.Session("ses_Language_Culture") = objClientEmployee.Account.Language.Culture
+            context.Response.Write(objClientEmployee.LoginId)
+            Return
+        End If
         Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(context.Request.QueryString("EmployeeId"))
         context.Session("ses_object_type") = 1
         context.Session("ses_objEmployee") = objEmployee

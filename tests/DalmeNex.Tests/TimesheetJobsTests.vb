@@ -2,12 +2,14 @@
 ' approval as an employee and as a client employee.
 <Collection("site")>
 Public Class TimesheetJobsTests
-    Private ReadOnly objSite As SiteFixture
     Private Shared ReadOnly gudActive As New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
     Private Shared ReadOnly gudSubmitted As New Guid("12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5")
 
+    Private Shared objMine As TTS.Employee
+
+    ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out.
     Public Sub New(ByVal objSite As SiteFixture)
-        Me.objSite = objSite
+        If objMine Is Nothing Then objMine = objSite.MakeAccount()
     End Sub
 
     ' A client's project with tasks A and B, the employee on every team, stored as Project.aspx and Task.aspx store them.
@@ -52,8 +54,8 @@ Public Class TimesheetJobsTests
     ' Job: a week with two rows; first one day over the working-day maximum (refused), then right; totals; submit.
     <Fact>
     Public Sub FillAndSubmitWeeklyTimesheet()
-        Dim colTasks As ArrayList = MakeTasks(objSite.objEmployee, "W" & DateTime.Now.Ticks Mod 100000)
-        Dim objBrowser As FormBrowser = LogIn(objSite.objEmployee)
+        Dim colTasks As ArrayList = MakeTasks(objMine, "W" & DateTime.Now.Ticks Mod 100000)
+        Dim objBrowser As FormBrowser = LogIn(objMine)
         objBrowser.Get("Timesheet.aspx")
         Dim strPage As String = objBrowser.Post("Timesheet.aspx", "Grd$ctl02$txtDay1Hours", "25:00", "btnSave", "Save")
         Assert.Contains("Maximum Hours should be 24", strPage)
@@ -69,7 +71,7 @@ Public Class TimesheetJobsTests
         Assert.Equal(12.5D, objTimesheet.TotalHours)
         Assert.Equal(gudSubmitted, Detail(strPage, 3).StatusId)
         Assert.Equal(4.5D, Detail(strPage, 3).BillableHours)
-        strPage = objBrowser.Get("TimesheetStartTimer.aspx?TimesheetId=" & objTimesheet.TimesheetId.ToString & "&Color=&EmployeeId=" & objSite.objEmployee.EmployeeId.ToString & "&AccountId=" & objSite.objEmployee.AccountId.ToString)
+        strPage = objBrowser.Get("TimesheetStartTimer.aspx?TimesheetId=" & objTimesheet.TimesheetId.ToString & "&Color=&EmployeeId=" & objMine.EmployeeId.ToString & "&AccountId=" & objMine.AccountId.ToString)
         Assert.Contains(">" & colTasks(1).TaskName & "<", strPage)
         Assert.Contains("id=""mapPoint""", objBrowser.Get("MapView.aspx?cord=-33.86$151.2"))
     End Sub
@@ -77,8 +79,8 @@ Public Class TimesheetJobsTests
     ' Job: last week's same day on TimesheetDaily.aspx, hours for task A, attendance in and out; a second attendance is refused.
     <Fact>
     Public Sub FillDailyTimesheetAndClockAttendance()
-        Dim colTasks As ArrayList = MakeTasks(objSite.objEmployee, "D" & DateTime.Now.Ticks Mod 100000)
-        Dim objBrowser As FormBrowser = LogIn(objSite.objEmployee)
+        Dim colTasks As ArrayList = MakeTasks(objMine, "D" & DateTime.Now.Ticks Mod 100000)
+        Dim objBrowser As FormBrowser = LogIn(objMine)
         objBrowser.Get("TimesheetDaily.aspx")
         For i As Integer = 1 To 7
             objBrowser.Post("TimesheetDaily.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
@@ -88,7 +90,7 @@ Public Class TimesheetJobsTests
         Assert.Equal(7.25D, Detail(strPage, 2).BillableHours)
         strPage = objBrowser.Post("TimesheetDaily.aspx", "txtAttendanceIn", "09:00", "txtAttendanceOut", "17:30", "radStatus", gudActive.ToString, "imgSave", "Save")
         Assert.Contains("9:00:00 AM 5:30:00 PM Present Enable", Regex.Replace(strPage, "<[^>]+>|\s+", " ").Replace("   ", " ").Replace("  ", " "))
-        Dim objAttendance As TTS.EmployeeAttendance = New TTS.EmployeeAttendances().GetEmployeeAttendances(True, "", objSite.objEmployee.EmployeeId.ToString, Today.AddDays(-7))(0)
+        Dim objAttendance As TTS.EmployeeAttendance = New TTS.EmployeeAttendances().GetEmployeeAttendances(True, "", objMine.EmployeeId.ToString, Today.AddDays(-7))(0)
         Assert.Equal(New TimeSpan(17, 30, 0), objAttendance.AttendanceOut.TimeOfDay)
         objBrowser.Post("TimesheetDaily.aspx", "btnAdd", "Add New")
         strPage = objBrowser.Post("TimesheetDaily.aspx", "txtAttendanceIn", "18:00", "imgSave", "Save")
@@ -97,8 +99,8 @@ Public Class TimesheetJobsTests
 
     ' A client employee and a timesheet approval in two steps: 1 this employee, 2 that client employee.
     Private Function MakeApproval(ByRef objClientEmployee As TTS.ClientEmployee) As Guid
-        Dim gudAccountId As Guid = objSite.objEmployee.AccountId
-        objClientEmployee = New TTS.ClientEmployee With {.ClientEmployeeId = Guid.NewGuid(), .FirstName = "Carl", .MiddleInitial = "", .LastName = "Client", .ClientId = Guid.NewGuid(), .TimesZoneId = objSite.objEmployee.TimezoneId, .LoginId = "ts" & DateTime.Now.Ticks & "@example.test", .Password = "secret", .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId, .LayoutLeft = "", .Color = "", .Layout = "", .EmailAddress = "", .LayoutTop = ""}
+        Dim gudAccountId As Guid = objMine.AccountId
+        objClientEmployee = New TTS.ClientEmployee With {.ClientEmployeeId = Guid.NewGuid(), .FirstName = "Carl", .MiddleInitial = "", .LastName = "Client", .ClientId = Guid.NewGuid(), .TimesZoneId = objMine.TimezoneId, .LoginId = "ts" & DateTime.Now.Ticks & "@example.test", .Password = "secret", .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId, .LayoutLeft = "", .Color = "", .Layout = "", .EmailAddress = "", .LayoutTop = ""}
         Call New TTS.ClientEmployees().Save(objClientEmployee, False, True)
         Call New TTS.ClientEmployeeRoles().Save(New TTS.ClientEmployeeRole With {.ClientEmployeeRoleId = Guid.NewGuid(), .ClientEmployeeId = objClientEmployee.ClientEmployeeId, .RoleId = New Guid("aaa2552d-ac40-45a1-be0c-0a4afec8ceda"), .AccountId = gudAccountId}, False, True)
         Dim objApproval As New TTS.Approval With {.ApprovalId = Guid.NewGuid(), .Name = "Timesheet steps", .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId}
@@ -106,7 +108,7 @@ Public Class TimesheetJobsTests
         For i As Integer = 1 To 2
             Call New TTS.ApprovalDetials().Save(New TTS.ApprovalDetial With {.ApprovalDetialId = Guid.NewGuid(), .ApprovalId = objApproval.ApprovalId, .SequenceOrder = i,
                 .ApprovalTypeId = New Guid(If(i = 1, "9d0d9ba4-a49d-4c53-89a9-d3df4137a3d3", "2fc7a72f-3c2e-4839-94b4-a9852bbbe776")),
-                .ApprovalBySpecficEmployee = If(i = 1, objSite.objEmployee.EmployeeId, Guid.Empty), .ApprovalbyClientEmployee = If(i = 1, Guid.Empty, objClientEmployee.ClientEmployeeId),
+                .ApprovalBySpecficEmployee = If(i = 1, objMine.EmployeeId, Guid.Empty), .ApprovalbyClientEmployee = If(i = 1, Guid.Empty, objClientEmployee.ClientEmployeeId),
                 .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId}, False, True)
         Next
         Return objApproval.ApprovalId
@@ -117,11 +119,10 @@ Public Class TimesheetJobsTests
     <Fact>
     Public Sub ApproveAndRejectTimesheets()
         Dim objClientEmployee As TTS.ClientEmployee = Nothing
-        Dim colTasks As ArrayList = MakeTasks(objSite.objEmployee, "A" & DateTime.Now.Ticks Mod 100000, MakeApproval(objClientEmployee))
+        Dim colTasks As ArrayList = MakeTasks(objMine, "A" & DateTime.Now.Ticks Mod 100000, MakeApproval(objClientEmployee))
         Dim objClient As New FormBrowser()
-        System.IO.File.WriteAllText(Path.Combine(Path.GetTempPath(), "DalmeNex.TestSite" & SiteFixture.strPort, "TimesheetClientSession.ashx"), "<%@ WebHandler Language=""C#"" Class=""DalmeNex.Tests.TimesheetClientSession"" %>")
-        objClient.Get("TimesheetClientSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString)
-        Dim objBrowser As FormBrowser = LogIn(objSite.objEmployee)
+        objClient.Get("TestSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString)
+        Dim objBrowser As FormBrowser = LogIn(objMine)
         Dim objDetail As TTS.TimesheetDetail = Detail(FillWeek(objBrowser, 2, colTasks, True), 2)
         Assert.Contains("(No Timesheet", objClient.Get("TimesheetApproval.aspx"))
         Dim strPage As String = objBrowser.Get("TimesheetApproval.aspx")
@@ -139,13 +140,13 @@ Public Class TimesheetJobsTests
     ' Job: a submitted week (three weeks back): the periods list, the audit trail with its PDF, the print page.
     <Fact>
     Public Sub ReviewAuditAndPrintMyTimesheets()
-        Dim colTasks As ArrayList = MakeTasks(objSite.objEmployee, "R" & DateTime.Now.Ticks Mod 100000)
+        Dim colTasks As ArrayList = MakeTasks(objMine, "R" & DateTime.Now.Ticks Mod 100000)
         Dim bytImage As Byte() = Convert.FromBase64String("R0lGODlhAQABAIAAAP///wAAACwAAAAAAQABAAACAkQBADs=")
-        Dim objPreferences As TTS.GeneralPreferences = New TTS.GeneralPreferencess().GetById(objSite.objEmployee.AccountId.ToString)
+        Dim objPreferences As TTS.GeneralPreferences = New TTS.GeneralPreferencess().GetById(objMine.AccountId.ToString)
         objPreferences.Logo = bytImage
         Call New TTS.GeneralPreferencess().Save(objPreferences, False, True)
-        Call New TTS.EmployeePics().Save(New TTS.EmployeePic With {.EmployeeId = objSite.objEmployee.EmployeeId, .AccountId = objSite.objEmployee.AccountId, .Signature = bytImage}, False)
-        Dim objBrowser As FormBrowser = LogIn(objSite.objEmployee)
+        Call New TTS.EmployeePics().Save(New TTS.EmployeePic With {.EmployeeId = objMine.EmployeeId, .AccountId = objMine.AccountId, .Signature = bytImage}, False)
+        Dim objBrowser As FormBrowser = LogIn(objMine)
         Dim strTimesheetId As String = Detail(FillWeek(objBrowser, 3, colTasks, True), 2).TimesheetId.ToString
         Dim strPage As String = objBrowser.Post("Timesheet.aspx", "btnPeriods", "Periods")
         Assert.Matches(Today.AddDays(-21 - (Today.DayOfWeek + 6) Mod 7).ToString("MMM dd, yyyy") & " - [^<]*</td><td>12.50</td><td>Submitted</td>", strPage)
@@ -236,23 +237,4 @@ Friend Class FormBrowser
     End Function
 
     Public strLastUrl As String = ""
-End Class
-
-' Tests only: a client employee in the session as Login puts one there after its checks (served from the test copy of the site).
-Public Class TimesheetClientSession
-    Implements System.Web.IHttpHandler, System.Web.SessionState.IRequiresSessionState
-
-    Public ReadOnly Property IsReusable As Boolean Implements System.Web.IHttpHandler.IsReusable
-        Get
-            Return False
-        End Get
-    End Property
-
-    Public Sub ProcessRequest(ByVal context As System.Web.HttpContext) Implements System.Web.IHttpHandler.ProcessRequest
-        Dim objClientEmployee As TTS.ClientEmployee = New TTS.ClientEmployees().GetById(context.Request.QueryString("ClientEmployeeId"))
-        context.Session("ses_object_type") = 2
-        context.Session("ses_objClientEmployee") = objClientEmployee
-        context.Session("ses_Language_Culture") = objClientEmployee.Account.Language.Culture
-        context.Response.Write(objClientEmployee.LoginId)
-    End Sub
 End Class
