@@ -1,6 +1,4 @@
 Imports System.ComponentModel
-Imports System.Web.UI
-Imports System.Web.UI.WebControls
 
 ''' <summary>
 ''' The HTML5 input types the controls set in their constructors. The type attribute is the

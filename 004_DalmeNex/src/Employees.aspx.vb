@@ -1,5 +1,3 @@
-Imports System.Web.UI
-Imports System.Web.UI.WebControls
 
 ''' <summary>
 ''' Employees.aspx, the employee list that EmployeeRoles, ProjectEmployee, EmployeeBillingRateHistory
