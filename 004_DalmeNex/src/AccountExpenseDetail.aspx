@@ -20,7 +20,9 @@
 <ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <asp:UpdatePanel ID="UpdatePanel1" runat="server" UpdateMode="Always"><ContentTemplate>
@@ -146,6 +148,8 @@
 <asp:Label ID="labSubmittedOn" runat="server" Text="" Visible="False" ForeColor="Red" />
 <asp:GridView ID="GrdApproval" runat="server" CssClass="grid" AutoGenerateColumns="True" />
 <uc:FormTagD ID="FormTagD1" runat="server" />
+</div>
+</div>
 </form>
 </body>
 </html>

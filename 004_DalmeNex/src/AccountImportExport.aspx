@@ -18,7 +18,9 @@
 <ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <uc:FormTagA ID="tagFormA" runat="server" />
@@ -83,6 +85,8 @@
 <br /><asp:Button ID="btnProceed" runat="server" OnClick="btnProceed_Click" Text="Proceed" />
 <asp:Label ID="LabUpdate" runat="server" Text="Done" Visible="False" />
 <uc:FormTagB ID="tagFormB" runat="server" />
+</div>
+</div>
 </form>
 </body>
 </html>

@@ -21,7 +21,9 @@
 <ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <asp:UpdatePanel ID="upAdd" runat="server" UpdateMode="Always"><ContentTemplate>
@@ -38,6 +40,8 @@
 <uc:FormTagC ID="tagFormC" runat="server" />
 <rsweb:ReportViewer ID="rv" runat="server" Width="100%" />
 <uc:FormTagD ID="FormTagD" runat="server" />
+</div>
+</div>
 </form>
 </body>
 </html>

@@ -18,7 +18,9 @@
 <ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <uc:FormTagC ID="tagFormC" runat="server" />
@@ -48,6 +50,8 @@
 <asp:Button ID="imgupdate" runat="server" Text="Update" />
 </ContentTemplate></asp:UpdatePanel>
 <uc:FormTagD ID="FormTagD" runat="server" />
+</div>
+</div>
 </form>
 </body>
 </html>

@@ -17,7 +17,9 @@
 <ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <asp:Panel ID="upAddIn" runat="server" Visible="False">
@@ -52,6 +54,8 @@
 <asp:Button ID="btnback" runat="server" Text="Back" CausesValidation="False" />
 <asp:Button ID="btnAdd" runat="server" Text="Add New" CausesValidation="False" />
 <uc:FormTagD ID="FormTagD" runat="server" />
+</div>
+</div>
 </form>
 </body>
 </html>

@@ -15,7 +15,9 @@
 <ajaxToolkit:ToolkitScriptManager ID="ToolkitScriptManager1" runat="server" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <uc:FormTagC ID="tagFormC" runat="server" />
@@ -25,6 +27,8 @@
   </Columns>
 </asp:GridView>
 <uc:FormTagD ID="FormTagD" runat="server" />
+</div>
+</div>
 </form>
 </body>
 </html>

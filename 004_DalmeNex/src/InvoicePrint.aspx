@@ -16,7 +16,9 @@
 <ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <asp:Image ID="imgLogo" runat="server" />
@@ -68,6 +70,8 @@
 <asp:Image ID="imgSig" runat="server" />
 <asp:Button ID="btnPrint" runat="server" Text="Print" />
 <asp:Button ID="btnback" runat="server" OnClick="btnback_Click" Text="Back" />
+</div>
+</div>
 </form>
 </body>
 </html>

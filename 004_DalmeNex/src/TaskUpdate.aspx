@@ -18,7 +18,9 @@
 <ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <asp:UpdatePanel ID="upAdd" runat="server" UpdateMode="Always"><ContentTemplate>
@@ -81,6 +83,8 @@
 <asp:Label ID="LabParentTask" runat="server" Text="Parent Task" />
 <uc:FormTagB ID="tagFormB" runat="server" />
 </ContentTemplate></asp:UpdatePanel>
+</div>
+</div>
 </form>
 </body>
 </html>

@@ -16,7 +16,9 @@
 <ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <asp:UpdatePanel ID="upAdd" runat="server" UpdateMode="Always"><ContentTemplate>
@@ -311,6 +313,8 @@
 <asp:Button ID="btnCopy" runat="server" Text="Copy" />
 <asp:Button ID="btnPrint" runat="server" Text="Print" CausesValidation="False" />
 </ContentTemplate></asp:UpdatePanel>
+</div>
+</div>
 </form>
 </body>
 </html>

@@ -20,7 +20,9 @@
 <ajaxToolkit:ModalPopupExtender ID="ModalProgress" runat="server" TargetControlID="panelUpdateProgress" PopupControlID="panelUpdateProgress" />
 <uc:StartTags ID="tagStartTags" runat="server" />
 <uc:MenuTag ID="tagMenu" runat="server" />
+<div class="page">
 <uc:LeftMenu ID="tagLeftMenu1" runat="server" />
+<div class="content">
 <uc:HeaderTag ID="tagHeader" runat="server" />
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <uc:FormTagA ID="tagFormA" runat="server" />
@@ -159,6 +161,8 @@
 </asp:GridView>
 <asp:Button ID="btnback" runat="server" Text="Back" CausesValidation="False" />
 <uc:FormTagD ID="FormTagD" runat="server" />
+</div>
+</div>
 </form>
 </body>
 </html>
