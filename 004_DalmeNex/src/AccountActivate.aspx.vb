@@ -38,7 +38,7 @@ Public Class AccountActivate
         End Try
 
         If objEmployee.EmployeeId <> System.Guid.Empty Then
-            If Not String.IsNullOrEmpty(objEmployee.Password) AndAlso String.Equals(strPassword, objEmployee.Password, StringComparison.Ordinal) Then 'sucess  
+            If Not String.IsNullOrEmpty(objEmployee.Password) AndAlso String.Equals(strPassword, New Encryption.RijndaelEnhancedEncryptionForPassword().PerformDecryption(objEmployee.Password), StringComparison.Ordinal) Then 'sucess  
 
                 Me.PackagesInfo.Visible = True
                 Me.Verification.Visible = False
@@ -47,6 +47,8 @@ Public Class AccountActivate
             Else
                 labInvalidLogin.Visible = True
             End If
+        Else
+            labInvalidLogin.Visible = True
         End If
 
     End Sub

@@ -165,7 +165,7 @@ Public Class Employees
 
         If arList.Count > 0 Then
             For Each objListEmployee In arList
-                If objEmployee.Password = objListEmployee.Password Then
+                If strPassword = New Encryption.RijndaelEnhancedEncryptionForPassword().PerformDecryption(objListEmployee.Password) Then
                     objEmployee = objListEmployee
                 End If
             Next
