@@ -51,6 +51,11 @@ DO $$ BEGIN
 EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL;
 END $$;
 
+-- GETDATE() as SQL Server's datetime holds it: in 1/300 s ticks (.000, .003, .007), as the TDS datetime a client reads
+-- and sends back (an UPDATE's WHERE compares the original value).
+CREATE OR REPLACE FUNCTION dbo.tds_datetime(timestamp) RETURNS timestamp LANGUAGE sql IMMUTABLE STRICT AS
+  $$SELECT CAST(date_trunc('second', $1) + round(extract(microseconds FROM $1) % 1000000 * 0.0003) * interval '10 ms' / 3 AS timestamp(3))$$;
+
 -- CONVERT(varchar, x) / CAST(x AS varchar) without a style, as SQL Server prints each type.
 CREATE OR REPLACE FUNCTION dbo.tds_str(text) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT $1';
 CREATE OR REPLACE FUNCTION dbo.tds_str(integer) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT $1::text';

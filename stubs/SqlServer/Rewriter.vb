@@ -339,7 +339,7 @@ Public Module Rewriter
     Private Function Word(t As Tok) As String
         Select Case t.Text.ToUpperInvariant()
             Case "NOLOCK" : Return t.Text
-            Case "CURRENT_TIMESTAMP" : Return "localtimestamp(3)"
+            Case "CURRENT_TIMESTAMP" : Return "dbo.tds_datetime(localtimestamp)"
         End Select
         Return t.Text
     End Function
@@ -401,8 +401,10 @@ Public Module Rewriter
             Case "COUNT", "COUNT_BIG"
                 Dim s As String = "count(" & Expr(c, iFrom, iTo) & ")"
                 Return If(strName.ToUpperInvariant() = "COUNT", "CAST(" & s & " AS integer)", s)
-            Case "GETDATE", "SYSDATETIME" : Return "localtimestamp(3)"
-            Case "GETUTCDATE", "SYSUTCDATETIME" : Return "CAST(now() AT TIME ZONE 'UTC' AS timestamp(3))"
+            Case "GETDATE" : Return "dbo.tds_datetime(localtimestamp)"
+            Case "SYSDATETIME" : Return "localtimestamp(3)"
+            Case "GETUTCDATE" : Return "dbo.tds_datetime(now() AT TIME ZONE 'UTC')"
+            Case "SYSUTCDATETIME" : Return "CAST(now() AT TIME ZONE 'UTC' AS timestamp(3))"
             Case "NEWID" : Return "gen_random_uuid()"
             Case "SCOPE_IDENTITY", "IDENT_CURRENT" : Return "CAST(NULL AS numeric)"
             Case "CHARINDEX" : Return "strpos(" & An(1) & ", " & A0() & ")"

@@ -168,6 +168,15 @@ Public Class SetupAdminJobsTests
     End Sub
 
     <Fact>
+    Public Sub SeededTemplateIsUpdated()
+        ' a template row as the database script seeds it (dates from GETDATE()): Update stores it
+        Dim strId As String = "8d7249ca-24a2-45f6-ae91-d81e1d0deb6c"
+        Dim strUrl As String = "EmailNotificationTemplate.aspx?EmailNotificationId=" & strId
+        Assert.Contains("Record updated", Open(strUrl).PostBack(strUrl, "txtSubject", "Time off rejected", "txtBody", "Dear /*EmployeeFirstName*/, your time off was rejected.", "imgupdate", "Update"))
+        Assert.Equal("Time off rejected", CType(New TTS.EmailNotificationTemplates().GetById(strId), TTS.EmailNotificationTemplate).Subject)
+    End Sub
+
+    <Fact>
     Public Sub AdministerMenusAndPasswords()
         Dim strPage As String = AddRecord("MenuGroup.aspx", "txtName", "Tools", "txtDescription", "Tools menu", "txtSequenceOrder", "99")
         Dim strGroupId As String = Regex.Match(strPage, "<td>Tools</td>.*?MenuItem.aspx\?MenuGroupId=([0-9a-f-]+)", RegexOptions.Singleline).Groups(1).Value

@@ -2867,6 +2867,10 @@ INSERT INTO [dbo].[tblEmailNotificationTemplate] ([EmailNotificationId], [Subjec
 	FROM [dbo].[tblEmailNotification] WHERE [Name] LIKE '%client%'
 GO
 
+UPDATE [dbo].[tblEmailNotificationTemplate] SET [Body] = N'Dear /*EmployeeFirstName*/, your login is /xml*EmailAddress*xml/ and your password is /xml*Password*xml/.'
+	WHERE [EmailNotificationId] = 'd8b38fc6-bc7e-45c6-b130-6f1ac43ff673'
+GO
+
 INSERT INTO [dbo].[tblEmailServerInfo] ([EmailServerInfoId], [SMTPServerName], [AdministratorEmailAddress], [SMTPUserName], [SMTPUserPassword], [RequestMailTo], [AllowEmail], [SMTPPort], [STMPSSL]) VALUES
 	('ffb04aa6-be1b-4ab4-a320-a3ea2cb43566', '127.0.0.1', 'admin@localhost', '', '', 'admin@localhost', 0, 25, 0)
 GO
