@@ -317,6 +317,8 @@ Partial Public Class TimesheetStartTimer
 
                 SaveTimesheetDetailTime(objTimesheetDetailTime)
 
+                UpdateTotalHoursOfTimesheetDetail(objTimesheetDetail)
+
             End If
 
         Catch ex As Exception
@@ -416,13 +418,13 @@ Partial Public Class TimesheetStartTimer
             objTimesheetDetailTimess = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString(), 0, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", "", "", "", "", True, "", 0, 0)
 
             For Each objTimesheetDetailTime As TimesheetDetailTime In objTimesheetDetailTimess
-                totalHours += objTimesheetDetailTime.Duration
+                totalHours += objTimesheetDetailTime.TimeHours
 
             Next
 
         Next
 
-        objTimesheet.TotalDuration = totalHours
+        objTimesheet.TotalDuration = Utilities.ConvertDecimalIntoHours(totalHours)
 
         Try
             objTimesheet = objTimesheets.Save(objTimesheet, True, True)

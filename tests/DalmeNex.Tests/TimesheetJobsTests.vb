@@ -6,10 +6,12 @@ Public Class TimesheetJobsTests
     Private Shared ReadOnly gudSubmitted As New Guid("12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5")
 
     Private Shared objMine As TTS.Employee
+    Private ReadOnly objSite As SiteFixture
 
     ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out.
     Public Sub New(ByVal objSite As SiteFixture)
         If objMine Is Nothing Then objMine = objSite.MakeAccount()
+        Me.objSite = objSite
     End Sub
 
     ' A client's project with tasks A and B, the employee on every team, stored as Project.aspx and Task.aspx store them.
@@ -95,6 +97,25 @@ Public Class TimesheetJobsTests
         objBrowser.Post("TimesheetDaily.aspx", "btnAdd", "Add New")
         strPage = objBrowser.Post("TimesheetDaily.aspx", "txtAttendanceIn", "18:00", "imgSave", "Save")
         Assert.Contains("id=""lblMoreThanOneRecord""", strPage)
+    End Sub
+
+    ' Job: the timer popup of this week's saved timesheet (own account: the weekly job submits this week): pick the other
+    ' client and its task B, start (its script fills the start time and the elapsed 01:30:00), end: 1:30 lands today.
+    <Fact>
+    Public Sub StartAndEndTheTimer()
+        Dim objTimer As TTS.Employee = objSite.MakeAccount()
+        Dim objTask As TTS.Task = MakeTasks(objTimer, "T" & DateTime.Now.Ticks Mod 100000)(1)
+        Dim colTasks As ArrayList = MakeTasks(objTimer, "S" & DateTime.Now.Ticks Mod 100000)
+        Dim objBrowser As FormBrowser = LogIn(objTimer)
+        Dim strUrl As String = Regex.Match(WebUtility.HtmlDecode(FillWeek(objBrowser, 0, colTasks, False)), "window.open\('(TimesheetStartTimer.aspx[^']+)'").Groups(1).Value
+        objBrowser.Get(strUrl)
+        objBrowser.Post(strUrl, "__EVENTTARGET", "ddClients", "ddClients", objTask.Project().ClientId.ToString)
+        Dim strPage As String = objBrowser.Post(strUrl, "ddTasks", objTask.TaskId.ToString, "txtStartTime", "09:00:00", "DateTimer", "01:30:00", "Hidden", "5400", "btnEndTimer", "End")
+        Assert.Contains("value=""01:30:00"" name=""txtTotalTime""", strPage)
+        Assert.Equal(1.5D, CDec(New TTS.TimesheetDetails().GetTimesheetDetails(True, "", Regex.Match(strUrl, "TimesheetId=([^&]+)").Groups(1).Value, "", "", objTask.TaskId.ToString)(0).BillableHours))
+        strPage = objBrowser.Get("Timesheet.aspx")
+        Assert.Contains("value=""14:00"" name=""txtTotalHours""", strPage)
+        If Today.DayOfWeek Mod 6 <> 0 Then Assert.Matches("value=""1:30"" name=""Grd\$ctl0\d\$txtDay" & Today.DayOfWeek & "Hours""", strPage)
     End Sub
 
     ' A client employee and a timesheet approval in two steps: 1 this employee, 2 that client employee.
