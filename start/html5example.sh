@@ -1,4 +1,4 @@
-#!/bin/sh
+#!/bin/bash
 # Serves 003_Html5Asp's example page (003_Html5Asp/example/Default.aspx) with Debian's
 # fastcgi-mono-server4 (on 127.0.0.1:9081) behind nginx on http://127.0.0.1:8081/ .
 # Builds 003 if its DLL is missing and copies it into example/bin. Run files go to RUN
@@ -42,4 +42,5 @@ http {
 }
 CONF
 nginx -c "$RUN/nginx.conf"
+for i in $(seq 1 60); do (exec 3<>/dev/tcp/127.0.0.1/9081) 2>/dev/null && break; sleep 0.5; done
 echo "Html5Asp example: http://127.0.0.1:8081/Default.aspx"
