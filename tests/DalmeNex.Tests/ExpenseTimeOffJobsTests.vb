@@ -47,28 +47,6 @@ Public Class ExpenseTimeOffJobsTests
         Return objProject
     End Function
 
-    ' Posts the last page back as multipart/form-data: its hidden fields and the given fields, the last one a file.
-    Private Shared Function PostFile(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal ParamArray arFields As String()) As String
-        Dim sbBody As New StringBuilder
-        Dim lstFields As New List(Of String)
-        For Each objMatch As Match In Regex.Matches(objBrowser.strPage, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
-            lstFields.AddRange({objMatch.Groups(1).Value, WebUtility.HtmlDecode(objMatch.Groups(2).Value)})
-        Next
-        lstFields.AddRange(arFields)
-        For i As Integer = 0 To lstFields.Count - 1 Step 2
-            sbBody.Append("--j11" & vbCrLf & "Content-Disposition: form-data; name=""" & lstFields(i) & """" & If(i = lstFields.Count - 2, "; filename=""receipt.txt""", "") & vbCrLf & vbCrLf & lstFields(i + 1) & vbCrLf)
-        Next
-        Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & strUrl), HttpWebRequest)
-        objRequest.CookieContainer = CType(GetType(Browser).GetField("objCookies", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objBrowser), CookieContainer)
-        objRequest.Method = "POST" : objRequest.ContentType = "multipart/form-data; boundary=j11"
-        Dim bytBody As Byte() = Encoding.UTF8.GetBytes(sbBody.Append("--j11--" & vbCrLf).ToString())
-        Using objStream As Stream = objRequest.GetRequestStream()
-            objStream.Write(bytBody, 0, bytBody.Length)
-        End Using
-        objBrowser.strPage = New StreamReader(objRequest.GetResponse().GetResponseStream()).ReadToEnd()
-        Return objBrowser.strPage
-    End Function
-
     ' Approves (rbApproved) or rejects (rbRejected) every row of an approval page's grid (or the first row after strRow), then Update.
     Private Shared Function Decide(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strChoice As String, Optional ByVal strComment As String = "ok", Optional ByVal strRow As String = "") As String
         Dim lstFields As New List(Of String)
@@ -105,7 +83,7 @@ Public Class ExpenseTimeOffJobsTests
         Dim strUrl As String = Regex.Match(strPage, "AccountExpenseDetailAttachment.aspx\?AccountExpenseDetailId=[0-9a-f-]+").Value
         objBrowser.Get(strUrl)
         objBrowser.PostBack(strUrl, "btnAdd", "Add New")
-        strPage = PostFile(objBrowser, strUrl, "txtID", "1", "txtComments", "Receipt", "radStatus", gudActive.ToString(), "imgSave", "Save", "afufile", "taxi receipt")
+        strPage = objBrowser.PostFile(strUrl, "afufile", "receipt.txt", Encoding.UTF8.GetBytes("taxi receipt"), "txtID", "1", "txtComments", "Receipt", "radStatus", gudActive.ToString(), "imgSave", "Save")
         Dim strLink As String = WebUtility.HtmlDecode(Regex.Match(strPage, "href=""(AccountExpenseDetailAttachmentDownload[^""]+)""").Groups(1).Value)
         Assert.Equal("taxi receipt", New Browser().Get(strLink))
         strUrl = "AccountExpenseDetail.aspx?AccountExpenseId=" & objSheet.AccountExpenseId.ToString()

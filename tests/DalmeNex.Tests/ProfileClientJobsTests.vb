@@ -1,6 +1,3 @@
-Imports System.Web
-Imports System.Web.SessionState
-
 ' Dashboard, own profile, employees and clients jobs over HTTP (issue 13).
 <Collection("site")>
 Public Class ProfileClientJobsTests
@@ -13,37 +10,6 @@ Public Class ProfileClientJobsTests
     Public Sub New(ByVal objSite As SiteFixture)
         If objMine Is Nothing Then objMine = objSite.MakeAccount()
     End Sub
-
-    ' The page's form as a browser posts it (text, checked boxes, selected options), with the given fields replacing.
-    Private Shared Function Form(ByVal strPage As String, ByVal ParamArray arSet As String()) As String()
-        Dim colFields As New Specialized.OrderedDictionary
-        For Each objMatch As Match In Regex.Matches(strPage, "<input([^>]*)>")
-            Dim strTag As String = objMatch.Groups(1).Value
-            Dim strType As String = Regex.Match(strTag, "type=""(\w+)""").Groups(1).Value
-            Dim strName As String = Regex.Match(strTag, "name=""([^""]+)""").Groups(1).Value
-            If strName = "" OrElse "hidden submit image button file".Contains(strType) Then Continue For
-            If (strType = "checkbox" Or strType = "radio") And Not strTag.Contains("checked") Then Continue For
-            Dim strValue As String = Regex.Match(strTag, "value=""([^""]*)""").Groups(1).Value
-            colFields(strName) = If(strType = "checkbox" And strValue = "", "on", WebUtility.HtmlDecode(strValue))
-        Next
-        For Each objMatch As Match In Regex.Matches(strPage, "(?s)<select[^>]*name=""([^""]+)""[^>]*>(.*?)</select>")
-            Dim objOption As Match = Regex.Match(objMatch.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
-            If Not objOption.Success Then objOption = Regex.Match(objMatch.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
-            If objOption.Success Then colFields(objMatch.Groups(1).Value) = WebUtility.HtmlDecode(objOption.Groups(1).Value)
-        Next
-        For i As Integer = 0 To arSet.Length - 1 Step 2
-            If arSet(i + 1) Is Nothing Then colFields.Remove(arSet(i)) Else colFields(arSet(i)) = arSet(i + 1)
-        Next
-        Dim arOut As New List(Of String)
-        For Each strKey As String In colFields.Keys
-            arOut.Add(strKey) : arOut.Add(CStr(colFields(strKey)))
-        Next
-        Return arOut.ToArray()
-    End Function
-
-    Private Shared Function Post(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal ParamArray arSet As String()) As String
-        Return objBrowser.PostBack(strUrl, Form(objBrowser.strPage, arSet))
-    End Function
 
     Private Shared Function Shown(ByVal strPage As String, ByVal strId As String) As String
         Return Regex.Match(strPage, "<span id=""" & strId & """[^>]*>([^<]*)<").Groups(1).Value
@@ -88,7 +54,7 @@ Public Class ProfileClientJobsTests
         Dim strPage As String = objBrowser.Get("Dashboard.aspx")
         Assert.Contains("TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString(), strPage)
         objBrowser.Get("TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString())
-        strPage = Post(objBrowser, "TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString(), "txtTaskName", "Dash task renamed", "txtCompletedPersentage", "40", "imgupdate", "Update")
+        strPage = objBrowser.PostForm("TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString(), "txtTaskName", "Dash task renamed", "txtCompletedPersentage", "40", "imgupdate", "Update")
         Assert.Contains("<span id=""tagHeader_labHeader"">Dashboard</span>", strPage)
         Assert.Contains("Dash task renamed", strPage)
         Assert.Equal("Dash task renamed", New TTS.Tasks().GetById(objTask.TaskId.ToString()).TaskName)
@@ -98,14 +64,14 @@ Public Class ProfileClientJobsTests
         Dim objEmployee As TTS.Employee = MakeEmployee()
         Dim objBrowser As Browser = LogIn(objEmployee)
         objBrowser.Get("EmployeeProfile.aspx")
-        Assert.Equal("Record updated", Shown(Post(objBrowser, "EmployeeProfile.aspx", "txtEmployeeId", "77", "txtCity", "Springfield", "imgupdate", "Update"), "labupdate"))
+        Assert.Equal("Record updated", Shown(objBrowser.PostForm("EmployeeProfile.aspx", "txtEmployeeId", "77", "txtCity", "Springfield", "imgupdate", "Update"), "labupdate"))
         Assert.Equal("Springfield", Reload(objEmployee).City)
         ' an employee number that another active employee has is refused
-        Assert.Contains("LabEmployeeId", Post(objBrowser, "EmployeeProfile.aspx", "txtEmployeeId", objMine.ID.ToString(), "imgupdate", "Update"))
+        Assert.Contains("LabEmployeeId", objBrowser.PostForm("EmployeeProfile.aspx", "txtEmployeeId", objMine.ID.ToString(), "imgupdate", "Update"))
         Assert.Equal(77, Reload(objEmployee).ID)
         objBrowser.Get("ChangePassword.aspx")
-        Assert.Contains("LabCurrent", Post(objBrowser, "ChangePassword.aspx", "txtCurrentPassword", "wrong", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"))
-        Assert.Equal("Record updated", Shown(Post(objBrowser, "ChangePassword.aspx", "txtCurrentPassword", "secret", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"), "labupdate"))
+        Assert.Contains("LabCurrent", objBrowser.PostForm("ChangePassword.aspx", "txtCurrentPassword", "wrong", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"))
+        Assert.Equal("Record updated", Shown(objBrowser.PostForm("ChangePassword.aspx", "txtCurrentPassword", "secret", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"), "labupdate"))
         Assert.Equal("new1", objCrypt.PerformDecryption(Reload(objEmployee).Password))
         Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & "EmployeeLayout.asmx/GetColor"), HttpWebRequest)
         objRequest.Method = "POST" : objRequest.ContentType = "application/json"
@@ -123,10 +89,10 @@ Public Class ProfileClientJobsTests
         objBrowser.Get(strLock)
         Assert.Contains("id=""txtPassword""", objBrowser.Get("Dashboard.aspx"))
         objBrowser.Get(strLock)
-        Assert.Contains("labInvalidLogin", Post(objBrowser, strLock, "txtPassword", "wrong", "btnLogin", "Login"))
-        Assert.Contains("tagHeader_labHeader"">Employee Profile<", Post(objBrowser, strLock, "txtPassword", "secret", "btnLogin", "Login"))
+        Assert.Contains("labInvalidLogin", objBrowser.PostForm(strLock, "txtPassword", "wrong", "btnLogin", "Login"))
+        Assert.Contains("tagHeader_labHeader"">Employee Profile<", objBrowser.PostForm(strLock, "txtPassword", "secret", "btnLogin", "Login"))
         ' after unlocking, the session still holds the stored password, so saving the profile keeps it
-        Post(objBrowser, "EmployeeProfile.aspx", "imgupdate", "Update")
+        objBrowser.PostForm("EmployeeProfile.aspx", "imgupdate", "Update")
         Assert.Equal("secret", objCrypt.PerformDecryption(Reload(objEmployee).Password))
         objBrowser.Get("SignOut.aspx")
         Assert.Contains("id=""btnLogin""", objBrowser.Get("Dashboard.aspx"))
@@ -137,30 +103,30 @@ Public Class ProfileClientJobsTests
         Dim objBrowser As Browser = LogIn(MakeEmployee())
         Dim strLogin As String = "n" & DateTime.Now.Ticks & "@example.test"
         objBrowser.Get("Employees.aspx")
-        Post(objBrowser, "Employees.aspx", "btnAdd", "Add New")
-        Dim strPage As String = Post(objBrowser, "Employees.aspx", "txtFirstName", "Nina", "txtLastName", "New", "txtLoginId", strLogin, "txtPassword", "pw", "imgSave", "Save")
+        objBrowser.PostForm("Employees.aspx", "btnAdd", "Add New")
+        Dim strPage As String = objBrowser.PostForm("Employees.aspx", "txtFirstName", "Nina", "txtLastName", "New", "txtLoginId", strLogin, "txtPassword", "pw", "imgSave", "Save")
         Dim objNew As TTS.Employee = CType(New TTS.Employees().GetEmployees(strLoginId:=strLogin)(0), TTS.Employee)
         Assert.Contains("EmployeeRoles.aspx?EmployeeId=" & objNew.EmployeeId.ToString(), strPage)
         Assert.Equal("pw", objCrypt.PerformDecryption(objNew.Password))
         ' the same number or login again is refused
-        Post(objBrowser, "Employees.aspx", "btnAdd", "Add New")
-        strPage = Post(objBrowser, "Employees.aspx", "txtID", objNew.ID.ToString(), "txtFirstName", "Nina", "txtLoginId", strLogin, "txtPassword", "pw", "imgSave", "Save")
+        objBrowser.PostForm("Employees.aspx", "btnAdd", "Add New")
+        strPage = objBrowser.PostForm("Employees.aspx", "txtID", objNew.ID.ToString(), "txtFirstName", "Nina", "txtLoginId", strLogin, "txtPassword", "pw", "imgSave", "Save")
         Assert.Contains("ID already exists", strPage)
         Assert.Contains("Login already in use", strPage)
         Dim strId As String = objNew.EmployeeId.ToString()
         strPage = objBrowser.Get("EmployeeRoles.aspx?EmployeeId=" & strId)
         Dim strBox As String = Regex.Match(strPage, "<td>Manager</td>.*?name=""([^""]+)""", RegexOptions.Singleline).Groups(1).Value
-        Assert.Contains("Nina New", Post(objBrowser, "EmployeeRoles.aspx?EmployeeId=" & strId, strBox, "on", "imgupdate", "Update"))
+        Assert.Contains("Nina New", objBrowser.PostForm("EmployeeRoles.aspx?EmployeeId=" & strId, strBox, "on", "imgupdate", "Update"))
         Assert.True(objNew.IsEmployeeHaveRole("3134980e-432f-4fda-a0b3-8a4196c02d0f", ""))
         Dim objProject As New TTS.Project With {.AccountId = objNew.AccountId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ProjectCode = "PE", .ProjectName = "Team project", .ProjectDescription = "", .StartDate = Today, .DueDate = Today.AddMonths(1)}
         objProject = New TTS.Projects().Save(objProject, True, True)
         strPage = objBrowser.Get("ProjectEmployee.aspx?EmployeeId=" & strId)
         strBox = Regex.Match(strPage, "Team project.*?name=""([^""]+chkProject)""", RegexOptions.Singleline).Groups(1).Value
-        Post(objBrowser, "ProjectEmployee.aspx?EmployeeId=" & strId, strBox, "on", "btnAssign", "Assign")
+        objBrowser.PostForm("ProjectEmployee.aspx?EmployeeId=" & strId, strBox, "on", "btnAssign", "Assign")
         Assert.Equal(1, New TTS.ProjectTeams().GetProjectTeams(gudProjectId:=objProject.ProjectId.ToString(), gudEmployeeId:=strId).Count)
         Dim strUrl As String = "EmployeeBillingRateHistory.aspx?EmployeeId=" & strId
-        objBrowser.Get(strUrl) : Post(objBrowser, strUrl, "btnAdd", "Add New")
-        strPage = Post(objBrowser, strUrl, "txtBillingRate", "55", "txtEmployeeRate", "35", "txtStartDate", "01/01/2026", "txtEnadDate", "12/31/2026", "radStatus", gudActive.ToString(), "imgSave", "Save")
+        objBrowser.Get(strUrl) : objBrowser.PostForm(strUrl, "btnAdd", "Add New")
+        strPage = objBrowser.PostForm(strUrl, "txtBillingRate", "55", "txtEmployeeRate", "35", "txtStartDate", "01/01/2026", "txtEnadDate", "12/31/2026", "radStatus", gudActive.ToString(), "imgSave", "Save")
         Assert.Contains("55.00", strPage)
     End Sub
 
@@ -169,16 +135,16 @@ Public Class ProfileClientJobsTests
         Dim objBrowser As Browser = LogIn(objMine)
         Dim strName As String = "Acme" & DateTime.Now.Ticks
         objBrowser.Get("Client.aspx")
-        Post(objBrowser, "Client.aspx", "btnAdd", "Add New")
-        Dim strPage As String = Post(objBrowser, "Client.aspx", "txtClientName", strName, "txtEmailAddress", "a@acme.test", "radStatus", gudActive.ToString(), "imgSave", "Save")
+        objBrowser.PostForm("Client.aspx", "btnAdd", "Add New")
+        Dim strPage As String = objBrowser.PostForm("Client.aspx", "txtClientName", strName, "txtEmailAddress", "a@acme.test", "radStatus", gudActive.ToString(), "imgSave", "Save")
         Dim strClientId As String = Regex.Match(strPage, strName & ".*?ClientContact.aspx\?ClientId=([0-9a-f-]+)", RegexOptions.Singleline).Groups(1).Value
         Assert.Equal(strName, New TTS.Clients().GetById(strClientId).ClientName)
         Dim strUrl As String = "ClientContact.aspx?ClientId=" & strClientId
-        objBrowser.Get(strUrl) : Post(objBrowser, strUrl, "btnAdd", "Add New")
-        Assert.Contains("Carla", Post(objBrowser, strUrl, "txtFirstName", "Carla", "txtLastName", "Contact", "radStatus", gudActive.ToString(), "imgSave", "Save"))
+        objBrowser.Get(strUrl) : objBrowser.PostForm(strUrl, "btnAdd", "Add New")
+        Assert.Contains("Carla", objBrowser.PostForm(strUrl, "txtFirstName", "Carla", "txtLastName", "Contact", "radStatus", gudActive.ToString(), "imgSave", "Save"))
         strUrl = "ClientDepartment.aspx?ClientId=" & strClientId
-        objBrowser.Get(strUrl) : Post(objBrowser, strUrl, "btnAdd", "Add New")
-        Assert.Contains("Buying", Post(objBrowser, strUrl, "txtDepartmentCode", "B1", "txtDepartmentName", "Buying", "radStatus", gudActive.ToString(), "imgSave", "Save"))
+        objBrowser.Get(strUrl) : objBrowser.PostForm(strUrl, "btnAdd", "Add New")
+        Assert.Contains("Buying", objBrowser.PostForm(strUrl, "txtDepartmentCode", "B1", "txtDepartmentName", "Buying", "radStatus", gudActive.ToString(), "imgSave", "Save"))
         Dim objDepartment As TTS.ClientDepartment = CType(New TTS.ClientDepartments().GetClientDepartments(gudClientId:=strClientId)(0), TTS.ClientDepartment)
         Assert.Equal("Buying", objDepartment.DepartmentName)
     End Sub
@@ -189,25 +155,25 @@ Public Class ProfileClientJobsTests
         Dim objBrowser As Browser = LogIn(objMine)
         Dim strLogin As String = "ce" & DateTime.Now.Ticks & "@example.test"
         objBrowser.Get("ClientEmployee.aspx")
-        Post(objBrowser, "ClientEmployee.aspx", "btnAdd", "Add New")
-        Dim strPage As String = Post(objBrowser, "ClientEmployee.aspx", "txtFirstName", "Olga", "txtLastName", "Outside", "ddClient", objClient.ClientId.ToString(), "txtLoginId", strLogin, "txtPassword", "pw1", "txtRePassword", "pw1", "radStatus", gudActive.ToString(), "imgSave", "Save")
+        objBrowser.PostForm("ClientEmployee.aspx", "btnAdd", "Add New")
+        Dim strPage As String = objBrowser.PostForm("ClientEmployee.aspx", "txtFirstName", "Olga", "txtLastName", "Outside", "ddClient", objClient.ClientId.ToString(), "txtLoginId", strLogin, "txtPassword", "pw1", "txtRePassword", "pw1", "radStatus", gudActive.ToString(), "imgSave", "Save")
         Assert.Contains(strLogin, strPage)
         Dim objCE As TTS.ClientEmployee = CType(New TTS.ClientEmployees().GetClientEmployees(strLoginId:=strLogin)(0), TTS.ClientEmployee)
         Assert.Equal("pw1", objCrypt.PerformDecryption(objCE.Password))
         Dim strCE As String = objCE.ClientEmployeeId.ToString()
         objBrowser.Get("ResetCustomerPassword.aspx")
-        strPage = Post(objBrowser, "ResetCustomerPassword.aspx", "ddClientEmployee", strCE, "TxtNewPassword", "pw2", "TxtConfirmNewPassword", "pw2", "imgupdate", "Update")
+        strPage = objBrowser.PostForm("ResetCustomerPassword.aspx", "ddClientEmployee", strCE, "TxtNewPassword", "pw2", "TxtConfirmNewPassword", "pw2", "imgupdate", "Update")
         Assert.Equal("Olga Outside password has been successfully changed.", Shown(strPage, "labupdate"))
         Assert.Equal("pw2", objCrypt.PerformDecryption(New TTS.ClientEmployees().GetById(strCE).Password))
         ' the client employee keeps its own profile and password
         objBrowser = New Browser()
         objBrowser.Get("TestSession.ashx?ClientEmployeeId=" & strCE)
         objBrowser.Get("ClientEmployeeProfile.aspx")
-        Assert.Equal("Record updated", Shown(Post(objBrowser, "ClientEmployeeProfile.aspx", "txtLastName", "Outsider", "imgupdate", "Update"), "labupdate"))
+        Assert.Equal("Record updated", Shown(objBrowser.PostForm("ClientEmployeeProfile.aspx", "txtLastName", "Outsider", "imgupdate", "Update"), "labupdate"))
         Assert.Equal("Outsider", New TTS.ClientEmployees().GetById(strCE).LastName)
         objBrowser.Get("ClientEmployeeChangePassword.aspx")
-        Assert.Contains("LabCurrent", Post(objBrowser, "ClientEmployeeChangePassword.aspx", "txtCurrentPassword", "pw1", "TxtNewPassword", "pw3", "TxtConfirmNewPassword", "pw3", "imgupdate", "Update"))
-        Post(objBrowser, "ClientEmployeeChangePassword.aspx", "txtCurrentPassword", "pw2", "TxtNewPassword", "pw3", "TxtConfirmNewPassword", "pw3", "imgupdate", "Update")
+        Assert.Contains("LabCurrent", objBrowser.PostForm("ClientEmployeeChangePassword.aspx", "txtCurrentPassword", "pw1", "TxtNewPassword", "pw3", "TxtConfirmNewPassword", "pw3", "imgupdate", "Update"))
+        objBrowser.PostForm("ClientEmployeeChangePassword.aspx", "txtCurrentPassword", "pw2", "TxtNewPassword", "pw3", "TxtConfirmNewPassword", "pw3", "imgupdate", "Update")
         Assert.Equal("pw3", objCrypt.PerformDecryption(New TTS.ClientEmployees().GetById(strCE).Password))
     End Sub
 End Class

@@ -23,27 +23,6 @@ Public Class ProjectJobsTests
         Return WebUtility.HtmlDecode(Regex.Match(strPage, "href=""([^""]+)"">" & Regex.Escape(strText) & "</a>").Groups(1).Value)
     End Function
 
-    ' Posts the last page back as multipart/form-data with one file (raises UploadedComplete).
-    Private Shared Function PostFile(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strFileField As String, ByVal strFileName As String, ByVal strContent As String, ByVal ParamArray arFields As String()) As String
-        Dim strBoundary As String = "----b" & DateTime.Now.Ticks
-        Dim sbBody As New StringBuilder
-        Dim colFields As New List(Of String)
-        For Each objMatch As Match In Regex.Matches(objBrowser.strPage, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
-            colFields.Add(objMatch.Groups(1).Value) : colFields.Add(WebUtility.HtmlDecode(objMatch.Groups(2).Value))
-        Next
-        colFields.AddRange(arFields)
-        For i As Integer = 0 To colFields.Count - 1 Step 2
-            sbBody.Append("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & colFields(i) & """" & vbCrLf & vbCrLf & colFields(i + 1) & vbCrLf)
-        Next
-        sbBody.Append("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & strFileField & """; filename=""" & strFileName & """" & vbCrLf & "Content-Type: text/plain" & vbCrLf & vbCrLf & strContent & vbCrLf & "--" & strBoundary & "--" & vbCrLf)
-        Using objClient As New WebClient()
-            objClient.Headers("Content-Type") = "multipart/form-data; boundary=" & strBoundary
-            objClient.Headers("Cookie") = CType(GetType(Browser).GetField("objCookies", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objBrowser), CookieContainer).GetCookieHeader(New Uri(SiteFixture.strBase))
-            objBrowser.strPage = objClient.UploadString(SiteFixture.strBase & strUrl, sbBody.ToString())
-        End Using
-        Return objBrowser.strPage
-    End Function
-
     ' A client of the test account, made through 005 (the project form needs one).
     Private Function MakeClient() As TTS.Client
         Dim objClient As New TTS.Client
@@ -92,7 +71,7 @@ Public Class ProjectJobsTests
         strUrl = "ProjectAttachment.aspx?ProjectId=" & objProject.ProjectId.ToString
         objBrowser.Get(strUrl)
         objBrowser.PostBack(strUrl, "btnAdd", "Add New")
-        PostFile(objBrowser, strUrl, "afufile", "plan.txt", "the plan", "txtID", "1", "txtComments", "Plan", "radStatus", strEnable, "imgSave", "Save")
+        objBrowser.PostFile(strUrl, "afufile", "plan.txt", Encoding.UTF8.GetBytes("the plan"), "txtID", "1", "txtComments", "Plan", "radStatus", strEnable, "imgSave", "Save")
         Assert.Equal("plan.txt", New TTS.ProjectAttachments().GetProjectAttachments(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.ProjectAttachment).Single().FileName)
         Assert.Equal("the plan", objBrowser.Get(Link(objBrowser.strPage, "plan.txt")))
         AddTask(objBrowser, objProject)
@@ -114,7 +93,7 @@ Public Class ProjectJobsTests
         strUrl = Link(objBrowser.Get("Task.aspx?ProjectId=" & objTask.ProjectId.ToString), "Attachments")
         objBrowser.Get(strUrl)
         objBrowser.PostBack(strUrl, "btnAdd", "Add New")
-        Assert.Contains(">spec.txt</a>", PostFile(objBrowser, strUrl, "afufile", "spec.txt", "the spec", "txtID", "1", "txtComments", "Spec", "radStatus", strEnable, "imgSave", "Save"))
+        Assert.Contains(">spec.txt</a>", objBrowser.PostFile(strUrl, "afufile", "spec.txt", Encoding.UTF8.GetBytes("the spec"), "txtID", "1", "txtComments", "Spec", "radStatus", strEnable, "imgSave", "Save"))
         Assert.Single(New TTS.TaskAttachments().GetTaskAttachments(gudTaskId:=objTask.TaskId.ToString))
         Assert.Equal("the spec", objBrowser.Get(Link(objBrowser.strPage, "spec.txt")))
     End Sub

@@ -4,7 +4,6 @@ Public Class SetupAdminJobsTests
     Private Const strActive As String = "ac0122d5-3eb2-4d37-adc4-ec6210805968"
     Private Const strCsv As String = "92ee277e-7818-42e3-8590-9443f3fdfffd"
     Private Const strCsvDepartment As String = "e86f82ea-072d-4138-a16c-0ecf784c891f"
-    Private ReadOnly objCookies As New CookieContainer
     Private Shared objMine As TTS.Employee
 
     ' An account of these tests' own, so that others' data (e.g. project codes that are not
@@ -33,48 +32,6 @@ Public Class SetupAdminJobsTests
         Return objBrowser.PostBack(strPage, arFields.Concat({"imgSave", "Save"}).ToArray())
     End Function
 
-    ' A browser of its own for file uploads (multipart/form-data postbacks).
-    Private Function Fetch(ByVal strUrl As String, Optional ByVal bytBody As Byte() = Nothing, Optional ByVal strType As String = "") As String
-        Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & strUrl), HttpWebRequest)
-        objRequest.CookieContainer = objCookies
-        If bytBody IsNot Nothing Then
-            objRequest.Method = "POST"
-            objRequest.ContentType = strType
-            Using objStream As Stream = objRequest.GetRequestStream()
-                objStream.Write(bytBody, 0, bytBody.Length)
-            End Using
-        End If
-        Using objReader As New StreamReader(objRequest.GetResponse().GetResponseStream())
-            Return objReader.ReadToEnd()
-        End Using
-    End Function
-
-    Private Function Upload(ByVal strPage As String, ByVal strLast As String, ByVal strFileField As String, ByVal strFileName As String, ByVal bytFile As Byte(), ByVal ParamArray arFields As String()) As String
-        Dim strBoundary As String = "----b" & DateTime.Now.Ticks
-        Dim objBody As New MemoryStream()
-        Dim Add = Sub(strText As String)
-                      Dim bytText As Byte() = Encoding.UTF8.GetBytes(strText)
-                      objBody.Write(bytText, 0, bytText.Length)
-                  End Sub
-        Dim lstFields As New List(Of String)
-        For Each objMatch As Match In Regex.Matches(strLast, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
-            lstFields.Add(objMatch.Groups(1).Value) : lstFields.Add(WebUtility.HtmlDecode(objMatch.Groups(2).Value))
-        Next
-        lstFields.AddRange(arFields)
-        For i As Integer = 0 To lstFields.Count - 1 Step 2
-            Add("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & lstFields(i) & """" & vbCrLf & vbCrLf & lstFields(i + 1) & vbCrLf)
-        Next
-        Add("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & strFileField & """; filename=""" & strFileName & """" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
-        objBody.Write(bytFile, 0, bytFile.Length)
-        Add(vbCrLf & "--" & strBoundary & "--" & vbCrLf)
-        Return Fetch(strPage, objBody.ToArray(), "multipart/form-data; boundary=" & strBoundary)
-    End Function
-
-    Private Function StartUpload(ByVal strPage As String) As String
-        Fetch("TestSession.ashx?EmployeeId=" & objMine.EmployeeId.ToString())
-        Return Fetch(strPage)
-    End Function
-
     Private Shared Function Png() As Byte()
         Using objBitmap As New System.Drawing.Bitmap(8, 8), objStream As New MemoryStream()
             objBitmap.Save(objStream, System.Drawing.Imaging.ImageFormat.Png)
@@ -84,9 +41,9 @@ Public Class SetupAdminJobsTests
 
     <Fact>
     Public Sub OrganisationAndPreferencesWithLogo()
-        Dim strPage As String = StartUpload("Preference.aspx")
-        strPage = Upload("Preference.aspx", strPage, "afuLogoPicture", "logo.png", Png())
-        strPage = Upload("Preference.aspx", strPage, "x", "none.txt", {}, "txtSessionTimeOut", "45", "btnGeneralPreferences", "Save")
+        Dim objBrowser As Browser = Open("Preference.aspx")
+        Dim strPage As String = objBrowser.PostFile("Preference.aspx", "afuLogoPicture", "logo.png", Png())
+        strPage = objBrowser.PostFile("Preference.aspx", "x", "none.txt", {}, "txtSessionTimeOut", "45", "btnGeneralPreferences", "Save")
         Assert.Contains("id=""LabGeneralPreferences""", strPage)
         Dim objPreferences As TTS.GeneralPreferences = New TTS.GeneralPreferencess().GetById(strAccountId)
         Assert.Equal(45, CInt(objPreferences.SessionTimeOut))
@@ -210,19 +167,19 @@ Public Class SetupAdminJobsTests
         Dim strCsvText As String = objBrowser.PostBack("AccountImportExport.aspx", "radImportExport", "Export", "radFileType", strCsv, "ddDataSource", strCsvDepartment, "btnProceed", "Proceed")
         Assert.StartsWith("ID,Code,Name,DepartmentStatus", strCsvText)
         Assert.Contains(",RT,Round trip,Enable", strCsvText)
-        Dim strPage As String = StartUpload("AccountImportExport.aspx")
-        strPage = Upload("AccountImportExport.aspx", strPage, "x", "none.txt", {}, "radImportExport", "Import")
-        strPage = Upload("AccountImportExport.aspx", strPage, "x", "none.txt", {}, "radImportExport", "Import", "radFileType", strCsv)
-        strPage = Upload("AccountImportExport.aspx", strPage, "FileUpload2", "departments.csv", Encoding.UTF8.GetBytes(strCsvText.Replace("Round trip", "Imported")), "radImportExport", "Import", "radFileType", strCsv, "ddDataSource", strCsvDepartment, "btnProceed", "Proceed")
+        objBrowser = Open("AccountImportExport.aspx")
+        Dim strPage As String = objBrowser.PostFile("AccountImportExport.aspx", "x", "none.txt", {}, "radImportExport", "Import")
+        strPage = objBrowser.PostFile("AccountImportExport.aspx", "x", "none.txt", {}, "radImportExport", "Import", "radFileType", strCsv)
+        strPage = objBrowser.PostFile("AccountImportExport.aspx", "FileUpload2", "departments.csv", Encoding.UTF8.GetBytes(strCsvText.Replace("Round trip", "Imported")), "radImportExport", "Import", "radFileType", strCsv, "ddDataSource", strCsvDepartment, "btnProceed", "Proceed")
         Assert.Contains("<span id=""LabUpdate"">", strPage)
         Assert.Equal(1, New TTS.Departments().GetDepartmentDataTable(strName:="Imported", gudAccountId:=strAccountId).Rows.Count)
     End Sub
 
     <Fact>
     Public Sub MsProjectPlanImport()
-        Dim strPage As String = StartUpload("AccountImportExport.aspx")
-        strPage = Upload("AccountImportExport.aspx", strPage, "x", "none.txt", {}, "radImportExport", "Import")
-        strPage = Upload("AccountImportExport.aspx", strPage, "FileUpload", "plan.mpp", Encoding.UTF8.GetBytes("ID,Name,OutlineLevel,Start,Finish,Duration" & vbLf & "0,Office move,0,2026-03-02,2026-03-27,20d" & vbLf & "1,Planning,1,2026-03-02,2026-03-06,5d" & vbLf), "radImportExport", "Import", "radFileType", "170ab591-ab34-4e56-b445-cd4ac47230a2", "ddDataSource", "45724f01-a4b0-41a9-920e-b3e848646b0a", "btnProceed", "Proceed")
+        Dim objBrowser As Browser = Open("AccountImportExport.aspx")
+        Dim strPage As String = objBrowser.PostFile("AccountImportExport.aspx", "x", "none.txt", {}, "radImportExport", "Import")
+        strPage = objBrowser.PostFile("AccountImportExport.aspx", "FileUpload", "plan.mpp", Encoding.UTF8.GetBytes("ID,Name,OutlineLevel,Start,Finish,Duration" & vbLf & "0,Office move,0,2026-03-02,2026-03-27,20d" & vbLf & "1,Planning,1,2026-03-02,2026-03-06,5d" & vbLf), "radImportExport", "Import", "radFileType", "170ab591-ab34-4e56-b445-cd4ac47230a2", "ddDataSource", "45724f01-a4b0-41a9-920e-b3e848646b0a", "btnProceed", "Proceed")
         Assert.Contains("<span id=""LabUpdate"">", strPage)
         Assert.Single(New TTS.Tasks().GetTasks(strTaskName:="Planning", gudAccountId:=strAccountId))
     End Sub

@@ -35,21 +35,21 @@ Public Class TimesheetJobsTests
         Return colTasks
     End Function
 
-    Private Function LogIn(ByVal objEmployee As TTS.Employee) As FormBrowser
-        Dim objBrowser As New FormBrowser()
+    Private Function LogIn(ByVal objEmployee As TTS.Employee) As Browser
+        Dim objBrowser As New Browser()
         objBrowser.Get("TestSession.ashx?EmployeeId=" & objEmployee.EmployeeId.ToString())
         Return objBrowser
     End Function
 
     ' Weeks back from this one (0 = this week) on Timesheet.aspx: task A 08:00 on day 1, task B 04:30 on day 2.
-    Private Function FillWeek(ByVal objBrowser As FormBrowser, ByVal intWeeksBack As Integer, ByVal colTasks As ArrayList, ByVal bSubmit As Boolean) As String
+    Private Function FillWeek(ByVal objBrowser As Browser, ByVal intWeeksBack As Integer, ByVal colTasks As ArrayList, ByVal bSubmit As Boolean) As String
         objBrowser.Get("Timesheet.aspx")
         For i As Integer = 1 To intWeeksBack
-            objBrowser.Post("Timesheet.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
+            objBrowser.PostForm("Timesheet.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
         Next
-        objBrowser.Post("Timesheet.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "08:00", _
+        objBrowser.PostForm("Timesheet.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "08:00", _
                         "Grd$ctl03$ddTask", colTasks(1).TaskId.ToString, "Grd$ctl03$txtDay2Hours", "04:30", "txtTotalHours", "12:30", "btnSave", "Save")
-        If bSubmit Then objBrowser.Post("Timesheet.aspx", "btnSubmit", "Submit")
+        If bSubmit Then objBrowser.PostForm("Timesheet.aspx", "btnSubmit", "Submit")
         Return objBrowser.strPage
     End Function
 
@@ -57,16 +57,16 @@ Public Class TimesheetJobsTests
     <Fact>
     Public Sub FillAndSubmitWeeklyTimesheet()
         Dim colTasks As ArrayList = MakeTasks(objMine, "W" & DateTime.Now.Ticks Mod 100000)
-        Dim objBrowser As FormBrowser = LogIn(objMine)
+        Dim objBrowser As Browser = LogIn(objMine)
         objBrowser.Get("Timesheet.aspx")
-        Dim strPage As String = objBrowser.Post("Timesheet.aspx", "Grd$ctl02$txtDay1Hours", "25:00", "btnSave", "Save")
+        Dim strPage As String = objBrowser.PostForm("Timesheet.aspx", "Grd$ctl02$txtDay1Hours", "25:00", "btnSave", "Save")
         Assert.Contains("Maximum Hours should be 24", strPage)
         Assert.DoesNotContain("_LabTimesheetDetailId"" style=""display:none;"">", strPage.Replace("""></span>", ""))
         strPage = FillWeek(objBrowser, 0, colTasks, False)
         Assert.Contains("value=""8:0"" name=""Grd$ctl07$txtDay1Hours""", strPage)
         Assert.Contains("value=""4:30"" name=""Grd$ctl07$txtDay2Hours""", strPage)
         Assert.Contains("value=""12:30"" name=""txtTotalHours""", strPage)
-        strPage = objBrowser.Post("Timesheet.aspx", "btnSubmit", "Submit")
+        strPage = objBrowser.PostForm("Timesheet.aspx", "btnSubmit", "Submit")
         Assert.Matches("<option selected=""selected"" value=""[^""]+"">Submitted</option>", strPage)
         Dim objTimesheet As TTS.Timesheet = Detail(strPage, 2).Timesheet()
         Assert.Equal(gudSubmitted, objTimesheet.StatusId)
@@ -82,20 +82,20 @@ Public Class TimesheetJobsTests
     <Fact>
     Public Sub FillDailyTimesheetAndClockAttendance()
         Dim colTasks As ArrayList = MakeTasks(objMine, "D" & DateTime.Now.Ticks Mod 100000)
-        Dim objBrowser As FormBrowser = LogIn(objMine)
+        Dim objBrowser As Browser = LogIn(objMine)
         objBrowser.Get("TimesheetDaily.aspx")
         For i As Integer = 1 To 7
-            objBrowser.Post("TimesheetDaily.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
+            objBrowser.PostForm("TimesheetDaily.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
         Next
-        Dim strPage As String = objBrowser.Post("TimesheetDaily.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "07:15", "btnSave", "Save")
+        Dim strPage As String = objBrowser.PostForm("TimesheetDaily.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "07:15", "btnSave", "Save")
         Assert.Contains("value=""7:15"" name=""Grd$ctl02$txtDay1Hours""", strPage)
         Assert.Equal(7.25D, Detail(strPage, 2).BillableHours)
-        strPage = objBrowser.Post("TimesheetDaily.aspx", "txtAttendanceIn", "09:00", "txtAttendanceOut", "17:30", "radStatus", gudActive.ToString, "imgSave", "Save")
+        strPage = objBrowser.PostForm("TimesheetDaily.aspx", "txtAttendanceIn", "09:00", "txtAttendanceOut", "17:30", "radStatus", gudActive.ToString, "imgSave", "Save")
         Assert.Contains("9:00:00 AM 5:30:00 PM Present Enable", Regex.Replace(strPage, "<[^>]+>|\s+", " ").Replace("   ", " ").Replace("  ", " "))
         Dim objAttendance As TTS.EmployeeAttendance = New TTS.EmployeeAttendances().GetEmployeeAttendances(True, "", objMine.EmployeeId.ToString, Today.AddDays(-7))(0)
         Assert.Equal(New TimeSpan(17, 30, 0), objAttendance.AttendanceOut.TimeOfDay)
-        objBrowser.Post("TimesheetDaily.aspx", "btnAdd", "Add New")
-        strPage = objBrowser.Post("TimesheetDaily.aspx", "txtAttendanceIn", "18:00", "imgSave", "Save")
+        objBrowser.PostForm("TimesheetDaily.aspx", "btnAdd", "Add New")
+        strPage = objBrowser.PostForm("TimesheetDaily.aspx", "txtAttendanceIn", "18:00", "imgSave", "Save")
         Assert.Contains("id=""lblMoreThanOneRecord""", strPage)
     End Sub
 
@@ -106,11 +106,11 @@ Public Class TimesheetJobsTests
         Dim objTimer As TTS.Employee = objSite.MakeAccount()
         Dim objTask As TTS.Task = MakeTasks(objTimer, "T" & DateTime.Now.Ticks Mod 100000)(1)
         Dim colTasks As ArrayList = MakeTasks(objTimer, "S" & DateTime.Now.Ticks Mod 100000)
-        Dim objBrowser As FormBrowser = LogIn(objTimer)
+        Dim objBrowser As Browser = LogIn(objTimer)
         Dim strUrl As String = Regex.Match(WebUtility.HtmlDecode(FillWeek(objBrowser, 0, colTasks, False)), "window.open\('(TimesheetStartTimer.aspx[^']+)'").Groups(1).Value
         objBrowser.Get(strUrl)
-        objBrowser.Post(strUrl, "__EVENTTARGET", "ddClients", "ddClients", objTask.Project().ClientId.ToString)
-        Dim strPage As String = objBrowser.Post(strUrl, "ddTasks", objTask.TaskId.ToString, "txtStartTime", "09:00:00", "DateTimer", "01:30:00", "Hidden", "5400", "btnEndTimer", "End")
+        objBrowser.PostForm(strUrl, "__EVENTTARGET", "ddClients", "ddClients", objTask.Project().ClientId.ToString)
+        Dim strPage As String = objBrowser.PostForm(strUrl, "ddTasks", objTask.TaskId.ToString, "txtStartTime", "09:00:00", "DateTimer", "01:30:00", "Hidden", "5400", "btnEndTimer", "End")
         Assert.Contains("value=""01:30:00"" name=""txtTotalTime""", strPage)
         Assert.Equal(1.5D, CDec(New TTS.TimesheetDetails().GetTimesheetDetails(True, "", Regex.Match(strUrl, "TimesheetId=([^&]+)").Groups(1).Value, "", "", objTask.TaskId.ToString)(0).BillableHours))
         strPage = objBrowser.Get("Timesheet.aspx")
@@ -141,20 +141,20 @@ Public Class TimesheetJobsTests
     Public Sub ApproveAndRejectTimesheets()
         Dim objClientEmployee As TTS.ClientEmployee = Nothing
         Dim colTasks As ArrayList = MakeTasks(objMine, "A" & DateTime.Now.Ticks Mod 100000, MakeApproval(objClientEmployee))
-        Dim objClient As New FormBrowser()
+        Dim objClient As New Browser()
         objClient.Get("TestSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString)
-        Dim objBrowser As FormBrowser = LogIn(objMine)
+        Dim objBrowser As Browser = LogIn(objMine)
         Dim objDetail As TTS.TimesheetDetail = Detail(FillWeek(objBrowser, 2, colTasks, True), 2)
         Assert.Contains("(No Timesheet", objClient.Get("TimesheetApproval.aspx"))
         Dim strPage As String = objBrowser.Get("TimesheetApproval.aspx")
         Assert.Equal(2, Regex.Matches(strPage, "value=""rbApproved""").Count)
         Assert.Contains("08:00", objBrowser.Get(Regex.Match(strPage, "href=""(TimesheetView.aspx[^""]+)""").Groups(1).Value.Replace("&amp;", "&")))
         objBrowser.Get("TimesheetApproval.aspx")
-        objBrowser.Post("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbApproved", "Grd$ctl03$Approval", "rbApproved", "btnUpdate", "Update")
+        objBrowser.PostForm("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbApproved", "Grd$ctl03$Approval", "rbApproved", "btnUpdate", "Update")
         Assert.Equal(gudSubmitted, New TTS.Timesheets().GetById(objDetail.TimesheetId.ToString).StatusId)
         strPage = objClient.Get("TimesheetApproval.aspx")
         Assert.Contains("TimesheetView.aspx?TimesheetId=" & objDetail.TimesheetId.ToString, strPage)
-        strPage = objClient.Post("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbRejected", "Grd$ctl02$txtApprovalComment", "Wrong task", "btnUpdate", "Update")
+        strPage = objClient.PostForm("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbRejected", "Grd$ctl02$txtApprovalComment", "Wrong task", "btnUpdate", "Update")
         Assert.Equal(New Guid("8acad98c-b189-40fc-9448-625495d14b75"), New TTS.Timesheets().GetById(objDetail.TimesheetId.ToString).StatusId)
     End Sub
 
@@ -167,17 +167,17 @@ Public Class TimesheetJobsTests
         objPreferences.Logo = bytImage
         Call New TTS.GeneralPreferencess().Save(objPreferences, False, True)
         Call New TTS.EmployeePics().Save(New TTS.EmployeePic With {.EmployeeId = objMine.EmployeeId, .AccountId = objMine.AccountId, .Signature = bytImage}, False)
-        Dim objBrowser As FormBrowser = LogIn(objMine)
+        Dim objBrowser As Browser = LogIn(objMine)
         Dim strTimesheetId As String = Detail(FillWeek(objBrowser, 3, colTasks, True), 2).TimesheetId.ToString
-        Dim strPage As String = objBrowser.Post("Timesheet.aspx", "btnPeriods", "Periods")
+        Dim strPage As String = objBrowser.PostForm("Timesheet.aspx", "btnPeriods", "Periods")
         Assert.Matches(Today.AddDays(-21 - (Today.DayOfWeek + 6) Mod 7).ToString("MMM dd, yyyy") & " - [^<]*</td><td>12.50</td><td>Submitted</td>", strPage)
         objBrowser.Get("Timesheet.aspx?TimesheetId=" & strTimesheetId)
-        strPage = objBrowser.Post("Timesheet.aspx", "btnAudit", "Audit")
+        strPage = objBrowser.PostForm("Timesheet.aspx", "btnAudit", "Audit")
         Assert.Contains("TimesheetAduit.aspx?TimesheetId=" & strTimesheetId, objBrowser.strLastUrl)
         Assert.Contains("Submitted", strPage)
-        Assert.StartsWith("%PDF", objBrowser.Post(objBrowser.strLastUrl.Replace(SiteFixture.strBase, ""), "btnPDFDetail.x", "1", "btnPDFDetail.y", "1"))
+        Assert.StartsWith("%PDF", objBrowser.PostForm(objBrowser.strLastUrl.Replace(SiteFixture.strBase, ""), "btnPDFDetail.x", "1", "btnPDFDetail.y", "1"))
         objBrowser.Get("Timesheet.aspx?TimesheetId=" & strTimesheetId)
-        strPage = objBrowser.Post("Timesheet.aspx", "btnPrint", "Print")
+        strPage = objBrowser.PostForm("Timesheet.aspx", "btnPrint", "Print")
         Assert.Contains("TimesheetPrint.aspx", objBrowser.strLastUrl)
         Assert.Contains("12.50", strPage)
         For Each strHandler As String In {"ShowCompanyLogo", "GetElectronicSignature"}
@@ -190,72 +190,4 @@ Public Class TimesheetJobsTests
     Private Function Detail(ByVal strPage As String, ByVal intRow As Integer) As TTS.TimesheetDetail
         Return New TTS.TimesheetDetails().GetById(Regex.Match(strPage, "<span id=""Grd_ctl0" & intRow & "_LabTimesheetDetailId""[^>]*>([^<]+)<").Groups(1).Value)
     End Function
-End Class
-
-' Browser.PostBack escapes with Uri.EscapeDataString, which Mono limits to 32766 characters: the timesheet
-' pages' view state is longer. This one posts the whole form of the last page (every field as a browser
-' sends it), with the given changes.
-Friend Class FormBrowser
-    Private ReadOnly objCookies As New CookieContainer
-    Public strPage As String = ""
-
-    Public Function [Get](ByVal strUrl As String) As String
-        Return Send(strUrl, Nothing)
-    End Function
-
-    Public Function Post(ByVal strUrl As String, ByVal ParamArray arChanges As String()) As String
-        Dim colFields As New Specialized.NameValueCollection
-        For Each objMatch As Match In Regex.Matches(strPage, "<input([^>]*)>|<select[^>]*name=""([^""]+)""[^>]*>(.*?)</select>|<textarea[^>]*name=""([^""]+)""[^>]*>(.*?)</textarea>", RegexOptions.Singleline)
-            If objMatch.Groups(2).Success Then
-                Dim objOption As Match = Regex.Match(objMatch.Groups(3).Value, "<option selected=""selected"" value=""([^""]*)""")
-                If Not objOption.Success Then objOption = Regex.Match(objMatch.Groups(3).Value, "<option[^>]*value=""([^""]*)""")
-                If objOption.Success Then colFields(objMatch.Groups(2).Value) = WebUtility.HtmlDecode(objOption.Groups(1).Value)
-            ElseIf objMatch.Groups(4).Success Then
-                colFields(objMatch.Groups(4).Value) = WebUtility.HtmlDecode(objMatch.Groups(5).Value)
-            Else
-                Dim strInput As String = objMatch.Groups(1).Value
-                Dim strType As String = Regex.Match(strInput, "type=""([^""]*)""").Groups(1).Value
-                Dim strName As String = Regex.Match(strInput, "name=""([^""]*)""").Groups(1).Value
-                If strName = "" OrElse {"submit", "image", "button"}.Contains(strType) OrElse strInput.Contains("disabled=") Then Continue For
-                If (strType = "checkbox" OrElse strType = "radio") AndAlso Not strInput.Contains("checked") Then Continue For
-                colFields(strName) = WebUtility.HtmlDecode(Regex.Match(strInput, "value=""([^""]*)""").Groups(1).Value)
-            End If
-        Next
-        For i As Integer = 0 To arChanges.Length - 1 Step 2
-            colFields(arChanges(i)) = arChanges(i + 1)
-        Next
-        Dim sbBody As New StringBuilder
-        For Each strKey As String In colFields.AllKeys
-            sbBody.Append(WebUtility.UrlEncode(strKey) & "=" & WebUtility.UrlEncode(colFields(strKey)) & "&")
-        Next
-        Return Send(strUrl, Encoding.UTF8.GetBytes(sbBody.ToString()))
-    End Function
-
-    Private Function Send(ByVal strUrl As String, ByVal bytBody As Byte()) As String
-        Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & strUrl), HttpWebRequest)
-        objRequest.CookieContainer = objCookies
-        objRequest.Timeout = 300000
-        If bytBody IsNot Nothing Then
-            objRequest.Method = "POST"
-            objRequest.ContentType = "application/x-www-form-urlencoded"
-            Using objStream As Stream = objRequest.GetRequestStream()
-                objStream.Write(bytBody, 0, bytBody.Length)
-            End Using
-        End If
-        Dim objResponse As HttpWebResponse
-        Try
-            objResponse = CType(objRequest.GetResponse(), HttpWebResponse)
-        Catch ex As WebException When ex.Response IsNot Nothing
-            objResponse = CType(ex.Response, HttpWebResponse)
-        End Try
-        Using objResponse
-            strLastUrl = objResponse.ResponseUri.ToString()
-            Using objReader As New StreamReader(objResponse.GetResponseStream())
-                strPage = objReader.ReadToEnd()
-            End Using
-        End Using
-        Return strPage
-    End Function
-
-    Public strLastUrl As String = ""
 End Class
