@@ -4,23 +4,15 @@
 Public Class AccountEntryJobsTests
     Private Const strMail As String = "/tmp/DalmeNex/mail"
     Private Shared objMine As TTS.Employee
-    Private Shared ReadOnly objEncryption As New Encryption.RijndaelEnhancedEncryptionForPassword
 
-    ' An account of these tests' own as first-run activation stores it (a package, the encrypted
-    ' password), expired since yesterday.
+    ' An account of these tests' own, expired since yesterday.
     Public Sub New(ByVal objSite As SiteFixture)
         If objMine IsNot Nothing Then Return
         Dim objEmployee As TTS.Employee = objSite.MakeAccount()
         Dim objAccounts As New TTS.Accounts
         Dim objAccount As TTS.Account = objAccounts.GetById(objEmployee.AccountId.ToString())
-        objAccount.PackageId = New Guid("a8007e3f-8fea-40cf-9a53-53f1b35398ba")
-        objAccount.Password = objEncryption.PerformEncryption("secret")
         objAccount.ExpiryDate = Today.AddDays(-1)
         objAccounts.Save(objAccount, False, True)
-        Dim objEmployees As New TTS.Employees
-        objEmployee = objEmployees.GetById(objEmployee.EmployeeId.ToString())
-        objEmployee.Password = objEncryption.PerformEncryption("secret")
-        objEmployees.Save(objEmployee, False, True)
         objMine = objEmployee
     End Sub
 

@@ -21,11 +21,11 @@ Public Class ProfileClientJobsTests
         Return objBrowser
     End Function
 
-    ' A second administrator of the fixture's account with the password "secret" stored encrypted, as Login expects.
+    ' A second administrator of the fixture's account, with its password "secret".
     Private Function MakeEmployee() As TTS.Employee
         Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(objMine.EmployeeId.ToString())
         objEmployee.EmployeeId = Guid.NewGuid() : objEmployee.ID = New TTS.Employees().IDCheck(objEmployee.AccountId.ToString()) + 1
-        objEmployee.LoginId = "p" & DateTime.Now.Ticks & "@example.test" : objEmployee.Password = objCrypt.PerformEncryption("secret")
+        objEmployee.LoginId = "p" & DateTime.Now.Ticks & "@example.test"
         Call New TTS.Employees().Save(objEmployee, False, True)
         Call New TTS.EmployeeRoles().Save(New TTS.EmployeeRole With {.AccountId = objEmployee.AccountId, .EmployeeId = objEmployee.EmployeeId, .RoleId = New Guid("40660cae-ea8f-420c-966f-eb0d1eb4a023")})
         Return objEmployee

@@ -150,10 +150,6 @@ Public Class SetupAdminJobsTests
     Public Sub LicenceRenewalIsRefused()
         Dim objAccounts As New TTS.Accounts
         Dim objAccount As TTS.Account = objAccounts.GetById(strAccountId)
-        ' as first-run activation stores it: a package and the encrypted password
-        objAccount.PackageId = New Guid("a8007e3f-8fea-40cf-9a53-53f1b35398ba")
-        objAccount.Password = New Encryption.RijndaelEnhancedEncryptionForPassword().PerformEncryption("secret")
-        objAccounts.Save(objAccount, False, True)
         Dim strPage As String = Open("Account.aspx").PostBack("Account.aspx", "txtActivationKey", "KEY-1234-5678", "btnUpdate", "Update")
         Assert.Contains("Invalid Activation Key", strPage)
         Assert.Equal(objAccount.ExpiryDate, CType(objAccounts.GetById(strAccountId), TTS.Account).ExpiryDate)

@@ -27,7 +27,8 @@ Public Class SiteFixture
         objEmployee = MakeAccount()
     End Sub
 
-    ' An in-house (download) account and its administrator, as first-run activation stores them.
+    ' An in-house (download) account and its administrator, as first-run activation stores them
+    ' (a package of its account type, the password encrypted as the licence server hands it).
     Public Function MakeAccount() As TTS.Employee
         Dim objAccount As New TTS.Account
         Dim strEmail As String = "web" & DateTime.Now.Ticks & "@example.test"
@@ -38,7 +39,8 @@ Public Class SiteFixture
         objAccount.StartDate = Today : objAccount.ExpiryDate = Today.AddYears(1)
         objAccount.NumberOfUser = 5
         objAccount.LoginId = strEmail : objAccount.EmailAddress = strEmail
-        objAccount.Password = "secret"
+        objAccount.PackageId = New Guid("a8007e3f-8fea-40cf-9a53-53f1b35398ba")
+        objAccount.Password = New Encryption.RijndaelEnhancedEncryptionForPassword().PerformEncryption("secret")
         objAccount.FirstName = "Web" : objAccount.LastName = "Tester"
         objAccount.MiddleName = "" : objAccount.InitialKey = "" : objAccount.OrganizationInformation = ""
         objAccount.Address1 = "" : objAccount.Address2 = "" : objAccount.StateProvince = "" : objAccount.City = ""

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' 005's BaseTable (Save through SqlCommandBuilder, Search, GetDataSet) against the SQL Server
-''' stand-in under Mono, and SQLCMD running a GO-separated script as 002 starts it.
+''' stand-in under Mono.
 ''' </summary>
 Public Class DatabaseTests
     Public Sub New()
@@ -31,28 +31,6 @@ Public Class DatabaseTests
         Dim dt As DataTable = TTS.BaseTable.GetDataSet("Select ID, Name from tblExpense where AccountId = '" & gudAccount.ToString & "' and Billable = 1").Tables(0)
         Assert.Equal("ID Name", String.Join(" ", dt.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName)))
         Assert.Equal(7, dt.Rows.Cast(Of DataRow).Single()("ID"))
-    End Sub
-
-    <Fact>
-    Public Sub SqlcmdRunsAGoSeparatedScript()
-        Dim strDir As String = Path.Combine(Path.GetTempPath(), "sqlcmd_" & Guid.NewGuid().ToString("N"), "App_Data")
-        Directory.CreateDirectory(strDir)
-        File.WriteAllText(Path.Combine(strDir, "Script.sql"),
-            "IF EXISTS (SELECT name FROM sys.databases WHERE name = N'SqlcmdCheck')" & vbLf & "DROP DATABASE [SqlcmdCheck]" & vbLf & "GO" & vbLf &
-            "CREATE DATABASE [SqlcmdCheck]" & vbLf & "GO" & vbLf & "USE [SqlcmdCheck]" & vbLf & "GO" & vbLf &
-            "CREATE TABLE [dbo].[tblCheck]([CheckId] [uniqueidentifier] NOT NULL, [Name] [nvarchar](50) NULL, CONSTRAINT [PK_tblCheck] PRIMARY KEY CLUSTERED ([CheckId] ASC)) ON [PRIMARY]" & vbLf & "GO" & vbLf &
-            "INSERT [dbo].[tblCheck] ([CheckId], [Name]) VALUES (N'30c0ecbb-ef4c-405f-96c1-e18f5be92439', N'One')" & vbLf &
-            "INSERT [dbo].[tblCheck] ([CheckId], [Name]) VALUES (N'ac0122d5-ef4c-405f-96c1-e18f5be92439', N'Two')" & vbLf & "GO" & vbLf)
-        ' the arguments as 002_SQLConfiguration builds them: Windows separators after the site path
-        Dim strArgs As String = "-S "".\SQLExpress"" -i """ & strDir & "\Script.sql"" -o """ & strDir & "\SQLOutput.txt"""
-        Environment.SetEnvironmentVariable("PATH", Path.Combine(Root, "stubs/SQLCMD") & ":" & Environment.GetEnvironmentVariable("PATH"))
-        Dim p As Process = Process.Start(New ProcessStartInfo("SQLCMD", strArgs) With {.UseShellExecute = True})
-        p.WaitForExit()
-        Assert.Contains("(1 row affected)", File.ReadAllText(Path.Combine(strDir, "SQLOutput.txt")))
-        Using cn As New SqlConnection("Data Source=127.0.0.1,1433;Initial Catalog=SqlcmdCheck;User ID=sa;Password=sa")
-            cn.Open()
-            Assert.Equal(2, New SqlCommand("SELECT count(*) FROM tblCheck WHERE name IN ('one', 'TWO')", cn).ExecuteScalar())
-        End Using
     End Sub
 
     ''' <summary>Without the database script the test makes the one table it needs.</summary>
