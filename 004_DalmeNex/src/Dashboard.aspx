@@ -94,7 +94,7 @@
 <asp:GridView ID="GrdOpenTimesheetPeriods" runat="server" AutoGenerateColumns="False" AllowPaging="True" PageSize="5" CssClass="grid" EmptyDataText="No open timesheet periods.">
 <Columns>
 <asp:HyperLinkField DataTextField="Period" HeaderText="Period" NavigateUrl="TimesheetDetail.aspx" />
-<asp:TemplateField HeaderText="Duration"><ItemTemplate><%# GetTimeDisplay((Eval("Duration") as decimal?) ?? 0m) %></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="Duration"><ItemTemplate><%# GetTimeDisplay((decimal)Eval("Duration")) %></ItemTemplate></asp:TemplateField>
 <asp:BoundField DataField="Hours" HeaderText="Hours" />
 <asp:BoundField DataField="Status" HeaderText="Status" />
 </Columns>
@@ -146,7 +146,7 @@
 <asp:BoundField DataField="StartDate" HeaderText="Start" />
 <asp:BoundField DataField="Deadline" HeaderText="Deadline" />
 <asp:BoundField DataField="StatusName" HeaderText="Status" />
-<asp:TemplateField HeaderText="Schedule"><ItemTemplate><%# GetScheduleStatus((Eval("DueDate") as DateTime?) ?? DateTime.Now) %></ItemTemplate></asp:TemplateField>
+<asp:TemplateField HeaderText="Schedule"><ItemTemplate><%# GetScheduleStatus((DateTime)Eval("DueDate")) %></ItemTemplate></asp:TemplateField>
 </Columns>
 </asp:GridView>
 </ContentTemplate></asp:UpdatePanel>

@@ -485,4 +485,7 @@ Public Class ProjectEmployeeRate
         Dim url As String = " <a href='" + System.Web.HttpUtility.HtmlAttributeEncode("ProjectEmployeeBillingRateHistory.aspx?ProjectId=" + System.Web.HttpUtility.UrlEncode(strProjectId) + "&EmployeeId=" + System.Web.HttpUtility.UrlEncode(EmployeeId.ToString()) + "&WorkTypeId=" + System.Web.HttpUtility.UrlEncode(ddWorkType.SelectedValue.ToString())) + "'>History</a> "
         Return url
     End Function
+    Public Function GetDateDisplay(ByVal dtDate As Date) As String
+        Return IIf(dtDate.Year > 1900, dtDate.ToShortDateString(), "")
+    End Function
 End Class

@@ -503,4 +503,7 @@ Public Class ProjectRoleRate
 
     End Function
 
+    Public Function GetDateDisplay(ByVal dtDate As Date) As String
+        Return IIf(dtDate.Year > 1900, dtDate.ToShortDateString(), "")
+    End Function
 End Class

@@ -36,7 +36,7 @@
 <asp:DataGrid ID="grdTimeOffType" runat="server" CssClass="grid" AutoGenerateColumns="False">
   <Columns>
     <asp:TemplateColumn HeaderText="Time Off Type"><ItemTemplate><asp:Label ID="labTimeOffPolicyDetialId" runat="server" Text='<%# Eval("TimeOffPolicyDetialId") %>' style="display:none" /><asp:Label ID="labTimeOffTypeId" runat="server" Text='<%# Eval("TimeOffTypeId") %>' style="display:none" /></ItemTemplate></asp:TemplateColumn>
-    <asp:TemplateColumn HeaderText="Effective Date"><ItemTemplate><asp:TextBox ID="txtEffectiveDate" runat="server" Width="80px" Text='<%# ((DateTime)Eval("EffectiveDate")).Year > 1900 ? ((DateTime)Eval("EffectiveDate")).ToShortDateString() : "" %>' /></ItemTemplate></asp:TemplateColumn>
+    <asp:TemplateColumn HeaderText="Effective Date"><ItemTemplate><asp:TextBox ID="txtEffectiveDate" runat="server" Width="80px" Text='<%# GetDateDisplay((DateTime)Eval("EffectiveDate")) %>' /></ItemTemplate></asp:TemplateColumn>
     <asp:TemplateColumn HeaderText="Initial Hours"><ItemTemplate><asp:TextBox ID="txtInitialSetToHours" runat="server" Width="50px" Text='<%# Eval("InitialSetToHours") %>' /></ItemTemplate></asp:TemplateColumn>
     <asp:TemplateColumn HeaderText="Earn Hours"><ItemTemplate><asp:TextBox ID="txtEarnHours" runat="server" Width="50px" Text='<%# Eval("EarnHours") %>' /></ItemTemplate></asp:TemplateColumn>
     <asp:TemplateColumn HeaderText="Earn Period"><ItemTemplate><asp:DropDownList ID="ddEarnPeriod" runat="server" /><asp:Label ID="labEarnPeriodId" runat="server" Text='<%# Eval("EarnPeriodId") %>' style="display:none" /></ItemTemplate></asp:TemplateColumn>

@@ -651,4 +651,7 @@ Public Class TimeOffPolicies
         End Try
     End Sub
 
+    Public Function GetDateDisplay(ByVal dtDate As Date) As String
+        Return IIf(dtDate.Year > 1900, dtDate.ToShortDateString(), "")
+    End Function
 End Class
