@@ -537,9 +537,9 @@ Public Class AccountTypes
 
     End Function
 
-    Public Function DeleteAccountType(ByVal intAccountTypeId As Integer) As Boolean
+    Public Function DeleteAccountType(ByVal gudAccountTypeId As String) As Boolean
         Dim strSQL As String
-        strSQL = " Delete from " & Me.objBaseRecordObject.GetTableName() & " where " & Me.objBaseRecordObject.GetPrimaryFieldName() & " = " & intAccountTypeId & ""
+        strSQL = " Delete from " & Me.objBaseRecordObject.GetTableName() & " where " & Me.objBaseRecordObject.GetPrimaryFieldName() & " = '" & gudAccountTypeId.Replace("'", "''") & "'"
         Return ExecuteSQL(strSQL)
 
     End Function

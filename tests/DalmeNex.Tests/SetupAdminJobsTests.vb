@@ -140,6 +140,13 @@ Public Class SetupAdminJobsTests
         Assert.Contains("<td>Tool box</td>", AddRecord("MenuItem.aspx?MenuGroupId=" & strGroupId, "txtName", "Tool box", "txtDescription", "d", "txtSequenceOrder", "1"))
         Dim objBrowser As Browser = Open("MenuItem.aspx")
         Assert.Contains("No access", objBrowser.strPage)
+        Dim strType As String = "Type" & DateTime.Now.Ticks
+        Assert.Contains("<td>" & strType & "</td>", AddRecord("AccountType.aspx", "txtName", strType))
+        objBrowser = Open("AccountType.aspx")
+        objBrowser.PostForm("AccountType.aspx", "txtSearch", strType, "btnSearch", "Search")
+        objBrowser.PostForm("AccountType.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$0")
+        Assert.DoesNotContain("<td>" & strType & "</td>", objBrowser.PostForm("AccountType.aspx", "imgDelete", "Delete"))
+        Assert.Empty(New TTS.AccountTypes().GetAccountTypes(strName:=strType))
         strPage = Open("ReSetEmployeePassword.aspx").PostBack("ReSetEmployeePassword.aspx", "ddEmployee", objMine.EmployeeId.ToString(), "TxtNewPassword", "secret", "TxtConfirmNewPassword", "secret", "imgupdate", "Update")
         Assert.Contains("password has been successfully changed", strPage)
         Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(objMine.EmployeeId.ToString())
