@@ -685,6 +685,7 @@ Public Class ClientEmployee
     Private Sub btnSaveMore_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSaveMore.Click
         GetValuse()
         SaveValues()
+        SaveClientEmployeeRole()
         ClearValue()
         DataGrid()
     End Sub

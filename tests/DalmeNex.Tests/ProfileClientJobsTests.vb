@@ -156,7 +156,7 @@ Public Class ProfileClientJobsTests
         Dim strLogin As String = "ce" & DateTime.Now.Ticks & "@example.test"
         objBrowser.Get("ClientEmployee.aspx")
         objBrowser.PostForm("ClientEmployee.aspx", "btnAdd", "Add New")
-        Dim strPage As String = objBrowser.PostForm("ClientEmployee.aspx", "txtFirstName", "Olga", "txtLastName", "Outside", "ddClient", objClient.ClientId.ToString(), "txtLoginId", strLogin, "txtPassword", "pw1", "txtRePassword", "pw1", "radStatus", gudActive.ToString(), "imgSave", "Save")
+        Dim strPage As String = objBrowser.PostForm("ClientEmployee.aspx", "txtFirstName", "Olga", "txtLastName", "Outside", "ddClient", objClient.ClientId.ToString(), "txtLoginId", strLogin, "txtPassword", "pw1", "txtRePassword", "pw1", "radStatus", gudActive.ToString(), "btnSaveMore", "Save & add more")
         Assert.Contains(strLogin, strPage)
         Dim objCE As TTS.ClientEmployee = CType(New TTS.ClientEmployees().GetClientEmployees(strLoginId:=strLogin)(0), TTS.ClientEmployee)
         Assert.Equal("pw1", objCrypt.PerformDecryption(objCE.Password))
