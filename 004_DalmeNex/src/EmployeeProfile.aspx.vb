@@ -200,8 +200,7 @@ Public Class EmployeeProfile
     Private Sub afuPicture_UploadedComplete(sender As Object, e As AjaxControlToolkit.AsyncFileUploadEventArgs) Handles afuPicture.UploadedComplete
         If afuPicture.HasFile Then
             Dim stream As IO.Stream = afuPicture.PostedFile.InputStream
-            ' VB array bounds give the upper index, so this array holds stream.Length + 1 bytes.
-            Dim contents(stream.Length) As Byte
+            Dim contents(stream.Length - 1) As Byte
             stream.Read(contents, 0, stream.Length)
 
             ' The upload arrives in its own request, so the bytes wait in session until Update is
@@ -213,7 +212,7 @@ Public Class EmployeeProfile
     Private Sub afuSignature_UploadedComplete(sender As Object, e As AjaxControlToolkit.AsyncFileUploadEventArgs) Handles afuSignature.UploadedComplete
         If afuSignature.HasFile Then
             Dim stream As IO.Stream = afuSignature.PostedFile.InputStream
-            Dim contents(stream.Length) As Byte
+            Dim contents(stream.Length - 1) As Byte
             stream.Read(contents, 0, stream.Length)
 
             ' Kept in session like the picture and saved by the next Update.

@@ -64,8 +64,14 @@ Public Class ProfileClientJobsTests
         Dim objEmployee As TTS.Employee = MakeEmployee()
         Dim objBrowser As Browser = LogIn(objEmployee)
         objBrowser.Get("EmployeeProfile.aspx")
+        Dim bytImage As Byte() = {137, 80, 78, 71, 13, 10, 26, 10}
+        objBrowser.PostFile("EmployeeProfile.aspx", "afuPicture", "me.png", bytImage)
+        objBrowser.PostFile("EmployeeProfile.aspx", "afuSignature", "sign.png", bytImage.Reverse().ToArray())
         Assert.Equal("Record updated", Shown(objBrowser.PostForm("EmployeeProfile.aspx", "txtEmployeeId", "77", "txtCity", "Springfield", "imgupdate", "Update"), "labupdate"))
         Assert.Equal("Springfield", Reload(objEmployee).City)
+        Dim objPic As TTS.EmployeePic = New TTS.EmployeePics().GetById(objEmployee.EmployeeId.ToString())
+        Assert.Equal(bytImage, objPic.Picture)
+        Assert.Equal(bytImage.Reverse(), objPic.Signature)
         ' an employee number that another active employee has is refused
         Assert.Contains("LabEmployeeId", objBrowser.PostForm("EmployeeProfile.aspx", "txtEmployeeId", objMine.ID.ToString(), "imgupdate", "Update"))
         Assert.Equal(77, Reload(objEmployee).ID)
