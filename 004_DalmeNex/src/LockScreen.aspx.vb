@@ -65,7 +65,7 @@ Public Class LockScreen
         End Try
 
         If Not objEmployee.EmployeeId = Nothing Then
-            If InStr(strPassword, Encryption.PerformDecryption(objEmployee.Password), CompareMethod.Binary) = 1 Then
+            If String.Equals(strPassword, Encryption.PerformDecryption(objEmployee.Password), StringComparison.Ordinal) Then
                 Session("ses_object_type") = CByte(1)
                 Session("ses_objEmployee") = objEmployee
                 Session("ses_Lock") = False
@@ -105,7 +105,7 @@ Public Class LockScreen
         End Try
 
         If Not objClientEmployee.ClientEmployeeId = Nothing Then
-            If InStr(strPassword, Encryption.PerformDecryption(objClientEmployee.Password), CompareMethod.Binary) = 1 Then
+            If String.Equals(strPassword, Encryption.PerformDecryption(objClientEmployee.Password), StringComparison.Ordinal) Then
                 Session("ses_object_type") = CByte(2)
                 Session("ses_objClientEmployee") = objClientEmployee
                 Session("ses_Lock") = False

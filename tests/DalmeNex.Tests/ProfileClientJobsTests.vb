@@ -95,7 +95,7 @@ Public Class ProfileClientJobsTests
         objBrowser.Get(strLock)
         Assert.Contains("id=""txtPassword""", objBrowser.Get("Dashboard.aspx"))
         objBrowser.Get(strLock)
-        Assert.Contains("labInvalidLogin", objBrowser.PostForm(strLock, "txtPassword", "wrong", "btnLogin", "Login"))
+        Assert.Contains("labInvalidLogin", objBrowser.PostForm(strLock, "txtPassword", "secretXYZ", "btnLogin", "Login"))
         Assert.Contains("tagHeader_labHeader"">Employee Profile<", objBrowser.PostForm(strLock, "txtPassword", "secret", "btnLogin", "Login"))
         ' after unlocking, the session still holds the stored password, so saving the profile keeps it
         objBrowser.PostForm("EmployeeProfile.aspx", "imgupdate", "Update")
