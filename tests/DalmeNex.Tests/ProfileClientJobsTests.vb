@@ -64,8 +64,14 @@ Public Class ProfileClientJobsTests
         Dim objEmployee As TTS.Employee = MakeEmployee()
         Dim objBrowser As Browser = LogIn(objEmployee)
         objBrowser.Get("EmployeeProfile.aspx")
+        Dim bytImage As Byte() = {137, 80, 78, 71, 13, 10, 26, 10}
+        objBrowser.PostFile("EmployeeProfile.aspx", "afuPicture", "me.png", bytImage)
+        objBrowser.PostFile("EmployeeProfile.aspx", "afuSignature", "sign.png", bytImage.Reverse().ToArray())
         Assert.Equal("Record updated", Shown(objBrowser.PostForm("EmployeeProfile.aspx", "txtEmployeeId", "77", "txtCity", "Springfield", "imgupdate", "Update"), "labupdate"))
         Assert.Equal("Springfield", Reload(objEmployee).City)
+        Dim objPic As TTS.EmployeePic = New TTS.EmployeePics().GetById(objEmployee.EmployeeId.ToString())
+        Assert.Equal(bytImage, objPic.Picture)
+        Assert.Equal(bytImage.Reverse(), objPic.Signature)
         ' an employee number that another active employee has is refused
         Assert.Contains("LabEmployeeId", objBrowser.PostForm("EmployeeProfile.aspx", "txtEmployeeId", objMine.ID.ToString(), "imgupdate", "Update"))
         Assert.Equal(77, Reload(objEmployee).ID)
@@ -89,7 +95,7 @@ Public Class ProfileClientJobsTests
         objBrowser.Get(strLock)
         Assert.Contains("id=""txtPassword""", objBrowser.Get("Dashboard.aspx"))
         objBrowser.Get(strLock)
-        Assert.Contains("labInvalidLogin", objBrowser.PostForm(strLock, "txtPassword", "wrong", "btnLogin", "Login"))
+        Assert.Contains("labInvalidLogin", objBrowser.PostForm(strLock, "txtPassword", "secretXYZ", "btnLogin", "Login"))
         Assert.Contains("tagHeader_labHeader"">Employee Profile<", objBrowser.PostForm(strLock, "txtPassword", "secret", "btnLogin", "Login"))
         ' after unlocking, the session still holds the stored password, so saving the profile keeps it
         objBrowser.PostForm("EmployeeProfile.aspx", "imgupdate", "Update")
@@ -156,7 +162,7 @@ Public Class ProfileClientJobsTests
         Dim strLogin As String = "ce" & DateTime.Now.Ticks & "@example.test"
         objBrowser.Get("ClientEmployee.aspx")
         objBrowser.PostForm("ClientEmployee.aspx", "btnAdd", "Add New")
-        Dim strPage As String = objBrowser.PostForm("ClientEmployee.aspx", "txtFirstName", "Olga", "txtLastName", "Outside", "ddClient", objClient.ClientId.ToString(), "txtLoginId", strLogin, "txtPassword", "pw1", "txtRePassword", "pw1", "radStatus", gudActive.ToString(), "imgSave", "Save")
+        Dim strPage As String = objBrowser.PostForm("ClientEmployee.aspx", "txtFirstName", "Olga", "txtLastName", "Outside", "ddClient", objClient.ClientId.ToString(), "txtLoginId", strLogin, "txtPassword", "pw1", "txtRePassword", "pw1", "radStatus", gudActive.ToString(), "btnSaveMore", "Save & add more")
         Assert.Contains(strLogin, strPage)
         Dim objCE As TTS.ClientEmployee = CType(New TTS.ClientEmployees().GetClientEmployees(strLoginId:=strLogin)(0), TTS.ClientEmployee)
         Assert.Equal("pw1", objCrypt.PerformDecryption(objCE.Password))
