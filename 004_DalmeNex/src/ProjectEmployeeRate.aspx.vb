@@ -406,7 +406,7 @@ Public Class ProjectEmployeeRate
                 If (chckUpdate.Checked = True) Then
 
                     objProjectEmployeeRateDetail.AccountId = New Guid(Session("ses_objEmployee").AccountId.ToString())
-                    objProjectEmployeeRateDetail.BillingRate = CInt(IIf(txtBillingRate.Text.Length > 0, _
+                    objProjectEmployeeRateDetail.BillingRate = CDec(IIf(txtBillingRate.Text.Length > 0, _
                                                                    txtBillingRate.Text, _
                                                                    0))
 
@@ -434,7 +434,7 @@ Public Class ProjectEmployeeRate
                     objProjectEmployeeRateDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                     objProjectEmployeeRateDetail.EmployeeRateCurrencyId = New Guid(ddEmployeeRateCurrency.SelectedItem.Value)
 
-                    objProjectEmployeeRateDetail.EmployeeRate = CInt(IIf(txtEmployeeRate.Text.Length > 0, _
+                    objProjectEmployeeRateDetail.EmployeeRate = CDec(IIf(txtEmployeeRate.Text.Length > 0, _
                                                               txtEmployeeRate.Text, _
                                                               0))
 

@@ -410,7 +410,7 @@ Public Class ProjectRoleRate
                     objProjectRoleRateDetail.AccountId = New Guid(Session.Item("ses_objEmployee").AccountId.ToString)
                     objProjectRoleRateDetail.NumberOfResources = CType(IIf(txtNumberOfResources.Text.Length > 0, txtNumberOfResources.Text, 0), Integer)
 
-                    objProjectRoleRateDetail.BillingRate = CType(IIf(txtBillingRate.Text.Length > 0, txtBillingRate.Text, 0), Integer)
+                    objProjectRoleRateDetail.BillingRate = CType(IIf(txtBillingRate.Text.Length > 0, txtBillingRate.Text, 0), Decimal)
                     objProjectRoleRateDetail.BillingRateCurrencyId = New Guid(ddBillingRateCurrency.SelectedItem.Value)
                     objProjectRoleRateDetail.StartDate = CDate(IIf(txtStartDate.Text.Length > 0, txtStartDate.Text, #1/1/1900#))
                     objProjectRoleRateDetail.EndDate = CDate(IIf(txtEndDate.Text.Length > 0, txtEndDate.Text, #1/1/1900#))
@@ -433,7 +433,7 @@ Public Class ProjectRoleRate
                     objProjectRoleRateDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session.Item("ses_objEmployee").Timezone.TimeZoneValue))
 
                     objProjectRoleRateDetail.EmployeeRateCurrencyId = New Guid(ddEmployeeRateCurrency.SelectedItem.Value)
-                    objProjectRoleRateDetail.EmployeeRate = CType(IIf(txtEmployeeRate.Text.Length > 0, txtEmployeeRate.Text, 0), Integer)
+                    objProjectRoleRateDetail.EmployeeRate = CType(IIf(txtEmployeeRate.Text.Length > 0, txtEmployeeRate.Text, 0), Decimal)
                     objProjectRoleRateDetail.ProjectRoleId = New Guid(labProjectRoleId.Text)
                     objProjectRoleRateDetail.StatusId = IIf(chkStatus.Checked = True, New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968"), New Guid("c641060a-18cc-4b9d-8ff5-c4a602d22477"))
 

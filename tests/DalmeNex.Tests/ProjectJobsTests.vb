@@ -105,26 +105,28 @@ Public Class ProjectJobsTests
         Dim strUrl As String = "ProjectRoleRate.aspx?ProjectId=" & strProjectId
         Assert.Contains("Administrator", objBrowser.Get(strUrl))
         Dim strRow As String = "grdProjectRole$ctl01$"
-        Dim strPage As String = objBrowser.PostBack(strUrl, strRow & "txtNumberOfResources", "1", strRow & "txtBillingRate", "120", strRow & "txtEmployeeRate", "70", strRow & "txtStartDate", "01/06/2025", strRow & "txtEndDate", "03/31/2025", strRow & "chkStatus", "on", strRow & "chckUpdate", "on", "imgupdate", "Update")
+        Dim strPage As String = objBrowser.PostBack(strUrl, strRow & "txtNumberOfResources", "1", strRow & "txtBillingRate", "175.40", strRow & "txtEmployeeRate", "110.25", strRow & "txtStartDate", "01/06/2025", strRow & "txtEndDate", "03/31/2025", strRow & "chkStatus", "on", strRow & "chckUpdate", "on", "imgupdate", "Update")
         Dim strStaffUrl As String = Regex.Match(strPage, "ProjectEmployeeRole\.aspx\?[^""]+").Value
         Assert.Contains("ProjectRoleRateId=", strStaffUrl)
         objBrowser.PostBack(WebUtility.HtmlDecode(strStaffUrl), strRow & "ddEmployeeName", objEmployee.EmployeeId.ToString, strRow & "chkStatus", "on", "imgupdate", "Update")
         Assert.True(New TTS.ProjectRoleEmployees().GetProjectRoleEmployees(gudProjectId:=strProjectId, gudEmployeeId:=objEmployee.EmployeeId.ToString).Cast(Of TTS.ProjectRoleEmployee).Single().Selected)
         Dim strHistory As String = WebUtility.HtmlDecode(Regex.Match(objBrowser.Get(strUrl), "href='([^']+)'>History").Groups(1).Value)
-        Assert.Contains("value=""120.00""", objBrowser.strPage)
-        Assert.Contains("<td>120.00</td>", objBrowser.Get(strHistory))
+        Assert.Contains("value=""175.40""", objBrowser.strPage)
+        Assert.Contains("value=""110.25""", objBrowser.strPage)
+        Assert.Contains("<td>175.40</td>", objBrowser.Get(strHistory))
         objBrowser.PostBack(strHistory, "btnAdd", "Add New")
         Assert.Contains("<td>130.00</td>", objBrowser.PostBack(strHistory, "txtBillingRate", "130", "txtEmployeeRate", "75", "txtStartDate", "04/01/2025", "txtEnadDate", "04/30/2025", "radStatus", strEnable, "imgSave", "Save"))
         Assert.Equal(2, New TTS.ProjectRoleBillingRateHistorys().GetProjectRoleBillingRateHistoryDataTable(gudAccountId:=objEmployee.AccountId.ToString, gudProjectId:=strProjectId).Rows.Count)
         strUrl = "ProjectEmployeeRate.aspx?ProjectId=" & strProjectId
         Assert.Contains(">Web Tester</span>", objBrowser.Get(strUrl))
         strRow = "grdProjectEmployee$ctl01$"
-        objBrowser.PostBack(strUrl, strRow & "txtBillingRate", "150", strRow & "txtEmployeeRate", "80", strRow & "txtStartDate", "01/06/2025", strRow & "txtEndDate", "03/31/2025", strRow & "chkStatus", "on", strRow & "chckUpdate", "on", "imgupdate", "Update")
+        objBrowser.PostBack(strUrl, strRow & "txtBillingRate", "130.50", strRow & "txtEmployeeRate", "75.25", strRow & "txtStartDate", "01/06/2025", strRow & "txtEndDate", "03/31/2025", strRow & "chkStatus", "on", strRow & "chckUpdate", "on", "imgupdate", "Update")
         strHistory = WebUtility.HtmlDecode(Regex.Match(objBrowser.Get(strUrl), "href='([^']+)'>History").Groups(1).Value)
+        Assert.Contains("value=""75.25""", objBrowser.strPage)
         objBrowser.Get(strHistory)
         objBrowser.PostBack(strHistory, "btnAdd", "Add New")
         Assert.Contains("<td>160.00</td>", objBrowser.PostBack(strHistory, "txtBillingRate", "160", "txtEmployeeRate", "85", "txtStartDate", "04/01/2025", "txtEnadDate", "04/30/2025", "radStatus", strEnable, "imgSave", "Save"))
-        Assert.Equal(New Decimal() {150D, 160D}, New TTS.ProjectEmployeeBillingRateHistorys().GetProjectEmployeeBillingRateHistorys(gudProjectId:=strProjectId).Cast(Of TTS.ProjectEmployeeBillingRateHistory).Select(Function(o) o.BillingRate).OrderBy(Function(o) o).ToArray())
+        Assert.Equal(New Decimal() {130.5D, 160D}, New TTS.ProjectEmployeeBillingRateHistorys().GetProjectEmployeeBillingRateHistorys(gudProjectId:=strProjectId).Cast(Of TTS.ProjectEmployeeBillingRateHistory).Select(Function(o) o.BillingRate).OrderBy(Function(o) o).ToArray())
     End Sub
 
     <Fact>
