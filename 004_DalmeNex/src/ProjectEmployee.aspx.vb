@@ -43,7 +43,7 @@ Public Class ProjectEmployee
     Private strField() As String = {"tblProject.ProjectId", "tblProject.ID", "tblProject.ProjectCode", "tblProject.ProjectName", "tblClient.ClientName as ClientName", "  LEFT(CONVERT(VARCHAR,tblProject.StartDate, 107), 12) as StartDate", "tblStatus.Name as ProjectStatusName", "tblClientDepartment.DepartmentName"}
     Private strFieldWithoutId() As String = {"tblProject.ID", "tblProject.ProjectCode", "tblProject.ProjectName", "tblClient.Name as ClientName", "  LEFT(CONVERT(VARCHAR,tblProject.StartDate, 107), 12) as StartDate", "tblStatus.Name as ProjectStatus", "tblClientDepartment.DepartmentName"}
     Private strJoin() As String = {" LEFT OUTER JOIN tblClient on tblProject.ClientId = tblClient.ClientId",
-                                    " LEFT OUTER JOIN tblStatus on tblProject.ProjectStatusId = tblStatus.StatusId", " LEFT OUTER JOIN tblClientDepartment on tblProject.ClientId = tblClientDepartment.ClientId"}
+                                    " LEFT OUTER JOIN tblStatus on tblProject.ProjectStatusId = tblStatus.StatusId", " LEFT OUTER JOIN tblClientDepartment on tblProject.ClientDepartmentId = tblClientDepartment.ClientDepartmentId"}
 
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -118,9 +118,17 @@ Public Class ProfileClientJobsTests
         Dim strBox As String = Regex.Match(strPage, "<td>Manager</td>.*?name=""([^""]+)""", RegexOptions.Singleline).Groups(1).Value
         Assert.Contains("Nina New", objBrowser.PostForm("EmployeeRoles.aspx?EmployeeId=" & strId, strBox, "on", "imgupdate", "Update"))
         Assert.True(objNew.IsEmployeeHaveRole("3134980e-432f-4fda-a0b3-8a4196c02d0f", ""))
-        Dim objProject As New TTS.Project With {.AccountId = objNew.AccountId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ProjectCode = "PE", .ProjectName = "Team project", .ProjectDescription = "", .StartDate = Today, .DueDate = Today.AddMonths(1)}
+        ' a client with two departments; the project belongs to the second
+        Dim objClient As TTS.Client = MakeClient()
+        Dim objDepartment As TTS.ClientDepartment = Nothing
+        For Each strDepartment As String In {"Buying", "Selling"}
+            objDepartment = New TTS.ClientDepartments().Save(New TTS.ClientDepartment With {.AccountId = objNew.AccountId, .ClientId = objClient.ClientId, .DepartmentName = strDepartment, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now}, True, True)
+        Next
+        Dim objProject As New TTS.Project With {.AccountId = objNew.AccountId, .ClientId = objClient.ClientId, .ClientDepartmentId = objDepartment.ClientDepartmentId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ProjectCode = "PE", .ProjectName = "Team project", .ProjectDescription = "", .StartDate = Today, .DueDate = Today.AddMonths(1)}
         objProject = New TTS.Projects().Save(objProject, True, True)
         strPage = objBrowser.Get("ProjectEmployee.aspx?EmployeeId=" & strId)
+        Assert.Single(Regex.Matches(strPage, "<td>Team project</td>"))
+        Assert.Matches("<td>Team project</td>(?:(?!</tr>).)*<td>Selling</td>", strPage)
         strBox = Regex.Match(strPage, "Team project.*?name=""([^""]+chkProject)""", RegexOptions.Singleline).Groups(1).Value
         objBrowser.PostForm("ProjectEmployee.aspx?EmployeeId=" & strId, strBox, "on", "btnAssign", "Assign")
         Assert.Equal(1, New TTS.ProjectTeams().GetProjectTeams(gudProjectId:=objProject.ProjectId.ToString(), gudEmployeeId:=strId).Count)
