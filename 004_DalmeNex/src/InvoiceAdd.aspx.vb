@@ -1456,6 +1456,7 @@ Partial Public Class InvoiceAdd
                         ObjInvoiceTimeSheetBilling.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                         ObjInvoiceTimeSheetBilling.StatusId = InitialStatusId
                         ObjInvoiceTimeSheetBilling.TaskId = New Guid(ddGridTaskName.SelectedValue.ToString)
+                        ObjInvoiceTimeSheetBilling.TimesheetDate = CType(ViewState("DataTableForGrid"), DataTable).Rows(i)("TimesheetDate")
                         ' Tax 1 is stored in TaxCodeId and Tax 2 in TaxCodeId1. A "None" choice
                         ' stores the id of the inserted placeholder entry.
                         ObjInvoiceTimeSheetBilling.TaxCodeId = New Guid(ddGridTax1.SelectedValue.ToString)
@@ -1641,6 +1642,7 @@ Partial Public Class InvoiceAdd
                         ObjInvoiceTimeSheetBilling.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                         ObjInvoiceTimeSheetBilling.StatusId = InitialStatusId
                         ObjInvoiceTimeSheetBilling.TaskId = New Guid(ddGridTaskName.SelectedValue.ToString)
+                        ObjInvoiceTimeSheetBilling.TimesheetDate = CType(ViewState("DataTableForGrid"), DataTable).Rows(i)("TimesheetDate")
                         ObjInvoiceTimeSheetBilling.TaxCodeId = New Guid(ddGridTax1.SelectedValue.ToString)
                         ObjInvoiceTimeSheetBilling.TaxCodeId1 = New Guid(ddGridTax2.SelectedValue.ToString)
                         ObjInvoiceTimesheets.Save(ObjInvoiceTimeSheetBilling, False, True)

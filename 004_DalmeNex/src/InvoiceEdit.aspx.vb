@@ -35,10 +35,9 @@ Public Class InvoiceEdit
 
                 End If
                 ProjectDropDown()
+                ddProjectName.SelectedValue = objInvoice.ProjectId.ToString
                 ProjectTaskDropDown()
                 ddParentTask.SelectedValue = objInvoice.TaskId.ToString
-
-                ddProjectName.SelectedValue = objInvoice.ProjectId.ToString
 
                 btnPopulate_Click(btnPopulate, Nothing)
 
@@ -106,6 +105,9 @@ Public Class InvoiceEdit
             Dim objTasks As New TTS.Tasks
             Dim arrList As New ArrayList
             arrList = objTasks.GetTasks(True, "", 0, ddProjectName.SelectedValue.ToString, "00000000-0000-0000-0000-000000000000", "", "", "", "", "", 0, 0, #1/1/1900#, #1/1/1900#, "", "", False, False, False, False, False, 0, 0D, 0, "", "", 0D, "", 0D, #1/1/1900#, #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "", "", "", "", "")
+            objTask.TaskName = "<None>"
+            objTask.TaskId = New System.Guid("00000000-0000-0000-0000-000000000000")
+            arrList.Insert(0, objTask)
             ddParentTask.DataSource = arrList
             ddParentTask.DataValueField = "TaskId"
             ddParentTask.DataTextField = "TaskName"
@@ -215,8 +217,8 @@ Public Class InvoiceEdit
                 Dim ddGridTax2 As DropDownList = grdTimeSheetBillingList.Rows(n).FindControl("ddGridTax2")
                 Dim txtGridTotalAmount As TextBox = grdTimeSheetBillingList.Rows(n).FindControl("txtGridTotalAmount")
                 Dim dtInvoiceTimeSheetData As DataTable = ViewState("DataTableForGrid")
-                Dim objAvailableRowData = dtInvoiceTimeSheetData.Select("ProjectId = '" & ddGridProjectName.SelectedValue.ToString & "' AND TaskId = '" & ddGridTaskName.SelectedValue.ToString & "' ").SingleOrDefault()
-                txtGridActualBillingRate.Text = objAvailableRowData("ProjectBillingRate").ToString()
+                Dim objAvailableRowData = dtInvoiceTimeSheetData.Select("ProjectId = '" & ddGridProjectName.SelectedValue.ToString & "' AND TaskId = '" & objDataRow("TaskId").ToString & "' ").SingleOrDefault()
+                txtGridActualBillingRate.Text = objAvailableRowData("BillingRate").ToString()
                 txtGridActualHours.Text = objAvailableRowData("BillableHours").ToString()
                 ddProjectName.SelectedValue = objDataRow("ProjectId").ToString()
                 ddGridTaskName.SelectedValue = objDataRow("TaskId").ToString()
@@ -295,7 +297,7 @@ Public Class InvoiceEdit
                 Dim ddGridTax2 As DropDownList = grdExpenseBillingList.Rows(n).FindControl("ddGridTax2")
                 Dim txtGridBilledAmount As TextBox = grdExpenseBillingList.Rows(n).FindControl("txtGridBilledAmount")
                 Dim dtInvoiceTimeSheetData As DataTable = ViewState("DataTableForGridExpense")
-                Dim objAvailableRowData = dtInvoiceTimeSheetData.Select("ProjectId = '" & ddGridExpenseProjectName.SelectedValue.ToString & "'").SingleOrDefault()
+                Dim objAvailableRowData = dtInvoiceTimeSheetData.Select("ProjectId = '" & ddGridExpenseProjectName.SelectedValue.ToString & "' AND ExpenseId = '" & objDataRow("ExpenseId").ToString & "'").SingleOrDefault()
 
 
                 txtGridActualAmount.Text = objAvailableRowData("NetAmount").ToString()
@@ -467,7 +469,7 @@ Public Class InvoiceEdit
                 Dim txtGridTotalAmount As TextBox = grdTimeSheetBillingList.Rows(grdRow).FindControl("txtGridTotalAmount")
                 Dim dtInvoiceTimeSheetData As DataTable = ViewState("DataTableForGrid")
                 Dim objAvailableRowData = dtInvoiceTimeSheetData.Select("ProjectId = '" & ddGridProjectName.SelectedValue.ToString & "' AND TaskId = '" & ddGridTaskName.SelectedValue.ToString & "' ").SingleOrDefault()
-                txtGridActualBillingRate.Text = objAvailableRowData("ProjectBillingRate").ToString()
+                txtGridActualBillingRate.Text = objAvailableRowData("BillingRate").ToString()
                 txtGridActualHours.Text = objAvailableRowData("BillableHours").ToString()
             Next
         Catch ex As Exception
@@ -526,7 +528,7 @@ Public Class InvoiceEdit
                 Dim txtGridTotalAmount As TextBox = grdTimeSheetBillingList.Rows(grdRow).FindControl("txtGridTotalAmount")
                 Dim dtInvoiceTimeSheetData As DataTable = ViewState("DataTableForGrid")
                 Dim objAvailableRowData = dtInvoiceTimeSheetData.Select("ProjectId = '" & ddGridProjectName.SelectedValue.ToString & "' AND TaskId = '" & ddGridTaskName.SelectedValue.ToString & "' ").SingleOrDefault()
-                txtGridActualBillingRate.Text = objAvailableRowData("ProjectBillingRate").ToString()
+                txtGridActualBillingRate.Text = objAvailableRowData("BillingRate").ToString()
                 txtGridActualHours.Text = objAvailableRowData("BillableHours").ToString()
             Next
 
@@ -574,7 +576,7 @@ Public Class InvoiceEdit
                 Dim ddGridTax2 As DropDownList = grdExpenseBillingList.Rows(grdRow).FindControl("ddGridTax2")
                 Dim txtGridBilledAmount As TextBox = grdExpenseBillingList.Rows(grdRow).FindControl("txtGridBilledAmount")
                 Dim dtExpenseData As DataTable = ViewState("DataTableForGridExpense")
-                Dim objAvailableRowData = dtExpenseData.Select("ProjectId = '" & ddGridExpenseProjectName.SelectedValue.ToString & "'").SingleOrDefault()
+                Dim objAvailableRowData = dtExpenseData.Select("ProjectId = '" & ddGridExpenseProjectName.SelectedValue.ToString & "' AND ExpenseId = '" & ddGridExpenseName.SelectedValue.ToString & "'").SingleOrDefault()
 
                 txtGridActualAmount.Text = objAvailableRowData("NetAmount").ToString()
 
@@ -1072,7 +1074,7 @@ Public Class InvoiceEdit
                     objInvoiceExpenses.Save(objInvoiceExpense, False, True)
                     objInvoiceExpense = Nothing
                 Next
-            Catch ex As TSException
+            Catch ex As Exception
                 Session("ses_objException") = ex
                 Response.Redirect("ErrorPage.aspx")
             End Try

@@ -36,8 +36,8 @@ Public Class InvoiceTimesheets
         Dim strFilter As String = ""
         Dim StrStatus As String = "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36"
 
-        strFilter = "SELECT  Max(dbo.tblTimesheetDetail.ClientId) AS ClientId, dbo.tblTimesheetDetail.ProjectId , dbo.tblTimesheetDetail.TaskId , " _
-                    & " SUM(dbo.tblTimesheetDetail.BillableHours) AS BillableHours, SUM(dbo.tblTimesheetDetail.NonBillableHours) AS NonBillableHours, " _
+        strFilter = "SELECT  Max(dbo.tblTimesheetDetail.ClientId) AS ClientId, dbo.tblTimesheetDetail.ProjectId , dbo.tblTimesheetDetail.TaskId , Max(dbo.tblTimesheet.StartDate) AS TimesheetDate, " _
+                    & " SUM(CASE WHEN dbo.tblTimesheetDetail.BillableHours > 0 THEN dbo.tblTimesheetDetailTime.TimeHours ELSE 0 END) AS BillableHours, SUM(dbo.tblTimesheetDetail.NonBillableHours) AS NonBillableHours, " _
                     & " Max(isnull(dbo.tblTimesheetDetailtime.BillingRate,0)) AS BillingRate" _
                     & " FROM dbo.tblTimesheetDetail left outer JOIN dbo.tblTimesheetDetailTime ON dbo.tblTimesheetDetail.TimesheetDetailId = dbo.tblTimesheetDetailTime.TimesheetDetailId" _
                     & " left outer JOIN dbo.tblTimesheet ON dbo.tblTimesheetDetail.TimesheetId = dbo.tblTimesheet.TimesheetId left outer JOIN " _

@@ -30,31 +30,40 @@ Public Class InvoiceReportJobsTests
         Return objTable.Save(objRecord)
     End Function
 
-    ' A client with a project and task, and what the approval pages leave behind: an approved
-    ' timesheet line (8 h at 50) and an approved expense line (100), both on dtDay.
+    ' A client with a project and tasks, and what the approval pages leave behind: a two-day
+    ' timesheet approved with two lines (Design 7 + 5 h, Build 3 + 1 h, at 50) and two approved
+    ' expense lines (60 and 40), from dtDay.
     Private Function MakeApprovedWork(ByVal dtDay As Date) As TTS.Project
         Dim objClient As TTS.Client = Save(New TTS.Clients, New TTS.Client With {.ClientName = "Client " & Guid.NewGuid.ToString("N").Substring(0, 8), .ClientNick = "C"})
         Dim objProject As TTS.Project = Save(New TTS.Projects, New TTS.Project With {.ClientId = objClient.ClientId, .ProjectName = "Project " & objClient.ClientName, .StartDate = dtDay, .DueDate = dtDay})
-        Dim objTask As TTS.Task = Save(New TTS.Tasks, New TTS.Task With {.ProjectId = objProject.ProjectId, .TaskName = "Design", .Billable = True})
-        Dim objTimesheet As TTS.Timesheet = Save(New TTS.Timesheets, New TTS.Timesheet With {.EmployeeId = objEmployee.EmployeeId, .StartDate = dtDay, .EndDate = dtDay.AddDays(6), .TotalHours = 8}, gudApproved)
-        Dim objDetail As TTS.TimesheetDetail = Save(New TTS.TimesheetDetails, New TTS.TimesheetDetail With {.TimesheetId = objTimesheet.TimesheetId, .ClientId = objClient.ClientId, .ProjectId = objProject.ProjectId, .TaskId = objTask.TaskId, .BillableHours = 8}, gudApproved)
-        Save(New TTS.TimesheetDetailTimes, New TTS.TimesheetDetailTime With {.TimesheetDetailId = objDetail.TimesheetDetailId, .TimesheetDate = dtDay, .TimeHours = 8, .BillingRate = 50, .BillingCost = 400}, gudApproved)
-        Dim objExpense As TTS.Expense = New TTS.Expenses().GetExpenses(1, "", Nothing, "", "", Nothing, Nothing, Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", objEmployee.AccountId.ToString, "", "", "")(0)
+        Dim objTimesheet As TTS.Timesheet = Save(New TTS.Timesheets, New TTS.Timesheet With {.EmployeeId = objEmployee.EmployeeId, .StartDate = dtDay, .EndDate = dtDay.AddDays(6), .TotalHours = 16}, gudApproved)
+        Dim arExpenses As ArrayList = New TTS.Expenses().GetExpenses(1, "", Nothing, "", "", Nothing, Nothing, Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", objEmployee.AccountId.ToString, "", "", "")
         Dim objSheet As TTS.AccountExpense = Save(New TTS.AccountExpenses, New TTS.AccountExpense With {.EmployeeId = objEmployee.EmployeeId, .ExpenseDate = dtDay, .Description = "Trip", .TotalReimbursement = 100}, gudApproved)
-        Save(New TTS.AccountExpenseDetails, New TTS.AccountExpenseDetail With {.AccountExpenseId = objSheet.AccountExpenseId, .ClientId = objClient.ClientId, .ProjectId = objProject.ProjectId, .ExpenseId = objExpense.ExpenseId, .CurrencyId = objEmployee.Account.CurrencyId, .Amount = 100, .NetAmount = 100, .Quantity = 1, .ExpenseEntryDate = dtDay}, gudApproved)
+        For i As Integer = 0 To 1
+            Dim objTask As TTS.Task = Save(New TTS.Tasks, New TTS.Task With {.ProjectId = objProject.ProjectId, .TaskName = {"Design", "Build"}(i), .Billable = True})
+            Dim objDetail As TTS.TimesheetDetail = Save(New TTS.TimesheetDetails, New TTS.TimesheetDetail With {.TimesheetId = objTimesheet.TimesheetId, .ClientId = objClient.ClientId, .ProjectId = objProject.ProjectId, .TaskId = objTask.TaskId, .BillableHours = {12, 4}(i)}, gudApproved)
+            For intDay As Integer = 0 To 1
+                Save(New TTS.TimesheetDetailTimes, New TTS.TimesheetDetailTime With {.TimesheetDetailId = objDetail.TimesheetDetailId, .TimesheetDate = dtDay.AddDays(intDay), .TimeHours = {7, 5, 3, 1}(2 * i + intDay), .BillingRate = 50}, gudApproved)
+            Next
+            Save(New TTS.AccountExpenseDetails, New TTS.AccountExpenseDetail With {.AccountExpenseId = objSheet.AccountExpenseId, .ClientId = objClient.ClientId, .ProjectId = objProject.ProjectId, .ExpenseId = arExpenses(i).ExpenseId, .CurrencyId = objEmployee.Account.CurrencyId, .Amount = {60, 40}(i), .NetAmount = {60, 40}(i), .Quantity = 1, .ExpenseEntryDate = dtDay}, gudApproved)
+        Next
         Return objProject
     End Function
 
-    ' Generates invoice strNo on InvoiceAdd for both lines of objProject: rate 50 x 8 h with GST
-    ' (Net * 0.05) on the timesheet line, 100 billed on the expense line; returns the Invoice list.
+    ' Generates invoice strNo on InvoiceAdd for the lines of objProject: rate 50 x 4 h with GST
+    ' (Net * 0.05) on each timesheet line, 50 billed on each expense line; returns the Invoice list.
     Private Function GenerateInvoice(ByVal objBrowser As Browser, ByVal objProject As TTS.Project, ByVal strNo As String, ByVal dtDay As Date) As String
         objBrowser.Get("InvoiceAdd.aspx")
         Submit(objBrowser, "InvoiceAdd.aspx", "txtInvoiceNo", strNo, "txtPONumber", "PO" & strNo, "txtInvoiceDate", dtDay.ToString("MM/dd/yyyy"),
             "ddClientName", objProject.ClientId.ToString, "ddProjectName", objProject.ProjectId.ToString, "txtBillingCycleStartDate", dtDay.ToString("MM/dd/yyyy"),
             "txtBillingCycleEndDate", dtDay.AddDays(6).ToString("MM/dd/yyyy"), "txtInvoiceDescription", "Work", "rblReport", "3", "btnPopulate", "Populate")
         Dim strGst As String = Regex.Match(objBrowser.strPage, "<option value=""([^""]+)"">GST</option>").Groups(1).Value
-        Submit(objBrowser, "InvoiceAdd.aspx", "grdTimeSheetBillingList$ctl02$txtGridBillingRate", "50", "grdTimeSheetBillingList$ctl02$txtGridBillingHours", "8",
-            "grdTimeSheetBillingList$ctl02$ddGridTax1", strGst, "grdExpenseBillingList$ctl02$txtGridBilledAmount", "100")
+        Dim lstChanges As New List(Of String)
+        For Each strRow As String In {"ctl02", "ctl03"}
+            lstChanges.AddRange({"grdTimeSheetBillingList$" & strRow & "$txtGridBillingRate", "50", "grdTimeSheetBillingList$" & strRow & "$txtGridBillingHours", "4",
+                "grdTimeSheetBillingList$" & strRow & "$ddGridTax1", strGst, "grdExpenseBillingList$" & strRow & "$txtGridBilledAmount", "50"})
+        Next
+        Submit(objBrowser, "InvoiceAdd.aspx", lstChanges.ToArray())
         Return Submit(objBrowser, "InvoiceAdd.aspx", "btnSave", "Save")
     End Function
 
@@ -134,15 +143,22 @@ Public Class InvoiceReportJobsTests
         Dim objBrowser As Browser = LogIn()
         Dim strNo As String = NextNo()
         Dim strId As String = InvoiceId(GenerateInvoice(objBrowser, MakeApprovedWork(#4/6/2020#), strNo, #4/6/2020#), strNo)
-        objBrowser.Get("InvoiceEdit.aspx?InvoiceId=" & strId)
-        Dim strPage As String = Submit(objBrowser, "InvoiceEdit.aspx?InvoiceId=" & strId, "txtInvoiceDescription", "Edited", "txtPONumber", "PO-EDIT", "btnSave", "Save")
-        Assert.Contains("<td>Edited</td><td>" & strNo & "</td>", strPage)
+        Dim strPage As String = objBrowser.Get("InvoiceEdit.aspx?InvoiceId=" & strId)
+        ' each line's figures, in either order
+        Dim Shown = Function(strField As String) String.Join(" ", Regex.Matches(strPage, "value=""([^""]*)""[^>]* name=""grd\w+\$ctl0\d\$" & strField & """").Cast(Of Match).Select(Function(o) o.Groups(1).Value).OrderBy(Function(o) o))
+        Assert.Equal("12.00 4.00", Shown("txtGridActualHours"))
+        Assert.Equal("50.00 50.00", Shown("txtGridActualBillingRate"))
+        Assert.Equal("200.00 200.00", Shown("txtGridTotalAmount"))
+        Assert.Equal("40.00 60.00", Shown("txtGridActualAmount"))
+        strPage = Submit(objBrowser, "InvoiceEdit.aspx?InvoiceId=" & strId, "grdTimeSheetBillingList$ctl02$txtGridBillingHours", "6", "txtInvoiceDescription", "Edited", "txtPONumber", "PO-EDIT", "btnSave", "Save")
+        Assert.Contains("<td>Edited</td><td>" & strNo & "</td><td>620.00</td>", strPage)
         Assert.Equal("PO-EDIT", New TTS.Invoices().GetById(strId).PONumber)
+        Assert.Equal({200D, 300D}, New TTS.InvoiceTimesheets().GetInvoiceTimesheets(gudInvoiceId:=strId).Cast(Of TTS.InvoiceTimesheet).Select(Function(o) o.TotalAmount).OrderBy(Function(o) o))
         objBrowser.Get("InvoiceReceivable.aspx?InvoiceId=" & strId)
         strPage = Submit(objBrowser, "InvoiceReceivable.aspx?InvoiceId=" & strId, "txtReceiveAmount", "200", "imgupdate", "Update")
-        Assert.Contains("<td>" & strNo & "</td><td>520.00</td><td>200", strPage)
+        Assert.Contains("<td>" & strNo & "</td><td>620.00</td><td>200", strPage)
         Dim objReceivable As TTS.InvoiceReceivable = New TTS.InvoiceReceivables().GetInvoiceReceivable(strId, objEmployee.AccountId.ToString)
-        Assert.Equal({520D, 200D, 320D}, {objReceivable.TotalAmount, objReceivable.ReceiveAmount, objReceivable.BalanceAmount})
+        Assert.Equal({620D, 200D, 420D}, {objReceivable.TotalAmount, objReceivable.ReceiveAmount, objReceivable.BalanceAmount})
         Assert.False(objReceivable.PaymentRecevied)
     End Sub
 
@@ -153,13 +169,14 @@ Public Class InvoiceReportJobsTests
         Dim strNo As String = NextNo()
         GenerateInvoice(objBrowser, objProject, strNo, #5/4/2020#)
         Dim strPage As String = objBrowser.Get("InvoiceTimesheet.aspx")
-        Dim strRow As String = Regex.Match(strPage, "<tr>(?:(?!</tr>).)*<td>" & strNo & "</td>(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value
+        Dim strRow As String = Regex.Match(strPage, "<tr>(?:(?!</tr>).)*<td>Design</td><td>" & strNo & "</td>(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value
+        Assert.Matches("^<tr>\s*<td>04 May 2020</td>", strRow)
         Assert.Contains("<td>" & objProject.ProjectName & "</td><td>Design</td>", strRow)
-        Assert.Contains("<td>50.00</td>", strRow)
+        Assert.Contains("<td>50.00</td><td>12.00</td>", strRow)
         Submit(objBrowser, "InvoiceTimesheet.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$" & Regex.Matches(strPage.Substring(0, strPage.IndexOf(strRow)), "Select\$").Count)
         Assert.Contains("value=""" & strNo & """ name=""txtInvoiceNo""", objBrowser.strPage)
         strPage = objBrowser.Get("InvoiceExpense.aspx")
-        Assert.Matches("<td>" & Regex.Escape(objProject.ProjectName) & "</td>(?:(?!</tr>).)*<td>" & strNo & "</td><td>100.00</td>", strPage)
+        Assert.Matches("<td>" & Regex.Escape(objProject.ProjectName) & "</td>(?:(?!</tr>).)*<td>" & strNo & "</td><td>50.00</td>", strPage)
     End Sub
 
     <Fact>
