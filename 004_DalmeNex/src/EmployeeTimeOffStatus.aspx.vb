@@ -122,15 +122,15 @@ Public Class EmployeeTimeOffStatus
             dblTotalAvailableTime = 0
             objEmployeeTimeOffCarryFarword.CarryFarwordDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
             objEmployeeTimeOffCarryFarword.EmployeeId = Guid.Parse(strEmployeeId)
-            objEmployeeTimeOffCarryFarword.NewValue = objEmployeeTimeOffStatus.Available + objEmployeeTimeOffStatus.Earned
+            objEmployeeTimeOffCarryFarword.NewValue = objEmployeeTimeOffStatus.Available + objTimeOffPolicyDetial.EarnHours
             objEmployeeTimeOffCarryFarword.OldValue = objEmployeeTimeOffStatus.Available
 
             objEmployeeTimeOffCarryFarword.TimeOffTypeId = objTimeOffType.TimeOffTypeId
             objEmployeeTimeOffStatus.Earned += objTimeOffPolicyDetial.EarnHours
             objEmployeeTimeOffStatus.Consumed = 0
             objEmployeeTimeOffStatus.CarryForward = objEmployeeTimeOffStatus.Available
-            objEmployeeTimeOffStatus.Available += objEmployeeTimeOffStatus.Earned
-            dblTotalAvailableTime = objEmployeeTimeOffStatus.Available + objEmployeeTimeOffStatus.Earned
+            objEmployeeTimeOffStatus.Available += objTimeOffPolicyDetial.EarnHours
+            dblTotalAvailableTime = objEmployeeTimeOffStatus.Available
             objEmployeeTimeOffStatus.LastResetDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
             If dblTotalAvailableTime >= objTimeOffPolicyDetial.MaximumAvailableHour Then
                 objEmployeeTimeOffStatus.Available = objTimeOffPolicyDetial.MaximumAvailableHour

@@ -24,6 +24,7 @@
 <uc:NavigationTag ID="tagNavigation" runat="server" />
 <asp:Panel ID="upAddIn" runat="server" Visible="False">
 <uc:FormTagA ID="tagFormA" runat="server" />
+<asp:Panel ID="panNew" runat="server">
 <br /><span class="caption">ID</span> <asp:TextBox ID="txtID" runat="server" />
 <asp:Label ID="LabID" runat="server" Text="ID already exists" Visible="False" />
 <br /><span class="caption">First Name</span> <asp:TextBox ID="txtFirstName" runat="server" />
@@ -34,7 +35,11 @@
 <asp:Label ID="LabLoginId" runat="server" Text="Login already in use" Visible="False" />
 <br /><span class="caption">Password</span> <asp:TextBox ID="txtPassword" runat="server" TextMode="Password" />
 <asp:RequiredFieldValidator ID="rfvPassword" runat="server" ControlToValidate="txtPassword" ErrorMessage="*" Display="Dynamic" />
+</asp:Panel>
+<br /><span class="caption">Time Off Approval</span> <asp:DropDownList ID="ddTimeOffApproval" runat="server" />
+<br /><span class="caption">Time Off Policy</span> <asp:DropDownList ID="ddTimeOffPolicy" runat="server" />
 <br /><asp:Button ID="imgSave" runat="server" Text="Save" />
+<asp:Button ID="imgupdate" runat="server" Text="Update" />
 <asp:Button ID="btnCancel" runat="server" Text="Cancel" CausesValidation="False" />
 <uc:FormTagB ID="tagFormB" runat="server" />
 </asp:Panel>
@@ -48,6 +53,7 @@
     <asp:HyperLinkField Text="Projects" DataNavigateUrlFields="EmployeeId" DataNavigateUrlFormatString="ProjectEmployee.aspx?EmployeeId={0}" />
     <asp:HyperLinkField Text="Rates" DataNavigateUrlFields="EmployeeId" DataNavigateUrlFormatString="EmployeeBillingRateHistory.aspx?EmployeeId={0}" />
     <asp:HyperLinkField Text="Time Off" DataNavigateUrlFields="EmployeeId" DataNavigateUrlFormatString="EmployeeTimeOffStatus.aspx?EmployeeId={0}" />
+    <asp:CommandField ShowSelectButton="True" SelectText="Edit" ButtonType="Link" />
   </Columns>
 </asp:GridView>
 <asp:Label ID="labUsers" runat="server" Text="All users of the licence are in use" Visible="False" />

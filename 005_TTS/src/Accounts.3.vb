@@ -336,7 +336,9 @@ Partial Public Class Accounts
         ObjEmployee.MiddleInitial = ObjAccount.MiddleName
         ObjEmployee.Password = ObjAccount.Password
         ObjEmployee.State = ObjAccount.StateProvince
-        ObjEmployee.TimeOffApprovalTypeId = New Guid("9d0d9ba4-a49d-4c53-89a9-d3df4137a3d3")
+        ' The id of the account's time-off approval chain, which SaveApproval saves under it.
+        gudApprovalId = Guid.NewGuid()
+        ObjEmployee.TimeOffApprovalTypeId = gudApprovalId
         ObjEmployee.TimezoneId = ObjAccount.TimeZoneId
         ObjEmployee.WorkingDayTypeId = gudWorkingDayTypeId
         ObjEmployee.Zip = ObjAccount.ZipCode

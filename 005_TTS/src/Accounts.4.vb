@@ -479,8 +479,9 @@ Partial Public Class Accounts
         End If
         objApproval.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(ObjAccount.TimeZone.TimeZoneValue))
         objApproval.StatusId = New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
-        ' Save returns the stored approval. Keeping the returned object is what exposes the
-        ' ApprovalId assigned on save, which the next line hands to SaveApprovalDetial.
+        ' Saved under gudApprovalId, the id SaveEmployee gave the first employee as its time-off
+        ' approval, which SaveApprovalDetial then reads.
+        objApproval.ApprovalId = gudApprovalId
         objApproval = objApprovals.Save(objApproval)
         gudApprovalId = objApproval.ApprovalId
     End Sub

@@ -15,17 +15,16 @@ Public Class ExpenseTimeOffJobsTests
         End Get
     End Property
 
-    Private Function SignIn() As Browser
+    Private Function SignIn(Optional ByVal strId As String = Nothing) As Browser
         SignIn = New Browser()
-        SignIn.Get("TestSession.ashx?EmployeeId=" & strEmployeeId)
+        SignIn.Get("TestSession.ashx?EmployeeId=" & If(strId, strEmployeeId))
     End Function
 
-    ' An approval chain as an administrator makes it (Approval, ApprovalDetial): 1 this employee, 2 the client
-    ' employee if any (an expense chain), else a time-off chain.
+    ' An expense approval chain as an administrator makes it (Approval, ApprovalDetial): 1 this employee, 2 the client employee.
     Private Function MakeApproval(ByVal gudClientEmployeeId As Guid) As Guid
-        Dim objApproval As New TTS.Approval With {.ApprovalId = Guid.NewGuid(), .Name = "Chain", .IsTimeOff = gudClientEmployeeId = Guid.Empty, .StatusId = gudActive, .AccountId = objMine.AccountId}
+        Dim objApproval As New TTS.Approval With {.ApprovalId = Guid.NewGuid(), .Name = "Chain", .StatusId = gudActive, .AccountId = objMine.AccountId}
         Call New TTS.Approvals().Save(objApproval, False, True)
-        For i As Integer = 1 To If(gudClientEmployeeId = Guid.Empty, 1, 2)
+        For i As Integer = 1 To 2
             Call New TTS.ApprovalDetials().Save(New TTS.ApprovalDetial With {.ApprovalDetialId = Guid.NewGuid(), .ApprovalId = objApproval.ApprovalId, .SequenceOrder = i,
                 .ApprovalTypeId = New Guid(If(i = 1, "9d0d9ba4-a49d-4c53-89a9-d3df4137a3d3", "2fc7a72f-3c2e-4839-94b4-a9852bbbe776")),
                 .ApprovalBySpecficEmployee = If(i = 1, objMine.EmployeeId, Guid.Empty), .ApprovalbyClientEmployee = If(i = 1, Guid.Empty, gudClientEmployeeId), .StatusId = gudActive, .AccountId = objMine.AccountId}, False, True)
@@ -125,12 +124,8 @@ Public Class ExpenseTimeOffJobsTests
         Assert.Equal(gudApproved, CType(New TTS.AccountExpenses().GetById(strId), TTS.AccountExpense).StatusId)
     End Sub
 
-    ' Job: time off requested (Save) and submitted on EmployeeTimeOffEntry, once the administrator gave this
-    ' employee a time-off approval chain. Returns the page after Submit.
+    ' Job: time off requested (Save) and submitted on EmployeeTimeOffEntry by the signed-in employee. Returns the page after Submit.
     Private Function RequestTimeOff(ByVal objBrowser As Browser, ByVal strDescription As String, ByVal strStart As String, ByVal strEnd As String) As String
-        Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(strEmployeeId)
-        objEmployee.TimeOffApprovalTypeId = MakeApproval(Guid.Empty)
-        Call New TTS.Employees().Save(objEmployee, False, True)
         objBrowser.Get("EmployeeTimeOffEntry.aspx")
         Dim strPage As String = objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "btnAdd", "Add New")
         objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "ddTimeOffType", OptionValue(strPage, "ddTimeOffType", "Vacation"), "txtStartDate", strStart, "txtEndDate", strEnd, "txtDayOff", "2", "txtHoursOff", "16",
@@ -138,18 +133,36 @@ Public Class ExpenseTimeOffJobsTests
         Return objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "btnSubmit", "Submit")
     End Function
 
-    Private Function TimeOff(ByVal strDescription As String) As TTS.EmployeeTimeOff
-        Return CType(New TTS.EmployeeTimeOffs().GetEmployeeTimeOffs(strDescription:=strDescription, gudEmployeeId:=strEmployeeId)(0), TTS.EmployeeTimeOff)
+    Private Function TimeOff(ByVal strDescription As String, Optional ByVal strId As String = Nothing) As TTS.EmployeeTimeOff
+        Return CType(New TTS.EmployeeTimeOffs().GetEmployeeTimeOffs(strDescription:=strDescription, gudEmployeeId:=If(strId, strEmployeeId))(0), TTS.EmployeeTimeOff)
     End Function
 
+    ' Job: the administrator adds an employee on Employees.aspx with the account's own time-off approval and the
+    ' time-off policy named strPolicy, and gives it the Employee role on EmployeeRoles. Returns the stored employee.
+    Private Function AddEmployee(ByVal objBrowser As Browser, ByVal strPolicy As String) As TTS.Employee
+        Dim strLogin As String = "t" & DateTime.Now.Ticks & "@example.test"
+        objBrowser.Get("Employees.aspx")
+        Dim strPage As String = objBrowser.PostForm("Employees.aspx", "btnAdd", "Add New")
+        objBrowser.PostForm("Employees.aspx", "txtFirstName", "Tim", "txtLoginId", strLogin, "txtPassword", "pw", "ddTimeOffApproval", OptionValue(strPage, "ddTimeOffApproval", "Specific Employee &gt;&gt; "),
+            "ddTimeOffPolicy", OptionValue(strPage, "ddTimeOffPolicy", strPolicy), "imgSave", "Save")
+        AddEmployee = CType(New TTS.Employees().GetEmployees(strLoginId:=strLogin)(0), TTS.Employee)
+        Dim strUrl As String = "EmployeeRoles.aspx?EmployeeId=" & AddEmployee.EmployeeId.ToString()
+        objBrowser.PostForm(strUrl, Regex.Match(objBrowser.Get(strUrl), "<td>Employee</td>.*?name=""([^""]+)""", RegexOptions.Singleline).Groups(1).Value, "on", "imgupdate", "Update")
+    End Function
+
+    ' The first employee and an employee added on Employees.aspx: each request waits for the first employee,
+    ' the approver of the time-off chain made with the account.
     <Fact>
     Public Sub TimeOffIsRequestedSubmittedAndAudited()
-        Dim objBrowser As Browser = SignIn()
-        Dim strDescription As String = "Trip" & DateTime.Now.Ticks
-        Assert.Matches(strDescription & "</td><td>Vacation</td><td>16.00</td><td>Dec 21, 2026</td><td>Dec 22, 2026</td><td>Submitted", RequestTimeOff(objBrowser, strDescription, "12/21/2026", "12/22/2026"))
-        Dim objTimeOff As TTS.EmployeeTimeOff = TimeOff(strDescription)
-        Assert.Single(New TTS.EmployeeTimeOffAprovals().GetEmployeeTimeOffAprovals(gudEmployeeTimeOffId:=objTimeOff.EmployeeTimeOffId.ToString(), gudApprovedById:=strEmployeeId))
-        Assert.Matches("Not Submitted</td><td>Submitted", objBrowser.Get("TimeOffAudit.aspx?TimeOffId=" & objTimeOff.EmployeeTimeOffId.ToString()))
+        For Each strId As String In {strEmployeeId, AddEmployee(SignIn(), "Standard").EmployeeId.ToString()}
+            Dim objBrowser As Browser = SignIn(strId)
+            Dim strDescription As String = "Trip" & DateTime.Now.Ticks
+            Assert.Matches(strDescription & "</td><td>Vacation</td><td>16.00</td><td>Dec 21, 2026</td><td>Dec 22, 2026</td><td>Submitted", RequestTimeOff(objBrowser, strDescription, "12/21/2026", "12/22/2026"))
+            Dim objTimeOff As TTS.EmployeeTimeOff = TimeOff(strDescription, strId)
+            Assert.Single(New TTS.EmployeeTimeOffAprovals().GetEmployeeTimeOffAprovals(gudEmployeeTimeOffId:=objTimeOff.EmployeeTimeOffId.ToString(), gudApprovedById:=strEmployeeId))
+            Assert.Matches("Not Submitted</td><td>Submitted", objBrowser.Get("TimeOffAudit.aspx?TimeOffId=" & objTimeOff.EmployeeTimeOffId.ToString()))
+            Assert.Contains(strDescription, SignIn().Get("EmployeeTimeOffApproval.aspx"))
+        Next
     End Sub
 
     ' Job: the approver approves one request and rejects another; approval takes the hours from the balance.
@@ -183,8 +196,9 @@ Public Class ExpenseTimeOffJobsTests
         Assert.Matches("id=""cvToDate""(?![^>]*display:none)[^>]*>End date before start date", objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "txtStartDate", "12/22/2026", "txtEndDate", "12/21/2026", "txtDescription", "Backwards", "imgSave", "Save"))
     End Sub
 
-    ' Job: a time-off policy defined on TimeOffPolicies (a row per time-off type), then this employee's
-    ' balances reset on EmployeeTimeOffStatus: what was available is carried forward, nothing consumed.
+    ' Job: a time-off policy defined on TimeOffPolicies (a row per time-off type) and given on Employees.aspx to a
+    ' new employee and to this one, whose balances are then reset on EmployeeTimeOffStatus: what was available
+    ' is carried forward, the policy's earned hours added once, nothing consumed.
     <Fact>
     Public Sub TimeOffPolicyIsDefinedAndBalanceIsCarriedForward()
         Dim objBrowser As Browser = SignIn()
@@ -192,13 +206,18 @@ Public Class ExpenseTimeOffJobsTests
         objBrowser.Get("TimeOffPolicies.aspx")
         Dim lstFields As New List(Of String)({"txtTimeOffPolicy", strPolicy, "radStatus", gudActive.ToString(), "imgSave", "Save"})
         For Each objMatch As Match In Regex.Matches(objBrowser.PostBack("TimeOffPolicies.aspx", "btnAdd", "Add New"), "name=""(grdTimeOffType\$ctl\d+\$)txtEarnHours""")
-            lstFields.AddRange({objMatch.Groups(1).Value & "txtInitialSetToHours", "40", objMatch.Groups(1).Value & "txtEarnHours", "8", objMatch.Groups(1).Value & "txtMaximumAvailableHour", "80", objMatch.Groups(1).Value & "chkStatus", "on"})
+            lstFields.AddRange({objMatch.Groups(1).Value & "txtInitialSetToHours", "40", objMatch.Groups(1).Value & "txtEarnHours", "8", objMatch.Groups(1).Value & "txtMaximumAvailableHour", "200", objMatch.Groups(1).Value & "chkStatus", "on"})
         Next
         Assert.Contains(strPolicy, objBrowser.PostBack("TimeOffPolicies.aspx", lstFields.ToArray()))
         Dim objPolicy As TTS.TimeOffPolicy = CType(New TTS.TimeOffPolicys().GetTimeOffPolicys(True, "", strPolicy)(0), TTS.TimeOffPolicy)
         Dim colDetails As ArrayList = New TTS.TimeOffPolicyDetials().GetTimeOffPolicyDetials(True, "", objPolicy.TimeOffPolicyId.ToString())
         Assert.Equal(lstFields.Count \ 8, colDetails.Count)
         Assert.Equal(40D, CType(colDetails(0), TTS.TimeOffPolicyDetial).InitialSetToHours)
+        Assert.Equal(objPolicy.TimeOffPolicyId, AddEmployee(objBrowser, strPolicy).EmployeeTimeOffPolicyId)
+        Dim strPage As String = objBrowser.Get("Employees.aspx")
+        strPage = objBrowser.PostForm("Employees.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", Regex.Match(strPage, strEmployeeId & "[\s\S]*?(Select\$\d+)").Groups(1).Value)
+        Assert.Matches("selected=""selected"" value=""" & objMine.TimeOffApprovalTypeId.ToString() & """>Specific Employee", strPage)
+        objBrowser.PostForm("Employees.aspx", "ddTimeOffPolicy", OptionValue(strPage, "ddTimeOffPolicy", strPolicy), "imgupdate", "Update")
         Dim gudVacation As New Guid(OptionValue(objBrowser.Get("EmployeeTimeOffEntry.aspx"), "ddTimeOffType", "Vacation"))
         Dim objBefore As TTS.EmployeeTimeOffStatus = Balance(gudVacation)
         Dim strUrl As String = "EmployeeTimeOffStatus.aspx?EmployeeId=" & strEmployeeId
@@ -209,5 +228,7 @@ Public Class ExpenseTimeOffJobsTests
         Dim objAfter As TTS.EmployeeTimeOffStatus = Balance(gudVacation)
         Assert.Equal(objBefore.Available, objAfter.CarryForward)
         Assert.Equal(0D, objAfter.Consumed)
+        Assert.Equal(objBefore.Available + 8, objAfter.Available)
+        Assert.Equal(1, New TTS.EmployeeTimeOffCarryFarwords().GetEmployeeTimeOffCarryFarwordDataTable("", strEmployeeId, #1/1/1900#, gudVacation.ToString(), CInt(objBefore.Available), CInt(objBefore.Available) + 8).Rows.Count)
     End Sub
 End Class
