@@ -1186,7 +1186,7 @@ Public Class AccountExpenseDetail
         objAccountExpense.Description = txtDescriptionExpense.Text.ToString
         objAccountExpense.ExpenseDate = IIf(txtExpenseDate.Text = "", #1/1/1900#, txtExpenseDate.Text)
         objAccountExpense.ReimbursementCurrencyId = DropDownValue(ddReimbursementCurrency)
-        objAccountExpense.TotalReimbursement = IIf(txtTotalReimbursement.Text = "", 0, txtTotalReimbursement.Text)
+        objAccountExpense.TotalReimbursement = GetTotalAmount()
 
     End Sub
 
@@ -1445,10 +1445,10 @@ Public Class AccountExpenseDetail
             arlist = objAccountExpenseDetails.GetAccountExpenseDetails(True, "", strAccountExpenseId, "", "", "", "", "", #1/1/1900#, Nothing, "", "", Nothing, "", Nothing, Nothing, "", Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), Nothing, "", "", "", "", "", "", "", "", "", "")
             Dim objAccountExpenseDetail As TTS.AccountExpenseDetail
             For Each objAccountExpenseDetail In arlist
-                decTotalAmount = decTotalAmount + objAccountExpenseDetail.Amount
+                decTotalAmount = decTotalAmount + objAccountExpenseDetail.Amount + objAccountExpenseDetail.TaxAmount
             Next
         Else
-            decTotalAmount = txtAmount.Text
+            decTotalAmount = objAccountExpenseDetail.Amount + objAccountExpenseDetail.TaxAmount
         End If
 
         Return decTotalAmount

@@ -65,19 +65,30 @@ Public Class ExpenseTimeOffJobsTests
         Return Regex.Match(strPage, "name=""" & strSelect & """[\s\S]*?<option[^>]*value=""([^""]+)"">" & strText & "<").Groups(1).Value
     End Function
 
-    ' Job: an expense sheet with two lines (taxi, hotel), an attachment on the first, then submitted. Returns the sheet.
+    ' Job: an expense sheet with two lines (taxi; hotel, taxed with VAT 15 % once the administrator gave the Hotel
+    ' type that tax code on ExpenseType), a line refused for the taxi's ID between them, an attachment on the
+    ' first line, then submitted. The sheet total is the lines' net amounts. Returns the sheet.
     Private Function EnterAndSubmitSheet(ByVal objBrowser As Browser, ByVal objProject As TTS.Project) As TTS.AccountExpense
         Dim strSheet As String = "Trip" & DateTime.Now.Ticks
-        Dim strPage As String = objBrowser.Get("AccountExpenseDetail.aspx")
+        Dim strPage As String = objBrowser.Get("ExpenseType.aspx")
+        objBrowser.PostForm("ExpenseType.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", Regex.Match(strPage, ">Hotel</td>[\s\S]*?(Select\$\d+)").Groups(1).Value)
+        objBrowser.PostForm("ExpenseType.aspx", "ddTaxCode", OptionValue(objBrowser.strPage, "ddTaxCode", "VAT"), "imgupdate", "Update")
+        objBrowser.Get("AccountExpenseDetail.aspx")
         objBrowser.PostBack("AccountExpenseDetail.aspx", "txtDescriptionExpense", strSheet, "txtExpenseDate", "12/01/2026", "ddEmployee", strEmployeeId, "btnAdd", "Add New")
-        For Each strLine As String In {"Taxi|10.50|btnSaveMore", "Hotel|100|imgSave"}
+        Dim intTaxiId As Integer = CInt(FieldValue(objBrowser.strPage, "txtID"))
+        For Each strLine As String In {"Taxi|10.50|btnSaveMore|" & intTaxiId, "Hotel|5|btnSaveMore|" & intTaxiId, "Hotel|100|imgSave|" & intTaxiId + 1}
             Dim arLine As String() = strLine.Split("|"c)
             strPage = objBrowser.PostBack("AccountExpenseDetail.aspx", "txtDescriptionExpense", strSheet, "txtExpenseDate", "12/01/2026", "ddEmployee", strEmployeeId, "ddReimbursementCurrency", objMine.Account.CurrencyId.ToString(),
-                "txtID", FieldValue(objBrowser.strPage, "txtID"), "ddProject", objProject.ProjectId.ToString(), "ddExpense", OptionValue(objBrowser.strPage, "ddExpense", arLine(0)),
+                "txtID", arLine(3), "ddProject", objProject.ProjectId.ToString(), "ddExpense", OptionValue(objBrowser.strPage, "ddExpense", arLine(0)),
                 "txtDescription", arLine(0) & " line", "txtExpenseEntryDate", "12/01/2026", "chkReimburse", "on", "ddCurrency", objMine.Account.CurrencyId.ToString(), "txtAmount", arLine(1), "radStatus", gudActive.ToString(), arLine(2), "Save")
+            If arLine(1) = "5" Then
+                ' refused for the taxi's ID: the stored total stays the taxi's
+                Assert.Contains("ID already exists", strPage)
+                Assert.Equal(10.5D, CType(New TTS.AccountExpenses().GetAccountExpenses(True, "", strEmployeeId, strSheet)(0), TTS.AccountExpense).TotalReimbursement)
+            End If
         Next
         Assert.Contains("Taxi line", strPage) : Assert.Contains("Hotel line", strPage)
-        Assert.Equal("110.50", FieldValue(strPage, "txtTotalReimbursement"))
+        Assert.Equal("125.50", FieldValue(strPage, "txtTotalReimbursement"))
         Dim objSheet As TTS.AccountExpense = CType(New TTS.AccountExpenses().GetAccountExpenses(True, "", strEmployeeId, strSheet)(0), TTS.AccountExpense)
         Dim strUrl As String = Regex.Match(strPage, "AccountExpenseDetailAttachment.aspx\?AccountExpenseDetailId=[0-9a-f-]+").Value
         objBrowser.Get(strUrl)
@@ -89,7 +100,7 @@ Public Class ExpenseTimeOffJobsTests
         objBrowser.Get(strUrl)
         Assert.Contains("Submitted", objBrowser.PostBack(strUrl, "btnSubmited", "Submit Expense Sheet"))
         objSheet = CType(New TTS.AccountExpenses().GetById(objSheet.AccountExpenseId.ToString()), TTS.AccountExpense)
-        Assert.Equal(110.5D, objSheet.TotalReimbursement)
+        Assert.Equal(125.5D, objSheet.TotalReimbursement)
         Assert.Equal(New Guid("12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5"), objSheet.StatusId)
         Return objSheet
     End Function
