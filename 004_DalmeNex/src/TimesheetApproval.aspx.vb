@@ -120,8 +120,8 @@ Public Class TimesheetApproval
     End Sub
 
     ''' <summary>
-    ''' Collects the indices of rows for which the sequence check returns True, using the employee's
-    ''' account.
+    ''' Removes the rows for which the sequence check returns True (an earlier step is still
+    ''' pending), using the employee's account.
     ''' </summary>
     Private Sub VerifySequence(ByRef dtVerifySequence As DataTable)
         Dim ArrayRemove As New ArrayList
@@ -131,6 +131,9 @@ Public Class TimesheetApproval
             If objTimesheetDetailApprovals.IsTimesheetSequnceRight(Session("ses_objEmployee").AccountId.ToString, dtVerifySequence.Rows(i)("TimesheetId").ToString, dtVerifySequence.Rows(i)("SequenceOrder")) = True Then
                 ArrayRemove.Add(i)
             End If
+        Next
+        For j = ArrayRemove.Count - 1 To 0 Step -1
+            dtVerifySequence.Rows.RemoveAt(ArrayRemove(j))
         Next
     End Sub
 

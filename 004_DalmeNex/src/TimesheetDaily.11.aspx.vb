@@ -203,11 +203,11 @@ Partial Public Class TimesheetDaily
             objEmployeeAttendance.GeoLocation = HFAttendance.Value.Split("$")(2)
         End If
 
-        objEmployeeAttendance.AttendanceIn = IIf(txtAttendanceIn.Text = "", #1/1/1900#, TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue)).ToShortDateString & " " & txtAttendanceIn.Text)
+        objEmployeeAttendance.AttendanceIn = IIf(txtAttendanceIn.Text = "", #1/1/1900#, labDate.Text & " " & txtAttendanceIn.Text)
         If txtAttendanceOut.Text.ToString = "__:__" Or txtAttendanceOut.Text.Length = 0 Then
 
         Else
-            objEmployeeAttendance.AttendanceOut = IIf(txtAttendanceOut.Text = "", #1/1/1900#, TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue)).ToShortDateString & " " & txtAttendanceOut.Text)
+            objEmployeeAttendance.AttendanceOut = IIf(txtAttendanceOut.Text = "", #1/1/1900#, labDate.Text & " " & txtAttendanceOut.Text)
         End If
 
         objEmployeeAttendance.AbsenceTypeId = DropDownValue(ddAbsenceType)

@@ -237,6 +237,7 @@ Partial Public Class TimesheetDaily
                 decTotalDuration += objTimesheetDetailTimeLoopVariable.TimeHours
             Next
         Next
+        objTimesheet.TotalHours = decTotalDuration
         objTimesheet.TotalDuration = Utilities.ConvertDecimalIntoHours(decTotalDuration)
 
         Try

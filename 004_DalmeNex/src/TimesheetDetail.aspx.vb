@@ -30,9 +30,10 @@ Partial Public Class TimesheetDetail
     Dim strFieldWithoutId() As String = {"(LEFT(CONVERT(VARCHAR,tblTimesheet.StartDate, 107), 12) + ' - ' + LEFT(CONVERT(VARCHAR,tblTimesheet.EndDate, 107), 12) ) as Period", "tblTimesheet.TotalHours", "tblStatus.Name as StatusName", "LEFT(CONVERT(VARCHAR,tblTimesheetDetailApproval.ApprovedOn, 107), 12) as ApprovedOn", "LEFT(CONVERT(VARCHAR,tblTimesheetDetailApproval.RejectionOn, 107), 12) as RejectedOn", "LEFT(CONVERT(VARCHAR,tblTimesheet.SubmittedOn, 107), 12) as SubmittedOn"}
     ''' <summary>
     ''' Outer joins keep timesheets that have no status or approval row, and those columns then come
-    ''' back null. A timesheet with several approval rows appears once for each row.
+    ''' back null. The approval rows are grouped per timesheet (latest approval and rejection
+    ''' dates), so a timesheet with several approval rows appears once.
     ''' </summary>
-    Dim strJoin() As String = {"LEFT OUTER JOIN tblStatus on tblTimesheet.StatusId = tblStatus.StatusId", " LEFT OUTER JOIN tblTimesheetDetailApproval ON tblTimesheet.TimesheetId = tblTimesheetDetailApproval.TimesheetId"}
+    Dim strJoin() As String = {"LEFT OUTER JOIN tblStatus on tblTimesheet.StatusId = tblStatus.StatusId", " LEFT OUTER JOIN (SELECT TimesheetId, MAX(ApprovedOn) AS ApprovedOn, MAX(RejectionOn) AS RejectionOn FROM tblTimesheetDetailApproval GROUP BY TimesheetId) tblTimesheetDetailApproval ON tblTimesheet.TimesheetId = tblTimesheetDetailApproval.TimesheetId"}
 
     ''' <summary>
     ''' Response.End stops the request so nothing below runs without a session.

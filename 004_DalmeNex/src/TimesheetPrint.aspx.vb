@@ -405,7 +405,7 @@ Public Class TimesheetPrint
         labEmployeeName.Text = "<b> Employee : </b>" & objTimesheet.Employee.FullName
 
         labPeriod.Text = "<b> Period : </b>" & objTimesheet.StartDate.ToShortDateString & " - " & objTimesheet.EndDate.ToShortDateString
-        LabTotalDuration.Text = objTimesheet.TotalDuration
+        LabTotalDuration.Text = GetTimeFormat(objTimesheet.TotalDuration)
         LabTotalHours.Text = objTimesheet.TotalHours
 
         SetValueDetail()
@@ -527,7 +527,7 @@ Public Class TimesheetPrint
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal1.Hour + Math.Truncate(MyTotal1.Min / 60) > 9, MyTotal1.Hour + Math.Truncate(MyTotal1.Min / 60), "0" & MyTotal1.Hour + Math.Truncate(MyTotal1.Min / 60)) & ":" &
-                                    IIf(MyTotal1.Min > 59, MyTotal1.Min - 60 * Math.Truncate(MyTotal1.Min / 60), "0" & MyTotal1.Min) _
+                                    Format(MyTotal1.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
@@ -536,7 +536,7 @@ Public Class TimesheetPrint
                         Case 2
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal2.Hour + Math.Truncate(MyTotal2.Min / 60) > 9, MyTotal2.Hour + Math.Truncate(MyTotal2.Min / 60), "0" & MyTotal2.Hour + Math.Truncate(MyTotal2.Min / 60)) & ":" &
-                                    IIf(MyTotal2.Min > 59, MyTotal2.Min - 60 * Math.Truncate(MyTotal2.Min / 60), "0" & MyTotal2.Min) _
+                                    Format(MyTotal2.Min Mod 60, "00") _
                                 & "</b>"
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
                                             MyTotal2.Per & "%" _
@@ -544,7 +544,7 @@ Public Class TimesheetPrint
                         Case 3
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal3.Hour + Math.Truncate(MyTotal3.Min / 60) > 9, MyTotal3.Hour + Math.Truncate(MyTotal3.Min / 60), "0" & MyTotal3.Hour + Math.Truncate(MyTotal3.Min / 60)) & ":" &
-                                    IIf(MyTotal3.Min > 59, MyTotal3.Min - 60 * Math.Truncate(MyTotal3.Min / 60), "0" & MyTotal3.Min) _
+                                    Format(MyTotal3.Min Mod 60, "00") _
                                 & "</b>"
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
                                             MyTotal3.Per & "%" _
@@ -552,7 +552,7 @@ Public Class TimesheetPrint
                         Case 4
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal4.Hour + Math.Truncate(MyTotal4.Min / 60) > 9, MyTotal4.Hour + Math.Truncate(MyTotal4.Min / 60), "0" & MyTotal4.Hour + Math.Truncate(MyTotal4.Min / 60)) & ":" &
-                                    IIf(MyTotal4.Min > 59, MyTotal4.Min - 60 * Math.Truncate(MyTotal4.Min / 60), "0" & MyTotal4.Min) _
+                                    Format(MyTotal4.Min Mod 60, "00") _
                                 & "</b>"
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
                                             MyTotal4.Per & "%" _
@@ -561,7 +561,7 @@ Public Class TimesheetPrint
                         Case 5
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal5.Hour + Math.Truncate(MyTotal5.Min / 60) > 9, MyTotal5.Hour + Math.Truncate(MyTotal5.Min / 60), "0" & MyTotal5.Hour + Math.Truncate(MyTotal5.Min / 60)) & ":" &
-                                    IIf(MyTotal5.Min > 59, MyTotal5.Min - 60 * Math.Truncate(MyTotal5.Min / 60), "0" & MyTotal5.Min) _
+                                    Format(MyTotal5.Min Mod 60, "00") _
                                 & "</b>"
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
                                             MyTotal5.Per & "%" _
@@ -569,7 +569,7 @@ Public Class TimesheetPrint
                         Case 6
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal6.Hour + Math.Truncate(MyTotal6.Min / 60) > 9, MyTotal6.Hour + Math.Truncate(MyTotal6.Min / 60), "0" & MyTotal6.Hour + Math.Truncate(MyTotal6.Min / 60)) & ":" &
-                                    IIf(MyTotal6.Min > 59, MyTotal6.Min - 60 * Math.Truncate(MyTotal6.Min / 60), "0" & MyTotal6.Min) _
+                                    Format(MyTotal6.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
@@ -578,7 +578,7 @@ Public Class TimesheetPrint
                         Case 7
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal7.Hour + Math.Truncate(MyTotal7.Min / 60) > 9, MyTotal7.Hour + Math.Truncate(MyTotal7.Min / 60), "0" & MyTotal7.Hour + Math.Truncate(MyTotal7.Min / 60)) & ":" &
-                                    IIf(MyTotal7.Min > 59, MyTotal7.Min - 60 * Math.Truncate(MyTotal7.Min / 60), "0" & MyTotal7.Min) _
+                                    Format(MyTotal7.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
@@ -588,7 +588,7 @@ Public Class TimesheetPrint
                         Case 8
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal8.Hour + Math.Truncate(MyTotal8.Min / 60) > 9, MyTotal8.Hour + Math.Truncate(MyTotal8.Min / 60), "0" & MyTotal8.Hour + Math.Truncate(MyTotal8.Min / 60)) & ":" &
-                                    IIf(MyTotal8.Min > 59, MyTotal8.Min - 60 * Math.Truncate(MyTotal8.Min / 60), "0" & MyTotal8.Min) _
+                                    Format(MyTotal8.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
@@ -597,7 +597,7 @@ Public Class TimesheetPrint
                         Case 9
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal9.Hour + Math.Truncate(MyTotal9.Min / 60) > 9, MyTotal9.Hour + Math.Truncate(MyTotal9.Min / 60), "0" & MyTotal9.Hour + Math.Truncate(MyTotal9.Min / 60)) & ":" &
-                                    IIf(MyTotal9.Min > 59, MyTotal9.Min - 60 * Math.Truncate(MyTotal9.Min / 60), "0" & MyTotal9.Min) _
+                                    Format(MyTotal9.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
@@ -606,7 +606,7 @@ Public Class TimesheetPrint
                         Case 10
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal10.Hour + Math.Truncate(MyTotal10.Min / 60) > 9, MyTotal10.Hour + Math.Truncate(MyTotal10.Min / 60), "0" & MyTotal10.Hour + Math.Truncate(MyTotal10.Min / 60)) & ":" &
-                                    IIf(MyTotal10.Min > 59, MyTotal10.Min - 60 * Math.Truncate(MyTotal10.Min / 60), "0" & MyTotal10.Min) _
+                                    Format(MyTotal10.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
@@ -615,7 +615,7 @@ Public Class TimesheetPrint
                         Case 11
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal11.Hour + Math.Truncate(MyTotal11.Min / 60) > 9, MyTotal11.Hour + Math.Truncate(MyTotal11.Min / 60), "0" & MyTotal11.Hour + Math.Truncate(MyTotal11.Min / 60)) & ":" &
-                                    IIf(MyTotal11.Min > 59, MyTotal11.Min - 60 * Math.Truncate(MyTotal11.Min / 60), "0" & MyTotal11.Min) _
+                                    Format(MyTotal11.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
@@ -624,7 +624,7 @@ Public Class TimesheetPrint
                         Case 12
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal12.Hour + Math.Truncate(MyTotal12.Min / 60) > 9, MyTotal12.Hour + Math.Truncate(MyTotal12.Min / 60), "0" & MyTotal12.Hour + Math.Truncate(MyTotal12.Min / 60)) & ":" &
-                                    IIf(MyTotal12.Min > 59, MyTotal12.Min - 60 * Math.Truncate(MyTotal12.Min / 60), "0" & MyTotal12.Min) _
+                                    Format(MyTotal12.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
@@ -633,7 +633,7 @@ Public Class TimesheetPrint
                         Case 13
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal13.Hour + Math.Truncate(MyTotal13.Min / 60) > 9, MyTotal13.Hour + Math.Truncate(MyTotal13.Min / 60), "0" & MyTotal13.Hour + Math.Truncate(MyTotal13.Min / 60)) & ":" &
-                                    IIf(MyTotal13.Min > 59, MyTotal13.Min - 60 * Math.Truncate(MyTotal13.Min / 60), "0" & MyTotal13.Min) _
+                                    Format(MyTotal13.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &
@@ -642,7 +642,7 @@ Public Class TimesheetPrint
                         Case 14
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Hours"), Label).Text = "<b>" &
                                     IIf(MyTotal14.Hour + Math.Truncate(MyTotal14.Min / 60) > 9, MyTotal14.Hour + Math.Truncate(MyTotal14.Min / 60), "0" & MyTotal14.Hour + Math.Truncate(MyTotal14.Min / 60)) & ":" &
-                                    IIf(MyTotal14.Min > 59, MyTotal14.Min - 60 * Math.Truncate(MyTotal14.Min / 60), "0" & MyTotal14.Min) _
+                                    Format(MyTotal14.Min Mod 60, "00") _
                                 & "</b>"
 
                             CType(Grd.Rows(i).FindControl("LabDay" & i2 & "Per"), Label).Text = "<b>" &

@@ -424,6 +424,7 @@ Partial Public Class TimesheetStartTimer
 
         Next
 
+        objTimesheet.TotalHours = totalHours
         objTimesheet.TotalDuration = Utilities.ConvertDecimalIntoHours(totalHours)
 
         Try

@@ -29,6 +29,7 @@ Public Class TimesheetView
     Dim days As Integer = 7
     Dim bSetStatusEnabeDisable As Boolean = True
     Dim dt As DataTable = New DataTable
+    Dim objUser As Object
     Dim strField() As String = {"tblTimesheetDetail.TimesheetDetailId",
                                         "tblTimesheetDetail.TimesheetId",
                                         "tblTimesheetDetail.ClientId",
@@ -54,10 +55,18 @@ Public Class TimesheetView
 
         LoadTag()
 
-        objWorkingDayType = Session("ses_objEmployee").WorkingDayType
-
-        objTimesheetSetup = objTimesheetSetups.GetById(Session("ses_objEmployee").AccountId.ToString)
         objTimesheet = objTimesheets.GetById(strTimesheetId)
+        ' A client employee opens this page from TimesheetApproval.aspx; the working days are then
+        ' those of the timesheet's employee.
+        If Session("ses_object_type") = SessionObjects.My.Enum_ObjectType.ClientEmployee Then
+            objUser = Session("ses_objClientEmployee")
+            objWorkingDayType = objTimesheet.Employee.WorkingDayType
+        Else
+            objUser = Session("ses_objEmployee")
+            objWorkingDayType = objUser.WorkingDayType
+        End If
+
+        objTimesheetSetup = objTimesheetSetups.GetById(objUser.AccountId.ToString)
 
         If objWorkingDayType.TimesheetPeriodTypeId.ToString = "2c175bd5-b6f2-4a28-b1f4-07fbf1c9c3bd" Then
             days = 14
@@ -186,7 +195,7 @@ Public Class TimesheetView
 
         Try
 
-            dt = objTimesheetDetails.GetTimesheetDetailDataTable(True, strTimesheetDetailId, strTimesheetId, "", "", "", "", "", Nothing, Nothing, Nothing, Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "00000000-0000-0000-0000-000000000000", strField, strJoin, "", "")
+            dt = objTimesheetDetails.GetTimesheetDetailDataTable(True, strTimesheetDetailId, strTimesheetId, "", "", "", "", "", Nothing, Nothing, Nothing, Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", objUser.AccountId.ToString, "", "", "", "", "", "", "", "", "00000000-0000-0000-0000-000000000000", strField, strJoin, "", "")
 
             Dim row As DataRow = dt.NewRow()
 
@@ -429,7 +438,7 @@ Public Class TimesheetView
                 If objTimesheetSetup.ShowWorkTypeinTimeSheet = True Then
                     DirectCast(Grd.Rows(i).FindControl("LabWorkTypeName"), Label).Text = objTimesheetDetail.WorkType.Name
                 End If
-                arrTimesheetDetailTimes = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString, Nothing, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "TimesheetDate", "", True, "", Nothing, Nothing)
+                arrTimesheetDetailTimes = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString, Nothing, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", objUser.AccountId.ToString, "", "", "", "", "TimesheetDate", "", True, "", Nothing, Nothing)
 
 
                 For Each objTimesheetDetailTime As TTS.TimesheetDetailTime In arrTimesheetDetailTimes
@@ -494,7 +503,7 @@ Public Class TimesheetView
     Private Sub FillGridComments()
         Dim arr As New ArrayList
 
-        arr = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", strTimesheetDetailId, Nothing, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", strTimesheetId, False, "", Nothing, Nothing)
+        arr = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", strTimesheetDetailId, Nothing, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", objUser.AccountId.ToString, "", "", "", "", "", strTimesheetId, False, "", Nothing, Nothing)
 
         grdComments.DataSource = arr
         grdComments.DataBind()

@@ -90,10 +90,11 @@ Public Class TimesheetJobsTests
         Dim strPage As String = objBrowser.PostForm("TimesheetDaily.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "07:15", "btnSave", "Save")
         Assert.Contains("value=""7:15"" name=""Grd$ctl02$txtDay1Hours""", strPage)
         Assert.Equal(7.25D, Detail(strPage, 2).BillableHours)
+        Assert.Equal(7.25D, Detail(strPage, 2).Timesheet().TotalHours)
         strPage = objBrowser.PostForm("TimesheetDaily.aspx", "txtAttendanceIn", "09:00", "txtAttendanceOut", "17:30", "radStatus", gudActive.ToString, "imgSave", "Save")
         Assert.Contains("9:00:00 AM 5:30:00 PM Present Enable", Regex.Replace(strPage, "<[^>]+>|\s+", " ").Replace("   ", " ").Replace("  ", " "))
         Dim objAttendance As TTS.EmployeeAttendance = New TTS.EmployeeAttendances().GetEmployeeAttendances(True, "", objMine.EmployeeId.ToString, Today.AddDays(-7))(0)
-        Assert.Equal(New TimeSpan(17, 30, 0), objAttendance.AttendanceOut.TimeOfDay)
+        Assert.Equal(objAttendance.AttendanceDate.AddHours(17.5), objAttendance.AttendanceOut)
         objBrowser.PostForm("TimesheetDaily.aspx", "btnAdd", "Add New")
         strPage = objBrowser.PostForm("TimesheetDaily.aspx", "txtAttendanceIn", "18:00", "imgSave", "Save")
         Assert.Contains("id=""lblMoreThanOneRecord""", strPage)
@@ -112,13 +113,15 @@ Public Class TimesheetJobsTests
         objBrowser.PostForm(strUrl, "__EVENTTARGET", "ddClients", "ddClients", objTask.Project().ClientId.ToString)
         Dim strPage As String = objBrowser.PostForm(strUrl, "ddTasks", objTask.TaskId.ToString, "txtStartTime", "09:00:00", "DateTimer", "01:30:00", "Hidden", "5400", "btnEndTimer", "End")
         Assert.Contains("value=""01:30:00"" name=""txtTotalTime""", strPage)
-        Assert.Equal(1.5D, CDec(New TTS.TimesheetDetails().GetTimesheetDetails(True, "", Regex.Match(strUrl, "TimesheetId=([^&]+)").Groups(1).Value, "", "", objTask.TaskId.ToString)(0).BillableHours))
+        Dim strTimesheetId As String = Regex.Match(strUrl, "TimesheetId=([^&]+)").Groups(1).Value
+        Assert.Equal(1.5D, CDec(New TTS.TimesheetDetails().GetTimesheetDetails(True, "", strTimesheetId, "", "", objTask.TaskId.ToString)(0).BillableHours))
+        Assert.Equal(14D, CDec(New TTS.Timesheets().GetById(strTimesheetId).TotalHours))
         strPage = objBrowser.Get("Timesheet.aspx")
         Assert.Contains("value=""14:00"" name=""txtTotalHours""", strPage)
         If Today.DayOfWeek Mod 6 <> 0 Then Assert.Matches("value=""1:30"" name=""Grd\$ctl0\d\$txtDay" & Today.DayOfWeek & "Hours""", strPage)
     End Sub
 
-    ' A client employee and a timesheet approval in two steps: 1 this employee, 2 that client employee.
+    ' A client employee and a timesheet approval in three steps: 1 this employee, 2 that client employee, 3 this employee.
     Private Function MakeApproval(ByRef objClientEmployee As TTS.ClientEmployee) As Guid
         Dim gudAccountId As Guid = objMine.AccountId
         objClientEmployee = New TTS.ClientEmployee With {.ClientEmployeeId = Guid.NewGuid(), .FirstName = "Carl", .MiddleInitial = "", .LastName = "Client", .ClientId = Guid.NewGuid(), .TimesZoneId = objMine.TimezoneId, .LoginId = "ts" & DateTime.Now.Ticks & "@example.test", .Password = "secret", .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId, .LayoutLeft = "", .Color = "", .Layout = "", .EmailAddress = "", .LayoutTop = ""}
@@ -126,17 +129,18 @@ Public Class TimesheetJobsTests
         Call New TTS.ClientEmployeeRoles().Save(New TTS.ClientEmployeeRole With {.ClientEmployeeRoleId = Guid.NewGuid(), .ClientEmployeeId = objClientEmployee.ClientEmployeeId, .RoleId = New Guid("aaa2552d-ac40-45a1-be0c-0a4afec8ceda"), .AccountId = gudAccountId}, False, True)
         Dim objApproval As New TTS.Approval With {.ApprovalId = Guid.NewGuid(), .Name = "Timesheet steps", .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId}
         Call New TTS.Approvals().Save(objApproval, False, True)
-        For i As Integer = 1 To 2
+        For i As Integer = 1 To 3
             Call New TTS.ApprovalDetials().Save(New TTS.ApprovalDetial With {.ApprovalDetialId = Guid.NewGuid(), .ApprovalId = objApproval.ApprovalId, .SequenceOrder = i,
-                .ApprovalTypeId = New Guid(If(i = 1, "9d0d9ba4-a49d-4c53-89a9-d3df4137a3d3", "2fc7a72f-3c2e-4839-94b4-a9852bbbe776")),
-                .ApprovalBySpecficEmployee = If(i = 1, objMine.EmployeeId, Guid.Empty), .ApprovalbyClientEmployee = If(i = 1, Guid.Empty, objClientEmployee.ClientEmployeeId),
+                .ApprovalTypeId = New Guid(If(i <> 2, "9d0d9ba4-a49d-4c53-89a9-d3df4137a3d3", "2fc7a72f-3c2e-4839-94b4-a9852bbbe776")),
+                .ApprovalBySpecficEmployee = If(i <> 2, objMine.EmployeeId, Guid.Empty), .ApprovalbyClientEmployee = If(i <> 2, Guid.Empty, objClientEmployee.ClientEmployeeId),
                 .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = gudAccountId}, False, True)
         Next
         Return objApproval.ApprovalId
     End Function
 
-    ' Job: a submitted week (two weeks back) goes through the queue: the employee approves step 1 of both rows, the client
-    ' employee sees step 2 (not before), views the timesheet and rejects one row: the timesheet is rejected.
+    ' Job: a submitted week (two weeks back) goes through the queue: the employee approves step 1 of both rows (step 3 stays
+    ' out of the queue), the client employee sees step 2 (not before), views the timesheet and rejects one row: the timesheet
+    ' is rejected, listed once in the periods with its dates.
     <Fact>
     Public Sub ApproveAndRejectTimesheets()
         Dim objClientEmployee As TTS.ClientEmployee = Nothing
@@ -150,12 +154,19 @@ Public Class TimesheetJobsTests
         Assert.Equal(2, Regex.Matches(strPage, "value=""rbApproved""").Count)
         Assert.Contains("08:00", objBrowser.Get(Regex.Match(strPage, "href=""(TimesheetView.aspx[^""]+)""").Groups(1).Value.Replace("&amp;", "&")))
         objBrowser.Get("TimesheetApproval.aspx")
-        objBrowser.PostForm("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbApproved", "Grd$ctl03$Approval", "rbApproved", "btnUpdate", "Update")
+        Assert.Contains("(No Timesheet", objBrowser.PostForm("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbApproved", "Grd$ctl03$Approval", "rbApproved", "btnUpdate", "Update"))
         Assert.Equal(gudSubmitted, New TTS.Timesheets().GetById(objDetail.TimesheetId.ToString).StatusId)
         strPage = objClient.Get("TimesheetApproval.aspx")
         Assert.Contains("TimesheetView.aspx?TimesheetId=" & objDetail.TimesheetId.ToString, strPage)
+        Assert.Contains("08:00", objClient.Get(Regex.Match(strPage, "href=""(TimesheetView.aspx[^""]+)""").Groups(1).Value.Replace("&amp;", "&")))
+        objClient.Get("TimesheetApproval.aspx")
         strPage = objClient.PostForm("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbRejected", "Grd$ctl02$txtApprovalComment", "Wrong task", "btnUpdate", "Update")
         Assert.Equal(New Guid("8acad98c-b189-40fc-9448-625495d14b75"), New TTS.Timesheets().GetById(objDetail.TimesheetId.ToString).StatusId)
+        objBrowser.Get("Timesheet.aspx")
+        strPage = objBrowser.PostForm("Timesheet.aspx", "btnPeriods", "Periods")
+        Dim strPeriod As String = Today.AddDays(-14 - (Today.DayOfWeek + 6) Mod 7).ToString("MMM dd, yyyy") & " - "
+        Assert.Single(Regex.Matches(strPage, strPeriod))
+        Assert.Matches(strPeriod & "[^<]*</td><td>12.50</td><td>Rejected</td><td>\w{3} \d\d, \d{4}</td><td>\w{3} \d\d, \d{4}</td>", strPage)
     End Sub
 
     ' Job: a submitted week (three weeks back): the periods list, the audit trail with its PDF, the print page.
@@ -180,6 +191,8 @@ Public Class TimesheetJobsTests
         strPage = objBrowser.PostForm("Timesheet.aspx", "btnPrint", "Print")
         Assert.Contains("TimesheetPrint.aspx", objBrowser.strLastUrl)
         Assert.Contains("12.50", strPage)
+        Assert.Contains("<b>04:30</b>", strPage)
+        Assert.Contains(">12:30</span>", strPage)
         For Each strHandler As String In {"ShowCompanyLogo", "GetElectronicSignature"}
             Assert.Contains(strHandler & ".ashx?ID=", strPage)
             Assert.StartsWith("GIF89a", objBrowser.Get(Regex.Match(strPage, "src=""(" & strHandler & ".ashx\?ID=[^""]+)""").Groups(1).Value))

@@ -3537,5 +3537,6 @@ INSERT INTO [dbo].[tblRoleFile] ([RoleFileId], [RoleId], [FileId]) VALUES
 	('4b36ee49-4815-57be-a05b-b4101b167c28', 'aaa2552d-ac40-45a1-be0c-0a4afec8ceda', '957fb7c6-2cdf-5479-b650-73486e36ce1f'),
 	('d832f4e8-c5ee-5929-aae9-93e435393596', 'aaa2552d-ac40-45a1-be0c-0a4afec8ceda', 'e23221e3-417a-5660-8444-d1323f55de57'),
 	('02e18e75-f971-5c50-b175-2421e6681e04', 'aaa2552d-ac40-45a1-be0c-0a4afec8ceda', '22e2fe5d-349d-5ed9-a95a-008649004c18'),
-	('de40a9c6-9bc0-5895-8b7b-90a7c37cd58a', 'aaa2552d-ac40-45a1-be0c-0a4afec8ceda', 'a1da2da0-6d7a-53dc-9308-31b3bec249f2')
+	('de40a9c6-9bc0-5895-8b7b-90a7c37cd58a', 'aaa2552d-ac40-45a1-be0c-0a4afec8ceda', 'a1da2da0-6d7a-53dc-9308-31b3bec249f2'),
+	('25f0cbf3-5dbd-459d-87e3-afb60bb19ce9', 'aaa2552d-ac40-45a1-be0c-0a4afec8ceda', '03eaa6b3-0853-50a8-bd05-b741d6be59dc')
 GO
