@@ -114,6 +114,8 @@ Public Class EmployeeList
         objEmployee.EmployeeTimeOffPolicyId = DropDownValue(ddTimeOffPolicy)
         Try
             objEmployees.Save(objEmployee, False, True)
+            ' The employee's time-off balances from the chosen policy, as account creation makes them.
+            Call New TTS.Accounts().SaveSetEmployeeTimeOffStatusRecords(objEmployee)
         Catch ex As TTS.TSException
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")

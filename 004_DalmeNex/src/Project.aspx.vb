@@ -36,7 +36,7 @@ Partial Public Class Project
     ''' </summary>
     Dim strField() As String = {"tblProject.ProjectId", "tblProject.ID", "tblProject.ProjectCode", "tblProject.ProjectName", "tblClient.ClientName as ClientName", "  LEFT(CONVERT(VARCHAR,tblProject.StartDate, 107), 12) as StartDate", "tblStatus.Name as ProjectStatusName", "tblClientDepartment.DepartmentName"}
     Dim strFieldWithoutId() As String = {"tblProject.ID", "tblProject.ProjectCode", "tblProject.ProjectName", "tblClient.ClientName as ClientName", "  LEFT(CONVERT(VARCHAR,tblProject.StartDate, 107), 12) as StartDate", "tblStatus.Name as ProjectStatus", "tblClientDepartment.DepartmentName"}
-    Dim strJoin() As String = {" LEFT OUTER JOIN tblClient on tblProject.ClientId = tblClient.ClientId", " LEFT OUTER JOIN tblStatus on tblProject.ProjectStatusId = tblStatus.StatusId", " LEFT OUTER JOIN tblClientDepartment on tblProject.ClientId = tblClientDepartment.ClientId"}
+    Dim strJoin() As String = {" LEFT OUTER JOIN tblClient on tblProject.ClientId = tblClient.ClientId", " LEFT OUTER JOIN tblStatus on tblProject.ProjectStatusId = tblStatus.StatusId", " LEFT OUTER JOIN tblClientDepartment on tblProject.ClientDepartmentId = tblClientDepartment.ClientDepartmentId"}
     Dim strEmployeeId As String = ""
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -7,7 +7,7 @@ Partial Public Class Accounts
     ''' Saves one balance record per detail row of the employee's time-off policy; a policy with no
     ''' rows saves nothing.
     ''' </summary>
-    Private Sub SaveSetEmployeeTimeOffStatusRecords(ByVal ObjEmployee As Employee)
+    Public Sub SaveSetEmployeeTimeOffStatusRecords(ByVal ObjEmployee As Employee)
         Dim tmpTimeOffPolicyDetials As New ArrayList
         Dim tmpEmployeeTimeOffStatuss As New EmployeeTimeOffStatuss
         Dim tmpTOffPolicyDetial As TimeOffPolicyDetials = (New TimeOffPolicyDetials)
@@ -30,9 +30,7 @@ Partial Public Class Accounts
             'sets the earned time to the initial time from the
             'time off policy detial record
             tmpTOffPolDetialRecord.Earned = tmpTimeOffPolicyDetial.InitialSetToHours
-            ' Comes from the class field, not ObjEmployee, so it must hold the new employee's id
-            ' before this runs.
-            tmpTOffPolDetialRecord.EmployeeId = gudEmployeeId
+            tmpTOffPolDetialRecord.EmployeeId = ObjEmployee.EmployeeId
             tmpTOffPolDetialRecord.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(ObjEmployee.Account.TimeZone.TimeZoneValue))
             tmpTOffPolDetialRecord.StatusId = New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
             tmpTOffPolDetialRecord.TimeOffPolicyDetialId = tmpTimeOffPolicyDetial.TimeOffPolicyDetialId
