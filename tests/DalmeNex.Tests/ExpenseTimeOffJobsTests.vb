@@ -224,14 +224,19 @@ Public Class ExpenseTimeOffJobsTests
         Dim colDetails As ArrayList = New TTS.TimeOffPolicyDetials().GetTimeOffPolicyDetials(True, "", objPolicy.TimeOffPolicyId.ToString())
         Assert.Equal(lstFields.Count \ 8, colDetails.Count)
         Assert.Equal(40D, CType(colDetails(0), TTS.TimeOffPolicyDetial).InitialSetToHours)
-        Assert.Equal(objPolicy.TimeOffPolicyId, AddEmployee(objBrowser, strPolicy).EmployeeTimeOffPolicyId)
+        Dim objAdded As TTS.Employee = AddEmployee(objBrowser, strPolicy)
+        Assert.Equal(objPolicy.TimeOffPolicyId, objAdded.EmployeeTimeOffPolicyId)
+        ' the added employee's status page: the policy's types at their initial hours; Reset adds the earned hours once
+        Dim strUrl As String = "EmployeeTimeOffStatus.aspx?EmployeeId=" & objAdded.EmployeeId.ToString()
+        Assert.Equal(colDetails.Count, Regex.Matches(objBrowser.Get(strUrl), "<td>[^<]+</td><td>40</td><td>0</td><td>40</td>").Count)
+        Assert.Equal(colDetails.Count, Regex.Matches(objBrowser.PostBack(strUrl, "btnResetPolicy", "Reset Policy"), "<td>[^<]+</td><td>48</td><td>0</td><td>48</td><td>40</td>").Count)
         Dim strPage As String = objBrowser.Get("Employees.aspx")
         strPage = objBrowser.PostForm("Employees.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", Regex.Match(strPage, strEmployeeId & "[\s\S]*?(Select\$\d+)").Groups(1).Value)
         Assert.Matches("selected=""selected"" value=""" & objMine.TimeOffApprovalTypeId.ToString() & """>Specific Employee", strPage)
         objBrowser.PostForm("Employees.aspx", "ddTimeOffPolicy", OptionValue(strPage, "ddTimeOffPolicy", strPolicy), "imgupdate", "Update")
         Dim gudVacation As New Guid(OptionValue(objBrowser.Get("EmployeeTimeOffEntry.aspx"), "ddTimeOffType", "Vacation"))
         Dim objBefore As TTS.EmployeeTimeOffStatus = Balance(gudVacation)
-        Dim strUrl As String = "EmployeeTimeOffStatus.aspx?EmployeeId=" & strEmployeeId
+        strUrl = "EmployeeTimeOffStatus.aspx?EmployeeId=" & strEmployeeId
         objBrowser.Get(strUrl)
         Dim objCarried As DataTable = New TTS.EmployeeTimeOffCarryFarwords().GetEmployeeTimeOffCarryFarwordDataTable("", strEmployeeId)
         Assert.Contains("Vacation", objBrowser.PostBack(strUrl, "btnResetPolicy", "Reset Policy"))
