@@ -37,12 +37,19 @@ Public Class ProjectJobsTests
 
     Private Const strEnable As String = "ac0122d5-3eb2-4d37-adc4-ec6210805968"
 
-    ' Adds a project through Project.aspx (Add New, fill, Save) and returns it from the database.
-    Private Function AddProject(ByVal objBrowser As Browser, ByVal strName As String) As TTS.Project
+    ' Adds a project through Project.aspx (Add New, pick the client, fill, Save) and returns it from the database.
+    ' Departments named are first added to the client on ClientDepartment.aspx; the project is saved in the last.
+    Private Function AddProject(ByVal objBrowser As Browser, ByVal strName As String, ByVal ParamArray arDepartments As String()) As TTS.Project
         Dim strClientId As String = MakeClient().ClientId.ToString
+        Dim strUrl As String = "ClientDepartment.aspx?ClientId=" & strClientId
+        For Each strDepartment As String In arDepartments
+            objBrowser.Get(strUrl) : objBrowser.PostForm(strUrl, "btnAdd", "Add New")
+            objBrowser.PostForm(strUrl, "txtDepartmentCode", strDepartment, "txtDepartmentName", strDepartment, "radStatus", strEnable, "imgSave", "Save")
+        Next
         objBrowser.Get("Project.aspx")
-        Dim strPage As String = objBrowser.PostBack("Project.aspx", "btnAdd", "Add New")
-        objBrowser.PostBack("Project.aspx", "txtID", Regex.Match(strPage, "value=""(\d+)""[^>]*name=""txtID""").Groups(1).Value, "ddClient", strClientId,
+        Dim strID As String = Regex.Match(objBrowser.PostBack("Project.aspx", "btnAdd", "Add New"), "value=""(\d+)""[^>]*name=""txtID""").Groups(1).Value
+        Dim strPage As String = objBrowser.PostForm("Project.aspx", "__EVENTTARGET", "ddClient", "ddClient", strClientId)
+        objBrowser.PostBack("Project.aspx", "txtID", strID, "ddClient", strClientId, "ddClientDepartment", Regex.Match(strPage, "value=""([^""]*)"">" & arDepartments.LastOrDefault() & "</option>").Groups(1).Value,
             "txtProjectName", strName, "txtStartDate", "01/06/2025", "txtDueDate", "03/31/2025", "radStatus", strEnable, "chckEmployees$0", objEmployee.EmployeeId.ToString, "imgSave", "Save")
         Return New TTS.Projects().GetProjects(strProjectName:=strName, gudAccountId:=objEmployee.AccountId.ToString).Cast(Of TTS.Project).Single()
     End Function
@@ -59,8 +66,10 @@ Public Class ProjectJobsTests
     <Fact>
     Public Sub ManageProjects()
         Dim objBrowser As Browser = LoggedIn()
-        Dim objProject As TTS.Project = AddProject(objBrowser, "Bridge" & DateTime.Now.Ticks)
-        Assert.Contains("<td>" & objProject.ProjectName & "</td>", objBrowser.strPage)
+        Dim objProject As TTS.Project = AddProject(objBrowser, "Bridge" & DateTime.Now.Ticks, "Finance", "Operations")
+        ' listed once, under its own department (issue 25: not once per department of its client)
+        Assert.Single(Regex.Matches(objBrowser.strPage, "<td>" & objProject.ProjectName & "</td>"))
+        Assert.Matches("(?s)<td>" & objProject.ProjectName & "</td>(?:(?!</tr>).)*<td>Operations</td>", objBrowser.strPage)
         Assert.Equal(#3/31/2025#, objProject.DueDate)
         Dim strUrl As String = "ProjectMilestone.aspx?ProjectId=" & objProject.ProjectId.ToString & "&FromProject=1"
         Assert.Contains(WebUtility.HtmlEncode(strUrl), objBrowser.strPage)
