@@ -41,14 +41,14 @@ Public Class TimesheetJobsTests
         Return objBrowser
     End Function
 
-    ' Weeks back from this one (0 = this week) on Timesheet.aspx: task A 08:00 on day 1, task B 04:30 on day 2.
-    Private Function FillWeek(ByVal objBrowser As Browser, ByVal intWeeksBack As Integer, ByVal colTasks As ArrayList, ByVal bSubmit As Boolean) As String
+    ' Weeks back from this one (0 = this week) on Timesheet.aspx: task A 08:00 on day 1, task B 04:30 on day 2 (or strDay2, strTotal as its script totals).
+    Private Function FillWeek(ByVal objBrowser As Browser, ByVal intWeeksBack As Integer, ByVal colTasks As ArrayList, ByVal bSubmit As Boolean, Optional ByVal strDay2 As String = "04:30", Optional ByVal strTotal As String = "12:30") As String
         objBrowser.Get("Timesheet.aspx")
         For i As Integer = 1 To intWeeksBack
             objBrowser.PostForm("Timesheet.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
         Next
         objBrowser.PostForm("Timesheet.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "08:00", _
-                        "Grd$ctl03$ddTask", colTasks(1).TaskId.ToString, "Grd$ctl03$txtDay2Hours", "04:30", "txtTotalHours", "12:30", "btnSave", "Save")
+                        "Grd$ctl03$ddTask", colTasks(1).TaskId.ToString, "Grd$ctl03$txtDay2Hours", strDay2, "txtTotalHours", strTotal, "btnSave", "Save")
         If bSubmit Then objBrowser.PostForm("Timesheet.aspx", "btnSubmit", "Submit")
         Return objBrowser.strPage
     End Function
@@ -139,8 +139,8 @@ Public Class TimesheetJobsTests
     End Function
 
     ' Job: a submitted week (two weeks back) goes through the queue: the employee approves step 1 of both rows (step 3 stays
-    ' out of the queue), the client employee sees step 2 (not before), views the timesheet and rejects one row: the timesheet
-    ' is rejected, listed once in the periods with its dates.
+    ' out of the queue) and views both rows (task B's 02:09 totals 02:09), the client employee sees step 2 (not before), views
+    ' the timesheet and rejects one row: the timesheet is rejected, listed once in the periods with its dates.
     <Fact>
     Public Sub ApproveAndRejectTimesheets()
         Dim objClientEmployee As TTS.ClientEmployee = Nothing
@@ -148,11 +148,12 @@ Public Class TimesheetJobsTests
         Dim objClient As New Browser()
         objClient.Get("TestSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString)
         Dim objBrowser As Browser = LogIn(objMine)
-        Dim objDetail As TTS.TimesheetDetail = Detail(FillWeek(objBrowser, 2, colTasks, True), 2)
+        Dim objDetail As TTS.TimesheetDetail = Detail(FillWeek(objBrowser, 2, colTasks, True, "02:09", "10:09"), 2)
         Assert.Contains("(No Timesheet", objClient.Get("TimesheetApproval.aspx"))
         Dim strPage As String = objBrowser.Get("TimesheetApproval.aspx")
         Assert.Equal(2, Regex.Matches(strPage, "value=""rbApproved""").Count)
         Assert.Contains("08:00", objBrowser.Get(Regex.Match(strPage, "href=""(TimesheetView.aspx[^""]+)""").Groups(1).Value.Replace("&amp;", "&")))
+        Assert.Contains("<b>02:09</b>", objBrowser.Get(Regex.Matches(strPage, "href=""(TimesheetView.aspx[^""]+)""")(1).Groups(1).Value.Replace("&amp;", "&")))
         objBrowser.Get("TimesheetApproval.aspx")
         Assert.Contains("(No Timesheet", objBrowser.PostForm("TimesheetApproval.aspx", "Grd$ctl02$Approval", "rbApproved", "Grd$ctl03$Approval", "rbApproved", "btnUpdate", "Update"))
         Assert.Equal(gudSubmitted, New TTS.Timesheets().GetById(objDetail.TimesheetId.ToString).StatusId)
@@ -166,7 +167,7 @@ Public Class TimesheetJobsTests
         strPage = objBrowser.PostForm("Timesheet.aspx", "btnPeriods", "Periods")
         Dim strPeriod As String = Today.AddDays(-14 - (Today.DayOfWeek + 6) Mod 7).ToString("MMM dd, yyyy") & " - "
         Assert.Single(Regex.Matches(strPage, strPeriod))
-        Assert.Matches(strPeriod & "[^<]*</td><td>12.50</td><td>Rejected</td><td>\w{3} \d\d, \d{4}</td><td>\w{3} \d\d, \d{4}</td>", strPage)
+        Assert.Matches(strPeriod & "[^<]*</td><td>10.15</td><td>Rejected</td><td>\w{3} \d\d, \d{4}</td><td>\w{3} \d\d, \d{4}</td>", strPage)
     End Sub
 
     ' Job: a submitted week (three weeks back): the periods list, the audit trail with its PDF, the print page.
