@@ -176,6 +176,13 @@ Public Class SetupAdminJobsTests
         strPage = objBrowser.PostFile("AccountImportExport.aspx", "FileUpload2", "departments.csv", Encoding.UTF8.GetBytes(strCsvText.Replace("Round trip", "Imported")), "radImportExport", "Import", "radFileType", strCsv, "ddDataSource", strCsvDepartment, "btnProceed", "Proceed")
         Assert.Contains("<span id=""LabUpdate"">", strPage)
         Assert.Equal(1, New TTS.Departments().GetDepartmentDataTable(strName:="Imported", gudAccountId:=strAccountId).Rows.Count)
+        ' Employees: after the policy and job title, the name of the employee's time-off approval (tblApproval).
+        objBrowser = Open("AccountImportExport.aspx")
+        objBrowser.PostBack("AccountImportExport.aspx", "radImportExport", "Export", "radFileType", strCsv)
+        strCsvText = objBrowser.PostBack("AccountImportExport.aspx", "radImportExport", "Export", "radFileType", strCsv, "ddDataSource", "9c72ca57-a23b-4674-a72f-987730814314", "btnProceed", "Proceed")
+        Dim strPolicy As String = CType(New TTS.TimeOffPolicys().GetById(objMine.EmployeeTimeOffPolicyId.ToString()), TTS.TimeOffPolicy).Name
+        Dim strApproval As String = CType(New TTS.Approvals().GetById(objMine.TimeOffApprovalTypeId.ToString()), TTS.Approval).Name
+        Assert.Contains("," & strPolicy & "," & objMine.JobTitle & "," & strApproval & "," & objMine.CountryId.ToString(), strCsvText)
     End Sub
 
     <Fact>
