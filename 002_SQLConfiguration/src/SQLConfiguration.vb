@@ -6,6 +6,7 @@ Public Class SQLConfiguration
             Dim theVersion As System.Version = Environment.OSVersion.Version
             Dim RegPath As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\BraveTra Inc.\BraveTra Download\")
             Dim Path As String = CStr(RegPath.GetValue("Path"))
+            RegPath.Close()
             Dim SQLInstance As String
             Using sr As StreamReader = New StreamReader(Path & "UpdateConfig.txt")
                 SQLInstance = sr.ReadLine()
