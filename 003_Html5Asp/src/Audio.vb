@@ -46,15 +46,15 @@ Public Class Audio
 
     Protected Overrides Sub Render(ByVal writer As System.Web.UI.HtmlTextWriter)
 
-        ' The tag is written by hand, so values reach the markup exactly as stored. UniqueID
-        ' fills both id and name.
-        writer.Write("<" + Me.Type & " id=""" + UniqueID + """ name=""" + UniqueID + """")
+        ' The tag is written by hand, and attribute values are HTML-encoded. ClientID fills
+        ' id and UniqueID fills name.
+        writer.Write("<" + Me.Type & " id=""" + ClientID + """ name=""" + UniqueID + """")
 
         If Me.CssClass <> "" Then
-            writer.Write(" class=""" & Me.CssClass & """")
+            writer.Write(" class=""" & System.Web.HttpUtility.HtmlAttributeEncode(Me.CssClass) & """")
         End If
         If Me.Source <> "" Then
-            writer.Write(" src=""" & Me.Source & """")
+            writer.Write(" src=""" & System.Web.HttpUtility.HtmlAttributeEncode(Me.Source) & """")
         End If
         If Me.AutoPlayOn Then
             writer.Write(" autoplay")
