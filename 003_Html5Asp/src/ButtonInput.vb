@@ -74,6 +74,7 @@ Public Class ButtonInput
         Get
             ' Resolved on every read, so an app-relative path such as "~/x" is written
             ' client-relative.
+            If _FormAction Is Nothing Then Return String.Empty
             Return ResolveClientUrl(_FormAction)
         End Get
         Set(ByVal value As String)
