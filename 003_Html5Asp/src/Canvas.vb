@@ -154,16 +154,16 @@ Public Overridable Property CssClass() As String
     ''' </summary>
     Protected Overrides Sub Render(ByVal writer As System.Web.UI.HtmlTextWriter)
         Dim csb As StringBuilder
-        ' The id and name both use UniqueID, and the script below looks the element up by that
-        ' same value. Changing one without the other breaks the background drawing.
-        csb = New StringBuilder("<canvas id=""" & UniqueID & """ name=""" & UniqueID & """")
+        ' The id uses ClientID and the name UniqueID, and the script below looks the element up by
+        ' ClientID. Changing the id without the script breaks the background drawing.
+        csb = New StringBuilder("<canvas id=""" & ClientID & """ name=""" & UniqueID & """")
         ' Render cols
         csb.Append(" height=""" & Height & """")
         csb.Append(" width=""" & Width & """")
 
         ' Trim is only reached for a non-Nothing value.
         If Not CssClass Is Nothing Then
-            csb.Append(" class=""" & CssClass.Trim() & """")
+            csb.Append(" class=""" & System.Web.HttpUtility.HtmlAttributeEncode(CssClass.Trim()) & """")
         End If
         If Not Style Is Nothing Then
             csb.Append(" style=""" & Style.Trim() & """")
@@ -174,15 +174,15 @@ Public Overridable Property CssClass() As String
         If Not BgImgPath Is Nothing Then
             ' The script is emitted after the canvas tag so getElementById finds the element when
             ' the inline script runs.
-            csb.Append(vbCrLf & "<script>" & vbCrLf)
-            csb.Append("var myCanvas = document.getElementById(""" & UniqueID & """);" & vbCrLf)
+            csb.Append(vbCrLf & "<script>" & vbCrLf & "(function() {" & vbCrLf)
+            csb.Append("var myCanvas = document.getElementById(""" & ClientID & """);" & vbCrLf)
             csb.Append("var myContext = myCanvas.getContext(""" & "2d" & """);" & vbCrLf)
             csb.Append("var myImg = new Image();" & vbCrLf)
             csb.Append("myImg.src = """ & BgImgPath & """;" & vbCrLf)
             ' Drawing waits for onload because drawImage on an image that has not finished loading
             ' paints nothing.
             csb.Append("myImg.onload = function() {myContext.drawImage(myImg, " & BgImgX & ", " & BgImgY & ");};" & vbCrLf)
-            csb.Append("</script>")
+            csb.Append("})();" & vbCrLf & "</script>")
         End If
 
         writer.Write(csb.ToString())
