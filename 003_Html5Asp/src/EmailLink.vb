@@ -94,17 +94,17 @@ Public Class EmailLink
         ' mailto:x@y?subject=Hi. With no parameters the href ends in a bare '?'.
         Dim mailToStr As New StringBuilder("mailto:" & Me.MailTo & "?")
         If Me.CC <> String.Empty Then
-            ' Values are appended as given, with no URL encoding. The True flag below only
+            ' Values are URL-encoded as they are appended. The True flag below also
             ' HTML-encodes the finished href.
-            mailToStr.Append("&cc=" & Me.CC)
+            mailToStr.Append("&cc=" & Uri.EscapeDataString(Me.CC))
         End If
         If Me.Subject <> String.Empty Then
-            mailToStr.Append("&subject=" & Me.Subject)
+            mailToStr.Append("&subject=" & Uri.EscapeDataString(Me.Subject))
         End If
         If Me.Body <> String.Empty Then
-            mailToStr.Append("&body=" & Me.Body)
+            mailToStr.Append("&body=" & Uri.EscapeDataString(Me.Body))
         End If
-        ' Replace affects every "?&" in the string, including any inside the values.
+        ' Replace affects every "?&" in the string, including any inside the address.
         writer.AddAttribute(HtmlTextWriterAttribute.Href, mailToStr.ToString().Replace("?&", "?"), True)
     End Sub
 
