@@ -64,13 +64,13 @@ Public Class MapLink
         MyBase.AddAttributesToRender(writer)
         ' Uses the same leading '&' and Replace pattern as EmailLink. Example: Start A and
         ' Finish B give maps?&saddr=A&daddr=B, which becomes maps?saddr=A&daddr=B. The values
-        ' are not URL-encoded, and AddAttribute only HTML-encodes the href.
+        ' are URL-encoded here, and AddAttribute then HTML-encodes the href.
         Dim mapURL As New StringBuilder("http://maps.google.com/maps?")
         If Me.Start <> String.Empty Then
-            mapURL.Append("&saddr=" & Me.Start)
+            mapURL.Append("&saddr=" & System.Web.HttpUtility.UrlEncode(Me.Start))
         End If
         If Me.Finish <> String.Empty Then
-            mapURL.Append("&daddr=" & Me.Finish)
+            mapURL.Append("&daddr=" & System.Web.HttpUtility.UrlEncode(Me.Finish))
         End If
         writer.AddAttribute(HtmlTextWriterAttribute.Href, mapURL.ToString.Replace("?&", "?"), True)
     End Sub
