@@ -68,8 +68,8 @@ Public Class Video
     End Property
 
     Protected Overrides Sub Render(ByVal writer As System.Web.UI.HtmlTextWriter)
-        writer.Write("<" & Type & " id=""" & UniqueID & """ name=""" & UniqueID & """")
-        If CssClass <> "" Then writer.Write(" class=""" & CssClass & """")
+        writer.Write("<" & Type & " id=""" & ClientID & """ name=""" & UniqueID & """")
+        If CssClass <> "" Then writer.Write(" class=""" & System.Web.HttpUtility.HtmlAttributeEncode(CssClass) & """")
         If AutoPlayOn Then writer.Write(" autoplay")
         If ControlsOn Then writer.Write(" controls")
         If LoopOn Then writer.Write(" loop")
@@ -82,13 +82,19 @@ Public Class Video
             Case MediaPreLoad.Automatic
                 writer.Write(" preload=""auto""")
         End Select
-        If Poster <> String.Empty Then writer.Write(" poster=""" & Poster & """")
+        If Poster <> String.Empty Then writer.Write(" poster=""" & System.Web.HttpUtility.HtmlAttributeEncode(Poster) & """")
         If Height > 0 Then writer.Write(" height=""" & Height & """")
         If Width > 0 Then writer.Write(" width=""" & Width & """")
         writer.WriteLine(">")
         ' Sources are written in list order. The browser plays the first one it supports.
         For Each msrc As MediaSource In Me.Source
-            writer.WriteLine("<source src=""" & msrc.Src & """ />")
+            Dim sType As String = ""
+            If msrc.MimeType <> "" Then
+                sType = " type='" & msrc.MimeType
+                If msrc.Codecs <> "" Then sType &= "; codecs=""" & msrc.Codecs & """"
+                sType &= "'"
+            End If
+            writer.WriteLine("<source src=""" & System.Web.HttpUtility.HtmlAttributeEncode(msrc.Src) & """" & sType & " />")
         Next
         ' Child controls render inside the element, before the closing tag.
         MyBase.RenderChildren(writer)
