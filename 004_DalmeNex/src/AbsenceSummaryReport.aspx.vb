@@ -83,10 +83,10 @@ Public Class AbsenceSummaryReport
     End Sub
 
     Private Sub SetValue()
-        strEmployeeId = IIf(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "")
-        ' The text is turned into a Date when it is assigned, using the current culture.
-        dtStateDate = IIf(txtStartDate.Text.Length > 0, txtStartDate.Text, #1/1/1900#)
-        dtEndDate = IIf(TxtEndDate.Text.Length > 0, TxtEndDate.Text, #1/1/1900#)
+        strEmployeeId = If(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "")
+        ' The text is read as a Date in the current culture; a blank or unreadable box gives 1/1/1900.
+        If Not Date.TryParse(txtStartDate.Text, dtStateDate) Then dtStateDate = #1/1/1900#
+        If Not Date.TryParse(TxtEndDate.Text, dtEndDate) Then dtEndDate = #1/1/1900#
     End Sub
 
     Private Sub DataGrid()
@@ -128,13 +128,12 @@ Public Class AbsenceSummaryReport
         ' side of the range.
         If dtStateDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            ' CStr writes the date in the current culture's format, so the database has to read
-            ' that same format.
-            strWhere &= " Date1 >= '" & CStr(dtStateDate) & "'"
+            ' yyyyMMdd HH:mm:ss is read the same whatever the culture or the database's language.
+            strWhere &= " Date1 >= '" & dtStateDate.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " Date1 <= '" & CStr(dtEndDate) & "'"
+            strWhere &= " Date1 <= '" & dtEndDate.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         strWhere &= IIf(strWhere = "", "", " and ")
