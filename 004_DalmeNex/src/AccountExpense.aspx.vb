@@ -391,7 +391,6 @@ Public Class AccountExpense
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
