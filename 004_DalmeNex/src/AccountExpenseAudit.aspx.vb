@@ -286,7 +286,6 @@ Public Class AccountExpenseAudit
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                Response.Write(pdfDoc)
                 Response.End()
             End Using
         End Using
@@ -314,7 +313,7 @@ Public Class AccountExpenseAudit
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString() + ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
@@ -422,7 +421,7 @@ Public Class AccountExpenseAudit
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString() + ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
@@ -477,7 +476,6 @@ Public Class AccountExpenseAudit
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                Response.Write(pdfDoc)
                 Response.End()
             End Using
         End Using
