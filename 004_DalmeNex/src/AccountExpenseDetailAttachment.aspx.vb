@@ -233,7 +233,7 @@ Public Partial Class AccountExpenseDetailAttachment
         Dim num As Integer
         Integer.TryParse(str, num)
 
-        Dim strFilterSearch As String = strSearch.Replace("'", "''")
+        Dim strFilterSearch As String = Regex.Replace(strSearch, "[\[\]\*%]", "[$0]").Replace("'", "''")
         dv.RowFilter = "FileName LIKE '%" & strFilterSearch & "%'" & " Or Comments LIKE '%" & strFilterSearch & "%'" & " Or StatusName LIKE '%" & strFilterSearch & "%'" & If(str.Length > 0, " Or ID in (" & str & ")", "")
 
         Return dv
@@ -272,7 +272,7 @@ Public Partial Class AccountExpenseDetailAttachment
         imgDelete.Visible = True
         imgupdate.Visible = True
 
-        Me.imgDelete.Attributes("onclick") = "javascript:return confirm('Delete AccountExpenseDetailAttachment named " & objAccountExpenseDetailAttachment.FileName & " ?')"
+        Me.imgDelete.Attributes("onclick") = "javascript:return confirm('Delete AccountExpenseDetailAttachment named " & HttpUtility.JavaScriptStringEncode(objAccountExpenseDetailAttachment.FileName) & " ?')"
 
     End Sub
 
@@ -586,7 +586,6 @@ Public Partial Class AccountExpenseDetailAttachment
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
 
-                resp.Write(pdfDoc)
                 resp.End()
             End Using
         End Using
@@ -619,7 +618,7 @@ Public Partial Class AccountExpenseDetailAttachment
 
         For rowNumber = 0 To dt.Rows.Count - 1
             For ColNum = 0 To dt.Columns.Count - 1
-                strValue.Append(dt.Rows(rowNumber)(ColNum).ToString & ",")
+                strValue.Append(CsvValue(dt.Rows(rowNumber)(ColNum).ToString) & ",")
             Next
             strValue.Append(vbCr & vbLf)
         Next
@@ -629,6 +628,10 @@ Public Partial Class AccountExpenseDetailAttachment
         Response.End()
 
     End Sub
+
+    Private Function CsvValue(ByVal strValue As String) As String
+        Return """" & strValue.Replace("""", """""") & """"
+    End Function
 
     Private Sub afufile_UploadedComplete(sender As Object, e As AjaxControlToolkit.AsyncFileUploadEventArgs) Handles afufile.UploadedComplete
         If afufile.HasFile Then
@@ -643,7 +646,7 @@ Public Partial Class AccountExpenseDetailAttachment
 
     Public Function GetFileURL(ByVal gudAccountExpenseDetailId As Guid, ByVal strFileName As String) As String
 
-        Return "AccountExpenseDetailAttachmentDownload.aspx?AccountExpenseDetailId=" & strAccountExpenseDetailId & "&FileName=" & gudAccountExpenseDetailId.ToString & strFileName
+        Return "AccountExpenseDetailAttachmentDownload.aspx?AccountExpenseDetailId=" & strAccountExpenseDetailId & "&FileName=" & HttpUtility.UrlEncode(gudAccountExpenseDetailId.ToString & strFileName)
 
     End Function
 
