@@ -41,6 +41,7 @@ Partial Public Class AccountImportExport
             Dim Headers As String()
             ' The second argument makes the first row the header row, so columns are matched by
             ' name and may come in any order; headers not listed below are ignored.
+            Try
             Using reader As New CsvReader(New StreamReader(FileName), True)
                 FieldCount = reader.FieldCount
                 Headers = reader.GetFieldHeaders()
@@ -83,9 +84,9 @@ Partial Public Class AccountImportExport
                                 ' 2 and "3.5" gives 4. Text that is not a number throws.
                                 objProject.Duration = If(reader(Col) = vbNullString, 0, CInt(reader(Col)))
                             Case "ProjectStatus"
-                                ' When the cell is empty the lookup is skipped, and dtStatus still
-                                ' holds the previous row's result because it is declared outside
-                                ' the record loop.
+                                ' When the cell is empty the lookup is skipped and dtStatus is left
+                                ' empty, so the fixed id below is used.
+                                dtStatus = New Data.DataTable
                                 If reader(Col) <> vbNullString Then
                                     'convert the status of project to its id
                                     dtStatus = objStatuss.GetStatusDataTable(True, "", reader(Col), "", "", True, Nothing, Nothing, "")
@@ -101,11 +102,13 @@ Partial Public Class AccountImportExport
                     End If
                 End While
             End Using
-            ' This runs only if the loop ends without an exception. It must come after the Using
+            Finally
+            ' This runs whether or not the loop ends with an exception. It must come after the Using
             ' block so the reader has released the file.
             If System.IO.File.Exists(FileSavePath) Then
                 System.IO.File.Delete(FileSavePath)
             End If
+            End Try
         End If 'End file check
     End Sub
     'to import project task
@@ -128,6 +131,7 @@ Partial Public Class AccountImportExport
             FileName = FileSavePath.ToString
             Dim FieldCount As Integer
             Dim Headers As String()
+            Try
             Using reader As New CsvReader(New StreamReader(FileName), True)
                 FieldCount = reader.FieldCount
                 Headers = reader.GetFieldHeaders()
@@ -165,18 +169,21 @@ Partial Public Class AccountImportExport
                             Case "AllEmployeeTask"
                                 objTask.AllEmployeeTask = If(reader(Col) = vbNullString, False, CBool(reader(Col)))
                             Case "TaskStatus"
+                                dtStatus = New Data.DataTable
                                 If reader(Col) <> vbNullString Then
                                     'convert the status of task to its id
                                     dtStatus = objStatuss.GetStatusDataTable(True, "", reader(Col), "", "", True, Nothing, Nothing, "")
                                 End If
                                 objTask.TaskStatusId = IIf(dtStatus.Rows.Count > 0, dtStatus.Rows(0).Item("StatusId"), System.Guid.Parse("9f1e3063-104b-4e53-b868-5f14445df439"))
                             Case "Priority"
+                                dtPriority = New Data.DataTable
                                 If reader(Col) <> vbNullString Then
                                     'convert the priority name to its id
                                     dtPriority = objPrioritys.GetPriorityDataTable(True, "", 0, reader(Col), 0, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", "", "", "", Nothing, Nothing)
                                 End If
                                 objTask.PriorityId = IIf(dtPriority.Rows.Count > 0, dtPriority.Rows(0).Item("PriorityId"), System.Guid.Parse("00000000-0000-0000-0000-000000000000"))
                             Case "TaskType"
+                                dtTaskType = New Data.DataTable
                                 If reader(Col) <> vbNullString Then
                                     'convert tasktype name to its id
                                     dtTaskType = objTaskTypes.GetTaskTypeDataTable(True, "", 0, reader(Col), "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", "", "", "", Nothing, Nothing)
@@ -208,13 +215,13 @@ Partial Public Class AccountImportExport
                             Case "ParentTaskName"
                                 ' The parent is looked up by name within the selected project
                                 ' only.
+                                dtParentTasks = New Data.DataTable
                                 If reader(Col) <> vbNullString Then
                                     'convert the project parent name to its id
                                     dtParentTasks = objTasks.GetTaskDataTable(True, "", 0, ddProject.SelectedValue, "", "", "", reader(Col), "", "", 0, 0, #1/1/1900#, #1/1/1900#, "", "", False, False, False, False, False, 0, 0.0, 0, "", "", 0.0, "", 0.0, #1/1/1900#, #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "", "", "", "", Nothing, Nothing, "", "")
                                 End If
-                                ' If the cell is empty, dtParentTasks still holds the previous
-                                ' row's result, so that row's parent is reused. If a name finds no
-                                ' match, ParentTaskId is left unset.
+                                ' If the cell is empty or a name finds no match, ParentTaskId is
+                                ' left unset.
                                 If dtParentTasks.Rows.Count > 0 Then
                                     objTask.ParentTaskId = dtParentTasks.Rows(0).Item("TaskId")
                                 End If
@@ -241,9 +248,11 @@ Partial Public Class AccountImportExport
                     End If
                 End While
             End Using
+            Finally
             If System.IO.File.Exists(FileSavePath) Then
                 System.IO.File.Delete(FileSavePath)
             End If
+            End Try
         End If 'End file check
     End Sub
     'Method to define header row for grid or dataviewer
