@@ -65,9 +65,9 @@ Partial Public Class AccountImportExport
             sb.Append("CUST" + vbTab)
             For k = 0 To dt.Columns.Count - 1
                 If k = dt.Columns.Count - 1 Then
-                    sb.Append(dt.Rows(j)(k).ToString())
+                    sb.Append(dt.Rows(j)(k).ToString().Replace(vbTab, " ").Replace(vbCr, " ").Replace(vbLf, " "))
                 Else
-                    sb.Append(dt.Rows(j)(k).ToString() + vbTab)
+                    sb.Append(dt.Rows(j)(k).ToString().Replace(vbTab, " ").Replace(vbCr, " ").Replace(vbLf, " ") + vbTab)
                 End If
             Next
             sb.Append(vbCr + vbLf)
@@ -93,7 +93,7 @@ Partial Public Class AccountImportExport
         Dim objEmployee As New Employees
         Dim sb As System.Text.StringBuilder
         ' The NAME, FIRSTNAME, MIDINIT and LASTNAME aliases are the EMP header fields.
-        Dim strSelectColumns() As String = {"tblEmployee.FirstName + tblEmployee.MiddleInitial + tblEmployee.LastName AS NAME", "tblEmployee.FirstName AS FIRSTNAME", "tblEmployee.MiddleInitial AS MIDINIT", "tblEmployee.LastName AS LASTNAME", "tblEmployee.EmailAddress AS EMAIL", "tblEmployee.Address1 AS ADDR1", "tblEmployee.CellPhone as PHONE1", "tblEmployee.WorkPhoneNo as PHONE2"}
+        Dim strSelectColumns() As String = {"tblEmployee.FirstName + ' ' + ISNULL(NULLIF(tblEmployee.MiddleInitial, '') + ' ', '') + tblEmployee.LastName AS NAME", "tblEmployee.FirstName AS FIRSTNAME", "tblEmployee.MiddleInitial AS MIDINIT", "tblEmployee.LastName AS LASTNAME", "tblEmployee.EmailAddress AS EMAIL", "tblEmployee.Address1 AS ADDR1", "tblEmployee.CellPhone as PHONE1", "tblEmployee.WorkPhoneNo as PHONE2"}
         Dim strSelectGrouping() As String = {""}
         dt = New DataTable
         sb = New System.Text.StringBuilder
@@ -119,9 +119,9 @@ Partial Public Class AccountImportExport
             sb.Append("EMP" + vbTab)
             For k = 0 To dt.Columns.Count - 1
                 If k = dt.Columns.Count - 1 Then
-                    sb.Append(dt.Rows(j)(k).ToString())
+                    sb.Append(dt.Rows(j)(k).ToString().Replace(vbTab, " ").Replace(vbCr, " ").Replace(vbLf, " "))
                 Else
-                    sb.Append(dt.Rows(j)(k).ToString() + vbTab)
+                    sb.Append(dt.Rows(j)(k).ToString().Replace(vbTab, " ").Replace(vbCr, " ").Replace(vbLf, " ") + vbTab)
                 End If
             Next
             sb.Append(vbCr + vbLf)
@@ -177,9 +177,9 @@ Partial Public Class AccountImportExport
             sb.Append("TIMEACT" + vbTab)
             For k = 0 To dt.Columns.Count - 1
                 If k = dt.Columns.Count - 1 Then
-                    sb.Append(dt.Rows(j)(k).ToString())
+                    sb.Append(dt.Rows(j)(k).ToString().Replace(vbTab, " ").Replace(vbCr, " ").Replace(vbLf, " "))
                 Else
-                    sb.Append(dt.Rows(j)(k).ToString() + vbTab)
+                    sb.Append(dt.Rows(j)(k).ToString().Replace(vbTab, " ").Replace(vbCr, " ").Replace(vbLf, " ") + vbTab)
                 End If
             Next
             sb.Append(vbCr + vbLf)
