@@ -13,8 +13,8 @@ Partial Public Class AccountImportExport
     ''' the first call.
     ''' </summary>
     Public Sub Repitor(ByVal CHILD() As Object, ByVal ParentTask As TTS.Task)
-        ' Declared outside the loop, so a child whose duration unit is neither "d" nor "h" keeps
-        ' the previous sibling's Duration, or 0 for the first child.
+        ' Declared outside the loop, so a child whose duration unit is not "w", "d", "h" or "m"
+        ' keeps the previous sibling's Duration, or 0 for the first child.
         Dim Duration As Double = 0
         For co As Integer = 0 To CHILD.Length - 1
             Dim data As net.sf.mpxj.Task = CHILD(co)
@@ -28,6 +28,10 @@ Partial Public Class AccountImportExport
                 Duration = (duratio.getDuration() * 8)
             ElseIf duratio.getUnits.getName = "h" Then
                 Duration = duratio.getDuration()
+            ElseIf duratio.getUnits.getName = "w" Then
+                Duration = (duratio.getDuration() * 5 * 8)
+            ElseIf duratio.getUnits.getName = "m" Then
+                Duration = (duratio.getDuration() / 60)
             End If
             ' Round-trips through Java's locale text and .NET Date.Parse, so this only works while
             ' the JVM locale format and the server culture agree on date order.
@@ -220,6 +224,8 @@ Partial Public Class AccountImportExport
         Dim strp As String = Server.MapPath("~\App_Data\Export\Hello.mpx")
 
         writer.write(pf, strp)
+        Response.WriteFile(strp)
+        Response.End()
 
     End Sub
 
