@@ -186,7 +186,7 @@ Public Class AccountType
 
         ' Doubling single quotes keeps the search text inside the RowFilter literal. For example,
         ' O'Brien becomes 'O''Brien'. Only the Name column is matched, anywhere in the text.
-        dv.RowFilter = "Name LIKE '%" & strSearch.Replace("'", "''") & "%'"
+        dv.RowFilter = "Name LIKE '%" & Regex.Replace(strSearch, "[\*%\[\]]", "[$0]").Replace("'", "''") & "%'"
         Return dv
     End Function
 #End Region
@@ -433,7 +433,6 @@ Public Class AccountType
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                response.Write(pdfDoc)
                 response.End()
             End Using
         End Using
@@ -462,12 +461,12 @@ Public Class AccountType
         ' Every field, the last one included, is followed by a comma, and each line ends in CRLF.
         ' For example, one row named Billable gives "Name," then "Billable,".
         For column = 0 To dt.Columns.Count - 1
-            sb.Append(dt.Columns(column).ColumnName + ",")
+            sb.Append(CsvField(dt.Columns(column).ColumnName) + ",")
         Next
         sb.Append(vbCr & vbLf)
         For row = 0 To dt.Rows.Count - 1
             For column = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(row)(column).ToString() + ",")
+                sb.Append(CsvField(dt.Rows(row)(column).ToString()) + ",")
             Next
             sb.Append(vbCr & vbLf)
         Next
@@ -476,6 +475,13 @@ Public Class AccountType
         Response.Flush()
         Response.End()
     End Sub
+
+    Private Function CsvField(ByVal value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
 
 #End Region
 
