@@ -211,7 +211,8 @@ Public Class Approval
 
         ' Doubling single quotes keeps the text inside the filter's string literal, e.g. O'Neil
         ' becomes 'O''Neil'.
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        ' Wildcard and bracket characters are wrapped in brackets so they are matched as plain text.
+        Dim strFilter As String = Regex.Replace(strSearch, "[\[\]\*%]", "[$0]").Replace("'", "''")
         ' A row is kept when the text appears anywhere in the name or in the Yes/No column. Sort
         ' is cleared above, so search results ignore any column sort.
         dv.RowFilter = "Name LIKE '%" & strFilter & "%' Or IsTimeOff LIKE '%" & strFilter & "%'"
@@ -334,7 +335,6 @@ Public Class Approval
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                httpResponse.Write(pdfDoc)
                 httpResponse.End()
             End Using
         End Using
@@ -373,7 +373,7 @@ Public Class Approval
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString() + ","c)
+                sb.Append(CsvField(dt.Rows(i)(k).ToString()) + ","c)
             Next
             'append new line 
             sb.Append(vbCr & vbLf)
@@ -383,6 +383,13 @@ Public Class Approval
         Response.End()
 
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 
     Private Sub btnAdd_Click(sender As Object, e As System.EventArgs) Handles btnAdd.Click
         Response.Redirect("ApprovalDetial.aspx")
