@@ -335,12 +335,12 @@ Inherits System.Web.UI.Page
         Dim strInput As String = strSearch
         Dim objAlphaPattern As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("[^0-9]")
         strInput = objAlphaPattern.Replace(strInput, "")
-        Int32.TryParse(strInput, Id)
+        Dim bHasId As Boolean = Int32.TryParse(strInput, Id)
 
         Dim strFilterSearch As String = System.Text.RegularExpressions.Regex.Replace(strSearch, "[\[\]\*%]", "[$0]").Replace("'", "''")
 
-        dv.RowFilter = "ApprovalTypeName LIKE '%" & strFilterSearch & "%' Or " &
-                       "SequenceOrder In (" & Id & ")"
+        dv.RowFilter = "ApprovalTypeName LIKE '%" & strFilterSearch & "%'" &
+                       If(bHasId, " Or SequenceOrder In (" & Id & ")", "")
         BindGrid = dv
     End Function
 
@@ -375,7 +375,7 @@ Inherits System.Web.UI.Page
         imgDelete.Visible = True
         imgupdate.Visible = True
 
-        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete Approval Detial named " & objApprovalDetial.ApprovalType.Name & " ?')"
+        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete Approval Detial named " & HttpUtility.JavaScriptStringEncode(objApprovalDetial.ApprovalType.Name) & " ?')"
 
     End Sub
 
@@ -693,7 +693,7 @@ Inherits System.Web.UI.Page
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                response.Write(pdfDoc)
+                response.Flush()
                 response.End()
             End Using
         End Using
@@ -722,14 +722,14 @@ Inherits System.Web.UI.Page
 
         For k As Integer = 0 To dt2.Columns.Count - 1
             'add separator
-            sb.Append(dt2.Columns(k).ColumnName + ","c)
+            sb.Append(CsvField(dt2.Columns(k).ColumnName) + ","c)
         Next
         'append new line 
         sb.Append(vbCr & vbLf)
         For i As Integer = 0 To dt2.Rows.Count - 1
             For k As Integer = 0 To dt2.Columns.Count - 1
                 'add separator
-                sb.Append(dt2.Rows(i)(k).ToString() + ","c)
+                sb.Append(CsvField(dt2.Rows(i)(k).ToString()) + ","c)
             Next
             'append new line 
             sb.Append(vbCr + vbLf)
@@ -738,6 +738,10 @@ Inherits System.Web.UI.Page
         Response.Flush()
         Response.End()
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        Return """" & strValue.Replace("""", """""") & """"
+    End Function
 
 
     Private Sub ddApprovalType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ddApprovalType.SelectedIndexChanged
@@ -762,6 +766,8 @@ Inherits System.Web.UI.Page
         'SAVE HEADER to update approval Name
         Call GetValueAccount()
         Call SaveValuesAccount()
+        Me.ViewState("IDAPPROVAL") = objApproval.ApprovalId.ToString
+        strApprovalId = Me.ViewState("IDAPPROVAL")
         LabUpdateApproval.Visible = True
 
     End Sub
