@@ -55,9 +55,10 @@ Public Class AttendanceDetailReport
         ddEmployee.DataBind()
     End Sub
     Private Sub SetValue()
-        strEmployeeId = IIf(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
-        dtStateDate = IIf(txtStartDate.Text.Length > 0, txtStartDate.Text, #1/1/1900#)
-        dtEndDate = IIf(TxtEndDate.Text.Length > 0, TxtEndDate.Text, #1/1/1900#)
+        strEmployeeId = If(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        Dim dtParsed As Date
+        dtStateDate = If(Date.TryParse(txtStartDate.Text, dtParsed), dtParsed, #1/1/1900#)
+        dtEndDate = If(Date.TryParse(TxtEndDate.Text, dtParsed), dtParsed, #1/1/1900#)
     End Sub
     Private Sub DataGrid()
         Dim objData As New Report
@@ -91,10 +92,10 @@ Public Class AttendanceDetailReport
             strCondition += IIf(strCondition = "", "", " and ") + " EmployeeId = '" & strEmployeeId.Replace("'", "''") & "'"
         End If
         If Not dtStateDate = #1/1/1900# Then
-            strCondition += IIf(strCondition = "", "", " and ") + " Date1 >= '" & dtStateDate & "'"
+            strCondition += IIf(strCondition = "", "", " and ") + " Date1 >= '" & dtStateDate.ToString("yyyyMMdd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If Not dtEndDate = #1/1/1900# Then
-            strCondition += IIf(strCondition = "", "", " and ") + " Date1 <= '" & dtEndDate & "'"
+            strCondition += IIf(strCondition = "", "", " and ") + " Date1 <= '" & dtEndDate.ToString("yyyyMMdd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         strCondition += IIf(strCondition = "", "", " and ") + " AccountId = '" & Session("ses_objEmployee").AccountId.ToString() & "'"
 
