@@ -606,7 +606,7 @@ Partial Public Class BillingType
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
 
-                Response.Write(pdfDoc)
+                Response.Flush()
                 Response.End()
             End Using
         End Using
@@ -647,7 +647,7 @@ Partial Public Class BillingType
             '' Loop through columns. 
             For j = 0 To (dt.Columns.Count - 1)
                 '' Append data with comma.
-                sb.Append(dt.Rows(i)(j).ToString() & ",")
+                sb.Append(CsvValue(dt.Rows(i)(j).ToString()) & ",")
             Next
 
             sb.Append(vbCr & vbLf)
@@ -658,6 +658,14 @@ Partial Public Class BillingType
         Response.Flush()
         Response.End()
     End Sub
+
+    'Quotes a value for a CSV cell when it holds a comma, quote or line break
+    Private Function CsvValue(ByVal strValue As String) As String
+        If (strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0) Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 
 #End Region
 
