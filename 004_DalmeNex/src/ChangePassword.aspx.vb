@@ -70,6 +70,10 @@ lup:
 
 
     Private Sub imgupdate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles imgupdate.Click
+        Page.Validate()
+        If Not Page.IsValid Then
+            Exit Sub
+        End If
         If Session("ses_object_type") = 1 Then
             Dim strCurrentPassword As String = Decryption.PerformDecryption(objEmployee.Password)
             If Trim(txtCurrentPassword.Text.ToString) = CStr(strCurrentPassword) Then
