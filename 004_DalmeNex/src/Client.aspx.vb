@@ -585,7 +585,7 @@ Public Class Client
         Dim strPrevious As String = ""
         ' A Re value on the query string sends the user on to that page after saving.
         strPrevious = Request.QueryString("Re")
-        If strPrevious <> Nothing Then
+        If strPrevious <> Nothing AndAlso Regex.IsMatch(strPrevious, "^[\w\-]+(/[\w\-]+)*$") Then
             Response.Redirect(strPrevious & ".aspx")
         End If
     End Sub
@@ -786,7 +786,6 @@ Public Class Client
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
@@ -823,7 +822,7 @@ Public Class Client
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator 
-                sb.Append(dt.Rows(i)(k).ToString() + ","c)
+                sb.Append(CsvField(dt.Rows(i)(k).ToString()) + ","c)
             Next
             'append new line 
             sb.Append(vbCr & vbLf)
@@ -833,6 +832,14 @@ Public Class Client
         Response.Flush()
         Response.End()
     End Sub
+
+    'quote a csv value that holds a separator, quote or line break
+    Private Function CsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 
     '*************************************************
     ' use to transform in to wizard format
