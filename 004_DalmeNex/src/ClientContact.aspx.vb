@@ -279,7 +279,7 @@ Partial Class ClientContact
         strNumeric = objRegExNonNumeric.Replace(strNumeric, "")
         Dim iNumeric As Integer
         Integer.TryParse(strNumeric, iNumeric)
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        Dim strFilter As String = System.Text.RegularExpressions.Regex.Replace(strSearch, "[\[\]*%]", "[$0]").Replace("'", "''")
         dv.RowFilter = "FirstName LIKE '%" & strFilter & "%' Or LastName LIKE '%" & strFilter & "%' Or EmailAddress LIKE '%" & strFilter & "%' Or Location LIKE '%" & strFilter & "%' Or StatusName LIKE '%" & strFilter & "%' Or ID in (" & iNumeric & ")"
         Return dv
     End Function
@@ -596,8 +596,6 @@ Partial Class ClientContact
 
                 doc.Close()
 
-                response.Write(doc)
-
                 response.End()
 
             End Using
@@ -638,7 +636,7 @@ Partial Class ClientContact
             For k As Integer = 0 To dt.Columns.Count - 1
                 '        'Pick each cell value and add to String builder 
 
-                sb.Append(dt.Rows(i)(k).ToString() + ","c)
+                sb.Append(CsvField(dt.Rows(i)(k).ToString()) + ","c)
 
             Next
             '        'Add Line break at the end of each Row of the datatable. 
@@ -651,5 +649,12 @@ Partial Class ClientContact
         Response.Flush()
         Response.End()
     End Sub
+
+    Private Function CsvField(ByVal value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c, ChrW(13), ChrW(10)}) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
 
 End Class
