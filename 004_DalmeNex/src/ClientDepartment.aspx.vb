@@ -458,7 +458,6 @@ Partial Public Class ClientDepartment
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
@@ -491,13 +490,13 @@ Partial Public Class ClientDepartment
         ' loop through datatable and write to the stringbuilder
         ' adding the comma delimiter and line-endings.
         For i As Integer = 0 To dt.Columns.Count - 1
-            sb.Append(dt.Columns(i).ColumnName + ",")
+            sb.Append(CsvField(dt.Columns(i).ColumnName) + ",")
         Next
         sb.Append(vbCrLf)
 
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(i)(k).ToString + ",")
+                sb.Append(CsvField(dt.Rows(i)(k).ToString) + ",")
             Next
             sb.Append(vbCrLf)
         Next
@@ -508,5 +507,12 @@ Partial Public Class ClientDepartment
         Response.End()
 
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 
 End Class
