@@ -188,7 +188,7 @@ Public Class ClientEmployee
         rfvPassword.Text = rm.GetString("RequiredFiled", ci)
         rfvRePassword.Text = rm.GetString("RequiredFiled", ci)
         revPassword.Text = rm.GetString("PasswordLenght", ci)
-        txtRePassword.Text = rm.GetString("PasswordToolTip", ci)
+        txtRePassword.ToolTip = rm.GetString("PasswordToolTip", ci)
         valComparePassword.Text = rm.GetString("PasswordFieldMatch", ci)
 
 
@@ -812,7 +812,6 @@ Public Class ClientEmployee
         objResponse.ContentType = "application/pdf"
         objResponse.AddHeader("content-disposition", "attachment;filename=GridViewExport.pdf")
         objResponse.ContentEncoding = System.Text.Encoding.Unicode
-        objResponse.BinaryWrite(System.Text.Encoding.Unicode.GetPreamble())
         Dim objPDF As PDFform = New PDFform(objClientEmployees.GetClientEmployeeDataTable(True, "", "", "", "", "", "", "", "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", strFieldWithoutId, strJoin))
         Dim doc As MigraDocCore.DocumentObjectModel.Document = objPDF.CreateDocument()
         doc.UseCmykColor = True
@@ -861,10 +860,10 @@ Public Class ClientEmployee
         sb.Append(vbCr & vbLf)
         For i As Integer = 0 To gv.Rows.Count - 1
             ' Every field, the last one included, is followed by a comma. Values are written
-            ' without quoting.
+            ' in quotes, with embedded quotes doubled.
             For k As Integer = 0 To gv.Columns.Count - 1
                 'add separator
-                sb.Append(gv.Rows(i)(k).ToString() + ","c)
+                sb.Append(CsvField(gv.Rows(i)(k).ToString()) + ","c)
             Next
             'append new line
             sb.Append(vbCr & vbLf)
@@ -873,6 +872,10 @@ Public Class ClientEmployee
         Response.Flush()
         Response.[End]()
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        Return """" & strValue.Replace("""", """""") & """"
+    End Function
 
     ''' <summary>
     ''' Grants the fixed role to the employee just saved. objClientEmployee must already hold the
