@@ -236,19 +236,39 @@ Partial Public Class CostCenter
         Dim regex As New Regex("[^0-9]")
         idSea = regex.Replace(idSea, "")
         Dim idInt As Integer
-        ' If there are no digits, or the digits overflow Int32, TryParse fails and idInt stays 0.
-        ' The filter then also matches rows whose SortOrder or ID is 0.
-        Integer.TryParse(idSea, idInt)
-        Dim strFilterText As String = strSearch.Replace("'", "''")
+        ' If there are no digits, or the digits overflow Int32, TryParse fails and the SortOrder
+        ' and ID conditions are left out of the filter.
+        Dim bHasId As Boolean = Integer.TryParse(idSea, idInt)
+        Dim strFilterText As String = EscapeLikeValue(strSearch)
         ' The filter is built in two forms. The text is matched against Code and Name, with single
         ' quotes doubled so they stay inside the quoted DataView literal. Only its digits are
         ' matched against SortOrder and ID. For "C-12a", that is Code or Name LIKE '%C-12a%', or
         ' SortOrder or ID equal to 12.
         myView.RowFilter = "Code LIKE '%" & strFilterText & "%'" & _
                          " Or Name LIKE '%" & strFilterText & "%'" & _
-                         " Or SortOrder in (" & idInt & ")" & _
-                         " Or ID in (" & idInt & ")"
+                         IIf(bHasId, " Or SortOrder in (" & idInt & ")" & _
+                         " Or ID in (" & idInt & ")", "")
         Return myView
+    End Function
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sbLike As New StringBuilder(value.Length)
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "%"c, "*"c
+                    sbLike.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sbLike.Append("''")
+                Case Else
+                    sbLike.Append(c)
+            End Select
+        Next
+        Return sbLike.ToString()
+    End Function
+    Private Function CsvField(ByVal value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
     End Function
     Private Sub ClearValue()
 
@@ -368,9 +388,9 @@ Partial Public Class CostCenter
     Private Sub btnSaveMore_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSaveMore.Click
         Call GetValuse()
         Call SaveValues()
+        Call ClearValue()
         Dim ID As Integer = objCostCenters.IDCheck(Session("ses_objEmployee").AccountId.ToString()) + 1
         txtID.Text = ID.ToString()
-        Call ClearValue()
         Call DataGrid()
     End Sub
     Private Sub GetValuse(Optional ByVal bEdit As Boolean = False)
@@ -508,7 +528,6 @@ Partial Public Class CostCenter
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                response.Write(pdfDoc)
                 response.End()
 
             End Using
@@ -535,14 +554,14 @@ Partial Public Class CostCenter
 
         For k As Integer = 0 To dtEvents.Columns.Count - 1
             'add separator
-            sb.Append(dtEvents.Columns(k).ColumnName + ","c)
+            sb.Append(CsvField(dtEvents.Columns(k).ColumnName) + ","c)
         Next
         'append new line
         sb.Append(vbCr & vbLf)
         For i As Integer = 0 To dtEvents.Rows.Count - 1
             For k As Integer = 0 To dtEvents.Columns.Count - 1
                 'add separator
-                sb.Append(dtEvents.Rows(i)(k).ToString + ","c)
+                sb.Append(CsvField(dtEvents.Rows(i)(k).ToString) + ","c)
             Next
             'append new line
             sb.Append(vbCr & vbLf)
