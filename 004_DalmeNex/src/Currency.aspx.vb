@@ -541,7 +541,6 @@ Public Class Currency
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
@@ -579,7 +578,7 @@ Public Class Currency
             '  columns
             For k As Integer = 0 To dt1.Columns.Count - 1
                 '  add separator
-                sb.Append(dt1.Rows(i)(k).ToString() + ","c)
+                sb.Append(CsvField(dt1.Rows(i)(k).ToString()) + ","c)
             Next
             '  append new line
             sb.Append(vbCr & vbLf)
@@ -588,6 +587,10 @@ Public Class Currency
         Response.Flush()
         Response.End()
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        Return """" & strValue.Replace("""", """""") & """"
+    End Function
 #End Region
 
 
