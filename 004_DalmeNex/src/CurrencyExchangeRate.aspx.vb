@@ -153,6 +153,15 @@ Public Class CurrencyExchangeRate
         ddBaseCurrency.SelectedValue = Session("ses_objEmployee").Account.CurrencyId.ToString
     End Sub
     Private Sub SetBaseCurrencyDropdown()
+        If objCurrencyExchangeRate.CurrencyExchangeRateId <> Nothing Then
+            Dim i As Integer = 0
+            For i = 0 To ddBaseCurrency.Items.Count - 1
+                If objCurrencyExchangeRate.BaseCurrencyId.ToString = ddBaseCurrency.Items(i).Value Then
+                    ddBaseCurrency.SelectedIndex = i
+                    Exit For
+                End If
+            Next
+        End If
     End Sub
     Private Sub DataGrid()
         Try
@@ -181,10 +190,10 @@ Public Class CurrencyExchangeRate
         txtSearch.Text = ""
     End Sub
     Private Sub Grd_SelectedIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewSelectEventArgs) Handles Grd.SelectedIndexChanging
-        SetValue(Grd.DataKeys(e.NewSelectedIndex).Value.ToString)
-        ' The base currency shown for a selected row is the account's currency, set after SetValue
-        ' has filled the other boxes.
+        ' The account's currency is set first as a default; SetValue then shows the record's
+        ' base currency when it is in the list.
         ddBaseCurrency.SelectedValue = Session("ses_objEmployee").Account.CurrencyId.ToString
+        SetValue(Grd.DataKeys(e.NewSelectedIndex).Value.ToString)
         upAddIn.Visible = True
         ' IDExpr in view state is what marks edit mode. GetValuse, imgupdate_Click and
         ' imgDelete_Click act on it, and ClearValue sets it back to Nothing.
@@ -311,7 +320,7 @@ Public Class CurrencyExchangeRate
         imgDelete.Visible = True
         imgupdate.Visible = True
         ' The confirm box runs in the browser; returning false cancels the delete postback.
-        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete CurrencyExchangeRate named " & objCurrencyExchangeRate.BaseCurrency.Name & " ?')"
+        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete CurrencyExchangeRate named " & HttpUtility.JavaScriptStringEncode(objCurrencyExchangeRate.BaseCurrency.Name) & " ?')"
     End Sub
     Private Sub btnSearch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSearch.Click
         Dim strSearch As String = txtSearch.Text.ToString
@@ -385,9 +394,9 @@ Public Class CurrencyExchangeRate
         GetValuse()
         SaveValues()
         ' The form stays open, with upAddIn still visible, for entering the next rate.
+        ClearValue()
         Dim nNewIdSuggested As Integer = objCurrencyExchangeRates.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
         txtID.Text = nNewIdSuggested.ToString
-        ClearValue()
         DataGrid()
     End Sub
     Private Sub GetValuse(Optional ByVal bEdit As Boolean = False)
@@ -546,7 +555,6 @@ Public Class CurrencyExchangeRate
                 ' HTMLWorker turns the rendered grid table into PDF content.
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                response.Write(pdfDoc)
                 response.End()
 
             End Using
@@ -576,7 +584,7 @@ Public Class CurrencyExchangeRate
         sbdstr.Append(vbCr & vbLf)
         For j = 0 To dtEvents.Rows.Count - 1
             For k = 0 To dtEvents.Columns.Count - 1
-                sbdstr.Append(dtEvents.Rows(j).Item(k).ToString() + ",")
+                sbdstr.Append("""" & dtEvents.Rows(j).Item(k).ToString().Replace("""", """""") & """,")
             Next k
             sbdstr.Append(vbCr & vbLf)
         Next j
