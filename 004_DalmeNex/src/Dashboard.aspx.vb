@@ -412,12 +412,12 @@ Public Class Dashboard
 
         Try
             Dim tmpArray() As String
-            ' When the text holds no "." (a decimal with no fractional digits, or a culture
-            ' writing a comma), index 1 does not exist and the catch returns an empty string.
-            tmpArray = dcTime.ToString().Split(".")
+            ' The text is written with "." in every culture, and a trailing "." keeps index 1
+            ' present (empty) for a decimal with no fractional digits.
+            tmpArray = (dcTime.ToString(System.Globalization.CultureInfo.InvariantCulture) & ".").Split(".")
             ' Digits after the point are shown as minutes as they stand, with a single digit
             ' padded on the right: 2.5 becomes "02:50" and 12.45 becomes "12:45".
-            strDuration = IIf(CInt(tmpArray(0)) > 9, tmpArray(0), ("0" + tmpArray(0))) & ":" & IIf(CInt(tmpArray(1)) > 9, tmpArray(1), tmpArray(1) + "0")
+            strDuration = IIf(CInt(tmpArray(0)) > 9, tmpArray(0), ("0" + tmpArray(0))) & ":" & tmpArray(1).PadRight(2, "0"c)
         Catch ex As Exception
             strDuration = ""
         End Try
