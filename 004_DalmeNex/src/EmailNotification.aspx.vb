@@ -429,7 +429,7 @@ Public Class EmailNotification
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                response1.Write(pdfDoc)
+                response1.Flush()
                 response1.[End]()
             End Using
         End Using
@@ -451,12 +451,12 @@ Public Class EmailNotification
             Response.Redirect("ErrorPage.aspx")
         End Try
         For i = 0 To dtDataTable.Columns.Count - 1
-            sOutputStringBuilder.Append(dtDataTable.Columns(i).ColumnName + ",")
+            sOutputStringBuilder.Append(CsvField(dtDataTable.Columns(i).ColumnName) + ",")
         Next
         sOutputStringBuilder.Append(vbCr & vbLf)
         For row = 0 To dtDataTable.Rows.Count - 1
             For col = 0 To dtDataTable.Columns.Count - 1
-                sOutputStringBuilder.Append(dtDataTable.Rows(row)(col).ToString() + ",")
+                sOutputStringBuilder.Append(CsvField(dtDataTable.Rows(row)(col).ToString()) + ",")
             Next
             sOutputStringBuilder.Append(vbCr & vbLf)
         Next
@@ -464,6 +464,10 @@ Public Class EmailNotification
         Response.Flush()
         Response.[End]()
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        Return """" & strValue.Replace("""", """""") & """"
+    End Function
 
     Private Sub btnUpdateAssign_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnUpdateAssign.Click
         Call UpdateEmialNotification()
