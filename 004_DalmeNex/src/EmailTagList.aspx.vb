@@ -557,7 +557,6 @@ Public Class EmailTag
                 Doc.Open()
                 htmlWorkers.Parse(stringRead)
                 Doc.Close()
-                objResponse.Write(Doc)
                 objResponse.End()
             End Using
         End Using
@@ -592,7 +591,7 @@ Public Class EmailTag
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString + ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString.Replace("""", """""") & """" + ",")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
