@@ -130,11 +130,11 @@ Public Class EmployeeAbsenceDetailReport
     Private Sub FillStatusReportTypeRadioList()
     End Sub
     Private Sub SetValue()
-        strEmployeeId = IIf(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "")
-        ' An empty box becomes the 1/1/1900 value, which GetSQL reads as no limit on that side of
-        ' the range.
-        dtStateDate = IIf(txtStartDate.Text.Length > 0, txtStartDate.Text, #1/1/1900#)
-        dtEndDate = IIf(txtEndDate.Text.Length > 0, txtEndDate.Text, #1/1/1900#)
+        strEmployeeId = If(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "")
+        ' An empty or unreadable box becomes the 1/1/1900 value, which GetSQL reads as no limit on
+        ' that side of the range.
+        If Not Date.TryParse(txtStartDate.Text, dtStateDate) Then dtStateDate = #1/1/1900#
+        If Not Date.TryParse(txtEndDate.Text, dtEndDate) Then dtEndDate = #1/1/1900#
 
     End Sub
 
@@ -172,11 +172,11 @@ Public Class EmployeeAbsenceDetailReport
         ' bounds are inclusive.
         If dtStateDate <> #1/1/1900# Then
             strCriterion += IIf(strCriterion = "", "", " and ")
-            strCriterion += " Date1 >= '" & dtStateDate & "'"
+            strCriterion += " Date1 >= '" & dtStateDate.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
             strCriterion += IIf(strCriterion = "", "", " and ")
-            strCriterion += " Date1 <= '" & dtEndDate & "'"
+            strCriterion += " Date1 <= '" & dtEndDate.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         ' These two conditions apply to every search, including "<All>", so results stay within
