@@ -1,5 +1,6 @@
 Imports TTS
 Imports System.Data
+Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Public Class EmployeeGantt
@@ -87,7 +88,7 @@ Public Class EmployeeGantt
         If dt.Rows.Count > 0 Then
             For i As Integer = 0 To dt.Rows.Count - 1
                 Try
-                    strTask = strTask & "g.AddTaskDetail(new Task('" & CDate(dt.Rows(i).Item("StartDate")).ToShortDateString & "', '" & CDate(dt.Rows(i).Item("DueDate")).ToShortDateString & "', '" & dt.Rows(i).Item("TaskName") & "', '" & AssignEmployee(dt.Rows(i).Item("TaskId")) & "'," & dt.Rows(i).Item("CompletedPersentage") & "));"
+                    strTask = strTask & "g.AddTaskDetail(new Task('" & CDate(dt.Rows(i).Item("StartDate")).ToShortDateString & "', '" & CDate(dt.Rows(i).Item("DueDate")).ToShortDateString & "', '" & HttpUtility.JavaScriptStringEncode(dt.Rows(i).Item("TaskName").ToString) & "', '" & HttpUtility.JavaScriptStringEncode(AssignEmployee(dt.Rows(i).Item("TaskId"))) & "'," & dt.Rows(i).Item("CompletedPersentage") & "));"
                 Catch ex As Exception
                 End Try
             Next
@@ -141,9 +142,9 @@ Public Class EmployeeGantt
                 newRow("CompletedPersentage") = rw.Item("CompletedPersentage")
                 newRow("TaskCode") = rw.Item("TaskCode")
                 If (rw.GetChildRows("SelfRefenceRelation").Count > 0) Then
-                    newRow("TaskName") = "<b><u>" & rw.Item("TaskName") & "</u></b>"
+                    newRow("TaskName") = "<b><u>" & HttpUtility.HtmlEncode(rw.Item("TaskName")) & "</u></b>"
                 Else
-                    newRow("TaskName") = rw.Item("TaskName")
+                    newRow("TaskName") = HttpUtility.HtmlEncode(rw.Item("TaskName"))
                 End If
                 newRow("StartDate") = rw.Item("StartDate")
                 newRow("DueDate") = rw.Item("DueDate")
@@ -163,27 +164,22 @@ Public Class EmployeeGantt
     End Function
 
     Private Sub RecursivelyLoadGrid(ByVal oDataRow As DataRow, ByRef objDataTable As DataTable, ByRef sSpace As String)
-        Dim bFlag As Boolean = True
+        Dim sChildSpace As String = sSpace & strSpace
         For Each rw As DataRow In oDataRow.GetChildRows("SelfRefenceRelation")
             Dim newRow As DataRow = objDataTable.NewRow()
             newRow("TaskId") = rw.Item("TaskId")
             newRow("CompletedPersentage") = rw.Item("CompletedPersentage")
             newRow("TaskCode") = rw.Item("TaskCode")
             If (rw.GetChildRows("SelfRefenceRelation").Count > 0) Then
-                sSpace = sSpace & strSpace
-                newRow("TaskName") = "<b>" & sSpace & "<u>" & rw.Item("TaskName") & "</u></b>"
+                newRow("TaskName") = "<b>" & sChildSpace & "<u>" & HttpUtility.HtmlEncode(rw.Item("TaskName")) & "</u></b>"
             Else
-                If bFlag Then
-                    sSpace = sSpace & strSpace
-                    bFlag = False
-                End If
-                newRow("TaskName") = sSpace & rw.Item("TaskName")
+                newRow("TaskName") = sChildSpace & HttpUtility.HtmlEncode(rw.Item("TaskName"))
             End If
             newRow("StartDate") = rw.Item("StartDate")
             newRow("DueDate") = rw.Item("DueDate")
             newRow("ParentTaskId") = rw.Item("ParentTaskId")
             objDataTable.Rows.Add(newRow)
-            Call RecursivelyLoadGrid(rw, objDataTable, sSpace)
+            Call RecursivelyLoadGrid(rw, objDataTable, sChildSpace)
         Next
     End Sub
 
@@ -195,7 +191,7 @@ Public Class EmployeeGantt
         Dim objTaskTeam As New TaskTeam
         arTaskTeam = objTaskTeams.GetTaskTeams(True, "", gudTaskId.ToString, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "")
         For Each objTaskTeam In arTaskTeam
-            resp = resp & objTaskTeam.Employee.FullName & IIf(i = arTaskTeam.Count - 1, "", ", ")
+            resp = resp & HttpUtility.HtmlEncode(objTaskTeam.Employee.FullName) & IIf(i = arTaskTeam.Count - 1, "", ", ")
             i = i + 1
         Next
         Return resp
