@@ -106,7 +106,7 @@ Public Class EmployeeLayout
         Try
             objClientEmployees.Save(objClientEmployee, False, True)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -128,7 +128,7 @@ Public Class EmployeeLayout
         Try
             objEmployees.Save(objEmployee, False, True)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
