@@ -21,9 +21,9 @@ Public Class EmployeePic
 
         strEmployeeId = Request.QueryString("EmployeeId")
 
-        If strEmployeeId.Length > 0 Then
+        If Not String.IsNullOrEmpty(strEmployeeId) Then
             objEmployeePic = objEmployeePics.GetById(strEmployeeId)
-            If Not IsDBNull(objEmployeePic.Picture) Or Not objEmployeePic.Picture Is Nothing Then
+            If Not IsDBNull(objEmployeePic.Picture) AndAlso Not objEmployeePic.Picture Is Nothing Then
                 Try
 
                     Response.BinaryWrite(objEmployeePic.Picture)
