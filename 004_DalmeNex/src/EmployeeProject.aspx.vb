@@ -40,11 +40,11 @@ Public Class EmployeeProject
 
     ''' <summary>
     ''' Left joins keep projects that have no client, status or department. Departments are joined
-    ''' by ClientId alone, so a client with n departments yields n rows for each of its projects.
+    ''' by the project's own department id, so each project yields one row.
     ''' </summary>
     Dim strJoin() As String = New String() {" LEFT OUTER JOIN tblClient on tblProject.ClientId = tblClient.ClientId",
                                         " LEFT OUTER JOIN tblStatus on tblProject.ProjectStatusId = tblStatus.StatusId",
-                                        " LEFT OUTER JOIN tblClientDepartment on tblProject.ClientId = tblClientDepartment.ClientId"}
+                                        " LEFT OUTER JOIN tblClientDepartment on tblProject.ClientDepartmentId = tblClientDepartment.ClientDepartmentId"}
     Dim strEmployeeId As String = ""
 
     ''' <summary>
@@ -335,8 +335,9 @@ Public Class EmployeeProject
             strVal = objProject.ProjectCode
             strVal = strVal.Substring(strVal.IndexOf("-") + 1)
             strVal = strVal.Substring(strVal.IndexOf("-") + 1)
-            If CInt(strVal) > intCode Then
-                intCode = CInt(strVal)
+            Dim intVal As Integer
+            If Integer.TryParse(strVal, intVal) AndAlso intVal > intCode Then
+                intCode = intVal
             End If
         Next
 
@@ -725,12 +726,12 @@ Public Class EmployeeProject
         Integer.TryParse(strSearchID, intSearchID)
         ' Single quotes are doubled so the text stays inside the RowFilter string literals. O'Neil
         ' becomes O''Neil.
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        Dim strFilter As String = System.Text.RegularExpressions.Regex.Replace(strSearch, "[\[\]*%]", "[$0]").Replace("'", "''")
         objDataView.RowFilter = "ProjectCode LIKE '%" + strFilter + "%' Or " +
                                 "ProjectName LIKE '%" + strFilter + "%' Or " +
                                 "ClientName LIKE '%" + strFilter + "%' Or " +
                                 "StartDate LIKE '%" + strFilter + "%' Or " +
-                                "ProjectStatus LIKE '%" + strFilter + "%' Or " +
+                                "ProjectStatusName LIKE '%" + strFilter + "%' Or " +
                                 "ID in (" & intSearchID & ")"
 
         Return objDataView
@@ -789,6 +790,7 @@ Public Class EmployeeProject
 
         ProjectTypeDropDown()
         ClientDropDown()
+        SetClientDropdown()
         ClientContactDropDown()
         ClientDepartmentDropDown()
         ProjectStatusDropDown()
@@ -919,9 +921,9 @@ Public Class EmployeeProject
         GetValuse()
         SaveValues()
         SaveProjectTeam()
+        ClearValue()
         Dim intSeeks As Integer = objProjects.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
         txtID.Text = intSeeks.ToString
-        ClearValue()
         If objProjectSetup.AutoGenerateProjectCode Then
             GenerateProjectCode()
         End If
@@ -1139,7 +1141,6 @@ Public Class EmployeeProject
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
@@ -1180,7 +1181,7 @@ Public Class EmployeeProject
 
         For intRowLoop As Integer = 0 To dt.Rows.Count - 1 Step 1
             For intColLoop As Integer = 0 To dt.Columns.Count - 1 Step 1
-                sb.Append(dt.Rows(intRowLoop)(intColLoop).ToString + ",")
+                sb.Append("""" + dt.Rows(intRowLoop)(intColLoop).ToString.Replace("""", """""") + """,")
             Next
             sb.Append(vbCr & vbLf)
         Next
@@ -1210,8 +1211,9 @@ Public Class EmployeeProject
     End Sub
     Protected Sub txtID_TextChanged(sender As Object, e As EventArgs)
         ' This overload takes the typed number and returns whether it is already used in the
-        ' account. A non-numeric entry makes CInt throw.
-        If objProjects.IDCheck(CInt(txtID.Text.ToString), Session("ses_objEmployee").AccountId.ToString) Then
+        ' account. A non-numeric entry is not checked.
+        Dim intID As Integer
+        If Integer.TryParse(txtID.Text.ToString, intID) AndAlso objProjects.IDCheck(intID, Session("ses_objEmployee").AccountId.ToString) Then
             LabID.Visible = True
         Else
             LabID.Visible = False
