@@ -149,7 +149,7 @@ Public Class EmployeeRoles
         dv = New DataView
         dv.Table = dt
         dv.Sort = String.Empty
-        Dim strEscaped As String = strSearch.Replace("'", "''")
+        Dim strEscaped As String = Regex.Replace(strSearch, "[\[\]\*%]", "[$0]").Replace("'", "''")
         dv.RowFilter = "Abreviation LIKE '%" & strEscaped & "%' Or Name  LIKE '%" & strEscaped & "%' Or LDAPRole LIKE '%" & strEscaped & "%'"
         Return dv
     End Function
@@ -308,7 +308,6 @@ Public Class EmployeeRoles
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                Response.Write(pdfDoc)
                 Response.[End]()
 
             End Using
@@ -338,7 +337,7 @@ Public Class EmployeeRoles
         sb.Append(vbCr & vbLf)
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(i)(k).ToString() & ",")
+                sb.Append(CsvQuote(dt.Rows(i)(k).ToString()) & ",")
             Next
             sb.Append(vbCr & vbLf)
         Next
@@ -346,4 +345,8 @@ Public Class EmployeeRoles
         Response.Flush()
         Response.[End]()
     End Sub
+
+    Private Function CsvQuote(ByVal strValue As String) As String
+        Return """" & strValue.Replace("""", """""") & """"
+    End Function
 End Class
