@@ -365,7 +365,7 @@ Public Class EmployeeTimeOffEntry
             btnUnSubmit.Visible = False
             btnSubmit.Visible = True
         End If
-        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete EmployeeTimeOff named " & objEmployeeTimeOff.Description & " ?')"
+        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete EmployeeTimeOff named " & HttpUtility.JavaScriptStringEncode(objEmployeeTimeOff.Description) & " ?')"
     End Sub
 
     Private Sub btnSearch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSearch.Click
@@ -477,11 +477,12 @@ Public Class EmployeeTimeOffEntry
     End Sub
     Private Sub SaveValues()
         Try
-            If objEmployeeTimeOff.TimeOffType().IsRequestRequired = False Then
+            Dim bNew As Boolean = (objEmployeeTimeOff.EmployeeTimeOffId = Nothing)
+            If bNew AndAlso objEmployeeTimeOff.TimeOffType().IsRequestRequired = False Then
                 objEmployeeTimeOff.StatusId = Guid.Parse("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
             End If
             objEmployeeTimeOff = objEmployeeTimeOffs.Save(objEmployeeTimeOff, True, True)
-            If objEmployeeTimeOff.TimeOffType().IsRequestRequired = False Then
+            If bNew AndAlso objEmployeeTimeOff.TimeOffType().IsRequestRequired = False Then
                 UpdateEmployeeTimeOffStatus(objEmployeeTimeOff)
             End If
             DataGrid()
@@ -596,7 +597,7 @@ Public Class EmployeeTimeOffEntry
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                resp.Write(pdfDoc)
+                resp.Flush()
                 resp.End()
             End Using
         End Using
@@ -627,7 +628,7 @@ Public Class EmployeeTimeOffEntry
         For i As Integer = 0 To dtDataTable.Rows.Count - 1
             For k As Integer = 0 To dtDataTable.Columns.Count - 1
                 'add separator
-                sb.Append(dtDataTable.Rows(i)(k).ToString() + ","c)
+                sb.Append("""" & dtDataTable.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
@@ -692,7 +693,7 @@ Public Class EmployeeTimeOffEntry
         End If
     End Sub
     Private Sub txtDayOff_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtDayOff.TextChanged
-        txtHoursOff.Text = CInt(txtDayOff.Text.ToString()) * 8
+        txtHoursOff.Text = If(txtDayOff.Text = "", "", CStr(CInt(txtDayOff.Text.ToString()) * 8))
     End Sub
     Private Function SaveEmployeeTimeOffApproval(objEmployeeTimeOff As TTS.EmployeeTimeOff) As Boolean
         SaveEmployeeTimeOffApproval = False
