@@ -353,7 +353,7 @@ Public Class EmployeeType
         Integer.TryParse(intSearch, Number)
         ' Single quotes are doubled for the DataView filter syntax, e.g. O'Brien becomes
         ' 'O''Brien'. The match is a substring match on Name only.
-        Data.RowFilter = "Name LIKE '%" & strSearch.Replace("'", "''") & "%'"
+        Data.RowFilter = "Name LIKE '%" & EscapeLikeValue(strSearch) & "%'"
 
         ' Return a DataView of the DataTable
         Return Data
@@ -606,7 +606,6 @@ Public Class EmployeeType
 
         objResponse.AddHeader("content-disposition", "attachment;filename=GridViewExport.pdf")
         objResponse.ContentEncoding = Encoding.Unicode
-        objResponse.BinaryWrite(Encoding.Unicode.GetPreamble())
 
         Dim pdfForm As New PDFform(objEmployeeTypes.GetEmployeeTypeDataTable(True, "", "", False, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", strFieldWithoutId, strJoin))
         Dim pdfDoc As Document = pdfForm.CreateDocument
@@ -655,7 +654,7 @@ Public Class EmployeeType
         For a As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(a)(k).ToString + ",")
+                sb.Append(CsvField(dt.Rows(a)(k).ToString) + ",")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
@@ -665,4 +664,26 @@ Public Class EmployeeType
         Response.Flush()
         Response.[End]()
     End Sub
+
+    Private Function EscapeLikeValue(ByVal strValue As String) As String
+        Dim sbValue As New StringBuilder
+        For Each c As Char In strValue
+            Select Case c
+                Case "*"c, "%"c, "["c, "]"c
+                    sbValue.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sbValue.Append("''")
+                Case Else
+                    sbValue.Append(c)
+            End Select
+        Next
+        Return sbValue.ToString
+    End Function
+
+    Private Function CsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 End Class
