@@ -250,7 +250,7 @@ Partial Public Class Expense
         Int32.TryParse(strLikeSearch, strNumericSearch)
         ' Single quotes are doubled so the text stays inside the quoted literal of the DataView
         ' filter expression.
-        Dim strFilterSearch As String = strSearch.Replace("'", "''")
+        Dim strFilterSearch As String = Regex.Replace(strSearch, "[\[\]\*%]", "[$0]").Replace("'", "''")
         ' Text terms are matched with LIKE, and the numeric terms with IN against one integer
         ' built from the digits of the search. For example, "ab12c3" gives 123. With no digits, or
         ' more digits than an Int32 holds, TryParse leaves 0, so the numeric terms then match rows
@@ -547,7 +547,6 @@ Partial Public Class Expense
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
 
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
@@ -582,7 +581,9 @@ Partial Public Class Expense
         strCsv.Append(ControlChars.CrLf)
         For i As Integer = 0 To dtCsv.Rows.Count - 1
             For k As Integer = 0 To dtCsv.Columns.Count - 1
-                strCsv.Append(dtCsv.Rows(i)(k).ToString + ",")
+                Dim strValue As String = dtCsv.Rows(i)(k).ToString
+                If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then strValue = """" & strValue.Replace("""", """""") & """"
+                strCsv.Append(strValue + ",")
             Next
             strCsv.Append(ControlChars.CrLf)
         Next
