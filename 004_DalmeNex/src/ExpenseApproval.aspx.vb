@@ -325,8 +325,9 @@ Public Class ExpenseApproval
         Integer.TryParse(PlainNumber, MyNumber)
 
         Dim strFilterValue As String = strSearch.Replace("'", "''")
-        ' Only single quotes are escaped, by doubling them as DataView expressions require. The
-        ' characters '*', '%' and '[' in the input are read as LIKE pattern characters.
+        strFilterValue = RegularExpressions.Regex.Replace(strFilterValue, "[\[\]\*%]", "[$0]")
+        ' Single quotes are doubled as DataView expressions require. The characters '*', '%', '['
+        ' and ']' are wrapped in brackets so they match as plain text.
         ' EmployeeName is not searched.
         dv.RowFilter = "ExpenseDate LIKE '%" & strFilterValue & "%' Or Description LIKE '%" & strFilterValue & "%' Or Amount LIKE '%" & strFilterValue & "%'"
 
@@ -494,7 +495,6 @@ Public Class ExpenseApproval
                 htmlparser.Parse(sr)
 
                 pdfDoc.Close()
-                response.Write(pdfDoc)
 
                 response.End()
             End Using
@@ -545,9 +545,9 @@ Public Class ExpenseApproval
             Dim k As Integer
             For k = 0 To dtCSV.Columns.Count - 1
 
-                ' Values are written unquoted. A comma inside a value, such as the thousands
-                ' separator in Amount, starts a new field.
-                sb.Append(dtCSV.Rows(j)(k).ToString() + ","c)
+                ' Values are written in double quotes, with inner quotes doubled, so a comma
+                ' inside a value, such as the thousands separator in Amount, stays in its field.
+                sb.Append("""" & dtCSV.Rows(j)(k).ToString().Replace("""", """""") & """" & ","c)
 
             Next
             sb.Append(vbCr & vbLf)
@@ -969,11 +969,12 @@ Public Class ExpenseApproval
 
                                     ' For Each assigns into objAccountExpenseDetail, the variable
                                     ' declared above, so after the loop it holds the last detail
-                                    ' line. The emails below therefore carry that one line's
-                                    ' Amount, Description, Project and Currency, not a sum over
-                                    ' the claim. With lines of 10.00 and 25.00 the mail says
-                                    ' 25.00. If the list is empty, the variable still holds the
-                                    ' New instance created above.
+                                    ' line. The emails below carry that one line's Description,
+                                    ' Project and Currency, and the sum of all lines' amounts.
+                                    ' With lines of 10.00 and 25.00 the mail says 35.00. If the
+                                    ' list is empty, the variable still holds the New instance
+                                    ' created above.
+                                    Dim dcTotalAmount As Decimal = 0
                                     For Each objAccountExpenseDetail In objArrAccountExpenseDetail
 
                                         If IsCheckedApproved Then
@@ -987,17 +988,18 @@ Public Class ExpenseApproval
                                         objAccountExpenseDetail.ModifyById = Session("ses_objEmployee").EmployeeId
                                         objAccountExpenseDetail.ModificationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                                         objAccountExpenseDetails.Save(objAccountExpenseDetail, False, True)
+                                        dcTotalAmount += objAccountExpenseDetail.Amount
 
                                     Next
                                     ' The approver gets a copy under the acting user's own id, and
                                     ' the claimant is reached through the expense's EmployeeId.
                                     If IsCheckedApproved Then
-                                        SendEmailToApprover(Session("ses_objEmployee").EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, objAccountExpenseDetail.Amount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
-                                        SendEmail(objAccountExpenseDetail.AccountExpense.EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, objAccountExpenseDetail.Amount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
+                                        SendEmailToApprover(Session("ses_objEmployee").EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, dcTotalAmount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
+                                        SendEmail(objAccountExpenseDetail.AccountExpense.EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, dcTotalAmount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
 
                                     ElseIf IsCheckedRejected Then
-                                        SendEmailRejected(objAccountExpenseDetail.AccountExpense.EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, objAccountExpenseDetail.Amount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
-                                        SendEmailRejectedToRejector(Session("ses_objEmployee").EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, objAccountExpenseDetail.Amount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
+                                        SendEmailRejected(objAccountExpenseDetail.AccountExpense.EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, dcTotalAmount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
+                                        SendEmailRejectedToRejector(Session("ses_objEmployee").EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, dcTotalAmount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
 
 
                                     End If
@@ -1027,6 +1029,7 @@ Public Class ExpenseApproval
                                     objAccountExpense.ModificationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
                                     objAccountExpenses.Save(objAccountExpense, False, True)
 
+                                    Dim dcTotalAmount As Decimal = 0
                                     For Each objAccountExpenseDetail In objArrAccountExpenseDetail
 
                                         If IsCheckedApproved Then
@@ -1040,17 +1043,18 @@ Public Class ExpenseApproval
                                         objAccountExpenseDetail.ModifyById = Session("ses_objClientEmployee").ClientEmployeeId
                                         objAccountExpenseDetail.ModificationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
                                         objAccountExpenseDetails.Save(objAccountExpenseDetail, False, True)
+                                        dcTotalAmount += objAccountExpenseDetail.Amount
 
                                     Next
                                     If IsCheckedApproved Then
                                         ' The acting client staff member's ClientEmployeeId is
                                         ' passed as the recipient for the approver copy.
-                                        SendEmailToApprover(Session("ses_objClientEmployee").ClientEmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, objAccountExpenseDetail.Amount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
-                                        SendEmail(objAccountExpenseDetail.AccountExpense.EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, objAccountExpenseDetail.Amount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
+                                        SendEmailToApprover(Session("ses_objClientEmployee").ClientEmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, dcTotalAmount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
+                                        SendEmail(objAccountExpenseDetail.AccountExpense.EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, dcTotalAmount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
 
                                     ElseIf IsCheckedRejected Then
-                                        SendEmailRejected(objAccountExpenseDetail.AccountExpense.EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, objAccountExpenseDetail.Amount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
-                                        SendEmailRejectedToRejector(Session("ses_objClientEmployee").ClientEmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, objAccountExpenseDetail.Amount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
+                                        SendEmailRejected(objAccountExpenseDetail.AccountExpense.EmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, dcTotalAmount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
+                                        SendEmailRejectedToRejector(Session("ses_objClientEmployee").ClientEmployeeId, objAccountExpenseDetail.AccountExpense.Employee.FullName, dcTotalAmount, objAccountExpenseDetail.Description, objAccountExpenseDetail.Project.ProjectName, objAccountExpenseDetail.Currency.Symbol)
 
 
                                     End If
