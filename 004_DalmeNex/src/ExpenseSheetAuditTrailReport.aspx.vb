@@ -102,10 +102,10 @@ Partial Public Class ExpenseSheetAuditTrailReport
     Private Sub SetValue()
         ' An empty list gives an empty id, which is not the "<All>" value and so still adds an
         ' EmployeeId condition.
-        strEmployeeId = IIf(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "")
-        ' An empty box becomes 1/1/1900, leaving that end of the range open.
-        dtStateDate = IIf(txtStartDate.Text.Length > 0, txtStartDate.Text, #1/1/1900#)
-        dtEndDate = IIf(TxtEndDate.Text.Length > 0, TxtEndDate.Text, #1/1/1900#)
+        strEmployeeId = If(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "")
+        ' An empty or unreadable box becomes 1/1/1900, leaving that end of the range open.
+        If Not Date.TryParse(txtStartDate.Text, dtStateDate) Then dtStateDate = #1/1/1900#
+        If Not Date.TryParse(TxtEndDate.Text, dtEndDate) Then dtEndDate = #1/1/1900#
     End Sub
 
     Private Sub DataGrid()
@@ -139,11 +139,11 @@ Partial Public Class ExpenseSheetAuditTrailReport
         End If
         If dtStateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " Date1 >= '" & dtStateDate & "'"
+            strWhere += " Date1 >= '" & dtStateDate.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += "Date1 <= '" & dtEndDate & "'"
+            strWhere += " Date1 <= '" & dtEndDate.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         ' The account and status conditions are always added, so the query always has a where
         ' clause.
