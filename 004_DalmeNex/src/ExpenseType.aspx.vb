@@ -494,7 +494,7 @@ Public Class ExpenseType
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
+                objResponse.Flush()
                 objResponse.End()
             End Using
         End Using
@@ -516,13 +516,13 @@ Public Class ExpenseType
         End Try
         For jCol As Integer = 0 To dt.Columns.Count - 1
             ' Every value, the last in a row included, is followed by a comma, and rows end with
-            ' CR LF. Values are written without quoting.
+            ' CR LF. Row values are wrapped in double quotes, with inner quotes doubled.
             strStartRow.Append(dt.Columns(jCol).ColumnName + ",")
         Next jCol
         strStartRow.Append(vbCr & vbLf)
         For iRow As Integer = 0 To dt.Rows.Count - 1
             For jCol As Integer = 0 To dt.Columns.Count - 1
-                strStartRow.Append(dt.Rows(iRow)(jCol).ToString() + ",")
+                strStartRow.Append("""" & dt.Rows(iRow)(jCol).ToString().Replace("""", """""") & """,")
             Next jCol
             strStartRow.Append(vbCr & vbLf)
         Next iRow
