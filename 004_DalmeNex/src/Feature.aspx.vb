@@ -471,7 +471,6 @@ Public Class Feature
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
 
-                iResponse.Write(pdfDoc)
                 iResponse.End()
             End Using
         End Using
@@ -506,7 +505,7 @@ Public Class Feature
 
         For j As Integer = 0 To iTable.Rows.Count - 1
             For k As Integer = 0 To iTable.Columns.Count - 1
-                iStringBuilder.Append(iTable.Rows(j)(k).ToString() + ",")
+                iStringBuilder.Append("""" & iTable.Rows(j)(k).ToString().Replace("""", """""") & """,")
             Next
             iStringBuilder.Append(vbCr & vbLf)
         Next
