@@ -37,6 +37,8 @@ Public Class ForgetPasswords
             Else
                 labInvalidLogin.Visible = True
             End If
+        Catch ex As System.Threading.ThreadAbortException
+            Throw
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -56,7 +58,7 @@ Public Class ForgetPasswords
             .RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
             .AccountId = objEmployee.AccountId
             objEmployee.Password = objEncryption.PerformDecryption(objEmployee.Password)
-            .ParameterString = "<Parameter><EmailAddress>" + objEmployee.EmailAddress + "</EmailAddress><Password>" + objEmployee.Password + "</Password></Parameter>"
+            .ParameterString = "<Parameter><EmailAddress>" + objEmployee.EmailAddress + "</EmailAddress><Password>" + System.Security.SecurityElement.Escape(objEmployee.Password) + "</Password></Parameter>"
 
             'Send object to eLib for processing and return the result
             Try
