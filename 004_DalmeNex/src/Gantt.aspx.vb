@@ -1,3 +1,4 @@
+Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Public Class Gantt
@@ -85,7 +86,7 @@ Public Class Gantt
         If objDT.Rows.Count > 0 Then
             For iRowCount As Integer = 0 To objDT.Rows.Count - 1
                 Try
-                    strTask = strTask & "g.AddTaskDetail(new Task('" & CDate(objDT.Rows(iRowCount).Item("StartDate")).ToShortDateString & "', '" & CDate(objDT.Rows(iRowCount).Item("DueDate")).ToShortDateString & "', '" & objDT.Rows(iRowCount).Item("TaskName") & "', '" & AssignEmployee(objDT.Rows(iRowCount).Item("TaskId")) & "'," & objDT.Rows(iRowCount).Item("CompletedPersentage") & "));"
+                    strTask = strTask & "g.AddTaskDetail(new Task('" & CDate(objDT.Rows(iRowCount).Item("StartDate")).ToShortDateString & "', '" & CDate(objDT.Rows(iRowCount).Item("DueDate")).ToShortDateString & "', '" & HttpUtility.JavaScriptStringEncode(objDT.Rows(iRowCount).Item("TaskName").ToString()) & "', '" & HttpUtility.JavaScriptStringEncode(AssignEmployee(objDT.Rows(iRowCount).Item("TaskId"))) & "'," & objDT.Rows(iRowCount).Item("CompletedPersentage") & "));"
                 Catch ex As Exception
 
                 End Try
@@ -145,9 +146,9 @@ Public Class Gantt
                 objRow.Item("CompletedPersentage") = objDR.Item("CompletedPersentage")
                 objRow.Item("TaskCode") = objDR.Item("TaskCode")
                 If objDR.GetChildRows("SelfRefenceRelation").Count > 0 Then
-                    objRow.Item("TaskName") = "<b><u>" & objDR.Item("TaskName") & "</u></b>"
+                    objRow.Item("TaskName") = "<b><u>" & HttpUtility.HtmlEncode(objDR.Item("TaskName")) & "</u></b>"
                 Else
-                    objRow.Item("TaskName") = objDR.Item("TaskName")
+                    objRow.Item("TaskName") = HttpUtility.HtmlEncode(objDR.Item("TaskName"))
                 End If
 
                 objRow.Item("StartDate") = objDR.Item("StartDate")
@@ -180,15 +181,14 @@ Public Class Gantt
             prow.Item("TaskId") = crow.Item("TaskId")
             prow.Item("CompletedPersentage") = crow.Item("CompletedPersentage")
             prow.Item("TaskCode") = crow.Item("TaskCode")
-            If crow.GetChildRows("SelfRefenceRelation").Count > 0 Then
+            If ifSpaceOnes = True Then
                 sSpace = sSpace & strSpace
-                prow.Item("TaskName") = "<b>" & sSpace & "<u>" & crow.Item("TaskName") & "</u></b>"
+                ifSpaceOnes = False
+            End If
+            If crow.GetChildRows("SelfRefenceRelation").Count > 0 Then
+                prow.Item("TaskName") = "<b>" & sSpace & "<u>" & HttpUtility.HtmlEncode(crow.Item("TaskName")) & "</u></b>"
             Else
-                If ifSpaceOnes = True Then
-                    sSpace = sSpace & strSpace
-                    ifSpaceOnes = False
-                End If
-                prow.Item("TaskName") = sSpace & crow.Item("TaskName")
+                prow.Item("TaskName") = sSpace & HttpUtility.HtmlEncode(crow.Item("TaskName"))
             End If
 
             prow.Item("StartDate") = crow.Item("StartDate")
@@ -202,7 +202,7 @@ Public Class Gantt
             RecursivelyLoadGrid(crow, objDataTable, sSpace)
         Next
         If sSpace.Length > 0 And ifSpaceOnes = False Then
-            sSpace = sSpace.Remove(sSpace.IndexOf(strSpace))
+            sSpace = sSpace.Remove(sSpace.Length - strSpace.Length)
         End If
     End Sub
 
@@ -214,7 +214,7 @@ Public Class Gantt
         Dim objTaskTeam As New TTS.TaskTeam
         arlTaskTeam = objTaskTeams.GetTaskTeams(True, , gudTaskId.ToString, , , , , , , , Session("ses_objEmployee").AccountId.ToString)
         For Each objTaskTeam In arlTaskTeam
-            strAssign = strAssign & objTaskTeam.Employee.FullName & (IIf(iCount = arlTaskTeam.Count - 1, "", ", "))
+            strAssign = strAssign & HttpUtility.HtmlEncode(objTaskTeam.Employee.FullName) & (IIf(iCount = arlTaskTeam.Count - 1, "", ", "))
             iCount = iCount + 1
         Next
         Return strAssign
