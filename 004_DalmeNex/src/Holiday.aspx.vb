@@ -235,7 +235,7 @@ Public Class HoliDay
         dvview.Sort = String.Empty
         ' Doubling single quotes keeps the text inside the RowFilter literal, so "New Year's"
         ' becomes "New Year''s".
-        Dim strSafeSearch As String = strSearch.Replace("'", "''")
+        Dim strSafeSearch As String = strSearch.Replace("'", "''").Replace("[", "[[]").Replace("*", "[*]").Replace("%", "[%]")
         ' LIKE works on Year and HolidayDate because the query returns them as text.
         dvview.RowFilter = "HolidayDate LIKE '%" + strSafeSearch + "%' Or Description  LIKE '%" + strSafeSearch + "%' Or Year  LIKE '%" + strSafeSearch + "%'"
         Return dvview
@@ -440,7 +440,7 @@ Public Class HoliDay
                 pdoc.Open()
                 htmlparser.Parse(sr)
                 pdoc.Close()
-                objResponse.Write(pdoc)
+                objResponse.Flush()
                 objResponse.[End]()
             End Using
         End Using
@@ -474,7 +474,7 @@ Public Class HoliDay
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString() + ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line 
             sb.Append(vbCr & vbLf)
