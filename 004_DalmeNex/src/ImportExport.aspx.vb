@@ -61,6 +61,7 @@ Partial Public Class AccountImportExport
             ' task. A file with zero or one task runs no iterations.
             For intTask = 1 To tasks.Length - 1
                 Dim pTask As net.sf.mpxj.Task = CType(tasks(0), net.sf.mpxj.Task)
+                If intTask = 1 Then
                 objProjectforMS.AccountId = Session("ses_objEmployee").AccountId
                 ' The Java date is converted through its locale text, so that text must be
                 ' parseable by DateTime.Parse under the current culture.
@@ -72,12 +73,16 @@ Partial Public Class AccountImportExport
                 Dim HrsperHour As Double = 0
                 Dim x As net.sf.mpxj.Duration = pTask.getDuration
 
-                ' Days count as 8 hours, so 2.5 d gives 20. Any unit other than "d" or "h" leaves
-                ' the duration at 0.
+                ' Days count as 8 hours, so 2.5 d gives 20. Any unit other than "w", "d", "h" or
+                ' "m" leaves the duration at 0.
                 If x.getUnits.getName = "d" Then
                     HrsperHour = x.getDuration * 8
                 ElseIf x.getUnits.getName = "h" Then
                     HrsperHour = x.getDuration
+                ElseIf x.getUnits.getName = "w" Then
+                    HrsperHour = x.getDuration * 5 * 8
+                ElseIf x.getUnits.getName = "m" Then
+                    HrsperHour = x.getDuration / 60
                 End If
 
 
@@ -125,6 +130,7 @@ Partial Public Class AccountImportExport
                 objProjectMilestone.StatusId = Guid.Parse("AC0122D5-3EB2-4D37-ADC4-EC6210805968")
                 ' The saved milestone is kept so that tasks can reference its ProjectMilestoneId.
                 objProjectMilestone = objProjectMilestones.Save(objProjectMilestone, True, True)
+                End If
 
                 Dim HrsperDay As Double = 0
                 Dim RecTask As net.sf.mpxj.Task
@@ -149,6 +155,10 @@ Partial Public Class AccountImportExport
                         HrsperDay = y.getDuration * 8
                     ElseIf y.getUnits.getName = "h" Then
                         HrsperDay = y.getDuration
+                    ElseIf y.getUnits.getName = "w" Then
+                        HrsperDay = y.getDuration * 5 * 8
+                    ElseIf y.getUnits.getName = "m" Then
+                        HrsperDay = y.getDuration / 60
                     End If
 
 
