@@ -309,7 +309,6 @@ Public Class Invoice
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                Response.Write(pdfDoc)
                 Response.End()
             End Using
         End Using
@@ -341,7 +340,7 @@ Public Class Invoice
         sb.Append(vbCr & vbLf)
         For j As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(j)(k).ToString() + ","c)
+                sb.Append(CsvField(dt.Rows(j)(k).ToString()) + ","c)
             Next
             sb.Append(vbCr & vbLf)
         Next
@@ -349,6 +348,13 @@ Public Class Invoice
         Response.Flush()
         Response.[End]()
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 
 #End Region
 
@@ -419,7 +425,7 @@ Public Class Invoice
             For Each objTimesheet As TTS.InvoiceTimesheet In TTSTimeSheets
                 objTimesheet.StatusId = Guid.Parse("30c0ecbb-ef4c-405f-96c1-e18f5be92439")
                 objTimesheet.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                TTSexpesss.Save(objTimesheet, False, True)
+                TTSTimeSheetss.Save(objTimesheet, False, True)
             Next
 
         Catch ex As Exception
