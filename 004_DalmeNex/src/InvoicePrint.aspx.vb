@@ -35,6 +35,10 @@ Public Class InvoicePrint
         If Not IsPostBack Then
             btnPrint.Attributes("onclick") = "window.print(); "
             objInvoice = objInvoices.GetById(ID.ToString)
+            If objInvoice.AccountId.ToString() <> Session("ses_objEmployee").AccountId.ToString() Then
+                Response.Write("You are not authorize to use this page")
+                Response.End()
+            End If
             objEmployeePic = objEmployeesPics.GetById(objInvoice.CreatedById.ToString())
             If Not objEmployeePic.Signature Is Nothing Then
                 imgSig.ImageUrl = "GetElectronicSignature.ashx?ID=" + objInvoice.CreatedById.ToString
