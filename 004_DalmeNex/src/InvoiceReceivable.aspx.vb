@@ -31,6 +31,10 @@ Public Class InvoiceReceivable
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objInvoice.AccountId.ToString() <> Session("ses_objEmployee").AccountId.ToString() Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
         If Not IsPostBack Then
@@ -102,7 +106,7 @@ Public Class InvoiceReceivable
 
     Private Sub GetValuse(Optional ByVal bEdit As Boolean = False)
 
-        If objInvoiceReceivable.InvoiceReceivableId.ToString = "00000000-0000-0000-0000-000000000000" Then
+        If objInvoiceReceivable.InvoiceReceivableId.ToString <> "00000000-0000-0000-0000-000000000000" Then
             objInvoiceReceivable.ModificationDate = Now
             objInvoiceReceivable.ModifyById = New Guid(Session("ses_objEmployee").EmployeeId.ToString)
         Else
