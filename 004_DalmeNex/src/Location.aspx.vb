@@ -674,7 +674,6 @@ Public Class Location
 
         Response.AddHeader("content-disposition", "attachment;filename=GridViewExport.pdf")
         Response.ContentEncoding = System.Text.Encoding.Unicode
-        Response.BinaryWrite(System.Text.Encoding.Unicode.GetPreamble())
 
         Dim _PdfPageEvent As New PDFform(objLocations.GetLocationDataTable(True, "", 0, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", strFieldWithoutId, strJoin))
         Dim pdfDoc As MigraDocCore.DocumentObjectModel.Document = _PdfPageEvent.CreateDocument()
@@ -719,7 +718,7 @@ Public Class Location
 
         For j As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(j)(k).ToString() + ",")
+                sb.Append("""" & dt.Rows(j)(k).ToString().Replace("""", """""") & """,")
             Next
             sb.Append(vbCr & vbLf)
         Next
