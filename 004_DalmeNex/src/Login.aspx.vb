@@ -81,7 +81,7 @@ Public Class Login
                                 Session("ses_objEmployee") = objEmployee
                                 Session("ses_Language_Culture") = objEmployee.Account.Language.Culture
                                 Response.Cookies("TS_EmployeeLoginId").Value = strLoginId
-                                Response.Cookies("TS_EmployeeLoginId").Expires.AddDays(3)
+                                Response.Cookies("TS_EmployeeLoginId").Expires = DateTime.Now.AddDays(3)
                                 Response.Cookies("TS_EmployeePassword").Value = strPassword
                                 Response.Cookies("TS_EmployeePassword").Expires.AddDays(3)
 
@@ -132,7 +132,7 @@ Public Class Login
                             Session("ses_Language_Culture") = objClientEmployee.Account.Language.Culture
 
                             Response.Cookies("TS_ClientEmployeeLoginId").Value = strLoginId
-                            Response.Cookies("TS_ClientEmployeeLoginId").Expires.AddDays(3)
+                            Response.Cookies("TS_ClientEmployeeLoginId").Expires = DateTime.Now.AddDays(3)
                             Response.Cookies("TS_ClientEmployeePassword").Value = strPassword
                             Response.Cookies("TS_ClientEmployeePassword").Expires.AddDays(3)
 
@@ -203,7 +203,7 @@ Public Class Login
                         Session("ses_objEmployee") = objEmployee
                         Session("ses_Language_Culture") = objEmployee.Account.Language.Culture
                         Response.Cookies("TS_EmployeeLoginId").Value = strLoginId
-                        Response.Cookies("TS_EmployeeLoginId").Expires.AddDays(3)
+                        Response.Cookies("TS_EmployeeLoginId").Expires = DateTime.Now.AddDays(3)
                         Response.Cookies("TS_EmployeePassword").Value = txtPassword.Text
                         Response.Cookies("TS_EmployeePassword").Expires.AddDays(3)
 
