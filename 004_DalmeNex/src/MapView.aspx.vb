@@ -3,7 +3,7 @@ Public Class MapView
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        ViewState("cord") = Request.QueryString("cord").ToString
+        ViewState("cord") = If(Request.QueryString("cord"), String.Empty)
     End Sub
 
 End Class
