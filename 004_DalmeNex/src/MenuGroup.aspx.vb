@@ -210,6 +210,7 @@ Partial Class MenuGroup
         Integer.TryParse(numOnlyStr, tryInt)
         ' Single quotes are doubled so the text stays inside the RowFilter string literal.
         Dim strFilter As String = strSearch.Replace("'", "''")
+        strFilter = Regex.Replace(strFilter, "[\[\]\*%]", "[$0]")
         ' Digits are stripped from the search text so a single number can also match
         ' SequenceOrder. For example, "Group 12a" gives "12" and also matches rows with
         ' SequenceOrder 12. With no digits, or more than fit in an Integer, tryInt stays 0, so
@@ -373,7 +374,12 @@ Partial Class MenuGroup
         objMenuGroup.Name = txtName.Text.ToString()
         objMenuGroup.Description = txtDescription.Text.ToString()
         ' Blank becomes 0. Any other text is converted to the number type when assigned.
-        objMenuGroup.SequenceOrder = IIf(txtSequenceOrder.Text = "", 0, txtSequenceOrder.Text)
+        Try
+            objMenuGroup.SequenceOrder = IIf(txtSequenceOrder.Text = "", 0, txtSequenceOrder.Text)
+        Catch ex As Exception
+            Session("ses_objException") = ex
+            Response.Redirect("ErrorPage.aspx")
+        End Try
 
     End Sub
 
@@ -473,7 +479,7 @@ Partial Class MenuGroup
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                Response.Write(pdfDoc)
+                Response.Flush()
                 Response.End()
             End Using
         End Using
@@ -510,7 +516,7 @@ Partial Class MenuGroup
         For i As Integer = 0 To objtable.Rows.Count - 1
             For k As Integer = 0 To objtable.Columns.Count - 1
                 'add separator
-                objStringBuilder.Append(objtable.Rows(i)(k).ToString() + ","c)
+                objStringBuilder.Append(CsvField(objtable.Rows(i)(k).ToString()) + ","c)
             Next
             'append new line
             objStringBuilder.Append(vbCr & vbLf)
@@ -519,6 +525,13 @@ Partial Class MenuGroup
         Response.Flush()
         Response.End()
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 
 #End Region
 
