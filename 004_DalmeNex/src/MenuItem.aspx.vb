@@ -117,8 +117,8 @@ Public Class MenuItem
         Dim arlParentMenuItem As New ArrayList
 
         Try
-            ' Every filter is passed empty here, unlike the grid query, which passes strMenuGroup.
-            arlParentMenuItem = objParentMenuItems.GetMenuItems("", "", "", "", 0, "", "", "", "")
+            ' Only the group filter is passed here, as in the grid query, which passes strMenuGroup.
+            arlParentMenuItem = objParentMenuItems.GetMenuItems("", "", "", "", 0, strMenuGroup, "", "", "")
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -314,7 +314,7 @@ Public Class MenuItem
 
         ' Single quotes are doubled so the text stays inside the RowFilter string literals. For
         ' example, O'Neil becomes O''Neil.
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        Dim strFilter As String = System.Text.RegularExpressions.Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         ' ParentName and FileName are the aliases given in strField. Renaming either there breaks
         ' this filter and any sort on that column.
         dv.RowFilter = "Name LIKE '%" & strFilter & "%' Or Description LIKE '%" & strFilter & "%' Or ParentName LIKE '%" & strFilter & "%' Or  FileName LIKE '%" & strFilter & "%' Or  SequenceOrder in (" & intSearch & ")"
@@ -368,7 +368,7 @@ Public Class MenuItem
         imgupdate.Visible = True
 
         ' The prompt is rebuilt on each selection so it names the item being deleted.
-        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete MenuItem named " & objMenuItem.Name & " ?')"
+        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete MenuItem named " & System.Web.HttpUtility.JavaScriptStringEncode(objMenuItem.Name) & " ?')"
     End Sub
 
 #End Region
@@ -466,7 +466,12 @@ Public Class MenuItem
         objMenuItem.Name = txtName.Text.ToString
         objMenuItem.Description = txtDescription.Text.ToString
         ' An empty box is stored as 0, and SetValue shows 0 back as an empty box.
-        objMenuItem.SequenceOrder = IIf(txtSequenceOrder.Text = "", 0, txtSequenceOrder.Text)
+        Try
+            objMenuItem.SequenceOrder = IIf(txtSequenceOrder.Text = "", 0, txtSequenceOrder.Text)
+        Catch ex As Exception
+            Session("ses_objException") = ex
+            Response.Redirect("ErrorPage.aspx")
+        End Try
         objMenuItem.MenuGroupId = New Guid(strMenuGroup)
         objMenuItem.ParentMenuItemId = DropDownValue(ddParentMenuItem)
         objMenuItem.FileId = DropDownValue(ddFile)
@@ -585,7 +590,6 @@ Public Class MenuItem
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
 
-                Response.Write(pdfDoc)
                 Response.End()
             End Using
         End Using
@@ -617,7 +621,7 @@ Public Class MenuItem
 
         For j = 0 To dtCSVTable.Rows.Count - 1
             For k = 0 To dtCSVTable.Columns.Count - 1
-                stringWrite.Append(dtCSVTable.Rows(j)(k).ToString + ",")
+                stringWrite.Append("""" & dtCSVTable.Rows(j)(k).ToString.Replace("""", """""") & """,")
             Next
             stringWrite.Append(vbCr & vbLf)
         Next
