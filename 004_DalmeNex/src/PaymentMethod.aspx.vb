@@ -644,7 +644,7 @@ Public Class PaymentMethod
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
+                objResponse.Flush()
                 objResponse.End()
             End Using
         End Using
@@ -673,12 +673,12 @@ Public Class PaymentMethod
         For i As Integer = 0 To dtEvents.Columns.Count - 1
             ' Each header and each value is followed by a comma, so every line ends with a comma.
             ' An empty table produces only the header line.
-            sb.Append(dtEvents.Columns(i).ColumnName + ",")
+            sb.Append(CsvField(dtEvents.Columns(i).ColumnName) + ",")
         Next
         sb.Append(vbCrLf)
         For i As Integer = 0 To dtEvents.Rows.Count - 1
             For k As Integer = 0 To dtEvents.Columns.Count - 1
-                sb.Append(dtEvents.Rows(i)(k).ToString + ",")
+                sb.Append(CsvField(dtEvents.Rows(i)(k).ToString) + ",")
             Next
             sb.Append(vbCrLf)
 
@@ -687,6 +687,13 @@ Public Class PaymentMethod
         Response.Flush()
         Response.End()
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 
 #End Region
 
