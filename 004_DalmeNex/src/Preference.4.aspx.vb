@@ -20,6 +20,7 @@ Partial Public Class Preference
             ' anything is assigned.
             objOrganization.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
             objOrganization.CreatedById = New Guid(Session("ses_objEmployee").EmployeeId.ToString)
+            objOrganization.CreationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
         Else
             objOrganization.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
             objOrganization.ModifyById = New Guid(Session("ses_objEmployee").EmployeeId.ToString)
@@ -323,6 +324,9 @@ Partial Public Class Preference
                 g.DrawImage(bmp, 0, 0, newWidth, newHeight)
                 Dim arr As Byte()
                 arr = ImageToByte2(b)
+                g.Dispose()
+                b.Dispose()
+                bmp.Dispose()
                 ' The upload arrives in its own asynchronous request, so the PNG bytes wait in the
                 ' session until the General Preferences save picks them up.
                 Session("ses_imgLogo") = arr

@@ -401,6 +401,7 @@ Partial Public Class Accounts
         ObjOrganization.City = ObjAccount.City
         ObjOrganization.CountryId = ObjAccount.CountryId
         ObjOrganization.CreatedById = New Guid("00000000-0000-0000-0000-000000000000")
+        ObjOrganization.CreationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(ObjAccount.TimeZone.TimeZoneValue))
         ObjOrganization.Email = ObjAccount.EmailAddress
         ObjOrganization.Fax = ObjAccount.Fax
         ObjOrganization.Name = ObjAccount.FirstName

@@ -18,6 +18,7 @@ Public Class Organization
     Private m_gudStatusId As Guid
     Private m_dtStatusChangeDate As Date = New Date(599266080000000000)
     Private m_gudCreatedById As Guid
+    Private m_dtCreationDate As Date = New Date(599266080000000000)
     Private m_dtModificationDate As Date = New Date(599266080000000000)
     Private m_gudModifyById As Guid
     Private m_gudAccountId As Guid
@@ -163,6 +164,15 @@ Public Class Organization
         End Get
         Set(ByVal Value As Guid)
             m_gudCreatedById = Value
+        End Set
+    End Property
+
+    Public Property CreationDate() As Date
+        Get
+            Return m_dtCreationDate
+        End Get
+        Set(ByVal Value As Date)
+            m_dtCreationDate = Value
         End Set
     End Property
 
