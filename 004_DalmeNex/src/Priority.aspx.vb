@@ -236,8 +236,8 @@ Public Class Priority
         Integer.TryParse(p, Id)
 
         ' Single quotes are doubled because the text is placed inside a quoted DataView filter
-        ' literal.
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        ' literal. LIKE wildcard and bracket characters are wrapped in brackets to match literally.
+        Dim strFilter As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         ' With search "Low 2" the digits give Id 2, so names or statuses containing "Low 2" match,
         ' as do rows whose ID or PriorityOrder is 2. With no digits, or more digits than Int32
         ' holds, TryParse leaves Id at 0 and the numeric part matches 0.
@@ -516,7 +516,6 @@ Public Class Priority
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                Response.Write(pdfDoc)
                 Response.End()
             End Using
         End Using
@@ -549,7 +548,7 @@ Public Class Priority
         sb.Append(vbCr & vbLf)
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(i)(k).ToString & ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString.Replace("""", """""") & """" & ",")
             Next
             sb.Append(vbCr & vbLf)
         Next
