@@ -205,7 +205,7 @@ Public Class ProjectAttachment
         Dim searchID As Integer
         Integer.TryParse(searchWithoutSpecificCharacter, searchID)
 
-        Dim strFilterSearch As String = strSearch.Replace("'", "''")
+        Dim strFilterSearch As String = System.Text.RegularExpressions.Regex.Replace(strSearch.Replace("'", "''"), "[\[\]*%]", "[$0]")
         mydata.RowFilter = "FileName LIKE '%" & strFilterSearch & "%' Or " & _
                             "StatusName LIKE '%" & strFilterSearch & "%' Or " & _
                             "Comments LIKE '%" & strFilterSearch & "%' Or " & _
@@ -239,7 +239,7 @@ Public Class ProjectAttachment
         btnSaveMore.Visible = False
         imgDelete.Visible = True
         imgupdate.Visible = True
-        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete ProjectAttachment named " & objProjectAttachment.FileName & " ?')"
+        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete ProjectAttachment named " & System.Web.HttpUtility.JavaScriptStringEncode(objProjectAttachment.FileName) & " ?')"
     End Sub
 
     Private Sub btnSearch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSearch.Click
@@ -511,7 +511,6 @@ Public Class ProjectAttachment
                 pdfdoc.Open()
                 htmlparser.Parse(sr)
                 pdfdoc.Close()
-                httpResponse.Write(pdfdoc)
                 httpResponse.End()
             End Using
         End Using
@@ -541,7 +540,7 @@ Public Class ProjectAttachment
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'Add the Data rows.
-                builder.Append(dt.Rows(i)(k).ToString() + ",")
+                builder.Append(CsvField(dt.Rows(i)(k).ToString()) + ",")
             Next
             'Add New Line.
             builder.Append(vbCr & vbLf)
@@ -554,7 +553,11 @@ Public Class ProjectAttachment
     End Sub
 
     Public Function GetFileURL(ByVal gudProjectAttachmentId As Guid, ByVal strFileName As String) As String
-        Return "ProjectAttachmentDownload.aspx?ProjectId=" & strProjectId & "&FileName=" & gudProjectAttachmentId.ToString & strFileName
+        Return "ProjectAttachmentDownload.aspx?ProjectId=" & strProjectId & "&FileName=" & System.Web.HttpUtility.UrlEncode(gudProjectAttachmentId.ToString & strFileName)
+    End Function
+
+    Private Function CsvField(ByVal strValue As String) As String
+        Return """" & strValue.Replace("""", """""") & """"
     End Function
 
 End Class
