@@ -15,7 +15,7 @@ Partial Public Class ProjectAttachmentDownload
         End If
 
         Dim DownloadTo As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
-        Dim fii As IO.FileInfo = New IO.FileInfo(DownloadTo & "\BraveTra\ProjectAttachment\" & fullName)
+        Dim fii As IO.FileInfo = New IO.FileInfo(DownloadTo & "\BraveTra\ProjectAttachment\" & IO.Path.GetFileName(fullName))
         If fii.Exists = True Then
             Try
                 Response.Clear()
@@ -26,6 +26,7 @@ Partial Public Class ProjectAttachmentDownload
                 Response.TransmitFile(fii.FullName)
                 Response.End()
             Catch ex As Exception
+                Throw
             End Try
         Else
             Response.Redirect("ProjectAttachment.aspx?ProjectId=" + ProjectId)
