@@ -42,7 +42,7 @@ Public Class ProjectEmployeeRole
             With navU
                 .AddLink("Project", "Project.aspx")
                 .AddLink("Project Role Rates", "ProjectRoleRate.aspx?projectId=" & strProjectId)
-                .AddLink("Project Employee Role Rates", "ProjectEmployeeRole.aspx")
+                .AddLink("Project Employee Role Rates", "ProjectEmployeeRole.aspx?ProjectId=" & strProjectId & "&ProjectRoleRateId=" & strProjectRoleRateId)
             End With
             Dim objTagMenu As UserControl = Page.FindControl("tagMenu")
             Dim tagMenu As MenuTag = objTagMenu
@@ -190,8 +190,10 @@ Public Class ProjectEmployeeRole
             ''''''''''''''''''''''''''''''''''''''''''''''''
             objProjectRoleEmployee.StatusId = New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
             objProjectRoleEmployee.StatusChangeDate = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-            objProjectRoleEmployee.CreatedById = New Guid(Session("ses_objEmployee").EmployeeId.ToString)
-            objProjectRoleEmployee.CreationDate = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+            If strProjectRoleEmployeeId.Length = 0 Then
+                objProjectRoleEmployee.CreatedById = New Guid(Session("ses_objEmployee").EmployeeId.ToString)
+                objProjectRoleEmployee.CreationDate = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+            End If
             objProjectRoleEmployee.AccountId = New Guid(Session("ses_objEmployee").AccountId.ToString)
             objProjectRoleEmployee.ProjectId = New Guid(strProjectId)
             objProjectRoleEmployee.EmployeeId = New Guid(ddEmployeeName.SelectedValue)
