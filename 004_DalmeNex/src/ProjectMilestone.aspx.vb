@@ -224,7 +224,7 @@ Public Class ProjectMilestone
         strStringToCheck = objAlphaPattern.Replace(strStringToCheck, "")
         Dim iNum As Integer
         Integer.TryParse(strStringToCheck, iNum)
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        Dim strFilter As String = System.Text.RegularExpressions.Regex.Replace(strSearch, "[\[\]*%]", "[$0]").Replace("'", "''")
         ' Quotes in the search text are doubled so the filter expression stays parseable, e.g.
         ' it's becomes it''s. Column names here are the aliases from strField, so renaming an
         ' alias there breaks this filter.
@@ -516,7 +516,6 @@ Public Class ProjectMilestone
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
@@ -549,7 +548,7 @@ Public Class ProjectMilestone
 
         For j As Integer = 0 To dtbl.Rows.Count - 1
             For k As Integer = 0 To dtbl.Columns.Count - 1
-                sb.Append(dtbl.Rows(j)(k).ToString() & ",")
+                sb.Append("""" & dtbl.Rows(j)(k).ToString().Replace("""", """""") & """" & ",")
             Next
             sb.Append(vbCr & vbLf)
         Next
@@ -561,10 +560,11 @@ Public Class ProjectMilestone
 
     ''' <summary>
     ''' This handler has no Handles clause, so it runs only if the markup's OnTextChanged names it.
-    ''' CInt throws if the box holds no number.
+    ''' An empty or non-numeric box hides the label.
     ''' </summary>
     Protected Sub txtID_TextChanged(sender As Object, e As EventArgs)
-        If objProjectMilestones.IDCheck(CInt(txtID.Text.ToString), Session("ses_objEmployee").AccountId.ToString, strProjectId) = True Then
+        Dim intID As Integer
+        If Integer.TryParse(txtID.Text.ToString, intID) AndAlso objProjectMilestones.IDCheck(intID, Session("ses_objEmployee").AccountId.ToString, strProjectId) = True Then
             LabID.Visible = True
         Else
             LabID.Visible = False
