@@ -325,10 +325,9 @@ Public Class ProjectRole
         Dim bDoSearchByID As Boolean = Int32.TryParse(strId, nID)
         ' Doubling single quotes keeps the text inside the RowFilter string literal. For example,
         ' O'Neil becomes O''Neil.
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        Dim strFilter As String = System.Text.RegularExpressions.Regex.Replace(strSearch, "[\[\]*%]", "[$0]").Replace("'", "''")
         dv.RowFilter = "Name LIKE '%" & strFilter & "%' " & _
-            "Or StatusName LIKE '%" & strFilter & "%' " & _
-            "Or ID in (" & nID & ")"
+            "Or StatusName LIKE '%" & strFilter & "%'"
 
         Return dv
     End Function
@@ -552,7 +551,6 @@ Public Class ProjectRole
         response.ContentType = "application/pdf"
         response.AddHeader("content-disposition", "attachment;filename=GridViewExport.pdf")
         response.ContentEncoding = System.Text.Encoding.Unicode
-        response.BinaryWrite(System.Text.Encoding.Unicode.GetPreamble())
         Dim document As MigraDocCore.DocumentObjectModel.Document
         Dim pdfFormObj As New PDFform(objProjectRoles.GetProjectRoleDataTable(True, "", "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", strFieldWithoutId, strJoin))
         document = pdfFormObj.CreateDocument()
@@ -569,8 +567,8 @@ Public Class ProjectRole
         response.[End]()
     End Sub
     ''' <summary>
-    ''' Every value, including the last in a row, is followed by a comma. Values are not quoted, and
-    ''' null fields come out empty. For example, the header row reads Name,LDAPRole,StatusName, with
+    ''' Every value, including the last in a row, is followed by a comma. Values are quoted, with
+    ''' quotes doubled. For example, the header row reads Name,LDAPRole,StatusName, with
     ''' a trailing comma.
     ''' </summary>
     Private Sub btnCSV_Click(sender As Object, e As ImageClickEventArgs) Handles btnCSV.Click
@@ -601,7 +599,7 @@ Public Class ProjectRole
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString() + ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line 
             sb.Append(vbCr & vbLf)
