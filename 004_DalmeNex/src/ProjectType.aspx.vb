@@ -221,7 +221,7 @@ Public Class ProjectType
 
         ' Single quotes are doubled so a quote typed in the search box stays inside the filter's
         ' string literal instead of ending it.
-        Dim strFilterText As String = strSearch.Replace("'", "''")
+        Dim strFilterText As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         ' The search matches the text inside Name or StatusName, or the digits of the text as an
         ' ID. "Type 12a" keeps "12" and filters on ID in (12). Text with no digits, or digits past
         ' Int32.MaxValue where TryParse fails, leaves intID at 0, giving ID in (0).
@@ -493,7 +493,7 @@ Public Class ProjectType
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                myResponse.Write(pdfDoc)
+                myResponse.Flush()
                 myResponse.End()
             End Using
         End Using
@@ -527,7 +527,7 @@ Public Class ProjectType
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString() + ",")
+                sb.Append(CsvField(dt.Rows(i)(k).ToString()) + ",")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
@@ -536,6 +536,12 @@ Public Class ProjectType
         Response.Flush()
         Response.[End]()
     End Sub
+    Private Function CsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 #End Region
 
 End Class
