@@ -98,6 +98,7 @@ Public Class ReSetEmployeePassword
     End Sub
 
     Private Sub imgupdate_Click(sender As Object, e As EventArgs) Handles imgupdate.Click
+        If Not Page.IsValid Then Exit Sub
         Try
             ' If the lookup fails, the exception is kept in session for ErrorPage.aspx.
             objEmployee = objEmployees.GetById(ddEmployee.SelectedItem.Value)
