@@ -226,7 +226,7 @@ Partial Public Class Status
         Int32.TryParse(txt, iX)
         ' Single quotes are doubled so the text stays a literal inside the quoted filter, for
         ' example O'Neil becomes O''Neil.
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        Dim strFilter As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         ' A row matches if either its status name or its status type name contains the text.
         dvw.RowFilter = "Name LIKE '%" & strFilter & "%' Or StatusTypeName LIKE '%" & strFilter & "%'"
         Return dvw
@@ -486,7 +486,7 @@ Partial Public Class Status
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                Response.Write(pdfDoc)
+                Response.Flush()
                 Response.[End]()
 
             End Using
@@ -520,7 +520,7 @@ Partial Public Class Status
         For j As Integer = 0 To objDT.Rows.Count - 1
             For k As Integer = 0 To objDT.Columns.Count - 1
                 'add separator
-                sb.Append(objDT.Rows(j)(k).ToString() + ","c)
+                sb.Append("""" & objDT.Rows(j)(k).ToString().Replace("""", """""") & """" + ","c)
             Next
             'append new line 
             sb.Append(vbCr & vbLf)
