@@ -557,7 +557,7 @@ Public Class Task
 
         If bWithId = False Then
             dt.Columns.RemoveAt(0)
-            dt.Columns.RemoveAt(8)
+            dt.Columns.Remove("ParentTaskId")
         End If
 
         Return dt
@@ -575,14 +575,13 @@ Public Class Task
             objnewChildDataRow("TaskId") = objChildDataRow("TaskId")
             objnewChildDataRow("ID") = objChildDataRow("ID")
             objnewChildDataRow("TaskCode") = objChildDataRow("TaskCode")
-            If objChildDataRow.GetChildRows("SelfRefenceRelation").Count > 0 Then
+            If bFirstSpace = True Then
                 sSpace = sSpace & strSpace
+                bFirstSpace = False
+            End If
+            If objChildDataRow.GetChildRows("SelfRefenceRelation").Count > 0 Then
                 objnewChildDataRow("TaskName") = "<b>" & sSpace & "<u>" & objChildDataRow("TaskName") & "</u></b>"
             Else
-                If bFirstSpace = True Then
-                    sSpace = sSpace & strSpace
-                    bFirstSpace = False
-                End If
                 objnewChildDataRow("TaskName") = sSpace & objChildDataRow("TaskName")
             End If
             objnewChildDataRow("StartDate") = objChildDataRow("StartDate")
@@ -595,7 +594,7 @@ Public Class Task
             RecursivelyLoadGrid(objChildDataRow, objDataTable, sSpace)
         Next
         If sSpace.Length > 0 And bFirstSpace <> True Then
-            sSpace = sSpace.Remove(sSpace.IndexOf(strSpace))
+            sSpace = sSpace.Remove(sSpace.Length - strSpace.Length)
         End If
 
     End Sub
@@ -707,7 +706,7 @@ Public Class Task
         cleanNumbers = rxDigitsOnly.Replace(cleanNumbers, "")
         Dim parsedInteger As Integer
         Int32.TryParse(cleanNumbers, parsedInteger)
-        strSearch = strSearch.Replace("'", "''")
+        strSearch = Regex.Replace(strSearch, "[\*%\[\]]", "[$0]").Replace("'", "''")
 
         objDataView.RowFilter = String.Concat("TaskCode LIKE '%" & strSearch & "%' Or TaskName LIKE '%" & strSearch & _
                                              "%' Or StartDate LIKE '%" & strSearch & _
@@ -1023,9 +1022,15 @@ Public Class Task
             If ViewState("PARENTTASKID") = objTask.TaskId.ToString() Then
                 LabParentTask.Visible = True
             Else
-                StartDateForCheck = DateTime.Parse(txtStartDate.Text)
+                If txtStartDate.Text <> "" Then
+                    StartDateForCheck = DateTime.Parse(txtStartDate.Text)
+                Else
+                    StartDateForCheck = objTask.StartDate
+                End If
                 If txtDueDate.Text <> "" Then
                     EndDateForCheck = DateTime.Parse(txtDueDate.Text)
+                Else
+                    EndDateForCheck = objTask.DueDate
                 End If
                 If objTask.EmployeeRate <> CDec(IIf(txtEmployeeRate.Text.Length > 0, txtEmployeeRate.Text, 0)) Then
 
@@ -1082,7 +1087,6 @@ Public Class Task
                 Session("ses_objException") = ex
                 Response.Redirect("ErrorPage.aspx")
             End Try
-            SaveValues()
             ClearValue()
             upAddIn.Visible = False
             DataGrid()
@@ -1092,7 +1096,9 @@ Public Class Task
     End Sub
 
     Private Sub imgSave_Click(sender As Object, e As EventArgs) Handles imgSave.Click
-        StartDateForCheck = DateTime.Parse(txtStartDate.Text)
+        If txtStartDate.Text <> "" Then
+            StartDateForCheck = DateTime.Parse(txtStartDate.Text)
+        End If
         If txtDueDate.Text <> "" Then
             EndDateForCheck = DateTime.Parse(txtDueDate.Text)
         End If
@@ -1101,7 +1107,6 @@ Public Class Task
         SaveValues()
         SaveTaskBillingRateHistory()
         SaveTaskTeam(False)
-        GetTaskOwnRates()
         ClearValue()
         upAddIn.Visible = False
         DataGrid()
@@ -1167,7 +1172,7 @@ Public Class Task
                     objTasks.Save(objTaskParent, True, True)
                     objTaskParent = objTaskParent.objParentTask
                 End If
-            Loop While Not objTaskParent.objParentTask.ParentTaskId = New System.Guid("00000000-0000-0000-0000-000000000000")
+            Loop While Not objTaskParent.TaskId = New System.Guid("00000000-0000-0000-0000-000000000000")
 
         ElseIf objTask.StartDate > StartDateForCheck Then
             Dim iDays As Integer
@@ -1182,7 +1187,7 @@ Public Class Task
                     objTasks.Save(objTaskParent, True, True)
                     objTaskParent = objTaskParent.objParentTask
                 End If
-            Loop While Not objTaskParent.objParentTask.ParentTaskId = New System.Guid("00000000-0000-0000-0000-000000000000")
+            Loop While Not objTaskParent.TaskId = New System.Guid("00000000-0000-0000-0000-000000000000")
 
         End If
         If objTask.DueDate.ToShortDateString <> "1/1/1900" Then
@@ -1201,7 +1206,7 @@ Public Class Task
                         objTasks.Save(objTaskParent, True, True)
                         objTaskParent = objTaskParent.objParentTask
                     End If
-                Loop While Not objTaskParent.objParentTask.ParentTaskId = New System.Guid("00000000-0000-0000-0000-000000000000")
+                Loop While Not objTaskParent.TaskId = New System.Guid("00000000-0000-0000-0000-000000000000")
             ElseIf objTask.DueDate > EndDateForCheck Then
                 Dim iDays As Integer
                 Dim tss As TimeSpan = (objTask.DueDate.Subtract(EndDateForCheck))
@@ -1219,7 +1224,7 @@ Public Class Task
                         objTasks.Save(objTaskParent, True, True)
                         objTaskParent = objTaskParent.objParentTask
                     End If
-                Loop While Not objTaskParent.objParentTask.ParentTaskId = New System.Guid("00000000-0000-0000-0000-000000000000")
+                Loop While Not objTaskParent.TaskId = New System.Guid("00000000-0000-0000-0000-000000000000")
             End If
         End If
     End Sub
@@ -1282,8 +1287,8 @@ Public Class Task
         objTask.EmployeeRate = IIf(txtEmployeeRate.Text = "", 0, txtEmployeeRate.Text)
         objTask.BillingRateCurrencyId = DropDownValue(ddBillingRateCurrency)
         objTask.BillingRate = IIf(txtBillingRate.Text = "", 0, txtBillingRate.Text)
-        objTask.BillingRateStartDate = IIf(txtBillingRateStartDate.Text = "", txtStartDate.Text, txtBillingRateStartDate.Text)
-        objTask.BillingRateEndDate = IIf(txtBillingRateEndDate.Text = "", txtStartDate.Text, txtBillingRateEndDate.Text)
+        objTask.BillingRateStartDate = IIf(txtBillingRateStartDate.Text = "", objTask.StartDate, txtBillingRateStartDate.Text)
+        objTask.BillingRateEndDate = IIf(txtBillingRateEndDate.Text = "", objTask.StartDate, txtBillingRateEndDate.Text)
 
 
     End Sub
@@ -1388,7 +1393,6 @@ Public Class Task
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
 
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
@@ -1415,7 +1419,7 @@ Public Class Task
         sb.Append(vbCr & vbLf)
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(i)(k).ToString() + ","c)
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             sb.Append(vbCr & vbLf)
         Next
@@ -1490,7 +1494,7 @@ Public Class Task
             Dim NoSun As Integer = 0
             Dim nextDate As Date = dtStart.AddDays(Convert.ToDouble(Days - 1))
             Dim Original As Date = dtStart
-            While Original <> nextDate
+            While Original < nextDate
                 Original = Original.AddDays(1)
                 If Original.DayOfWeek = DayOfWeek.Saturday Then
                     NoSat += 1
@@ -1579,7 +1583,9 @@ Public Class Task
     End Sub
 
     Protected Sub btnWizardSave_Click(sender As Object, e As EventArgs)
-        StartDateForCheck = DateTime.Parse(txtStartDate.Text)
+        If txtStartDate.Text <> "" Then
+            StartDateForCheck = DateTime.Parse(txtStartDate.Text)
+        End If
         If txtDueDate.Text <> "" Then
             EndDateForCheck = DateTime.Parse(txtDueDate.Text)
         End If
@@ -1588,7 +1594,6 @@ Public Class Task
         SaveValues()
         SaveTaskBillingRateHistory()
         SaveTaskTeam(False)
-        GetTaskOwnRates()
         Response.Redirect("Timesheet.aspx")
     End Sub
 End Class
