@@ -205,7 +205,7 @@ Public Class TaskAttachment
         Dim intNumberSearch As Integer
         Integer.TryParse(strSearchLocal, intNumberSearch)
 
-        Dim strSearchFilter As String = strSearch.Replace("'", "''")
+        Dim strSearchFilter As String = System.Text.RegularExpressions.Regex.Replace(strSearch, "[\*%\[\]]", "[$0]").Replace("'", "''")
         dv.RowFilter = "FileName LIKE '%" & strSearchFilter & "%'" +
                        " Or StatusName LIKE '%" & strSearchFilter & "%'" +
                        " Or Comments LIKE '%" & strSearchFilter & "%'" +
@@ -240,7 +240,7 @@ Public Class TaskAttachment
         btnSaveMore.Visible = False
         imgDelete.Visible = True
         imgupdate.Visible = True
-        imgDelete.Attributes("onclick") = "javascript:return " & "confirm('Delete TaskAttachment named " + objTaskAttachment.FileName & " ?')"
+        imgDelete.Attributes("onclick") = "javascript:return " & "confirm('Delete TaskAttachment named " + HttpUtility.JavaScriptStringEncode(objTaskAttachment.FileName) & " ?')"
     End Sub
 
 #End Region
@@ -384,11 +384,13 @@ Public Class TaskAttachment
             If Not bExists Then
                 IO.Directory.CreateDirectory(strFolderPath)
             End If
-            Dim dlFile As System.IO.FileInfo = New System.IO.FileInfo(AttachmentPath(objTaskAttachment))
-            If dlFile.Exists() Then
-                IO.File.Delete(AttachmentPath(objTaskAttachment))
+            If Session("ses_afufile") IsNot Nothing Then
+                Dim dlFile As System.IO.FileInfo = New System.IO.FileInfo(AttachmentPath(objTaskAttachment))
+                If dlFile.Exists() Then
+                    IO.File.Delete(AttachmentPath(objTaskAttachment))
+                End If
+                Session("ses_afufile").SaveAs(AttachmentPath(objTaskAttachment))
             End If
-            Session("ses_afufile").SaveAs(AttachmentPath(objTaskAttachment))
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -487,7 +489,6 @@ Public Class TaskAttachment
                 htmlparser.Parse(sr)
                 pdfdoc.Close()
 
-                HttpContext.Current.Response.Write(pdfdoc)
                 HttpContext.Current.Response.End()
             End Using
         End Using
@@ -513,7 +514,7 @@ Public Class TaskAttachment
         sb.Append(vbCr & vbLf)
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(i)(k).ToString() + ","c)
+                sb.Append(CsvField(dt.Rows(i)(k).ToString()) + ","c)
             Next
             sb.Append(vbCr & vbLf)
         Next
@@ -521,6 +522,13 @@ Public Class TaskAttachment
         Response.Flush()
         Response.[End]()
     End Sub
+
+    Private Function CsvField(ByVal value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
 
 #End Region
 
@@ -539,7 +547,7 @@ Public Class TaskAttachment
     End Sub
 
     Public Function GetFileURL(ByVal gudTaskAttachmentId As Guid, ByVal strFileName As String) As String
-        GetFileURL = "TaskAttachmentDownload.aspx?TaskId=" & strTaskId & "&FileName=" & gudTaskAttachmentId.ToString() & strFileName
+        GetFileURL = "TaskAttachmentDownload.aspx?TaskId=" & strTaskId & "&FileName=" & HttpUtility.UrlEncode(gudTaskAttachmentId.ToString() & strFileName)
     End Function
 
 #End Region
