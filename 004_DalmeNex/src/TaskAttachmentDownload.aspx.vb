@@ -13,7 +13,7 @@ Public Class TaskAttachmentDownload
             Response.Write("You are not authorized to view this page.")
             Response.End()
         End If
-        FileToOpen = New FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\BraveTra\TaskAttachment\" & fileName)
+        FileToOpen = New FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\BraveTra\TaskAttachment\" & Path.GetFileName(fileName))
         If (FileToOpen.Exists()) Then
             Try
                 Response.Clear()
