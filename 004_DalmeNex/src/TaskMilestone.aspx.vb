@@ -29,11 +29,16 @@ Public Class TaskMilestone : Inherits System.Web.UI.Page
         strProjectId = Request.QueryString("ProjectId")
         strSource = Request.QueryString("Source")
         Try
-            objProject = objProjectMilestones.GetById(strProjectMilestoneId).Project
+            objProjectMilestone = objProjectMilestones.GetById(strProjectMilestoneId)
+            objProject = objProjectMilestone.Project
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objProjectMilestone.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)
@@ -160,6 +165,7 @@ Public Class TaskMilestone : Inherits System.Web.UI.Page
     End Sub
 
     Private Sub GetValuse(Optional ByVal bEdit As Boolean = False)
+        Dim gLoadedProjectId As Guid = objProjectMilestone.ProjectId
         If ViewState("IDExpr") IsNot Nothing Then
             objProjectMilestone.ProjectMilestoneId = New Guid(ViewState("IDExpr").ToString)
             If objProjectMilestone.StatusId <> New Guid(radStatus.SelectedItem.Value) Then
@@ -179,7 +185,7 @@ Public Class TaskMilestone : Inherits System.Web.UI.Page
         objProjectMilestone.MilestoneDescription = txtMilestoneDescription.Text.ToString
         objProjectMilestone.Comments = txtComments.Text.ToString
         objProjectMilestone.Completed = chkCompleted.Checked
-        objProjectMilestone.ProjectId = New Guid(strProjectId)
+        objProjectMilestone.ProjectId = gLoadedProjectId
 
     End Sub
 
