@@ -44,6 +44,11 @@ Partial Public Class TaskUpdate
 
         objOldTask = objTasks.GetById(strTaskId)
 
+        If Not String.Equals(objOldTask.AccountId.ToString, Session("ses_objEmployee").AccountId.ToString, StringComparison.OrdinalIgnoreCase) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
+
         LoadTag()
         'to active all jquery effects globally
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)
@@ -590,8 +595,10 @@ Partial Public Class TaskUpdate
 
                     objTaskTeam.StatusChangeDate = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
 
-                    objTaskTeam.CreationDate = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                    objTaskTeam.CreatedById = Session("ses_objEmployee").EmployeeId
+                    If arlTaskTeams.Count = 0 Then
+                        objTaskTeam.CreationDate = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+                        objTaskTeam.CreatedById = Session("ses_objEmployee").EmployeeId
+                    End If
                     objTaskTeam.AccountId = Session("ses_objEmployee").AccountId
 
 
@@ -627,7 +634,10 @@ Partial Public Class TaskUpdate
                 Session("ses_objException") = Exp
                 Response.Redirect("ErrorPage.aspx")
             End Try
-            If objTask.ID <> CInt(txtID.Text) And objTasks.IDCheck(txtID.Text.ToString(), Session("ses_objEmployee").AccountId.ToString(), objOldTask.ProjectId.ToString()) Then
+            Dim intID As Integer = 0
+            If txtID.Text <> "" AndAlso Not Integer.TryParse(txtID.Text, intID) Then
+                LabID.Visible = True
+            ElseIf objTask.ID <> intID AndAlso objTasks.IDCheck(intID, Session("ses_objEmployee").AccountId.ToString(), objOldTask.ProjectId.ToString()) Then
                 LabID.Visible = True
             Else
                 If Me.ViewState("PARENTTASKID") = objTask.TaskId.ToString Then
