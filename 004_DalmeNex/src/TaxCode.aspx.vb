@@ -282,7 +282,7 @@ Public Class TaxCode
         Integer.TryParse(x, nSearch)
         ' Doubling single quotes keeps the term inside the quoted LIKE literal of the DataView
         ' filter expression.
-        Dim strValue As String = strSearch.Replace("'", "''")
+        Dim strValue As String = System.Text.RegularExpressions.Regex.Replace(strSearch, "[\[\]*%]", "[$0]").Replace("'", "''")
         ' Example: searching "Rate 12" gives nSearch 12, so rows whose text contains "Rate 12" or
         ' whose ID is 12 match. With no digits, or more digits than an Integer holds, TryParse
         ' leaves 0 and the clause becomes "ID in (0)". TaxZoneName and StatusName are the aliases
@@ -588,7 +588,7 @@ Public Class TaxCode
                     pdfDoc.Open()
                     htmlparser.Parse(sr)
                     pdfDoc.Close()
-                    .Write(pdfDoc)
+                    .Flush()
                     .End()
 
                 End Using
@@ -621,7 +621,7 @@ Public Class TaxCode
         For i As Integer = 0 To dt1.Rows.Count - 1
             For k As Integer = 0 To dt1.Columns.Count - 1
                 'add separator
-                sb.Append(dt1.Rows(i)(k).ToString() + ",")
+                sb.Append(CsvField(dt1.Rows(i)(k).ToString()) + ",")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
@@ -630,6 +630,13 @@ Public Class TaxCode
         Response.Flush()
         Response.[End]()
     End Sub
+
+    Private Function CsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 #End Region
 
 End Class
