@@ -349,7 +349,6 @@ Public Class TimeOffAudit
                 doc.Open()
                 htmlparser.Parse(stringRead)
                 doc.Close()
-                response.Write(doc)
 
                 response.End()
             End Using
@@ -384,7 +383,7 @@ Public Class TimeOffAudit
         For i = 0 To dt.Rows.Count - 1
             'Loop through columns.
             For x = 0 To dt.Columns.Count - 1
-                strCSVHeader.Append(dt.Rows(i).Item(x).ToString + ",")
+                strCSVHeader.Append(CsvValue(dt.Rows(i).Item(x).ToString) + ",")
             Next
             strCSVHeader.Append(vbCr & vbLf)
         Next
@@ -393,6 +392,17 @@ Public Class TimeOffAudit
         Response.Flush()
         Response.End()
     End Sub
+
+    ''' <summary>
+    ''' Wraps a CSV value in double quotes, doubling inner quotes, when it holds a comma, quote or
+    ''' line break.
+    ''' </summary>
+    Private Function CsvValue(ByVal value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
 
     ''' <summary>
     ''' There is no Handles clause, so this runs only if the markup wires it to the button.
