@@ -90,6 +90,8 @@ Public Class TimeOffPolicies
         If dt.Rows.Count <= 0 Then
             lblNoRecordMessage.Visible = True
             lblNoRecordMessage.Text = "<br/>(No Time Off Policies found)"
+        Else
+            lblNoRecordMessage.Visible = False
         End If
     End Sub
 
@@ -372,10 +374,10 @@ Public Class TimeOffPolicies
         Else
             objTimeOffPolicies.StatusId = New Guid(radStatus.SelectedItem.Value)
             objTimeOffPolicies.StatusChangeDate = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+            ' This is assigned on the add path only.
+            objTimeOffPolicies.CreatedById = Session("ses_objEmployee").EmployeeId
         End If
         objTimeOffPolicies.Name = txtTimeOffPolicy.Text.ToString()
-        ' This is assigned on both the add and edit paths.
-        objTimeOffPolicies.CreatedById = Session("ses_objEmployee").EmployeeId
         objTimeOffPolicies.AccountId = New Guid(Session("ses_objEmployee").AccountId.ToString())
     End Sub
 
@@ -468,7 +470,6 @@ Public Class TimeOffPolicies
                 doc.Open()
                 htmlParse.Parse(stringReader)
                 doc.Close()
-                context.Response.Write(doc)
                 context.Response.End()
             End Using
         End Using
@@ -496,7 +497,7 @@ Public Class TimeOffPolicies
         sb.Append(vbCr & vbLf)
         For i As Integer = 0 To dt.Rows.Count - 1
             For j As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(i)(j).ToString & ",")
+                sb.Append(CsvQuote(dt.Rows(i)(j).ToString) & ",")
             Next j
             sb.Append(vbCr & vbLf)
         Next i
@@ -504,6 +505,13 @@ Public Class TimeOffPolicies
         Response.Flush()
         Response.[End]()
     End Sub
+
+    Private Function CsvQuote(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & strValue.Replace("""", """""") & """"
+        End If
+        Return strValue
+    End Function
 
     ''' <summary>
     ''' Fills grdTimeOffType in one of two modes, chosen by whether IDExpr holds a selected policy.
