@@ -77,7 +77,7 @@ Partial Public Class Timesheet
                     End Try
                 Next
             Next
-        Catch ex As Exception
+        Catch ex As Exception When Not TypeOf ex Is System.Threading.ThreadAbortException
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
@@ -162,14 +162,14 @@ Partial Public Class Timesheet
                         ' The approval is recorded only after the detail save succeeds, so a
                         ' failed save leaves no approval record.
                         SaveTimesheetDetailApproval(objTimesheetDetail)
-                    Catch ex As Exception
+                    Catch ex As Exception When Not TypeOf ex Is System.Threading.ThreadAbortException
                         Session("ses_objException") = ex
                         Response.Redirect("ErrorPage.aspx")
                     End Try
 
                 End If
             Next
-        Catch ex As Exception
+        Catch ex As Exception When Not TypeOf ex Is System.Threading.ThreadAbortException
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
@@ -203,11 +203,11 @@ Partial Public Class Timesheet
                 ' The send time uses a fixed zone, not the employee's own zone as the status dates
                 ' do.
                 objOutgoingMessage.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById("AUS Eastern Standard Time"))
-                ' The parameter XML is built by plain concatenation, so the values are inserted
-                ' exactly as given.
-                strParameter = strParameter & "<Name>" & strFullName & "</Name>"
-                strParameter = strParameter & "<FullName>" & Session("ses_objEmployee").FullName & "</FullName>"
-                strParameter = strParameter & "<ProjectName>" & strProjectName & "</ProjectName>"
+                ' The parameter XML is built by plain concatenation, with the name values
+                ' XML-escaped before they are inserted.
+                strParameter = strParameter & "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
+                strParameter = strParameter & "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
+                strParameter = strParameter & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
                 ' A Date joined to a string uses the current thread culture's general format,
                 ' which includes the time, so the text varies with the server culture.
                 strParameter = strParameter & "<From>" & dtStartDate & "</From>"
@@ -256,9 +256,9 @@ Partial Public Class Timesheet
                 objOutgoingMessage.RecipientId = gudApprovedById
                 objOutgoingMessage.RecipientTypeId = New Guid("d9a37912-284f-4efb-bd12-51e8fedd7190")
                 objOutgoingMessage.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById("AUS Eastern Standard Time"))
-                strParameter = strParameter & "<Name>" & strFullName & "</Name>"
-                strParameter = strParameter & "<FullName>" & Session("ses_objEmployee").FullName & "</FullName>"
-                strParameter = strParameter & "<ProjectName>" & strProjectName & "</ProjectName>"
+                strParameter = strParameter & "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
+                strParameter = strParameter & "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
+                strParameter = strParameter & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
                 strParameter = strParameter & "<From>" & dtStartDate & "</From>"
                 strParameter = strParameter & "<To>" & dtEndDate & "</To>"
                 objOutgoingMessage.ParameterString = strParameter & "</Parameter>"
