@@ -243,7 +243,7 @@ Partial Public Class Timesheet
                         If Not objWorkingDayType.WorkingDaySunday Then Me.Grd.Columns(icount).Visible = False
                 End Select
             Next
-        Catch ex As Exception
+        Catch ex As Exception When Not TypeOf ex Is System.Threading.ThreadAbortException
             ' The exception is handed to the error page through session. The redirect ends this
             ' response.
             Session("ses_objException") = ex
@@ -324,19 +324,9 @@ Partial Public Class Timesheet
 
         Try
 
-            ' Every timesheet already stored for the current week and employee is deleted before
-            ' any copy is saved, so a copy replaces the week rather than merging into it.
+            ' Every timesheet already stored for the current week and employee is deleted after
+            ' the copy is saved, so a copy replaces the week rather than merging into it.
             arlTimesheetCopy = objTimesheets.GetTimesheetByDateArrayList(ViewState("startday"), ViewState("EndDay"), Session("ses_objEmployee").AccountId.ToString, ddEmployee.SelectedValue.ToString)
-            ' Remove from database
-            For Each objTimesheetCheck In arlTimesheetCopy
-                DeleteRecords(objTimesheetCheck.TimesheetId.ToString)
-            Next
-
-            ' The page's own timesheet id is deleted as well, even if the week lookup did not
-            ' return it.
-            If Not ViewState("TimesheetId") Is Nothing Then
-                DeleteRecords(ViewState("TimesheetId"))
-            End If
 
 
             'Save the timesheet
@@ -401,7 +391,18 @@ Partial Public Class Timesheet
                 Next
             Next
 
-        Catch ex As Exception
+            ' Remove from database
+            For Each objTimesheetCheck In arlTimesheetCopy
+                DeleteRecords(objTimesheetCheck.TimesheetId.ToString)
+            Next
+
+            ' The page's own timesheet id is deleted as well, even if the week lookup did not
+            ' return it.
+            If Not ViewState("TimesheetId") Is Nothing Then
+                DeleteRecords(ViewState("TimesheetId"))
+            End If
+
+        Catch ex As Exception When Not TypeOf ex Is System.Threading.ThreadAbortException
 
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -429,7 +430,7 @@ Partial Public Class Timesheet
             ' Same weekday in the current week: with a Monday start (1) and a Wednesday entry (3),
             ' ix = 3 - 1 + 7 = 9, so the date lands on the second Wednesday after the current
             ' start.
-            ix = iDateDayCopy - iDateDayCurrent + 7
+            ix = (iDateDayCopy - iDateDayCurrent + 7) Mod 7 + 7
 
             dtmStartOfWeekCurrent = dtmStartOfWeekCurrent.AddDays(ix)
 
@@ -439,7 +440,7 @@ Partial Public Class Timesheet
             iDateDayCurrent = dtmStartOfWeekCurrent.DayOfWeek
             ' With a Monday start (1) and a Wednesday entry (3), ix = 2, so the date is the
             ' current start plus 2 days.
-            ix = iDateDayCopy - iDateDayCurrent
+            ix = (iDateDayCopy - iDateDayCurrent + 7) Mod 7
 
             dtmStartOfWeekCurrent = dtmStartOfWeekCurrent.AddDays(ix)
 
