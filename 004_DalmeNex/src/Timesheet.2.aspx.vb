@@ -77,11 +77,12 @@ Partial Public Class Timesheet
     Private Sub DateRange()
         Dim startDate As Date
         Dim NumberOfDays As Integer
+        Dim employeeTodayLocalTime As DateTime = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+        Dim todayDate As Date = CDate(employeeTodayLocalTime.ToShortDateString)
+        NumberOfDays = (CInt(todayDate.DayOfWeek) - GetStartDayOfWeek() + 7) Mod 7
+        startDate = todayDate.AddDays(-NumberOfDays)
+        Me.ViewState("StartDateForLock") = startDate.ToShortDateString
         If Me.ViewState("startday") = Nothing Then
-            Dim employeeTodayLocalTime As DateTime = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-            Dim todayDate As Date = CDate(employeeTodayLocalTime.ToShortDateString)
-            NumberOfDays = CInt(todayDate.DayOfWeek) - GetStartDayOfWeek()
-            startDate = todayDate.AddDays(-NumberOfDays)
 
             labDate.Text = startDate.ToShortDateString & " - " & startDate.AddDays(6).ToShortDateString
             Select Case objWorkingDayType.TimesheetPeriodTypeId.ToString
@@ -90,7 +91,6 @@ Partial Public Class Timesheet
             End Select
 
             Me.ViewState("startday") = startDate.ToShortDateString
-            Me.ViewState("StartDateForLock") = startDate.ToShortDateString
             Me.ViewState("EndDay") = startDate.AddDays(6).ToShortDateString
 
             Select Case objWorkingDayType.TimesheetPeriodTypeId.ToString
@@ -209,7 +209,7 @@ Partial Public Class Timesheet
                 End If
 
             Else
-                If CDate(Me.ViewState("startday").ToString) <> CDate(Me.ViewState("StartDateForLock").ToString) Then
+                If CDate(Me.ViewState("startday").ToString) > CDate(Me.ViewState("StartDateForLock").ToString) Then
 
                     Grd.Enabled = False
                     btnAudit.Enabled = False
