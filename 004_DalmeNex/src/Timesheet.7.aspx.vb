@@ -53,7 +53,8 @@ Partial Public Class Timesheet
         ' The script tags are written here by hand, which is why the register call below passes
         ' False for adding tags.
         strScript = "<script type = 'text/javascript'>"
-        strScript += " function GrandTotal() {"
+        strScript += " var GrandTotalRows = window.GrandTotalRows || {};"
+        strScript += " GrandTotalRows['" & Row.ClientID & "'] = function () {"
 
         strScript += " var ntotalHour = 0;"
         strScript += " var ntotalMin = 0;"
@@ -306,7 +307,11 @@ Partial Public Class Timesheet
 
         ' Worked example: "07:30" plus "08:45" is 27000 + 31500 = 58500 seconds. That gives hh =
         ' 16, leaves 900 seconds, and then mm = 15, shown as "16:15".
-        strScript += " var msec = ntotalHour + ntotalMin;"
+        strScript += " return ntotalHour + ntotalMin; };"
+        strScript += " function GrandTotal() {"
+        strScript += " var objtxtTotal = document.getElementById('" & txtTotalHours.ClientID & "');"
+        strScript += " var msec = 0;"
+        strScript += " for (var strRow in GrandTotalRows) { msec += GrandTotalRows[strRow](); }"
         strScript += " var hh = Math.floor(msec / 60 / 60);"
         strScript += " msec -= hh * 60 * 60;"
         ' Whole hours have already been taken off, so mm is always from 0 to 59.
@@ -325,10 +330,9 @@ Partial Public Class Timesheet
         strScript += " }"
         strScript += "} </script>"
 
-        ' ScriptManager is used so the block is also sent on partial postbacks. A block with the
-        ' same type and key is registered only once per page, so calls for later rows do not add
-        ' another copy of GrandTotal.
-        ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "GrandTotal", strScript, False)
+        ' ScriptManager is used so the block is also sent on partial postbacks. Each row registers
+        ' under its own key, so every row's hours are added into the one GrandTotal.
+        ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "GrandTotal" & Row.ClientID, strScript, False)
     End Sub
 
 End Class
