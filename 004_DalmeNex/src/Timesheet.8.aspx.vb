@@ -93,7 +93,7 @@ Partial Public Class Timesheet
         ' run.
         For RowIndex As Integer = 0 To Grd.Rows.Count - 4
             Dim strstatus As String = CType(Grd.Rows(RowIndex).FindControl("lblStatusDescription"), Label).Text.ToString()
-            If strstatus.ToLower = "approved" Or strstatus = "submitted" Then
+            If strstatus.ToLower = "approved" Or strstatus.ToLower = "submitted" Then
                 CType(Grd.Rows(RowIndex).FindControl("ddClient"), DropDownList).Enabled = False
                 CType(Grd.Rows(RowIndex).FindControl("ddProject"), DropDownList).Enabled = False
                 CType(Grd.Rows(RowIndex).FindControl("ddTask"), DropDownList).Enabled = False
