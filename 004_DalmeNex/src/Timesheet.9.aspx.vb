@@ -56,8 +56,8 @@ Partial Public Class Timesheet
                                 duration = listitem.Duration
                                 ' Duration is read as hours before the dot and minutes after it,
                                 ' not as a decimal fraction, so "7.30" shows as 7:30. A value
-                                ' without a dot has no _sh(1).
-                                _sh = duration.Split(".")
+                                ' without a dot is read as whole hours.
+                                _sh = (duration & ".00").Split(".")
                                 Dim timeEntry As New TimeData
                                 timeEntry.Hour = _sh(0)
                                 timeEntry.Min = _sh(1)
@@ -117,7 +117,7 @@ Partial Public Class Timesheet
                                 Dim _sh As String()
 
                                 duration = listitem.Duration
-                                _sh = duration.Split(".")
+                                _sh = (duration & ".00").Split(".")
                                 Dim timeEntry As New TimeData
                                 timeEntry.Hour = _sh(0)
                                 timeEntry.Min = _sh(1)
