@@ -69,9 +69,9 @@ Partial Public Class Timesheet
             If t1.Text <> "__:__" Then
                 ' A limit of 0 means no limit, so that side of the check is switched off entirely.
                 If objWorkingDayType.MinimumHoursPerDay <> 0 Then
-                    ' Only the hour part before the colon is compared, so minutes are dropped.
-                    ' With a daily minimum of 8, "07:59" reads as 7 and fails. With a daily
-                    ' maximum of 10, "10:45" reads as 10 and passes, because 10 > 10 is false.
+                    ' The minimum check compares only the hour part before the colon, so minutes
+                    ' are dropped. With a daily minimum of 8, "07:59" reads as 7 and fails. The
+                    ' maximum check counts minutes too, so with a daily maximum of 10, "10:45" fails.
                     If CInt(t1.Text.ToString.Split(CChar(":"))(0)) < objWorkingDayType.MinimumHoursPerDay Then
                         ' The line names only the day column header, not the task row. Two task
                         ' rows breaking the same limit on the same day therefore add two identical
@@ -85,7 +85,7 @@ Partial Public Class Timesheet
                 ' minimum above its maximum, every filled cell would fail one of the two, since no
                 ' value can satisfy both.
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t1.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t1.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(5).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -102,7 +102,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t2.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t2.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(6).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -117,7 +117,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t3.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t3.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(7).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -132,7 +132,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t4.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t4.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(8).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -147,7 +147,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t5.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t5.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(9).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -162,7 +162,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t6.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t6.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(10).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -177,7 +177,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t7.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t7.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(11).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -192,7 +192,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t8.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t8.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(12).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -207,7 +207,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t9.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t9.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(13).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -222,7 +222,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t10.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t10.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(14).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -237,7 +237,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t11.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t11.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(15).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -252,7 +252,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t12.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t12.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(16).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -267,7 +267,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t13.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t13.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(17).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -282,7 +282,7 @@ Partial Public Class Timesheet
                 End If
 
                 If objWorkingDayType.MaximumHoursPerDay <> 0 Then
-                    If CInt(t14.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerDay Then
+                    If ExceedsHours(t14.Text.ToString, objWorkingDayType.MaximumHoursPerDay) Then
                         strValidation = strValidation + Grd.Columns(18).HeaderText + " Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString + "\n"
                         result = False
                     End If
@@ -333,9 +333,9 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                ' Only the hour part is compared here too. With a period maximum of 40, "40:30"
-                ' reads as 40 and passes.
-                If CInt(txt01.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                ' Hours and minutes are both counted here. With a period maximum of 40, "40:30"
+                ' fails.
+                If ExceedsHours(txt01.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(5).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -353,7 +353,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt02.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt02.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(6).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -370,7 +370,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt03.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt03.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(7).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -387,7 +387,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt04.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt04.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(8).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -404,7 +404,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt05.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt05.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(9).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -421,7 +421,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt06.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt06.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(10).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -438,7 +438,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt07.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt07.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(11).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -455,7 +455,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt08.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt08.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(12).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -472,7 +472,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt09.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt09.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(13).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -489,7 +489,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt10.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt10.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(14).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -506,7 +506,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt11.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt11.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(15).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -523,7 +523,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt12.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt12.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(16).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -540,7 +540,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt13.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt13.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(17).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -557,7 +557,7 @@ Partial Public Class Timesheet
 
             If objWorkingDayType.MaximumHoursPerPeriod <> 0 Then
 
-                If CInt(txt14.Text.ToString.Split(CChar(":"))(0)) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If ExceedsHours(txt14.Text.ToString, objWorkingDayType.MaximumHoursPerPeriod) Then
                     strValidation = strValidation + Grd.Columns(18).HeaderText + " Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString + "\n"
                     result = False
                 End If
@@ -841,6 +841,13 @@ Partial Public Class Timesheet
         ' True means every check passed and no script was registered.
         Return result
 
+    End Function
+
+    Private Function ExceedsHours(ByVal strText As String, ByVal dblMaxHours As Double) As Boolean
+        Dim strParts() As String = strText.Split(CChar(":"))
+        Dim intMinutes As Integer = 0
+        If strParts.Length > 1 Then intMinutes = CInt(Val(strParts(1)))
+        Return CInt(strParts(0)) * 60 + intMinutes > dblMaxHours * 60
     End Function
 
 #End Region
