@@ -146,7 +146,7 @@ Public Class TimesheetAduit
         strSearchString = myRegEx.Replace(strSearchString, "")
         Dim intSearchInt As Integer
         Int32.TryParse(strSearchString, intSearchInt)
-        Dim strFilterSearch As String = strSearch.Replace("'", "''")
+        Dim strFilterSearch As String = EscapeLikeValue(strSearch)
         dv.RowFilter = "UpdateDate LIKE '%" & strFilterSearch & "%' Or FieldName LIKE '%" & strFilterSearch & "%' Or OldValue LIKE '%" & strFilterSearch & "%' Or NewValue LIKE '%" & strFilterSearch & "%' Or NameUpdateBy LIKE '%" & strFilterSearch & "%'"
         Return dv
     End Function
@@ -232,11 +232,28 @@ Public Class TimesheetAduit
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
+                objResponse.Flush()
                 objResponse.End()
             End Using
         End Using
     End Sub
+    Private Function EscapeLikeValue(ByVal strValue As String) As String
+        Dim sbValue As New StringBuilder()
+        For Each c As Char In strValue
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sbValue.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sbValue.Append("''")
+                Case Else
+                    sbValue.Append(c)
+            End Select
+        Next
+        Return sbValue.ToString()
+    End Function
+    Private Function CsvQuote(ByVal strValue As String) As String
+        Return """" & strValue.Replace("""", """""") & """"
+    End Function
     Private Sub btnCSV_Click(sender As Object, e As ImageClickEventArgs) Handles btnCSV.Click
         Response.Clear()
         Response.Buffer = True
@@ -261,7 +278,7 @@ Public Class TimesheetAduit
             'Loop through each column 
             For k As Integer = 0 To dtEvents.Columns.Count - 1
                 'add separator 
-                sb.Append(dtEvents.Rows(i)(k).ToString() + ","c)
+                sb.Append(CsvQuote(dtEvents.Rows(i)(k).ToString()) + ","c)
             Next
             'append new line 
             sb.Append(vbCr & vbLf)
@@ -320,9 +337,9 @@ Public Class TimesheetAduit
         myRegEx = New System.Text.RegularExpressions.Regex("[^0-9]")
         strSearchString = myRegEx.Replace(strSearchString, "")
         Dim intSearchInt As Integer
-        Int32.TryParse(strSearchString, intSearchInt)
-        Dim strFilterSearch As String = strSearch.Replace("'", "''")
-        dv.RowFilter = "UpdateDate LIKE '%" & strFilterSearch & "%' Or FieldName LIKE '%" & strFilterSearch & "%' Or OldValue LIKE '%" & strFilterSearch & "%' Or NewValue LIKE '%" & strFilterSearch & "%' Or ProjectName LIKE '%" & strFilterSearch & "%' Or TotalTime IN (" & intSearchInt & ") Or NameUpdateBy LIKE '%" & strFilterSearch & "%'"
+        Dim blnIsNumber As Boolean = Int32.TryParse(strSearchString, intSearchInt)
+        Dim strFilterSearch As String = EscapeLikeValue(strSearch)
+        dv.RowFilter = "UpdateDate LIKE '%" & strFilterSearch & "%' Or FieldName LIKE '%" & strFilterSearch & "%' Or OldValue LIKE '%" & strFilterSearch & "%' Or NewValue LIKE '%" & strFilterSearch & "%' Or ProjectName LIKE '%" & strFilterSearch & "%'" & If(blnIsNumber, " Or TotalTime IN (" & intSearchInt & ")", "") & " Or NameUpdateBy LIKE '%" & strFilterSearch & "%'"
         Return dv
     End Function
 
@@ -369,7 +386,7 @@ Public Class TimesheetAduit
             'Loop through each column 
             For k As Integer = 0 To dtEvents.Columns.Count - 1
                 'add separator 
-                sb.Append(dtEvents.Rows(i)(k).ToString() + ","c)
+                sb.Append(CsvQuote(dtEvents.Rows(i)(k).ToString()) + ","c)
             Next
             'append new line 
             sb.Append(vbCr & vbLf)
@@ -425,7 +442,7 @@ Public Class TimesheetAduit
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
+                objResponse.Flush()
                 objResponse.End()
             End Using
         End Using
