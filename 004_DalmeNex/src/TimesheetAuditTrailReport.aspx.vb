@@ -32,7 +32,7 @@ Public Class TimesheetAuditTrailReport
             Dim tagNavi As NavigationTag = CType(Page.FindControl("tagNavigation"), NavigationTag)
             With tagNavi
 
-                .AddLink("Timesheet Audit Trail Report", "Timesheet Audit Trail Report.aspx")
+                .AddLink("Timesheet Audit Trail Report", "TimesheetAuditTrailReport.aspx")
             End With
 
             Dim tagMenu As MenuTag = CType(Page.FindControl("tagMenu"), MenuTag)
@@ -96,9 +96,9 @@ Public Class TimesheetAuditTrailReport
 
         ' With no items there is no selection, so the no-filter id is used instead.
         strEmployeeId = If(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
-        ' 1/1/1900 marks a blank box; GetSQL treats it as no bound.
-        dtStateDate = IIf(txtStartDate.Text.Length > 0, txtStartDate.Text, #1/1/1900#)
-        dtEndDate = IIf(TxtEndDate.Text.Length > 0, TxtEndDate.Text, #1/1/1900#)
+        ' 1/1/1900 marks a blank or unreadable box; GetSQL treats it as no bound.
+        If Not Date.TryParse(txtStartDate.Text, dtStateDate) Then dtStateDate = #1/1/1900#
+        If Not Date.TryParse(TxtEndDate.Text, dtEndDate) Then dtEndDate = #1/1/1900#
 
 
     End Sub
@@ -140,12 +140,12 @@ Public Class TimesheetAuditTrailReport
         ' skipped.
         If Not dtStateDate = #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " Date1 >= '" & CStr(dtStateDate) & "'"
+            strWhere += " Date1 >= '" & dtStateDate.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If Not dtEndDate = #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " Date1 <= '" & CStr(dtEndDate) & "'"
+            strWhere += " Date1 <= '" & dtEndDate.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         ' The account filter is applied whatever employee is chosen, which keeps results inside
