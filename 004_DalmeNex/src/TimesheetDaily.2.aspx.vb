@@ -74,7 +74,7 @@ Partial Public Class TimesheetDaily
         UpdateDescription()
     End Sub
     Public Sub MakingLabelsVisibilityFalse()
-        For i As Integer = 0 To Grd.Rows.Count - 3
+        For i As Integer = 0 To Grd.Rows.Count - 1
             Dim Lbl_Warning As Label = CType(Grd.Rows(i).FindControl("lblWarning"), Label)
             Lbl_Warning.Visible = False
         Next
@@ -87,7 +87,7 @@ Partial Public Class TimesheetDaily
         If ViewState("startday") = Nothing Then
             today = CType(TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue)).ToShortDateString, Date)
             Me.ViewState("today") = today
-            difference = today.DayOfWeek - GetStartDayOfWeek()
+            difference = (today.DayOfWeek - GetStartDayOfWeek() + 7) Mod 7
             dtStartDay = today.AddDays(-difference)
 
             labDate.Text = ViewState("today")
