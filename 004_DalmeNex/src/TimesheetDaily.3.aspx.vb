@@ -50,7 +50,7 @@ Partial Public Class TimesheetDaily
                     Me.ViewState("startday") = CDate(Me.ViewState("startday")).AddDays(14).ToShortDateString
                     ' Also derived from the startday just updated above, so the order of these two
                     ' lines matters here too.
-                    Me.ViewState("EndDay") = CDate(Me.ViewState("startday")).AddDays(6).ToShortDateString
+                    Me.ViewState("EndDay") = CDate(Me.ViewState("startday")).AddDays(13).ToShortDateString
                 End If
             End If
 
@@ -269,7 +269,7 @@ Partial Public Class TimesheetDaily
     ''' <summary>
     ''' Looks only at the weekday of labDate. If that weekday's flag is False, the grid is hidden,
     ''' the no-working-day label is shown and editing is disabled. If the flag is True, all three
-    ''' are reversed.
+    ''' are reversed, except that editing stays disabled while the grid itself is disabled.
     ''' </summary>
     Private Sub CheckWorkingDay()
         If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Monday Then
@@ -328,6 +328,33 @@ Partial Public Class TimesheetDaily
         End If
         If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Wednesday Then
             If objWorkingDayType.WorkingDayWednesday = False Then
+                Grd.Visible = False
+                lblNoWorkingDay.Visible = True
+                btnAudit.Enabled = False
+                btnDelete.Enabled = False
+                btnSave.Enabled = False
+                btnSaveDown.Enabled = False
+                btnSubmit.Enabled = False
+                btnSubmitDown.Enabled = False
+                btnUnSubmit.Enabled = False
+                btnUnSubmitDown.Enabled = False
+                btnAddRow.Enabled = False
+            Else
+                Grd.Visible = True
+                btnAudit.Enabled = True
+                btnDelete.Enabled = True
+                btnSave.Enabled = True
+                btnSaveDown.Enabled = True
+                btnSubmit.Enabled = True
+                btnSubmitDown.Enabled = True
+                btnUnSubmit.Enabled = True
+                btnUnSubmitDown.Enabled = True
+                btnAddRow.Enabled = True
+                lblNoWorkingDay.Visible = False
+            End If
+        End If
+        If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Thursday Then
+            If objWorkingDayType.WorkingDayThursday = False Then
                 Grd.Visible = False
                 lblNoWorkingDay.Visible = True
                 btnAudit.Enabled = False
@@ -434,6 +461,18 @@ Partial Public Class TimesheetDaily
                 lblNoWorkingDay.Visible = False
             End If
         End If
+        ' A period closed by the lock logic keeps its grid disabled, so editing stays disabled too.
+        If Not Grd.Enabled Then
+            btnAudit.Enabled = False
+            btnDelete.Enabled = False
+            btnSave.Enabled = False
+            btnSaveDown.Enabled = False
+            btnSubmit.Enabled = False
+            btnSubmitDown.Enabled = False
+            btnUnSubmit.Enabled = False
+            btnUnSubmitDown.Enabled = False
+            btnAddRow.Enabled = False
+        End If
     End Sub
 
 
@@ -470,7 +509,7 @@ Partial Public Class TimesheetDaily
                     Me.ViewState("startday") = CDate(Me.ViewState("startday")).AddDays(-14).ToShortDateString
                     ' Also derived from the new startday, so the order of these two lines matters
                     ' here too.
-                    Me.ViewState("EndDay") = CDate(Me.ViewState("startday")).AddDays(6).ToShortDateString
+                    Me.ViewState("EndDay") = CDate(Me.ViewState("startday")).AddDays(13).ToShortDateString
                 End If
             End If
 
@@ -511,6 +550,7 @@ Partial Public Class TimesheetDaily
                     btnSubmitDown.Enabled = False
                     btnUnSubmit.Enabled = False
                     btnUnSubmitDown.Enabled = False
+                    btnAddRow.Enabled = False
                 Else
                     Grd.Enabled = True
                     Grd.Enabled = True
@@ -549,6 +589,7 @@ Partial Public Class TimesheetDaily
                         btnSubmitDown.Enabled = False
                         btnUnSubmit.Enabled = False
                         btnUnSubmitDown.Enabled = False
+                        btnAddRow.Enabled = False
                     Else
                         Grd.Enabled = True
                         Grd.Enabled = True
