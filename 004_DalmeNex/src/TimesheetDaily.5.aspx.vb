@@ -273,7 +273,7 @@ Partial Public Class TimesheetDaily
         ' here.
         For intI As Integer = 0 To Grd.Rows.Count - 4
             Dim strStatus As String = CType(Grd.Rows(intI).FindControl("lblStatusDescription"), Label).Text.ToString
-            If strStatus.ToLower = "approved" Or strStatus = "submitted" Then
+            If strStatus.ToLower = "approved" Or strStatus.ToLower = "submitted" Then
 
                 CType(Grd.Rows(intI).FindControl("ddClient"), DropDownList).Enabled = False
 
@@ -373,7 +373,7 @@ Partial Public Class TimesheetDaily
 
         SetValueDetail()
 
-        btnDelete.Attributes("onclick") = "javascript:return confirm('Are you sure to delete Timesheet  " & objTimesheet.StartDate.ToShortDateString & " - " & objTimesheet.EndDate.ToShortDateString & " of " & objTimesheet.Employee.FullName & " ?')"
+        btnDelete.Attributes("onclick") = "javascript:return confirm('Are you sure to delete Timesheet  " & objTimesheet.StartDate.ToShortDateString & " - " & objTimesheet.EndDate.ToShortDateString & " of " & EscapeJsText(objTimesheet.Employee.FullName) & " ?')"
         If objTimesheet.StatusId.ToString = "12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5" Then
             'Partially Approved timesheet
             btnUnSubmit.Visible = True
@@ -422,5 +422,10 @@ Partial Public Class TimesheetDaily
         End If
 
     End Sub
+
+    Private Function EscapeJsText(ByVal strText As String) As String
+        If strText Is Nothing Then Return ""
+        Return strText.Replace("\", "\\").Replace("'", "\'").Replace("""", "\""").Replace("<", "\x3c").Replace(">", "\x3e").Replace(vbCr, "\r").Replace(vbLf, "\n")
+    End Function
 
 End Class
