@@ -45,11 +45,10 @@ Partial Public Class TimesheetDaily
                                     CType(Grd.Rows(i).FindControl("txtDay1Out"), TextBox).Text = objTimesheetDetailTime.TimeOut.ToString("HH:mm")
                                 End If
                                 Dim stringDuration As String = objTimesheetDetailTime.Duration
-                                ' Duration holds hours and minutes as "H.M", so it must contain a
-                                ' dot with a whole number on each side, or CInt or the index (1)
-                                ' throws. "7.30" gives 7 h 30 min, shown as "7:30"; "7.5" gives 7
-                                ' h 5 min.
-                                Dim stringResults As String() = stringDuration.Split(".")
+                                ' Duration holds hours and minutes as "H.M"; a value without a dot
+                                ' is read as whole hours. "7.30" gives 7 h 30 min, shown as "7:30";
+                                ' "7.5" gives 7 h 5 min.
+                                Dim stringResults As String() = (stringDuration & ".00").Split(".")
                                 Dim timeData As New TimeData()
                                 timeData.Hour = CInt(stringResults(0))
                                 timeData.Min = CInt(stringResults(1))
@@ -101,7 +100,7 @@ Partial Public Class TimesheetDaily
                         For day As Integer = 1 To Days
                             If (objTimesheetDetailNew.Timesheet.StartDate.AddDays(day - 1) = objTimesheetDetailTime.TimesheetDate) Then
                                 Dim stringDuration As String = objTimesheetDetailTime.Duration
-                                Dim stringResults As String() = stringDuration.Split(".")
+                                Dim stringResults As String() = (stringDuration & ".00").Split(".")
                                 Dim timeData As New TimeData()
                                 timeData.Hour = CInt(stringResults(0))
                                 timeData.Min = CInt(stringResults(1))
@@ -188,7 +187,7 @@ Partial Public Class TimesheetDaily
 
         If Page.IsValid Then
             Dim res As Boolean = SaveGridValues()
-            res = SaveGridValuesUsingWorkingDayType()
+            res = res And SaveGridValuesUsingWorkingDayType()
             If res Then
 
                 If SaveGridValidation() = True Then
@@ -218,7 +217,7 @@ Partial Public Class TimesheetDaily
 
         If Page.IsValid Then
             Dim res As Boolean = SaveGridValues()
-            res = SaveGridValuesUsingWorkingDayType()
+            res = res And SaveGridValuesUsingWorkingDayType()
             If res Then
                 If SaveGridValidation() = True Then
                     GetValuseTimesheet()
