@@ -221,11 +221,10 @@ Partial Public Class TimesheetDaily
                 ddTask.DataValueField = "TaskId"
                 ddTask.DataTextField = "TaskName"
                 ddTask.DataSource = arrTasks
+                ' Clearing first stops items from an earlier project surviving the rebind.
+                ddTask.Items.Clear()
                 ddTask.DataBind()
             End If
-            ' Clearing first stops items from an earlier project surviving the rebind.
-            ddTask.Items.Clear()
-            ddTask.DataBind()
         End If
 
     End Sub
