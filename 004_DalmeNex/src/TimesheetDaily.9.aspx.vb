@@ -390,14 +390,14 @@ Partial Public Class TimesheetDaily
                     .SendTime = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById("AUS Eastern Standard Time"))
 
 
-                    strParameter1 = strParameter1 + "<Name>" & strFullName & "</Name>"
-                    strParameter1 = strParameter1 + "<FullName>" & Session("ses_objEmployee").FullName & "</FullName>"
-                    strParameter1 = strParameter1 + "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParameter1 = strParameter1 + "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
+                    strParameter1 = strParameter1 + "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
+                    strParameter1 = strParameter1 + "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
                     strParameter1 = strParameter1 + "<From>" & dtStartDate & "</From>"
                     strParameter1 = strParameter1 + "<To>" & dtEndDate & "</To>"
 
 
-                    ' The parameter string is built as XML by plain concatenation, with one child
+                    ' The parameter string is built as XML by concatenation of escaped text, with one child
                     ' element per template field. The names Name, FullName, ProjectName, From and
                     ' To are what the template receives.
                     .ParameterString = strParameter1 & "</Parameter>"
@@ -460,11 +460,11 @@ Partial Public Class TimesheetDaily
                     .RecipientTypeId = New System.Guid("d9a37912-284f-4efb-bd12-51e8fedd7190") 'Client Worker
                     .SendTime = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById("AUS Eastern Standard Time"))
 
-                    strParameter1 = strParameter1 + "<Name>" & strFullName & "</Name>"
+                    strParameter1 = strParameter1 + "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
                     ' FullName is the signed-in employee, while Name is the strFullName passed in
                     ' by the caller.
-                    strParameter1 = strParameter1 + "<FullName>" & Session("ses_objEmployee").FullName & "</FullName>"
-                    strParameter1 = strParameter1 + "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParameter1 = strParameter1 + "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
+                    strParameter1 = strParameter1 + "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
                     strParameter1 = strParameter1 + "<From>" & dtStartDate & "</From>"
                     strParameter1 = strParameter1 + "<To>" & dtEndDate & "</To>"
 
