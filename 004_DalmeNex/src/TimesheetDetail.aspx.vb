@@ -343,7 +343,6 @@ Partial Public Class TimesheetDetail
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                Response.Write(pdfDoc)
                 Response.End()
             End Using
         End Using
@@ -383,7 +382,7 @@ Partial Public Class TimesheetDetail
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString() + ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
