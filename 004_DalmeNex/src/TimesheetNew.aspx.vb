@@ -121,10 +121,15 @@ Partial Public Class Timesheet
 
 
         End If
-        ' A failed bind or client lookup is dropped here, and whatever selection the list holds is
-        ' returned.
+        ' A failed bind clears the selection here, and an empty string is returned. A failed
+        ' client lookup is dropped, and the project's selection is returned.
         Try
             dropdown.DataBind()
+        Catch ex As Exception
+            dropdown.SelectedIndex = -1
+            Return String.Empty
+        End Try
+        Try
             If strSelectFieldName = "LabProjectId" Then
                 Dim objProject As New TTS.Project
                 Dim objProjects As New Projects
