@@ -513,7 +513,6 @@ Public Class TimesheetPeriodType
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                oResponse.Write(pdfDoc)
 
                 oResponse.[End]()
             End Using
@@ -538,14 +537,14 @@ Public Class TimesheetPeriodType
 
         End Try
         ' Every field, including the last, is followed by a comma, and each line ends with CRLF.
-        ' Values are written as they are, without quoting.
+        ' Row values are written in double quotes, with any quote inside them doubled.
         For k As Integer = 0 To dt.Columns.Count - 1
             sb.Append(dt.Columns(k).ColumnName + ",")
         Next
         sb.Append(vbCrLf)
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(i)(k).ToString + ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString.Replace("""", """""") & """,")
             Next
             sb.Append(vbCrLf)
         Next
