@@ -126,6 +126,8 @@ Partial Public Class TimesheetDaily
                 End If
             End If
 
+        Catch ex As System.Threading.ThreadAbortException
+            Throw
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
