@@ -474,7 +474,7 @@ Public Class WorkingType
                 htmlparser.Parse(stringRead)
                 doc.Close()
 
-                response.Write(doc)
+                response.Flush()
                 response.End()
             End Using
         End Using
@@ -503,7 +503,7 @@ Public Class WorkingType
         sb.Append(vbCr & vbLf)
         For j As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(j)(k).ToString() + ","c)
+                sb.Append("""" & dt.Rows(j)(k).ToString().Replace("""", """""") & """" & ","c)
             Next
             sb.Append(vbCr & vbLf)
         Next
