@@ -34,10 +34,10 @@ Public Class AccountExpenseAudits
             strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".AccountExpenseId = '" & Replace(gudAccountExpenseId, "'", "''") & "'"
         End If
         ' 1/1/1900 means no date filter, so that date itself cannot be searched for. The date is
-        ' turned into text by VB's default conversion, which follows the current culture. It must
+        ' written as ISO 8601 text, which reads the same under any culture or language. It must
         ' equal the stored value exactly, time included.
         If dtUpdateDate <> #1/1/1900# Then
-            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateDate = '" & dtUpdateDate & "'"
+            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         ' Text filters match anywhere in the column, so "Total" becomes like '%Total%'.
         If strFieldName.Length > 0 Then
@@ -61,7 +61,7 @@ Public Class AccountExpenseAudits
             strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".AccountExpenseId in (Select AccountExpenseId from tblAccountExpense where Name like '%" & Replace(strAccountExpense, "'", "''") & "%')"
         End If
         If strUpdateBy.Length > 0 Then
-            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateById in (Select UpdateById from tblUpdateBy where Name like '%" & Replace(strUpdateBy, "'", "''") & "%')"
+            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strUpdateBy, "'", "''") & "%')"
         End If
         If strAccount.Length > 0 Then
             strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".AccountId in (Select AccountId from tblAccount where Name like '%" & Replace(strAccount, "'", "''") & "%')"
@@ -132,7 +132,7 @@ Public Class AccountExpenseAudits
             strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".AccountExpenseId = '" & Replace(gudAccountExpenseId, "'", "''") & "'"
         End If
         If dtUpdateDate <> #1/1/1900# Then
-            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateDate = '" & dtUpdateDate & "'"
+            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If strFieldName.Length > 0 Then
             strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".FieldName like '%" & Replace(strFieldName, "'", "''") & "%'"
@@ -153,7 +153,7 @@ Public Class AccountExpenseAudits
             strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".AccountExpenseId in (Select AccountExpenseId from tblAccountExpense where Name like '%" & Replace(strAccountExpense, "'", "''") & "%')"
         End If
         If strUpdateBy.Length > 0 Then
-            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateById in (Select UpdateById from tblUpdateBy where Name like '%" & Replace(strUpdateBy, "'", "''") & "%')"
+            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strUpdateBy, "'", "''") & "%')"
         End If
         If strAccount.Length > 0 Then
             strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".AccountId in (Select AccountId from tblAccount where Name like '%" & Replace(strAccount, "'", "''") & "%')"
