@@ -192,7 +192,7 @@ Public Class AccountExpenseDetail
 
             btnUpdateExpense.Visible = True
             btnDeleteExpense.Visible = True
-            btnDeleteExpense.Attributes("onclick") = "javascript:return confirm('Delete AccountExpenseDetail named " & objAccountExpense.Description & " ?')"
+            btnDeleteExpense.Attributes("onclick") = "javascript:return confirm('Delete AccountExpenseDetail named " & HttpUtility.JavaScriptStringEncode(objAccountExpense.Description) & " ?')"
             If objAccountExpense.StatusId.ToString() = "35dcbd01-8b93-4cfa-9039-8d38370c869a" Then  'check draft
                 btnSubmited.Visible = True
                 btnAdd.Visible = True
@@ -250,7 +250,7 @@ Public Class AccountExpenseDetail
                 btnUpdateExpense.Visible = True
                 btnDeleteExpense.Visible = True
                 btnPrint.Visible = True
-                btnDeleteExpense.Attributes("onclick") = "javascript:return confirm('Delete AccountExpenseDetail named " & objAccountExpense.Description & " ?')"
+                btnDeleteExpense.Attributes("onclick") = "javascript:return confirm('Delete AccountExpenseDetail named " & HttpUtility.JavaScriptStringEncode(objAccountExpense.Description) & " ?')"
 
                 If objAccountExpense.StatusId.ToString() = "35dcbd01-8b93-4cfa-9039-8d38370c869a" Or _
                     objAccountExpense.StatusId.ToString() = "8acad98c-b189-40fc-9448-625495d14b75" Then  'check draft , and rejected
@@ -856,6 +856,7 @@ Public Class AccountExpenseDetail
         Dim iNumber As Integer = 0
         Integer.TryParse(strNumber, iNumber) 'To convert the string into integer
         'Finally filter the datview for the specified string value received from the search box.
+        strSearch = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         bindData.RowFilter = "ExpenseEntryDate LIKE '%" & strSearch & "%' Or ProjectName LIKE '%" & strSearch & "%' Or " & _
                                    " Description LIKE '%" & strSearch & "%' Or Amount LIKE '%" & strSearch & "%' Or " & _
                                    " StatusName LIKE '%" & strSearch & "%' Or ID in (" & iNumber & ")"
@@ -952,7 +953,7 @@ Public Class AccountExpenseDetail
         btnSaveMore.Visible = False
         imgDelete.Visible = True
         imgupdate.Visible = True
-        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete AccountExpenseDetail named " & objAccountExpenseDetail.Description & " ?')"
+        imgDelete.Attributes("onclick") = "javascript:return confirm('Delete AccountExpenseDetail named " & HttpUtility.JavaScriptStringEncode(objAccountExpenseDetail.Description) & " ?')"
     End Sub
 
     Private Sub btnSearch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSearch.Click
@@ -1294,7 +1295,6 @@ Public Class AccountExpenseDetail
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
@@ -1330,7 +1330,7 @@ Public Class AccountExpenseDetail
         Dim iCellCount As Integer
         For iRowCount = 0 To dtEvents.Rows.Count - 1
             For iCellCount = 0 To dtEvents.Columns.Count - 1
-                sb.Append(dtEvents.Rows(iRowCount)(iCellCount).ToString + ",")
+                sb.Append("""" & dtEvents.Rows(iRowCount)(iCellCount).ToString().Replace("""", """""") & """,")
             Next
             sb.Append(vbCrLf)
         Next
@@ -1501,11 +1501,11 @@ Public Class AccountExpenseDetail
                 objMessage.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
                 objMessage.SendTime = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
 
-                strParameter = strParameter & "<Name>" & objEmployee.FullName & "</Name>"
-                strParameter = strParameter & "<FullName>" & Session("ses_objEmployee").FullName & "</FullName>"
+                strParameter = strParameter & "<Name>" & System.Security.SecurityElement.Escape(objEmployee.FullName) & "</Name>"
+                strParameter = strParameter & "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
                 strParameter = strParameter & "<TotalAmount>" & Convert.ToString(dcAmount) & "</TotalAmount>"
-                strParameter = strParameter & "<Description>" & strDescription & "</Description>"
-                strParameter = strParameter & "<ProjectName>" & strProjectName & "</ProjectName>"
+                strParameter = strParameter & "<Description>" & System.Security.SecurityElement.Escape(strDescription) & "</Description>"
+                strParameter = strParameter & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
                 strParameter = strParameter & "<Symbol>" & strSymbol & "</Symbol>"
                 objMessage.ParameterString = strParameter & "</Parameter>"
                 eLib.Process(objMessage, Session("ses_objEmployee").AccountId.ToString(), False, "", False)
@@ -1530,11 +1530,11 @@ Public Class AccountExpenseDetail
                 objMessage.RecipientTypeId = New Guid("d9a37912-284f-4efb-bd12-51e8fedd7190")
                 objMessage.SendTime = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
 
-                strParameter = strParameter & "<Name>" & objEmployee.FullName & "</Name>"
-                strParameter = strParameter & "<FullName>" & Session("ses_objEmployee").FullName & "</FullName>"
+                strParameter = strParameter & "<Name>" & System.Security.SecurityElement.Escape(objEmployee.FullName) & "</Name>"
+                strParameter = strParameter & "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
                 strParameter = strParameter & "<TotalAmount>" & Convert.ToString(dcAmount) & "</TotalAmount>"
-                strParameter = strParameter & "<Description>" & strDescription & "</Description>"
-                strParameter = strParameter & "<ProjectName>" & strProjectName & "</ProjectName>"
+                strParameter = strParameter & "<Description>" & System.Security.SecurityElement.Escape(strDescription) & "</Description>"
+                strParameter = strParameter & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
                 strParameter = strParameter & "<Symbol>" & strSymbol & "</Symbol>"
                 objMessage.ParameterString = strParameter & "</Parameter>"
                 eLib.Process(objMessage, Session("ses_objEmployee").AccountId.ToString(), False, "", False)
