@@ -134,8 +134,8 @@ Public Class AllClientsReport
     Private Sub SetValue()
         ' SetValue must run before DataGrid; both fields are reset on every request and GetSQL
         ' reads them.
-        strClientId = IIf(ddClients.Items.Count > 0, ddClients.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
-        strStatusId = IIf(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strClientId = If(ddClients.Items.Count > 0, ddClients.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strStatusId = If(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
     End Sub
     Private Sub btnsearch_Click(sender As Object, e As EventArgs) Handles btnsearch.Click
         SetValue()
