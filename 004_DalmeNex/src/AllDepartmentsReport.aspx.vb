@@ -112,8 +112,8 @@ Public Class AllDepartmentsReport : Inherits System.Web.UI.Page
     
         ' If a list is empty, its value falls back to the all-zero GUID, which GetSQL treats as no
         ' filter.
-        strDepartmentId = IIf(ddDepartment.Items.Count > 0, ddDepartment.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
-        strStatusId = IIf(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strDepartmentId = If(ddDepartment.Items.Count > 0, ddDepartment.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strStatusId = If(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
 
     End Sub
     Private Sub DataGrid()
