@@ -166,10 +166,10 @@ Public Class AllEmployeesReport
     ''' be Nothing.
     ''' </summary>
     Private Sub SetValue()
-        strDepartmentId = IIf(ddDepartment.Items.Count > 0, ddDepartment.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
-        strLocationId = IIf(ddlocation.Items.Count > 0, ddlocation.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
-        strRoleId = IIf(ddRole.Items.Count > 0, ddRole.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
-        strStatusId = IIf(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strDepartmentId = If(ddDepartment.Items.Count > 0, ddDepartment.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strLocationId = If(ddlocation.Items.Count > 0, ddlocation.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strRoleId = If(ddRole.Items.Count > 0, ddRole.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strStatusId = If(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
 
     End Sub
 
