@@ -90,7 +90,7 @@ Partial Class AllExternalUsersReport
 
 
     Private Sub SetValue()
-        strClientId = IIf(ddClients.Items.Count > 0, ddClients.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strClientId = If(ddClients.Items.Count > 0, ddClients.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
     End Sub
 
 
