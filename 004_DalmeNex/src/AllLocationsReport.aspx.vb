@@ -111,8 +111,8 @@ Public Class AllLocationsReport
     End Sub
     Private Sub SetValue()
 
-        strLocationId = IIf(ddlocation.Items.Count > 0, ddlocation.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
-        strStatusId = IIf(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strLocationId = If(ddlocation.Items.Count > 0, ddlocation.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strStatusId = If(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
 
     End Sub
 
