@@ -558,12 +558,12 @@ Public Class Department
     Private Sub btnSaveMore_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSaveMore.Click
         GetValuse()
         SaveValues()
+        ' Clearing IDExpr here makes the following save insert again.
+        ClearValue()
         'get new id
         Dim intID As Integer = objDepartments.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
         txtID.Text = intID.ToString
 
-        ' Clearing IDExpr here makes the following save insert again.
-        ClearValue()
         DataGrid()
     End Sub
 
@@ -684,7 +684,6 @@ Public Class Department
         Response.ContentType = "application/pdf"
         Response.AddHeader("content-disposition", "attachment;filename=GridViewExport.pdf")
         Response.ContentEncoding = Encoding.Unicode
-        Response.BinaryWrite(Encoding.Unicode.GetPreamble())
         ' Create a MigraDocCore document
         Dim objReportName As New PDFform(objDepartments.GetDepartmentDataTable(True, "", 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", strFieldWithoutId, strJoin))
         Dim doc As Document = objReportName.CreateDocument()
@@ -704,8 +703,8 @@ Public Class Department
 
     End Sub
     ''' <summary>
-    ''' Values are joined with commas and no quoting. Every line, header included, ends with a
-    ''' comma, e.g. "3,HR,Human Resources,Active,".
+    ''' Values are quoted and joined with commas. Every line, header included, ends with a
+    ''' comma, e.g. "3","HR","Human Resources","Active",.
     ''' </summary>
     Private Sub btnCSV_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnCSV.Click
         Response.Clear()
@@ -733,7 +732,7 @@ Public Class Department
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString() + ","c)
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
