@@ -257,7 +257,7 @@ Partial Public Class EmployeeBillingRateHistory
         Integer.TryParse(sanitisedString, searchResult)
 
         ' quotes in the search text are doubled for the filter expression
-        Dim strFilterText As String = strSearch.Replace("'", "''")
+        Dim strFilterText As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
 
         dv.RowFilter = " EnadDate  LIKE '%" & strFilterText & "%'" _
             & " Or StartDate  LIKE '%" & strFilterText & "%' " _
@@ -517,7 +517,6 @@ Partial Public Class EmployeeBillingRateHistory
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                response.Write(pdfDoc)
                 response.End()
             End Using
         End Using
@@ -551,7 +550,7 @@ Partial Public Class EmployeeBillingRateHistory
         For x As Integer = 0 To dt.Rows.Count - 1
             For y As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(x)(y).ToString + ","c)
+                sb.Append("""" & dt.Rows(x)(y).ToString().Replace("""", """""") & """,")
             Next
             'append new line 
             sb.Append(vbCr & vbLf)
