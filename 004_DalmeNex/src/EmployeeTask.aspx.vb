@@ -1115,7 +1115,7 @@ Partial Public Class EmployeeTask
         Dim intNumber As Integer
         Integer.TryParse(strNew, intNumber)
 
-        Dim strFilterSearch As String = strSearch.Replace("'", "''")
+        Dim strFilterSearch As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         uv.RowFilter = "TaskCode LIKE '%" + strFilterSearch + "%' Or TaskName LIKE '%" + strFilterSearch + "%' Or StartDate LIKE '%" + strFilterSearch + "%' Or DueDate LIKE '%" + strFilterSearch + "%' Or TaskStatusName LIKE '%" + strFilterSearch + "%' Or PriorityName LIKE '%" + strFilterSearch + "%' Or StatusName LIKE '%" + strFilterSearch + "%' Or ID in (" & intNumber & ")"
         Return uv
     End Function
@@ -1775,7 +1775,6 @@ Partial Public Class EmployeeTask
                 pdfdoc.Open()
                 htmlparser.Parse(sr)
                 pdfdoc.Close()
-                objResponse.Write(pdfdoc)
                 objResponse.[End]()
             End Using
         End Using
@@ -1809,7 +1808,7 @@ Partial Public Class EmployeeTask
         For i As Integer = 0 To dtEvents.Rows.Count - 1
 
             For k As Integer = 0 To dtEvents.Columns.Count - 1
-                sb.Append(dtEvents.Rows(i)(k).ToString + ",")
+                sb.Append("""" & dtEvents.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
 
             sb.Append(vbCrLf)
@@ -1889,7 +1888,8 @@ Partial Public Class EmployeeTask
 #End Region
 
     Protected Sub txtID_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim bCheck As Boolean = objTasks.IDCheck(CInt(txtID.Text.ToString), Session("ses_objEmployee").AccountId.ToString, strProjectId)
+        Dim intID As Integer
+        Dim bCheck As Boolean = Integer.TryParse(txtID.Text.ToString, intID) AndAlso objTasks.IDCheck(intID, Session("ses_objEmployee").AccountId.ToString, strProjectId)
         If bCheck Then
             LabID.Visible = True
         Else
