@@ -360,7 +360,6 @@ Public Class EmployeeTimeOffApproval
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.[End]()
             End Using
         End Using
@@ -399,7 +398,7 @@ Public Class EmployeeTimeOffApproval
         For i = 0 To dtCSV.Rows.Count - 1
             For j = 0 To dtCSV.Columns.Count - 1
 
-                sb.Append(dtCSV.Rows(i)(j).ToString() + ",")
+                sb.Append("""" & dtCSV.Rows(i)(j).ToString().Replace("""", """""") & """,")
             Next
             sb.Append(vbCr & vbLf)
         Next
@@ -429,7 +428,7 @@ Public Class EmployeeTimeOffApproval
                 objOutgoingMessage.RecipientId = gudEmployeeId
                 objOutgoingMessage.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
                 objOutgoingMessage.SendTime = TimeZoneInfo.ConvertTime(Date.Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                strParameterString = strParameterString & "<Name>" & strFullName & "</Name>"
+                strParameterString = strParameterString & "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
                 strParameterString = strParameterString & "<From>" & dtStartDate & "</From>"
                 strParameterString = strParameterString & "<To>" & dtEndDate & "</To>"
                 strParameterString = strParameterString & "<Hours>" & dcHoursOff & "</Hours>"
@@ -461,7 +460,7 @@ Public Class EmployeeTimeOffApproval
                 objOutgoingMessage.RecipientId = gudEmployeeId
                 objOutgoingMessage.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
                 objOutgoingMessage.SendTime = TimeZoneInfo.ConvertTime(Date.Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                strParameterString = strParameterString & "<Name>" & strFullName & "</Name>"
+                strParameterString = strParameterString & "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
                 strParameterString = strParameterString & "<From>" & dtStartDate & "</From>"
                 strParameterString = strParameterString & "<To>" & dtEndDate & "</To>"
                 strParameterString = strParameterString & "<Hours>" & dcHoursOff & "</Hours>"
