@@ -89,7 +89,7 @@ Public Class EmployeeTimeOffAuditReport
     Private Sub SetValue()
 
         ' An empty list falls back to no employee filter, but the account filter still applies.
-        strEmployeeId = IIf(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
+        strEmployeeId = If(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
 
         dtStateDate = IIf(txtStartDate.Text.Length > 0, txtStartDate.Text, #1/1/1900#)
         dtEndDate = IIf(TxtEndDate.Text.Length > 0, TxtEndDate.Text, #1/1/1900#)
