@@ -195,6 +195,7 @@ Public Class InvoiceExpense
         InstValue = rgNumber.Replace(InstValue, "")
         Dim n As Integer = 0
         Int32.TryParse(InstValue, n)
+        strSearch = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         DV.RowFilter = "Amount LIKE '%" & strSearch & "%' Or Description LIKE '%" & strSearch & "%' Or ExpenseName LIKE '%" & strSearch & "%' Or EmployeeName LIKE '%" & strSearch & "%' Or InvoiceDate LIKE '%" & strSearch & "%' Or ProjectName LIKE '%" & strSearch & "%' Or InvoiceNo. LIKE '%" & strSearch & "%' Or EmployeeName LIKE '%" & strSearch & "%' Or TaskName LIKE '%" & strSearch & "%' Or Date LIKE '%" & strSearch & "%' Or PONumber LIKE '%" & strSearch & "%' Or BillingRate LIKE '%" & strSearch & "%' Or TotalTime LIKE '%" & strSearch & "%' Or Billed LIKE '%" & strSearch & "%'"
         Return DV
     End Function
@@ -300,7 +301,6 @@ Public Class InvoiceExpense
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.[End]()
 
             End Using
@@ -336,7 +336,7 @@ Public Class InvoiceExpense
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator  
-                sb.Append(dt.Rows(i)(k).ToString() & ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line  
             sb.Append(vbCr & vbLf)
