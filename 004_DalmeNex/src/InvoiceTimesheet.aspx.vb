@@ -257,7 +257,7 @@ Public Class InvoiceTimesheet
 
         ' Doubling single quotes keeps the search text inside the RowFilter string literal, so a
         ' name like O'Neil filters instead of failing to parse.
-        Dim strFilterValue As String = strSearch.Replace("'", "''")
+        Dim strFilterValue As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
 
         dvResults.RowFilter = "InvoiceDate LIKE '%" + strFilterValue + "%' Or ProjectName LIKE '%" + strFilterValue + "%' Or InvoiceNo LIKE '%" + strFilterValue + "%' Or EmployeeName LIKE '%" + strFilterValue + "%' Or TaskName LIKE '%" + strFilterValue + "%' Or Date LIKE '%" + strFilterValue + "%' Or PONumber LIKE '%" + strFilterValue + "%' Or BillingRate LIKE '%" + strFilterValue + "%' Or TotalHours LIKE '%" + strFilterValue + "%' Or Billed LIKE '%" + strFilterValue + "%'"
 
@@ -389,7 +389,6 @@ Public Class InvoiceTimesheet
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.[End]()
 
             End Using
@@ -428,7 +427,7 @@ Public Class InvoiceTimesheet
         For i As Integer = 0 To dtEvents.Rows.Count - 1
             For k As Integer = 0 To dtEvents.Columns.Count - 1
                 'add separator
-                sb.Append(dtEvents.Rows(i)(k).ToString() + ",")
+                sb.Append("""" & dtEvents.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
