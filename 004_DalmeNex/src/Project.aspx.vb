@@ -642,7 +642,7 @@ Partial Public Class Project
         strResult = objIntPattern.Replace(strResult, "")
         Dim Number As Integer
         Int32.TryParse(strResult, Number)
-        Dim strFilterValue As String = strSearch.Replace("'", "''")
+        Dim strFilterValue As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         ' Single quotes are doubled so the search text stays inside the LIKE string literals. The
         ' ID test uses only the digits of the search: "AB-12" and "a1b2" both also match ID 12.
         ' Text with no digits, or too many digits for Int32, leaves Number at 0 and tests ID in
@@ -837,11 +837,10 @@ Partial Public Class Project
             ' "AB-<year>-17" loses both leading parts, and a code with no hyphen is taken whole.
             strtemp = strtemp.Substring(strtemp.IndexOf("-") + 1)
             strtemp = strtemp.Substring(strtemp.IndexOf("-") + 1)
-            ' CInt throws if what remains is not a whole number. Every stored code for the account
-            ' must therefore end in digits after at most two hyphen-separated parts, and nothing
-            ' here catches the exception.
-            If CInt(strtemp) > intMaxNumber Then
-                intMaxNumber = CInt(strtemp)
+            ' A code whose remainder is not a whole number, such as one typed by hand, is skipped.
+            Dim intVal As Integer
+            If Integer.TryParse(strtemp, intVal) AndAlso intVal > intMaxNumber Then
+                intMaxNumber = intVal
             End If
         Next
 
@@ -1203,7 +1202,6 @@ Partial Public Class Project
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                response.Write(pdfDoc)
                 response.[End]()
             End Using
         End Using
@@ -1233,7 +1231,7 @@ Partial Public Class Project
         sb.Append(vbCr & vbLf)
         For i = 0 To dt.Rows.Count - 1
             For k = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(i)(k).ToString + ","c)
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             sb.Append(vbCr & vbLf)
         Next
@@ -1269,9 +1267,10 @@ Partial Public Class Project
 
 
     Protected Sub txtID_TextChanged(sender As Object, e As EventArgs)
-        ' CInt throws on empty or non-numeric text. LabID is shown whenever IDCheck returns True
-        ' for the typed number.
-        If (objProjects.IDCheck(CInt(txtID.Text.ToString), Session("ses_objEmployee").AccountId.ToString) = True) Then
+        ' LabID is shown whenever IDCheck returns True for the typed number. A non-numeric entry is
+        ' not checked.
+        Dim intID As Integer
+        If Integer.TryParse(txtID.Text.ToString, intID) AndAlso objProjects.IDCheck(intID, Session("ses_objEmployee").AccountId.ToString) Then
             LabID.Visible = True
         Else
             LabID.Visible = False
