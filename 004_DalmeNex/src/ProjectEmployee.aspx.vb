@@ -249,7 +249,7 @@ Public Class ProjectEmployee
 
         Int32.TryParse(strSearchNumber, iNumber)
 
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        Dim strFilter As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
 
         dv.RowFilter = "ProjectCode LIKE '%" & strFilter & "%' Or ProjectName LIKE '%" & strFilter & "%' Or ClientName LIKE '%" & strFilter & "%' Or StartDate LIKE '%" & strFilter & "%' Or ProjectStatusName LIKE '%" & strFilter & "%' Or ID in (" & iNumber & ")"
 
@@ -397,7 +397,6 @@ Public Class ProjectEmployee
                 htmlWorker.Parse(stringReader)
                 document.Close()
 
-                objResponse.Write(document)
                 objResponse.[End]()
             End Using
         End Using
@@ -430,7 +429,7 @@ Public Class ProjectEmployee
         strBuilder.Append(vbCr & vbLf)
         For j As Integer = 0 To gv.Rows.Count - 1
             For k As Integer = 0 To gv.Columns.Count - 1
-                strBuilder.Append(gv.Rows(j)(k).ToString() + ",")
+                strBuilder.Append("""" & gv.Rows(j)(k).ToString().Replace("""", """""") & """,")
             Next
             strBuilder.Append(vbCr & vbLf)
         Next
