@@ -314,7 +314,7 @@ Public Class ProjectEmployeeBillingRateHistory
         Int32.TryParse(s, number)
 
         ' Single quotes are doubled so the text stays inside the RowFilter string literals.
-        Dim strSafeSearch As String = strSearch.Replace("'", "''")
+        Dim strSafeSearch As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         ' Every column named in this filter must exist in dt; DataView throws when a filter names
         ' a column it does not have.
         dv.RowFilter = "Name LIKE '%" & strSafeSearch & "%' Or EmailAddress  LIKE '%" & strSafeSearch & "%' Or DepartmentName  LIKE '%" & strSafeSearch & "%' Or LocationName  LIKE '%" & strSafeSearch & "%'  Or StatusName  LIKE '%" & strSafeSearch & "%' Or ID  IN (" & number & ")"
@@ -601,7 +601,6 @@ Public Class ProjectEmployeeBillingRateHistory
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
 
-                response.Write(pdfDoc)
                 response.End()
             End Using
         End Using
@@ -632,11 +631,10 @@ Public Class ProjectEmployeeBillingRateHistory
         'append new line
         sb.Append(vbCr & vbLf)
         For i As Integer = 0 To dtEvents.Rows.Count - 1
-            ' Values are written as their ToString text with no quoting, so a value holding a
-            ' comma spans two fields.
+            ' Values are quoted, so a value holding a comma stays one field.
             For k As Integer = 0 To dtEvents.Columns.Count - 1
                 'add separator
-                sb.Append(dtEvents.Rows(i)(k).ToString() + ","c)
+                sb.Append("""" & dtEvents.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
