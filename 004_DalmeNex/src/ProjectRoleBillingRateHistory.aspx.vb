@@ -372,7 +372,7 @@ Partial Class ProjectRoleBillingRateHistory
         Integer.TryParse(strNumeriSearch, intNum)
 
         ' escape quotes so the search text stays a literal in the filter
-        Dim strSafeSearch As String = strSearch.Replace("'", "''")
+        Dim strSafeSearch As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
 
         ' DataView resolves every name in this filter against the columns of dt, so each column
         ' named here must be in the table returned for strField.
@@ -764,7 +764,6 @@ Partial Class ProjectRoleBillingRateHistory
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                currentResponse.Write(pdfDoc)
                 currentResponse.End()
             End Using
         End Using
