@@ -206,7 +206,7 @@ Partial Class TaskBillingRateHistory
         Dim iModifySearch As Integer
         Int32.TryParse(strModifySearch, iModifySearch)
 
-        Dim strFilterSearch As String = strSearch.Replace("'", "''")
+        Dim strFilterSearch As String = System.Text.RegularExpressions.Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
 
         dv.RowFilter = "Name LIKE '%" & strFilterSearch & "%' Or EmailAddress  LIKE '%" & strFilterSearch & "%' Or DepartmentName  LIKE '%" & strFilterSearch & "%' Or LocationName  LIKE '%" & strFilterSearch & "%'  Or StatusName  LIKE '%" & strFilterSearch & "%' Or ID  IN (" & iModifySearch & ")"
 
@@ -454,7 +454,6 @@ Partial Class TaskBillingRateHistory
                 doc.Open()
                 htmlparser.Parse(sr)
                 doc.Close()
-                resp.Write(doc)
                 resp.End()
             End Using
         End Using
@@ -483,7 +482,7 @@ Partial Class TaskBillingRateHistory
         sb.Append(vbCr & vbLf)
         For j As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
-                sb.Append(dt.Rows(j)(k).ToString() + ","c)
+                sb.Append("""" & dt.Rows(j)(k).ToString().Replace("""", """""") & """,")
             Next
             sb.Append(vbCr & vbLf)
         Next
