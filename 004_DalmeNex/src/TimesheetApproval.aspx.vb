@@ -243,7 +243,7 @@ Public Class TimesheetApproval
         Integer.TryParse(testNumerical, find)
         ' Single quotes are doubled so the text stays inside the filter's string literal; O'Neil
         ' becomes O''Neil.
-        Dim strFilterSearch As String = strSearch.Replace("'", "''")
+        Dim strFilterSearch As String = System.Text.RegularExpressions.Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         ' The DataView filter language is applied in memory to the already loaded rows. The text
         ' matches anywhere in the name or period, and the number must equal one of the hours
         ' columns exactly.
@@ -378,15 +378,14 @@ Public Class TimesheetApproval
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
 
-                Response.Write(pdfDoc)
                 Response.End()
             End Using
         End Using
     End Sub
 
     ''' <summary>
-    ''' Builds a comma separated file from the query result. Values are written as they are, without
-    ''' quotes, so a value holding a comma or line break spreads over extra fields. Every line,
+    ''' Builds a comma separated file from the query result. Values are quoted, so a value holding a
+    ''' comma or line break stays one field. Every line,
     ''' including the header, ends with a trailing comma.
     ''' </summary>
     Private Sub btnCSV_Click(sender As Object, e As ImageClickEventArgs) Handles btnCSV.Click
@@ -419,7 +418,7 @@ Public Class TimesheetApproval
         ' Builds rows
         For y = 0 To dt.Rows.Count - 1
             For x = 0 To dt.Columns.Count - 1
-                oStrBuilder.Append(dt.Rows(y).Item(x).ToString & ",")
+                oStrBuilder.Append("""" & dt.Rows(y).Item(x).ToString().Replace("""", """""") & """,")
             Next
             oStrBuilder.Append(vbCr & vbLf)
         Next
@@ -455,12 +454,12 @@ Public Class TimesheetApproval
                     ' The send time is the current server time converted into the approver's time
                     ' zone. An unknown time zone id throws and goes to the error page.
                     OutMsg.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                    strParam = strParam & "<Name>" & strFullName & "</Name>"
+                    strParam = strParam & "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
                     ' Dates are written with the current culture's default format, time of day
                     ' included.
                     strParam = strParam & "<From>" & dtStartDate & "</From>"
                     strParam = strParam & "<To>" & dtEndDate & "</To>"
-                    strParam = strParam & "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParam = strParam & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
 
                     ' Parameter values are inserted into the parameter markup as they are.
                     OutMsg.ParameterString = strParam & "</Parameter>"
@@ -487,10 +486,10 @@ Public Class TimesheetApproval
                     OutMsg.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
 
                     OutMsg.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-                    strParam = strParam & "<Name>" & strFullName & "</Name>"
+                    strParam = strParam & "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
                     strParam = strParam & "<From>" & dtStartDate & "</From>"
                     strParam = strParam & "<To>" & dtEndDate & "</To>"
-                    strParam = strParam & "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParam = strParam & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
 
                     OutMsg.ParameterString = strParam & "</Parameter>"
 
@@ -524,12 +523,12 @@ Public Class TimesheetApproval
                     OutMsg.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
 
                     OutMsg.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                    strParam = strParam & "<Name>" & Session("ses_objEmployee").FullName & "</Name>"
+                    strParam = strParam & "<Name>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</Name>"
 
-                    strParam = strParam & "<FullName>" & strFullName & "</FullName>"
+                    strParam = strParam & "<FullName>" & System.Security.SecurityElement.Escape(strFullName) & "</FullName>"
                     strParam = strParam & "<From>" & dtStartDate & "</From>"
                     strParam = strParam & "<To>" & dtEndDate & "</To>"
-                    strParam = strParam & "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParam = strParam & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
 
                     OutMsg.ParameterString = strParam & "</Parameter>"
 
@@ -557,12 +556,12 @@ Public Class TimesheetApproval
                     OutMsg.RecipientTypeId = New Guid("d9a37912-284f-4efb-bd12-51e8fedd7190")
 
                     OutMsg.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-                    strParam = strParam & "<Name>" & Session("ses_objClientEmployee").FullName & "</Name>"
+                    strParam = strParam & "<Name>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objClientEmployee").FullName)) & "</Name>"
 
-                    strParam = strParam & "<FullName>" & strFullName & "</FullName>"
+                    strParam = strParam & "<FullName>" & System.Security.SecurityElement.Escape(strFullName) & "</FullName>"
                     strParam = strParam & "<From>" & dtStartDate & "</From>"
                     strParam = strParam & "<To>" & dtEndDate & "</To>"
-                    strParam = strParam & "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParam = strParam & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
 
                     OutMsg.ParameterString = strParam & "</Parameter>"
 
@@ -594,10 +593,10 @@ Public Class TimesheetApproval
                     OutMsg.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
 
                     OutMsg.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                    strParam = strParam & "<Name>" & strFullName & "</Name>"
+                    strParam = strParam & "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
                     strParam = strParam & "<From>" & dtStartDate & "</From>"
                     strParam = strParam & "<To>" & dtEndDate & "</To>"
-                    strParam = strParam & "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParam = strParam & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
 
                     OutMsg.ParameterString = strParam & "</Parameter>"
 
@@ -620,10 +619,10 @@ Public Class TimesheetApproval
                     OutMsg.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
 
                     OutMsg.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-                    strParam = strParam & "<Name>" & strFullName & "</Name>"
+                    strParam = strParam & "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
                     strParam = strParam & "<From>" & dtStartDate & "</From>"
                     strParam = strParam & "<To>" & dtEndDate & "</To>"
-                    strParam = strParam & "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParam = strParam & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
 
                     OutMsg.ParameterString = strParam & "</Parameter>"
 
@@ -654,12 +653,12 @@ Public Class TimesheetApproval
                     OutMsg.RecipientTypeId = New Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae")
 
                     OutMsg.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                    strParam = strParam & "<Name>" & Session("ses_objEmployee").FullName & "</Name>"
+                    strParam = strParam & "<Name>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</Name>"
 
-                    strParam = strParam & "<FullName>" & strFullName & "</FullName>"
+                    strParam = strParam & "<FullName>" & System.Security.SecurityElement.Escape(strFullName) & "</FullName>"
                     strParam = strParam & "<From>" & dtStartDate & "</From>"
                     strParam = strParam & "<To>" & dtEndDate & "</To>"
-                    strParam = strParam & "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParam = strParam & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
 
                     OutMsg.ParameterString = strParam & "</Parameter>"
 
@@ -682,12 +681,12 @@ Public Class TimesheetApproval
                     OutMsg.RecipientTypeId = New Guid("d9a37912-284f-4efb-bd12-51e8fedd7190")
 
                     OutMsg.SendTime = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-                    strParam = strParam & "<Name>" & Session("ses_objClientEmployee").FullName & "</Name>"
+                    strParam = strParam & "<Name>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objClientEmployee").FullName)) & "</Name>"
 
-                    strParam = strParam & "<FullName>" & strFullName & "</FullName>"
+                    strParam = strParam & "<FullName>" & System.Security.SecurityElement.Escape(strFullName) & "</FullName>"
                     strParam = strParam & "<From>" & dtStartDate & "</From>"
                     strParam = strParam & "<To>" & dtEndDate & "</To>"
-                    strParam = strParam & "<ProjectName>" & strProjectName & "</ProjectName>"
+                    strParam = strParam & "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
 
                     OutMsg.ParameterString = strParam & "</Parameter>"
 
