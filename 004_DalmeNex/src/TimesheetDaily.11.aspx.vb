@@ -68,7 +68,7 @@ Partial Public Class TimesheetDaily
         str = regex.Replace(str, "")
         Int32.TryParse(str, intResult)
 
-        Dim strFilter As String = strSearch.Replace("'", "''")
+        Dim strFilter As String = System.Text.RegularExpressions.Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         objdv.RowFilter = "AttendanceIn LIKE '%" & strFilter & "%' Or AttendanceOut LIKE '%" & strFilter & "%' Or StatusName LIKE '%" & strFilter & "%' Or AbsenceTypeName LIKE '%" & strFilter & "%'"
         Return objdv
     End Function
@@ -310,7 +310,6 @@ Partial Public Class TimesheetDaily
                 pdfDoc.Open()
                 htmlparser.Parse(sr)
                 pdfDoc.Close()
-                objResponse.Write(pdfDoc)
                 objResponse.End()
             End Using
         End Using
@@ -343,7 +342,7 @@ Partial Public Class TimesheetDaily
         For i As Integer = 0 To dt.Rows.Count - 1
             For k As Integer = 0 To dt.Columns.Count - 1
                 'add separator
-                sb.Append(dt.Rows(i)(k).ToString() + ",")
+                sb.Append("""" & dt.Rows(i)(k).ToString().Replace("""", """""") & """,")
             Next
             'append new line
             sb.Append(vbCr & vbLf)
