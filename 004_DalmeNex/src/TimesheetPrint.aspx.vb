@@ -744,7 +744,7 @@ Public Class TimesheetPrint
 
                             '<------------- Hour:mins ------> Duration
                             Dim str As String = dt.Duration
-                            Dim strArr() As String = str.Split(".")
+                            Dim strArr() As String = (str & ".00").Split(".")
 
                             Dim MyTotal As New TimeData
                             MyTotal.Hour = strArr(0)
@@ -814,7 +814,7 @@ Public Class TimesheetPrint
     Function GetTimeFormat(ByVal dcDuration As Decimal) As String
 
         Dim str As String = dcDuration
-        Dim strArr() As String = str.Split(".")
+        Dim strArr() As String = (str & ".00").Split(".")
 
         Return IIf(strArr(0) > 9, strArr(0), "0" & strArr(0)) & ":" & strArr(1)
 
