@@ -450,7 +450,7 @@ Public Class TimesheetView
                                 DirectCast(Grd.Rows(i).FindControl("LabDay" & j & "Out"), Label).Text = objTimesheetDetailTime.TimeOut.ToString("HH:mm")
                             End If
                             Dim oneCellTime As String = objTimesheetDetailTime.Duration
-                            Dim oneCellTimes() As String = oneCellTime.Split(".")
+                            Dim oneCellTimes() As String = (oneCellTime & ".00").Split(".")
 
                             Dim objTimeData As New TimeData
                             objTimeData.Hour = oneCellTimes(0)
@@ -516,7 +516,7 @@ Public Class TimesheetView
     End Sub
     Public Function GetTimeFormat(ByVal dcDuration As Decimal) As String
         Dim strDuration As String = dcDuration
-        Dim strDurations() As String = strDuration.Split(".")
+        Dim strDurations() As String = (strDuration & ".00").Split(".")
         Return (IIf(strDurations(0) > 9, strDurations(0), "0" & strDurations(0)) & ":" & strDurations(1))
     End Function
 End Class
