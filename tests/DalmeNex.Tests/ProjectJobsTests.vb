@@ -162,9 +162,12 @@ Public Class ProjectJobsTests
         Dim objBrowser As Browser = LoggedIn()
         Dim objProject As TTS.Project = AddProject(objBrowser, "Export" & DateTime.Now.Ticks)
         Dim strPage As String = objBrowser.strPage
-        Assert.Contains("," & objProject.ProjectName & ",Client", objBrowser.PostBack("Project.aspx", "btnCSV.x", "3", "btnCSV.y", "3"))
+        Assert.Contains(""",""" & objProject.ProjectName & """,""Client", objBrowser.PostBack("Project.aspx", "btnCSV.x", "3", "btnCSV.y", "3"))
         objBrowser.strPage = strPage
-        Assert.StartsWith("%PDF", objBrowser.PostBack("Project.aspx", "btnPDF.x", "3", "btnPDF.y", "3"))
+        Dim strPdf As String = objBrowser.PostBack("Project.aspx", "btnPDF.x", "3", "btnPDF.y", "3")
+        Assert.StartsWith("%PDF", strPdf)
+        ' nothing may follow the PDF's end marker
+        Assert.EndsWith("%%EOF", strPdf.TrimEnd())
         Assert.Contains("id=""form1""", objBrowser.Get("ProjectExport.aspx?ProjectId=" & objProject.ProjectId.ToString))
     End Sub
 
