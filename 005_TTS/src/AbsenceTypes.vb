@@ -94,20 +94,20 @@ Public Class AbsenceTypes
         If gudStatusId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusId = '" + SqlText(gudStatusId) + "'"
         End If
-        ' The date is written through CStr, so its text follows the current culture settings.
+        ' The date is written as ISO 8601 text in the invariant culture, so any culture reads it the same.
         ' The match is exact, time part included. 1/1/1900 itself cannot be searched for,
         ' because it means no filter.
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusChangeDate = '" + CStr(dtStatusChangeDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreationDate = '" + CStr(dtCreationDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreatedById = '" + SqlText(gudCreatedById) + "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModificationDate = '" + CStr(dtModificationDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModifyById = '" + SqlText(gudModifyById) + "'"
@@ -164,16 +164,16 @@ Public Class AbsenceTypes
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusId = '" + SqlText(gudStatusId) + "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusChangeDate = '" + CStr(dtStatusChangeDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreationDate = '" + CStr(dtCreationDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreatedById = '" + SqlText(gudCreatedById) + "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModificationDate = '" + CStr(dtModificationDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModifyById = '" + SqlText(gudModifyById) + "'"

@@ -343,7 +343,7 @@ Inherits BaseTable
         ' The UpdateDate
         If dtUpdateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".UpdateDate = '" & dtUpdateDate & "'"
+            strWhere &= " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         ' The ProjectId
@@ -420,7 +420,7 @@ Inherits BaseTable
         ' The UpdateBy
         If strUpdateBy.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".UpdateById in (Select UpdateById from tblUpdateBy where Name like '%" & EscapeSql(strUpdateBy) & "%')"
+            strWhere &= " " & strTableName & ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strUpdateBy) & "%')"
         End If
 
         ' The Account
@@ -458,7 +458,7 @@ Inherits BaseTable
         ' The UpdateDate
         If dtUpdateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".UpdateDate = '" & dtUpdateDate & "'"
+            strWhere &= " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         ' The ProjectId
@@ -530,7 +530,7 @@ Inherits BaseTable
         ' The UpdateBy
         If strUpdateBy.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".UpdateById in (Select UpdateById from tblUpdateBy where Name like '%" & EscapeSql(strUpdateBy) & "%')"
+            strWhere &= " " & strTableName & ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strUpdateBy) & "%')"
         End If
 
         ' The Account

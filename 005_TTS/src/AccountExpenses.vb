@@ -57,7 +57,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Description like '%" & Replace(strDescription, "'", "''") & "%'"
         End If
         If dtExpenseDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate = '" & dtExpenseDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate = '" & dtExpenseDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudReimbursementCurrencyId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId = '" & Replace(gudReimbursementCurrencyId, "'", "''") & "'"
@@ -69,16 +69,16 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -87,7 +87,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AccountId = '" & Replace(gudAccountId, "'", "''") & "'"
         End If
         If strEmployee.Length > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & Replace(strEmployee, "'", "''") & "%')"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strEmployee, "'", "''") & "%')"
         End If
         If strReimbursementCurrency.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId in (Select ReimbursementCurrencyId from tblReimbursementCurrency where Name like '%" & Replace(strReimbursementCurrency, "'", "''") & "%')"
@@ -149,10 +149,10 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Description like '%" & Replace(strDescription, "'", "''") & "%'"
         End If
         If dtStartExpenseDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate >= '" & dtStartExpenseDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate >= '" & dtStartExpenseDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtEndExpenseDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate <= '" & dtEndExpenseDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate <= '" & dtEndExpenseDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudReimbursementCurrencyId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId = '" & Replace(gudReimbursementCurrencyId, "'", "''") & "'"
@@ -164,16 +164,16 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -182,7 +182,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AccountId = '" & Replace(gudAccountId, "'", "''") & "'"
         End If
         If strEmployee.Length > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & Replace(strEmployee, "'", "''") & "%')"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strEmployee, "'", "''") & "%')"
         End If
         If strReimbursementCurrency.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId in (Select ReimbursementCurrencyId from tblReimbursementCurrency where Name like '%" & Replace(strReimbursementCurrency, "'", "''") & "%')"
@@ -220,7 +220,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Description like '%" & Replace(strDescription, "'", "''") & "%'"
         End If
         If dtExpenseDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate = '" & dtExpenseDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate = '" & dtExpenseDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudReimbursementCurrencyId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId = '" & Replace(gudReimbursementCurrencyId, "'", "''") & "'"
@@ -232,16 +232,16 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -250,7 +250,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AccountId = '" & Replace(gudAccountId, "'", "''") & "'"
         End If
         If strEmployee.Length > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & Replace(strEmployee, "'", "''") & "%')"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strEmployee, "'", "''") & "%')"
         End If
         If strReimbursementCurrency.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId in (Select ReimbursementCurrencyId from tblReimbursementCurrency where Name like '%" & Replace(strReimbursementCurrency, "'", "''") & "%')"

@@ -159,14 +159,14 @@ Public Class ClientContacts
         End If
         ' #1/1/1900# is the "no filter" default, so that exact date can never be searched for.
         ' Other dates match only rows with exactly that value, including the time of day, and the
-        ' literal text follows the current culture's date format.
+        ' literal is ISO 8601 text in the invariant culture.
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere += " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTableName + ".CreationDate = '" & dtCreationDate & "'"
+            strWhere += " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -174,7 +174,7 @@ Public Class ClientContacts
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTableName + ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere += " " + strTableName + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -314,11 +314,11 @@ Public Class ClientContacts
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere += " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTableName + ".CreationDate = '" & dtCreationDate & "'"
+            strWhere += " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -326,7 +326,7 @@ Public Class ClientContacts
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTableName + ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere += " " + strTableName + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")

@@ -36,7 +36,7 @@ Public Class EmployeePics
         End If
         If strEmployee.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria &= " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" + Replace(strEmployee, "'", "''") + "%')"
+            strCriteria &= " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strEmployee, "'", "''") + "%')"
         End If
         If strAccount.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
@@ -60,7 +60,7 @@ Public Class EmployeePics
         End If
         If strEmployee.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria &= " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" + Replace(strEmployee, "'", "''") + "%')"
+            strCriteria &= " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strEmployee, "'", "''") + "%')"
         End If
         If strAccount.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")

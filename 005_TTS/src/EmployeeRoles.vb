@@ -72,7 +72,7 @@ Public Class EmployeeRoles
         End If
         If strEmployee.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria &= " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" + Replace(strEmployee, "'", "''") + "%')"
+            strCriteria &= " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strEmployee, "'", "''") + "%')"
         End If
         If strRole.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
@@ -108,7 +108,7 @@ Public Class EmployeeRoles
         End If
         If strEmployee.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria &= " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" + Replace(strEmployee, "'", "''") + "%')"
+            strCriteria &= " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strEmployee, "'", "''") + "%')"
         End If
         If strRole.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")

@@ -49,7 +49,7 @@ Partial Public Class EmployeeTimeOffCarryFarwords
         End If
 
         If dtCarryFarwordDate <> #1/1/1900# Then
-            strSQLCriteria = strSQLCriteria & IIf(strSQLCriteria = "", "", " and ") & " " & strTableName & ".CarryFarwordDate = '" & dtCarryFarwordDate & "'"
+            strSQLCriteria = strSQLCriteria & IIf(strSQLCriteria = "", "", " and ") & " " & strTableName & ".CarryFarwordDate = '" & dtCarryFarwordDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudTimeOffTypeId.Length > 0 Then
@@ -68,7 +68,7 @@ Partial Public Class EmployeeTimeOffCarryFarwords
 
 
         If strEmployee.Length > 0 Then
-            strSQLCriteria = strSQLCriteria & IIf(strSQLCriteria = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & Replace(strEmployee, "'", "''") & "%')"
+            strSQLCriteria = strSQLCriteria & IIf(strSQLCriteria = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strEmployee, "'", "''") & "%')"
         End If
 
         If strTimeOffType.Length > 0 Then

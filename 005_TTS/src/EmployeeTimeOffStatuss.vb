@@ -65,16 +65,16 @@ Public Class EmployeeTimeOffStatuss
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -83,7 +83,7 @@ Public Class EmployeeTimeOffStatuss
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".AccountId = '" & Replace(gudAccountId, "'", "''") & "'"
         End If
         If strEmployee.Length > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & Replace(strEmployee, "'", "''") & "%')"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strEmployee, "'", "''") & "%')"
         End If
         If strTimeOffType.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".TimeOffTypeId in (Select TimeOffTypeId from tblTimeOffType where Name like '%" & Replace(strTimeOffType, "'", "''") & "%')"
@@ -161,16 +161,16 @@ Public Class EmployeeTimeOffStatuss
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -179,7 +179,7 @@ Public Class EmployeeTimeOffStatuss
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".AccountId = '" & Replace(gudAccountId, "'", "''") & "'"
         End If
         If strEmployee.Length > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & Replace(strEmployee, "'", "''") & "%')"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strEmployee, "'", "''") & "%')"
         End If
         If strTimeOffType.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".TimeOffTypeId in (Select TimeOffTypeId from tblTimeOffType where Name like '%" & Replace(strTimeOffType, "'", "''") & "%')"

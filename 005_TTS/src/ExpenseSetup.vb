@@ -275,18 +275,17 @@ Public Class ExpenseSetups
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            ' The date is turned into text by the default Date-to-String conversion, so the
-            ' literal's format follows the current culture.
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            ' The date is turned into ISO 8601 text in the invariant culture.
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -341,16 +340,16 @@ Public Class ExpenseSetups
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"

@@ -284,7 +284,7 @@ Public Class InvoiceTimesheets
         End If
         If strEmployee.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & Replace(strEmployee, "'", "''") & "%')"
+            strCondition = strCondition & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strEmployee, "'", "''") & "%')"
         End If
         If bWithOutDelete = True Then
             strCondition += IIf(strCondition = "", "", " and ")
@@ -468,7 +468,7 @@ Public Class InvoiceTimesheets
         End If
         If strEmployee.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & Replace(strEmployee, "'", "''") & "%')"
+            strCondition = strCondition & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & Replace(strEmployee, "'", "''") & "%')"
         End If
         If bWithOutDelete = True Then
             strCondition += IIf(strCondition = "", "", " and ")

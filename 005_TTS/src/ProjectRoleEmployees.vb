@@ -55,16 +55,16 @@ Public Class ProjectRoleEmployees
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & SqlText(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & SqlText(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & SqlText(gudModifyById) & "'"
@@ -78,7 +78,7 @@ Public Class ProjectRoleEmployees
 		End If
 
 		If strEmployee.Length > 0 Then
-			strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId" & " in " & "(Select EmployeeId from tblEmployee where Name like '%" & SqlText(strEmployee) & "%')"
+			strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId" & " in " & "(Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & SqlText(strEmployee) & "%')"
 		End If
 
 		If strStatus.Length > 0 Then
@@ -124,16 +124,16 @@ Public Class ProjectRoleEmployees
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & SqlText(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & SqlText(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & SqlText(gudModifyById) & "'"
@@ -145,7 +145,7 @@ Public Class ProjectRoleEmployees
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectRoleId" & " in " & "(Select ProjectRoleId from tblProjectRole where Name like '%" & SqlText(strProjectRole) & "%')"
         End If
         If strEmployee.Length > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId" & " in " & "(Select EmployeeId from tblEmployee where Name like '%" & SqlText(strEmployee) & "%')"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId" & " in " & "(Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & SqlText(strEmployee) & "%')"
         End If
         If strStatus.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId" & " in " & "(Select StatusId from tblStatus where Name like '%" & SqlText(strStatus) & "%')"

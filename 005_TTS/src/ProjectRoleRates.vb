@@ -74,11 +74,11 @@ Partial Public Class ProjectRoleRates
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            where &= IIf(where = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            where &= IIf(where = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            where &= IIf(where = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            where &= IIf(where = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -86,7 +86,7 @@ Partial Public Class ProjectRoleRates
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            where &= IIf(where = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            where &= IIf(where = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -164,11 +164,11 @@ Partial Public Class ProjectRoleRates
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            where &= IIf(where = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            where &= IIf(where = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            where &= IIf(where = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            where &= IIf(where = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -176,7 +176,7 @@ Partial Public Class ProjectRoleRates
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            where &= IIf(where = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            where &= IIf(where = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

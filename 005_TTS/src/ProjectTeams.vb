@@ -61,11 +61,11 @@ Public Class ProjectTeams
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -73,7 +73,7 @@ Public Class ProjectTeams
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -89,7 +89,7 @@ Public Class ProjectTeams
         End If
 
         If strEmployee.Length > 0 Then
-            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & EscapeSql(strEmployee) & "%')"
+            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strEmployee) & "%')"
         End If
 
         If strStatus.Length > 0 Then
@@ -134,11 +134,11 @@ Public Class ProjectTeams
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -146,7 +146,7 @@ Public Class ProjectTeams
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -162,7 +162,7 @@ Public Class ProjectTeams
         End If
 
         If strEmployee.Length > 0 Then
-            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & EscapeSql(strEmployee) & "%')"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strEmployee) & "%')"
         End If
 
         If strStatus.Length > 0 Then

@@ -60,12 +60,12 @@ Public Class TaskTeams
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".StatusChangeDate = '" + CStr(dtStatusChangeDate) + "'"
+            strWhere = strWhere + " " + strTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".CreationDate = '" + CStr(dtCreationDate) + "'"
+            strWhere = strWhere + " " + strTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -75,7 +75,7 @@ Public Class TaskTeams
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".ModificationDate = '" + CStr(dtModificationDate) + "'"
+            strWhere = strWhere + " " + strTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -93,7 +93,7 @@ Public Class TaskTeams
         End If
         If strEmployee.Length > 0 Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" + EscapeSqlValue(strEmployee) + "%')"
+            strWhere = strWhere + " " + strTableName + ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + EscapeSqlValue(strEmployee) + "%')"
         End If
         If strStatus.Length > 0 Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
@@ -145,12 +145,12 @@ Public Class TaskTeams
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".StatusChangeDate = '" + CStr(dtStatusChangeDate) + "'"
+            strWhere = strWhere + " " + strTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".CreationDate = '" + CStr(dtCreationDate) + "'"
+            strWhere = strWhere + " " + strTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -160,7 +160,7 @@ Public Class TaskTeams
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".ModificationDate = '" + CStr(dtModificationDate) + "'"
+            strWhere = strWhere + " " + strTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -178,7 +178,7 @@ Public Class TaskTeams
         End If
         If strEmployee.Length > 0 Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" + EscapeSqlValue(strEmployee) + "%')"
+            strWhere = strWhere + " " + strTableName + ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + EscapeSqlValue(strEmployee) + "%')"
         End If
         If strStatus.Length > 0 Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")

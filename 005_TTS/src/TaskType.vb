@@ -251,14 +251,14 @@ Public Class TaskTypes
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere &= " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         'CreationDate
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere &= " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         'CreatedById
@@ -272,7 +272,7 @@ Public Class TaskTypes
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere &= " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         'ModifyById
@@ -363,14 +363,14 @@ Public Class TaskTypes
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere &= " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         'CreationDate
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere &= " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         'CreatedById
@@ -384,7 +384,7 @@ Public Class TaskTypes
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere &= " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         'ModifyById

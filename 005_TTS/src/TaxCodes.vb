@@ -79,16 +79,16 @@ Public Class TaxCodes
         End If
 
         ' 1/1/1900 is the "not given" value for every date filter, so no search can match rows
-        ' on exactly that date. A given date must match exactly, and VB's default
-        ' Date-to-String conversion follows the current culture.
+        ' on exactly that date. A given date must match exactly; it is written
+        ' as ISO 8601 text in the invariant culture.
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -98,7 +98,7 @@ Public Class TaxCodes
 
         If dtModificationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -182,12 +182,12 @@ Public Class TaxCodes
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -197,7 +197,7 @@ Public Class TaxCodes
 
         If dtModificationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

@@ -60,7 +60,7 @@ Public Class TimesheetAudits
         End If
         If dtUpdateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTableName & ".UpdateDate = '" & dtUpdateDate & "'"
+            strWhere += " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If strFieldName.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -88,7 +88,7 @@ Public Class TimesheetAudits
         End If
         If strUpdateBy.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTableName & ".UpdateById in (Select UpdateById from tblUpdateBy where Name like '%" & EscapeSqlValue(strUpdateBy) & "%')"
+            strWhere += " " & strTableName & ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSqlValue(strUpdateBy) & "%')"
         End If
         If strAccount.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -124,7 +124,7 @@ Public Class TimesheetAudits
         End If
         If dtUpdateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTableName & ".UpdateDate = '" & dtUpdateDate & "'"
+            strWhere += " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If strFieldName.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -152,7 +152,7 @@ Public Class TimesheetAudits
         End If
         If strUpdateBy.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTableName & ".UpdateById in (Select UpdateById from tblUpdateBy where Name like '%" & EscapeSqlValue(strUpdateBy) & "%')"
+            strWhere += " " & strTableName & ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSqlValue(strUpdateBy) & "%')"
         End If
         If strAccount.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")

@@ -84,10 +84,10 @@ Public Class TimesheetDetailAudits
       myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".TimesheetDetailId = " & "'" & Replace(gudTimesheetDetailId, "'", "''") & "'"
     End If
 
-    ' CStr uses the current culture's date format, so the literal depends on the machine's
-    ' settings, and only an exact match on the stored value is returned.
+    ' The date is written as ISO 8601 text in the invariant culture, and only an exact match on the stored value is
+    ' returned.
     If Not dtUpdateDate = #1/1/1900# Then
-      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateDate = " & "'" & CStr(dtUpdateDate) & "'"
+      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateDate = " & "'" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
     End If
 
     If Not gudProjectId.Length = 0 Then
@@ -136,7 +136,7 @@ Public Class TimesheetDetailAudits
     End If
 
     If strUpdateBy.Length > 0 Then
-      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateById in (Select UpdateById from tblUpdateBy where Name like " & "'%" & Replace(strUpdateBy, "'", "''") & "%')"
+      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like " & "'%" & Replace(strUpdateBy, "'", "''") & "%')"
     End If
 
     If strAccount.Length > 0 Then
@@ -172,7 +172,7 @@ Public Class TimesheetDetailAudits
     End If
 
     If Not dtUpdateDate = #1/1/1900# Then
-      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateDate = " & "'" & CStr(dtUpdateDate) & "'"
+      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateDate = " & "'" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
     End If
 
     If Not gudProjectId.Length = 0 Then
@@ -220,7 +220,7 @@ Public Class TimesheetDetailAudits
     End If
 
     If strUpdateBy.Length > 0 Then
-      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateById in (Select UpdateById from tblUpdateBy where Name like " & "'%" & Replace(strUpdateBy, "'", "''") & "%')"
+      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like " & "'%" & Replace(strUpdateBy, "'", "''") & "%')"
     End If
 
     If strAccount.Length > 0 Then

@@ -103,13 +103,13 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId = '" & EscapeSql(gudEmployeeId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & dtStartDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & dtEndDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtTimeEntryDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & dtTimeEntryDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & dtTimeEntryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dcTotalHours > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalHours = " & dcTotalHours & ""
@@ -121,16 +121,16 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"
@@ -142,7 +142,7 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimesheetPeriodTypeId = '" & EscapeSql(gudTimesheetPeriodTypeId) & "'"
         End If
         If strEmployee.Length > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & EscapeSql(strEmployee) & "%')"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strEmployee) & "%')"
         End If
         If strStatus.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & EscapeSql(strStatus) & "%')"
@@ -187,10 +187,10 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectId = '" & EscapeSql(gudProjectId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & dtStartDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & dtEndDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If StatusId = "Both" Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -245,10 +245,10 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectId = '" & EscapeSql(gudProjectId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & dtStartDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & dtEndDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If StatusId = "Both" Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -293,13 +293,13 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId = '" & EscapeSql(gudEmployeeId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate = '" & dtStartDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate = '" & dtEndDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate = '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtTimeEntryDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & dtTimeEntryDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & dtTimeEntryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dcTotalHours > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalHours = " & dcTotalHours & ""
@@ -311,16 +311,16 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"
@@ -332,7 +332,7 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimesheetPeriodTypeId = '" & EscapeSql(gudTimesheetPeriodTypeId) & "'"
         End If
         If strEmployee.Length > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where Name like '%" & EscapeSql(strEmployee) & "%')"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strEmployee) & "%')"
         End If
         If strStatus.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & EscapeSql(strStatus) & "%')"

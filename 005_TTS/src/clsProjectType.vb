@@ -280,11 +280,11 @@ Public Class ProjectTypes
 
         ' The date goes in as its default text form and must match the column exactly.
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -292,7 +292,7 @@ Public Class ProjectTypes
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -358,11 +358,11 @@ Public Class ProjectTypes
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -370,7 +370,7 @@ Public Class ProjectTypes
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

@@ -89,16 +89,16 @@ Public Class PaymentMethods
             strSearch += " " & strTableName & ".StatusId = " & "'" & Replace(gudStatusId, "'", "''") & "'"
         End If
 
-        ' The date is embedded as text using the default VB string conversion and compared for
+        ' The date is embedded as ISO 8601 text in the invariant culture and compared for
         ' equality, so the time part must match as well.
         If dtStatusChangeDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".StatusChangeDate = " & "'" & dtStatusChangeDate & "'"
+            strSearch += " " & strTableName & ".StatusChangeDate = " & "'" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".CreationDate = " & "'" & dtCreationDate & "'"
+            strSearch += " " & strTableName & ".CreationDate = " & "'" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -108,7 +108,7 @@ Public Class PaymentMethods
 
         If dtModificationDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".ModificationDate = " & "'" & dtModificationDate & "'"
+            strSearch += " " & strTableName & ".ModificationDate = " & "'" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -196,12 +196,12 @@ Public Class PaymentMethods
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".StatusChangeDate = " & "'" & dtStatusChangeDate & "'"
+            strSearch += " " & strTableName & ".StatusChangeDate = " & "'" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".CreationDate = " & "'" & dtCreationDate & "'"
+            strSearch += " " & strTableName & ".CreationDate = " & "'" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -211,7 +211,7 @@ Public Class PaymentMethods
 
         If dtModificationDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".ModificationDate = " & "'" & dtModificationDate & "'"
+            strSearch += " " & strTableName & ".ModificationDate = " & "'" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

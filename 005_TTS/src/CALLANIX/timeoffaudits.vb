@@ -78,7 +78,7 @@ Namespace Global.TTS
                 strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".TimeOffId in (Select TimeOffId from tblTimeOff where Name like '%" + Replace(strTimeOff, "'", "''") + "%')"
             End If
             If strUpdateBy.Length > 0 Then
-                strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".UpdateById in (Select UpdateById from tblUpdateBy where Name like '%" + Replace(strUpdateBy, "'", "''") + "%')"
+                strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strUpdateBy, "'", "''") + "%')"
             End If
             If strAccount.Length > 0 Then
                 strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".AccountId in (Select AccountId from tblAccount where Name like '%" + Replace(strAccount, "'", "''") + "%')"
@@ -140,7 +140,7 @@ Namespace Global.TTS
                 strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".TimeOffId in (Select TimeOffId from tblTimeOff where Name like '%" + Replace(strTimeOff, "'", "''") + "%')"
             End If
             If strUpdateBy.Length > 0 Then
-                strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".UpdateById in (Select UpdateById from tblUpdateBy where Name like '%" + Replace(strUpdateBy, "'", "''") + "%')"
+                strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".UpdateById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strUpdateBy, "'", "''") + "%')"
             End If
             If strAccount.Length > 0 Then
                 strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".AccountId in (Select AccountId from tblAccount where Name like '%" + Replace(strAccount, "'", "''") + "%')"
