@@ -91,8 +91,8 @@ Public Class EmployeeTimeOffAuditReport
         ' An empty list falls back to no employee filter, but the account filter still applies.
         strEmployeeId = If(ddEmployee.Items.Count > 0, ddEmployee.SelectedItem.Value, "00000000-0000-0000-0000-000000000000")
 
-        dtStateDate = IIf(txtStartDate.Text.Length > 0, txtStartDate.Text, #1/1/1900#)
-        dtEndDate = IIf(TxtEndDate.Text.Length > 0, TxtEndDate.Text, #1/1/1900#)
+        If Not Date.TryParse(txtStartDate.Text, dtStateDate) Then dtStateDate = #1/1/1900#
+        If Not Date.TryParse(TxtEndDate.Text, dtEndDate) Then dtEndDate = #1/1/1900#
 
 
     End Sub
@@ -134,12 +134,12 @@ Public Class EmployeeTimeOffAuditReport
         ' 1/1/1900 marks an empty date box, so that exact date can't be used as a bound.
         If dtStateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " Date1 >= '" & dtStateDate & "'"
+            strWhere += " Date1 >= '" & dtStateDate.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         If dtEndDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " Date1 <= '" & dtEndDate & "'"
+            strWhere += " Date1 <= '" & dtEndDate.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
         strWhere += IIf(strWhere = "", "", " and ")
