@@ -69,7 +69,7 @@ Partial Public Class Timesheet
                 End If
 
             Next
-        Catch exp As Exception
+        Catch exp As Exception When Not TypeOf exp Is System.Threading.ThreadAbortException
             Session("ses_objException") = exp
             ' Response.Redirect ends the request by throwing ThreadAbortException, so the Return
             ' below is not reached after an error.
