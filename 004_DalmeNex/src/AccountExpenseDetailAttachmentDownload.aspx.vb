@@ -26,6 +26,7 @@ Public Class AccountExpenseDetailAttachmentDownload
                 Response.TransmitFile(FileToOpen.FullName)
                 Response.End()
             Catch ex As Exception
+                Throw
             End Try
         Else
             Response.Redirect("AccountExpenseDetailAttachment.aspx?AccountExpenseDetailId=" & strAccountExpenseDetailId)
