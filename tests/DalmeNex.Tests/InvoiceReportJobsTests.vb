@@ -207,6 +207,8 @@ Public Class InvoiceReportJobsTests
         Next
         Assert.Contains("<td>7/7/2020 9:00:00 AM</td><td>7/7/2020 5:00:00 PM</td><td>Present</td>", RunReport(objBrowser, "EmployeeAttendanceSummaryReport", arFilters))
         Assert.Contains("<td>TimeOffApproved</td>", RunReport(objBrowser, "EmployeeTimeOffAuditReport", arFilters))
+        ' a start date the page can't read (day first) leaves that end open
+        Assert.Contains("<td>Absent</td>", RunReport(objBrowser, "AttendanceDetailReport", "ddEmployee", gudEmployee.ToString, "txtStartDate", "31/07/2020", "TxtEndDate", "07/31/2020"))
     End Sub
 
     <Fact>
@@ -222,6 +224,10 @@ Public Class InvoiceReportJobsTests
         Assert.Contains("<td>ExpenseSubmitted</td>", RunReport(objBrowser, "ExpenseSheetAuditTrailReport", arFilters))
         ' a date range that ends before the change leaves it out
         Assert.DoesNotContain("SheetSubmitted", RunReport(objBrowser, "TimesheetAuditTrailReport", "ddEmployee", gudEmployee.ToString, "txtStartDate", "08/01/2020", "TxtEndDate", "08/09/2020"))
+        ' a start date the page can't read (day first) leaves that end open
+        Assert.Contains("<td>SheetSubmitted</td>", RunReport(objBrowser, "TimesheetAuditTrailReport", "ddEmployee", gudEmployee.ToString, "txtStartDate", "31/08/2020", "TxtEndDate", "08/31/2020"))
+        ' all employees and only an end date
+        Assert.Contains("<td>ExpenseSubmitted</td>", RunReport(objBrowser, "ExpenseSheetAuditTrailReport", "ddEmployee", Guid.Empty.ToString, "TxtEndDate", "08/31/2020"))
     End Sub
 
     <Fact>

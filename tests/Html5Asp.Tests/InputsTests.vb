@@ -68,6 +68,8 @@ Public Class InputsTests
         CType(ctl, IPostBackEventHandler).RaisePostBackEvent("Other")
         CType(ctl, IPostBackEventHandler).RaisePostBackEvent("Click")
         Assert.Equal(1, intClicks)
+        ' a FormAction bound to Nothing writes no formaction
+        Assert.DoesNotContain("formaction", Html(New ButtonInput With {.ID = "B2", .FormAction = Nothing}))
     End Sub
 
     <Fact>
