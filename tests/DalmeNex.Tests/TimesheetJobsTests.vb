@@ -62,6 +62,19 @@ Public Class TimesheetJobsTests
         Dim strPage As String = objBrowser.PostForm("Timesheet.aspx", "Grd$ctl02$txtDay1Hours", "25:00", "btnSave", "Save")
         Assert.Contains("Maximum Hours should be 24", strPage)
         Assert.DoesNotContain("_LabTimesheetDetailId"" style=""display:none;"">", strPage.Replace("""></span>", ""))
+        objBrowser.Get("Timesheet.aspx")
+        Assert.Contains("Maximum Hours should be 24", objBrowser.PostForm("Timesheet.aspx", "Grd$ctl02$txtDay2Hours", "24:30", "btnSave", "Save"))
+        ' A week that starts later in the week than today shows the period holding today; lock-all-next leaves a past week open.
+        Dim objWeek As TTS.Employee = objSite.MakeAccount(), objWorkingDayType As TTS.WorkingDayType = objWeek.WorkingDayType()
+        objWorkingDayType.WeekStartDayId = New Guid({"9c4fb23f-1d80-40be-ba4b-0a6875f0e194", "58d58796-91ba-4506-acf0-491a3f1e8818", "804d2366-7fa4-4b1e-936f-a94d99ed35bd", "7e3574d5-58ca-4bc8-bd76-2a34f01b97cf", "8462fa2a-34f3-49a8-a43f-db382cbb5965", "aad6fe0f-8261-4678-b75f-e7c7957f1974", "276ffcc1-8446-48d3-a8cb-9d4c061bfa11"}(Math.Min(Today.DayOfWeek + 2, 6)))
+        objWorkingDayType.LockAllNextTimesheets = True
+        Call New TTS.WorkingDayTypes().Save(objWorkingDayType, False, True)
+        Dim objWeekBrowser As Browser = LogIn(objWeek)
+        Dim strStart As String = Regex.Match(objWeekBrowser.Get("Timesheet.aspx"), "id=""labDate"">([^ <]+)").Groups(1).Value
+        Assert.True(Date.Parse(strStart, Globalization.CultureInfo.GetCultureInfo("en-US")) <= Today.AddDays(1), strStart)
+        objWeekBrowser.PostForm("Timesheet.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
+        objWeekBrowser.PostForm("Timesheet.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
+        Assert.DoesNotContain("disabled", Regex.Match(objWeekBrowser.PostForm("Timesheet.aspx", "imgNext.x", "1", "imgNext.y", "1"), "<input[^>]*name=""btnSave""[^>]*>").Value)
         strPage = FillWeek(objBrowser, 0, colTasks, False)
         Assert.Contains("value=""8:0"" name=""Grd$ctl07$txtDay1Hours""", strPage)
         Assert.Contains("value=""4:30"" name=""Grd$ctl07$txtDay2Hours""", strPage)
@@ -119,6 +132,9 @@ Public Class TimesheetJobsTests
         strPage = objBrowser.Get("Timesheet.aspx")
         Assert.Contains("value=""14:00"" name=""txtTotalHours""", strPage)
         If Today.DayOfWeek Mod 6 <> 0 Then Assert.Matches("value=""1:30"" name=""Grd\$ctl0\d\$txtDay" & Today.DayOfWeek & "Hours""", strPage)
+        ' A copy from a date of the shown week keeps that week's entries.
+        strPage = objBrowser.PostForm("Timesheet.aspx", "txtCopyDate", Today.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture), "btnCopy", "Copy")
+        Assert.Matches("value=""8:0+"" name=""Grd\$ctl0\d\$txtDay1Hours""", strPage)
     End Sub
 
     ' A client employee and a timesheet approval in three steps: 1 this employee, 2 that client employee, 3 this employee.
@@ -183,6 +199,9 @@ Public Class TimesheetJobsTests
         Dim strTimesheetId As String = Detail(FillWeek(objBrowser, 3, colTasks, True), 2).TimesheetId.ToString
         Dim strPage As String = objBrowser.PostForm("Timesheet.aspx", "btnPeriods", "Periods")
         Assert.Matches(Today.AddDays(-21 - (Today.DayOfWeek + 6) Mod 7).ToString("MMM dd, yyyy") & " - [^<]*</td><td>12.50</td><td>Submitted</td>", strPage)
+        Assert.Contains("""" & Today.AddDays(-21 - (Today.DayOfWeek + 6) Mod 7).ToString("MMM dd, yyyy") & " - ", objBrowser.PostForm("TimesheetDetail.aspx", "btnCSV.x", "1", "btnCSV.y", "1"))
+        objBrowser.Get("TimesheetDetail.aspx")
+        Assert.EndsWith("%%EOF", objBrowser.PostForm("TimesheetDetail.aspx", "btnPDF.x", "1", "btnPDF.y", "1").TrimEnd())
         objBrowser.Get("Timesheet.aspx?TimesheetId=" & strTimesheetId)
         strPage = objBrowser.PostForm("Timesheet.aspx", "btnAudit", "Audit")
         Assert.Contains("TimesheetAduit.aspx?TimesheetId=" & strTimesheetId, objBrowser.strLastUrl)
