@@ -92,6 +92,12 @@ Public Class SetupAdminJobsTests
         Assert.Contains("<td>Fixed price</td>", AddRecord("ProjectType.aspx", "txtID", "9", "txtName", "Fixed price", "radStatus", strActive))
         Assert.Contains("<td>Top urgent</td>", AddRecord("Priority.aspx", "txtID", "9", "txtName", "Top urgent", "txtPriorityOrder", "1", "radStatus", strActive))
         Assert.Equal(1, New TTS.Prioritys().GetPriorityDataTable(strName:="Top urgent", gudAccountId:=strAccountId).Rows.Count)
+        ' Issue 28: a period type's initial day (Mon dd, yyyy) keeps its comma inside a quoted CSV field; the PDF ends with its own end.
+        Call New TTS.TimesheetPeriodTypes().Save(New TTS.TimesheetPeriodType With {.TimesheetPeriodTypeId = Guid.NewGuid(), .Name = "Fortnight", .InitialDayPeriod = #3/3/2025#, .InitialDayMonth = #1/1/1900#, .StatusId = New Guid(strActive), .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = objMine.AccountId}, False, True)
+        Dim objBrowser As Browser = Open("TimesheetPeriodType.aspx")
+        Assert.Contains(vbCrLf & """Fortnight"",""Mar 03, 2025"",", objBrowser.PostForm("TimesheetPeriodType.aspx", "btnCSV.x", "1", "btnCSV.y", "1"))
+        objBrowser = Open("TimesheetPeriodType.aspx")
+        Assert.EndsWith("%%EOF" & vbLf, objBrowser.PostForm("TimesheetPeriodType.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
     End Sub
 
     <Fact>

@@ -111,6 +111,26 @@ Public Class TimesheetJobsTests
         objBrowser.PostForm("TimesheetDaily.aspx", "btnAdd", "Add New")
         strPage = objBrowser.PostForm("TimesheetDaily.aspx", "txtAttendanceIn", "18:00", "imgSave", "Save")
         Assert.Contains("id=""lblMoreThanOneRecord""", strPage)
+        ' Issue 28: two-week periods whose week starts the day after today's weekday (every day a working day): today's
+        ' period holds today, and seven steps back (the day before that period) save into the two weeks before it.
+        Dim objTwoWeeks As TTS.Employee = objSite.MakeAccount()
+        colTasks = MakeTasks(objTwoWeeks, "F" & DateTime.Now.Ticks Mod 100000)
+        Dim objDays As TTS.WorkingDayType = New TTS.WorkingDayTypes().GetById(objTwoWeeks.WorkingDayTypeId.ToString)
+        objDays.TimesheetPeriodTypeId = New Guid("2c175bd5-b6f2-4a28-b1f4-07fbf1c9c3bd")
+        objDays.WeekStartDayId = New Guid({"9c4fb23f-1d80-40be-ba4b-0a6875f0e194", "58d58796-91ba-4506-acf0-491a3f1e8818", "804d2366-7fa4-4b1e-936f-a94d99ed35bd", "7e3574d5-58ca-4bc8-bd76-2a34f01b97cf", "8462fa2a-34f3-49a8-a43f-db382cbb5965", "aad6fe0f-8261-4678-b75f-e7c7957f1974", "276ffcc1-8446-48d3-a8cb-9d4c061bfa11"}((Today.DayOfWeek + 1) Mod 7))
+        objDays.WorkingDaySaturday = True : objDays.WorkingDaySunday = True
+        Call New TTS.WorkingDayTypes().Save(objDays, False, True)
+        objBrowser = LogIn(objTwoWeeks)
+        objBrowser.Get("TimesheetDaily.aspx")
+        Dim objPeriod As TTS.Timesheet = Detail(objBrowser.PostForm("TimesheetDaily.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "07:15", "btnSave", "Save"), 2).Timesheet()
+        Assert.InRange(Today, objPeriod.StartDate, objPeriod.EndDate)
+        Assert.Equal(objPeriod.StartDate.AddDays(13), objPeriod.EndDate)
+        For i As Integer = 1 To 7
+            objBrowser.PostForm("TimesheetDaily.aspx", "imgPrev.x", "1", "imgPrev.y", "1")
+        Next
+        objPeriod = Detail(objBrowser.PostForm("TimesheetDaily.aspx", "Grd$ctl02$ddTask", colTasks(0).TaskId.ToString, "Grd$ctl02$txtDay1Hours", "07:15", "btnSave", "Save"), 2).Timesheet()
+        Assert.InRange(Today.AddDays(-7), objPeriod.StartDate, objPeriod.EndDate)
+        Assert.Equal(objPeriod.StartDate.AddDays(13), objPeriod.EndDate)
     End Sub
 
     ' Job: the timer popup of this week's saved timesheet (own account: the weekly job submits this week): pick the other
@@ -206,7 +226,15 @@ Public Class TimesheetJobsTests
         strPage = objBrowser.PostForm("Timesheet.aspx", "btnAudit", "Audit")
         Assert.Contains("TimesheetAduit.aspx?TimesheetId=" & strTimesheetId, objBrowser.strLastUrl)
         Assert.Contains("Submitted", strPage)
+        ' Issue 28: the audit date (Mon dd, yyyy) keeps its comma inside a quoted CSV field; a search with brackets or an
+        ' asterisk is a plain search; the PDF ends with the PDF's own end, nothing written after it.
+        Dim strAuditUrl As String = objBrowser.strLastUrl.Replace(SiteFixture.strBase, "")
+        Assert.Matches("\r\n""\w{3} \d\d, \d{4}"",""", objBrowser.PostForm(strAuditUrl, "btnCSV.x", "1", "btnCSV.y", "1"))
+        objBrowser.Get(strAuditUrl)
+        Assert.Contains("id=""txtSearch""", objBrowser.PostForm(strAuditUrl, "txtSearch", "[Status*]", "btnSearch", "Search"))
+        Assert.Contains("id=""txtSearchDetail""", objBrowser.PostForm(strAuditUrl, "txtSearchDetail", "[Task*]", "btnSearchDetail", "Search"))
         Assert.StartsWith("%PDF", objBrowser.PostForm(objBrowser.strLastUrl.Replace(SiteFixture.strBase, ""), "btnPDFDetail.x", "1", "btnPDFDetail.y", "1"))
+        Assert.EndsWith("%%EOF" & vbLf, objBrowser.strPage)
         objBrowser.Get("Timesheet.aspx?TimesheetId=" & strTimesheetId)
         strPage = objBrowser.PostForm("Timesheet.aspx", "btnPrint", "Print")
         Assert.Contains("TimesheetPrint.aspx", objBrowser.strLastUrl)
