@@ -77,6 +77,8 @@ Public Class ProjectJobsTests
         objBrowser.PostBack(strUrl, "btnAdd", "Add New")
         Assert.Contains("<td>Design done</td>", objBrowser.PostBack(strUrl, "txtID", "2", "txtMilestoneDate", "02/14/2025", "txtMilestoneDescription", "Design done", "radStatus", strEnable, "imgSave", "Save"))
         Assert.Equal(New String() {"Default", "Design done"}, New TTS.ProjectMilestones().GetProjectMilestones(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.ProjectMilestone).Select(Function(o) o.MilestoneDescription).OrderBy(Function(o) o).ToArray())
+        ' the PDF export ends at the PDF's own end (issue 28: no text written after it)
+        Assert.EndsWith("%%EOF", objBrowser.PostBack(strUrl, "btnPDF.x", "3", "btnPDF.y", "3").TrimEnd())
         strUrl = "ProjectAttachment.aspx?ProjectId=" & objProject.ProjectId.ToString
         objBrowser.Get(strUrl)
         objBrowser.PostBack(strUrl, "btnAdd", "Add New")
@@ -145,6 +147,8 @@ Public Class ProjectJobsTests
         Dim intBlank As Integer = New TTS.Projects().GetProjects(gudAccountId:=Guid.Empty.ToString).Count
         Dim strUrl As String = "EmployeeTask.aspx?ProjectId=" & objProject.ProjectId.ToString
         Assert.Contains(strUrl, objBrowser.Get("EmployeeProject.aspx"))
+        ' a search finds the project (issue 28: the filter named a column the grid lacks)
+        Assert.Contains("<td>" & objProject.ProjectName & "</td>", objBrowser.PostBack("EmployeeProject.aspx", "txtSearch", objProject.ProjectName, "btnSearch", "Search"))
         objBrowser.Get(strUrl)
         objBrowser.PostBack(strUrl, "btnAdd", "Add New")
         objBrowser.PostBack(strUrl, "txtTaskName", "Wiring", "txtTaskDesciption", "Wire the site", "txtStartDate", "02/03/2025", "txtDueDate", "02/14/2025", "txtCompletedPersentage", "25", "chkAssignedTo$0", objEmployee.EmployeeId.ToString, "radStatus", strEnable, "imgSave", "Save")

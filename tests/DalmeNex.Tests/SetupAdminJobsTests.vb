@@ -90,6 +90,8 @@ Public Class SetupAdminJobsTests
         Assert.Contains("<td>Onsite</td>", AddRecord("WorkingType.aspx", "txtID", "9", "txtCode", "ON", "txtName", "Onsite", "txtSortOrder", "1", "radStatus", strActive))
         Assert.Contains("<td>Operations</td>", AddRecord("CostCenter.aspx", "txtID", "9", "txtCode", "OP", "txtName", "Operations", "txtSortOrder", "1", "radStatus", strActive))
         Assert.Contains("<td>Fixed price</td>", AddRecord("ProjectType.aspx", "txtID", "9", "txtName", "Fixed price", "radStatus", strActive))
+        ' a search of the project roles lists the match (issue 28: the filter named a column the list lacks)
+        Assert.Contains("<td>Administrator</td>", Open("ProjectRole.aspx").PostBack("ProjectRole.aspx", "txtSearch", "Administrator", "btnSearch", "Search"))
         Assert.Contains("<td>Top urgent</td>", AddRecord("Priority.aspx", "txtID", "9", "txtName", "Top urgent", "txtPriorityOrder", "1", "radStatus", strActive))
         Assert.Equal(1, New TTS.Prioritys().GetPriorityDataTable(strName:="Top urgent", gudAccountId:=strAccountId).Rows.Count)
         ' Issue 28: a period type's initial day (Mon dd, yyyy) keeps its comma inside a quoted CSV field; the PDF ends with its own end.
