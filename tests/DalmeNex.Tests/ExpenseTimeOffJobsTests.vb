@@ -121,6 +121,7 @@ Public Class ExpenseTimeOffJobsTests
         Assert.Contains("Total Reimbursement", strPage) : Assert.Contains("Hotel line", strPage)
         Assert.Contains("ExpenseSheetPrint.aspx?AccountExpenseId=" & strId, objBrowser.Get("AccountExpense.aspx"))
         Assert.StartsWith("%PDF", objBrowser.PostBack("AccountExpense.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
+        Assert.EndsWith("%%EOF", objBrowser.strPage.TrimEnd())
         ' step 1: the employee; step 2: the client employee
         Dim objClient As New Browser()
         objClient.Get("TestSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString())
@@ -136,10 +137,10 @@ Public Class ExpenseTimeOffJobsTests
     End Sub
 
     ' Job: time off requested (Save) and submitted on EmployeeTimeOffEntry by the signed-in employee. Returns the page after Submit.
-    Private Function RequestTimeOff(ByVal objBrowser As Browser, ByVal strDescription As String, ByVal strStart As String, ByVal strEnd As String) As String
+    Private Function RequestTimeOff(ByVal objBrowser As Browser, ByVal strDescription As String, ByVal strStart As String, ByVal strEnd As String, Optional ByVal strType As String = "Vacation") As String
         objBrowser.Get("EmployeeTimeOffEntry.aspx")
         Dim strPage As String = objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "btnAdd", "Add New")
-        objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "ddTimeOffType", OptionValue(strPage, "ddTimeOffType", "Vacation"), "txtStartDate", strStart, "txtEndDate", strEnd, "txtDayOff", "2", "txtHoursOff", "16",
+        objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "ddTimeOffType", OptionValue(strPage, "ddTimeOffType", strType), "txtStartDate", strStart, "txtEndDate", strEnd, "txtDayOff", "2", "txtHoursOff", "16",
             "ddProjectName", Guid.Empty.ToString(), "txtDescription", strDescription, "ddStatus", "35dcbd01-8b93-4cfa-9039-8d38370c869a", "imgSave", "Save")
         Return objBrowser.PostBack("EmployeeTimeOffEntry.aspx", "btnSubmit", "Submit")
     End Function
@@ -192,6 +193,11 @@ Public Class ExpenseTimeOffJobsTests
             Assert.Equal(New Guid(If(strChoice = "rbApproved", gudApproved.ToString(), "8acad98c-b189-40fc-9448-625495d14b75")), objTimeOff.StatusId)
             Assert.Equal(objBalance.Consumed + If(strChoice = "rbApproved", 16, 0), Balance(objTimeOff.TimeOffTypeId).Consumed)
         Next
+        ' sick leave needs no request: approved on Save, its hours taken from the balance once, Submit taking none
+        Dim strSick As String = "Sick" & DateTime.Now.Ticks
+        Dim objSickBalance As TTS.EmployeeTimeOffStatus = Balance(New Guid(OptionValue(objBrowser.Get("EmployeeTimeOffEntry.aspx"), "ddTimeOffType", "Sick Leave")))
+        RequestTimeOff(objBrowser, strSick, "11/09/2026", "11/10/2026", "Sick Leave")
+        Assert.Equal(objSickBalance.Consumed + 16, Balance(TimeOff(strSick).TimeOffTypeId).Consumed)
     End Sub
 
     Private Function Balance(ByVal gudTimeOffTypeId As Guid) As TTS.EmployeeTimeOffStatus

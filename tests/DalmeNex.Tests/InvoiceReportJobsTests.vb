@@ -126,6 +126,7 @@ Public Class InvoiceReportJobsTests
         Assert.Contains("src=""GetElectronicSignature.ashx?ID=" & objEmployee.EmployeeId.ToString, strPage)
         objBrowser.Get("Invoice.aspx")
         Assert.StartsWith("%PDF", Submit(objBrowser, "Invoice.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
+        Assert.EndsWith("%%EOF", objBrowser.strPage.TrimEnd())
     End Sub
 
     <Fact>
@@ -160,6 +161,8 @@ Public Class InvoiceReportJobsTests
         Dim objReceivable As TTS.InvoiceReceivable = New TTS.InvoiceReceivables().GetInvoiceReceivable(strId, objEmployee.AccountId.ToString)
         Assert.Equal({620D, 200D, 420D}, {objReceivable.TotalAmount, objReceivable.ReceiveAmount, objReceivable.BalanceAmount})
         Assert.False(objReceivable.PaymentRecevied)
+        ' a first receivable is created enabled, by the signed-in employee
+        Assert.Equal({gudEnable, objEmployee.EmployeeId}, {objReceivable.StatusId, objReceivable.CreatedById})
     End Sub
 
     <Fact>
