@@ -50,6 +50,8 @@ Public Class SetupAdminJobsTests
         Assert.NotEmpty(objPreferences.Logo)
         Assert.Contains("<td>Sales</td>", AddRecord("Department.aspx", "txtID", "7", "txtCode", "SL", "txtName", "Sales", "radStatus", strActive))
         Assert.Contains("<td>Paris</td>", AddRecord("Location.aspx", "txtID", "7", "txtName", "Paris", "radStatus", strActive))
+        ' the PDF export begins with the PDF header, no byte order mark before it
+        Assert.StartsWith("%PDF-", Open("Location.aspx").PostBack("Location.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
         Assert.Equal(1, New TTS.Departments().GetDepartmentDataTable(strName:="Sales", gudAccountId:=strAccountId).Rows.Count)
     End Sub
 
@@ -67,6 +69,8 @@ Public Class SetupAdminJobsTests
         Dim strUrl As String = "Holiday.aspx?HolidayTypeId=" & strHolidayTypeId
         Assert.Contains("Dec 24, 2026", AddRecord(strUrl, "txtDate", "12/24/2026", "txtDescription", "Christmas Eve"))
         Assert.Single(New TTS.Holidays().GetHolidays(strDescription:="Christmas Eve", gudAccountId:=strAccountId))
+        ' the CSV export quotes the date, which holds a comma
+        Assert.Contains("""Christmas Eve"",""Dec 24, 2026""", Open(strUrl).PostBack(strUrl, "btnCSV.x", "1", "btnCSV.y", "1"))
         ' the same date again: the page says so and stores nothing
         Assert.Matches("<span id=""labDataExits""[^>]*>", AddRecord(strUrl, "txtDate", "12/24/2026", "txtDescription", "Again"))
         Assert.Empty(New TTS.Holidays().GetHolidays(strDescription:="Again", gudAccountId:=strAccountId))
@@ -100,6 +104,11 @@ Public Class SetupAdminJobsTests
         Assert.Contains(vbCrLf & """Fortnight"",""Mar 03, 2025"",", objBrowser.PostForm("TimesheetPeriodType.aspx", "btnCSV.x", "1", "btnCSV.y", "1"))
         objBrowser = Open("TimesheetPeriodType.aspx")
         Assert.EndsWith("%%EOF" & vbLf, objBrowser.PostForm("TimesheetPeriodType.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
+        ' the PDF exports end with the PDF trailer, nothing after it
+        Assert.Matches("%%EOF\s*$", Open("Priority.aspx").PostBack("Priority.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
+        Assert.Matches("%%EOF\s*$", Open("WorkingType.aspx").PostBack("WorkingType.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
+        ' a search text with an asterisk is matched as it is
+        Assert.DoesNotContain("<td>Top urgent</td>", Open("Priority.aspx").PostBack("Priority.aspx", "txtSearch", "Top*urgent", "btnSearch", "Search"))
     End Sub
 
     <Fact>
@@ -158,6 +167,11 @@ Public Class SetupAdminJobsTests
         strPage = Open("ReSetEmployeePassword.aspx").PostBack("ReSetEmployeePassword.aspx", "ddEmployee", objMine.EmployeeId.ToString(), "TxtNewPassword", "secret", "TxtConfirmNewPassword", "secret", "imgupdate", "Update")
         Assert.Contains("password has been successfully changed", strPage)
         Dim objEmployee As TTS.Employee = New TTS.Employees().GetById(objMine.EmployeeId.ToString())
+        Assert.Equal("secret", New Encryption.RijndaelEnhancedEncryptionForPassword().PerformDecryption(objEmployee.Password))
+        ' a confirmation that differs is refused and the password stays
+        strPage = Open("ReSetEmployeePassword.aspx").PostBack("ReSetEmployeePassword.aspx", "ddEmployee", objMine.EmployeeId.ToString(), "TxtNewPassword", "secret2", "TxtConfirmNewPassword", "secret3", "imgupdate", "Update")
+        Assert.DoesNotContain("password has been successfully changed", strPage)
+        objEmployee = New TTS.Employees().GetById(objMine.EmployeeId.ToString())
         Assert.Equal("secret", New Encryption.RijndaelEnhancedEncryptionForPassword().PerformDecryption(objEmployee.Password))
     End Sub
 
