@@ -58,6 +58,11 @@ Public Class ProfileClientJobsTests
         Assert.Contains("<span id=""tagHeader_labHeader"">Dashboard</span>", strPage)
         Assert.Contains("Dash task renamed", strPage)
         Assert.Equal("Dash task renamed", New TTS.Tasks().GetById(objTask.TaskId.ToString()).TaskName)
+        ' issue 28: a blank ID (as shown for ID 0) updates and keeps the team member's creation record
+        objBrowser.Get("TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString())
+        Assert.Contains("Dashboard</span>", objBrowser.PostForm("TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString(), "txtID", "", "txtTaskName", "Dash task blank id", "imgupdate", "Update"))
+        Assert.Equal(0, New TTS.Tasks().GetById(objTask.TaskId.ToString()).ID)
+        Assert.Equal(Guid.Empty, CType(New TTS.TaskTeams().GetTaskTeams(True, "", objTask.TaskId.ToString())(0), TTS.TaskTeam).CreatedById)
     End Sub
     <Fact>
     Public Sub KeepMyProfilePasswordAndLayout()

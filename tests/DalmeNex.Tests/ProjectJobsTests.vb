@@ -107,6 +107,23 @@ Public Class ProjectJobsTests
         Assert.Contains(">spec.txt</a>", objBrowser.PostFile(strUrl, "afufile", "spec.txt", Encoding.UTF8.GetBytes("the spec"), "txtID", "1", "txtComments", "Spec", "radStatus", strEnable, "imgSave", "Save"))
         Assert.Single(New TTS.TaskAttachments().GetTaskAttachments(gudTaskId:=objTask.TaskId.ToString))
         Assert.Equal("the spec", objBrowser.Get(Link(objBrowser.strPage, "spec.txt")))
+        ' issue 28: an update of the comment alone keeps the file; the export keeps the priority and
+        ' drops the parent id; a search with * does not fail; a delete saves no blank task
+        objBrowser.Get(strUrl)
+        objBrowser.PostForm(strUrl, "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$0")
+        objBrowser.PostForm(strUrl, "txtComments", "Spec v2", "imgupdate", "Update")
+        Assert.Equal("the spec", objBrowser.Get(Link(objBrowser.Get(strUrl), "spec.txt")))
+        strUrl = "Task.aspx?ProjectId=" & objTask.ProjectId.ToString
+        objBrowser.Get(strUrl)
+        Assert.StartsWith("ID,TaskCode,TaskName,ProjectName,ClientName,StartDate,DueDate,TaskStatusName,PriorityName,StatusName," & vbCrLf, objBrowser.PostBack(strUrl, "btnCSV.x", "3", "btnCSV.y", "3"))
+        objBrowser.Get(strUrl)
+        Assert.DoesNotContain("<td>Survey</td>", objBrowser.PostBack(strUrl, "txtSearch", "Sur*ey", "btnSearch", "Search"))
+        Dim intBlank As Integer = New TTS.Tasks().GetTasks(gudAccountId:=Guid.Empty.ToString).Count
+        objBrowser.Get(strUrl)
+        objBrowser.PostForm(strUrl, "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$0")
+        objBrowser.PostBack(strUrl, "imgDelete", "Delete")
+        Assert.Empty(New TTS.Tasks().GetTasks(gudProjectId:=objTask.ProjectId.ToString))
+        Assert.Equal(intBlank, New TTS.Tasks().GetTasks(gudAccountId:=Guid.Empty.ToString).Count)
     End Sub
 
     <Fact>

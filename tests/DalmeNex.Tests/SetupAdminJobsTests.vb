@@ -205,14 +205,21 @@ Public Class SetupAdminJobsTests
         Dim strPolicy As String = CType(New TTS.TimeOffPolicys().GetById(objMine.EmployeeTimeOffPolicyId.ToString()), TTS.TimeOffPolicy).Name
         Dim strApproval As String = CType(New TTS.Approvals().GetById(objMine.TimeOffApprovalTypeId.ToString()), TTS.Approval).Name
         Assert.Contains("," & strPolicy & "," & objMine.JobTitle & "," & strApproval & "," & objMine.CountryId.ToString(), strCsvText)
+        ' issue 28: the QuickBooks employee list spaces the parts of the name
+        objBrowser = Open("AccountImportExport.aspx")
+        objBrowser.PostBack("AccountImportExport.aspx", "radImportExport", "Export", "radFileType", "35eee98e-4a3f-4a3b-a839-b71fbd596868")
+        Assert.Contains("EMP" & vbTab & objMine.FirstName & " " & objMine.LastName & vbTab, objBrowser.PostBack("AccountImportExport.aspx", "radImportExport", "Export", "radFileType", "35eee98e-4a3f-4a3b-a839-b71fbd596868", "ddDataSource", "76bd1778-afa8-4692-a4ae-7ab072b8722f", "btnProceed", "Proceed"))
     End Sub
 
     <Fact>
     Public Sub MsProjectPlanImport()
         Dim objBrowser As Browser = Open("AccountImportExport.aspx")
         Dim strPage As String = objBrowser.PostFile("AccountImportExport.aspx", "x", "none.txt", {}, "radImportExport", "Import")
-        strPage = objBrowser.PostFile("AccountImportExport.aspx", "FileUpload", "plan.mpp", Encoding.UTF8.GetBytes("ID,Name,OutlineLevel,Start,Finish,Duration" & vbLf & "0,Office move,0,2026-03-02,2026-03-27,20d" & vbLf & "1,Planning,1,2026-03-02,2026-03-06,5d" & vbLf), "radImportExport", "Import", "radFileType", "170ab591-ab34-4e56-b445-cd4ac47230a2", "ddDataSource", "45724f01-a4b0-41a9-920e-b3e848646b0a", "btnProceed", "Proceed")
+        strPage = objBrowser.PostFile("AccountImportExport.aspx", "FileUpload", "plan.mpp", Encoding.UTF8.GetBytes("ID,Name,OutlineLevel,Start,Finish,Duration" & vbLf & "0,Office move,0,2026-03-02,2026-03-27,20d" & vbLf & "1,Planning,1,2026-03-02,2026-03-06,5d" & vbLf & "2,Moving,1,2026-03-09,2026-03-20,2w" & vbLf), "radImportExport", "Import", "radFileType", "170ab591-ab34-4e56-b445-cd4ac47230a2", "ddDataSource", "45724f01-a4b0-41a9-920e-b3e848646b0a", "btnProceed", "Proceed")
         Assert.Contains("<span id=""LabUpdate"">", strPage)
         Assert.Single(New TTS.Tasks().GetTasks(strTaskName:="Planning", gudAccountId:=strAccountId))
+        ' issue 28: one project for the whole plan, and a duration in weeks is kept (2w = 80 hours)
+        Assert.Single(New TTS.Projects().GetProjects(strProjectName:="Office move", gudAccountId:=strAccountId))
+        Assert.Equal(80, CInt(New TTS.Tasks().GetTasks(strTaskName:="Moving", gudAccountId:=strAccountId).Cast(Of TTS.Task).Single().Duration))
     End Sub
 End Class
