@@ -218,8 +218,8 @@ Public Class SetupAdminJobsTests
         strPage = objBrowser.PostFile("AccountImportExport.aspx", "FileUpload", "plan.mpp", Encoding.UTF8.GetBytes("ID,Name,OutlineLevel,Start,Finish,Duration" & vbLf & "0,Office move,0,2026-03-02,2026-03-27,20d" & vbLf & "1,Planning,1,2026-03-02,2026-03-06,5d" & vbLf & "2,Moving,1,2026-03-09,2026-03-20,2w" & vbLf), "radImportExport", "Import", "radFileType", "170ab591-ab34-4e56-b445-cd4ac47230a2", "ddDataSource", "45724f01-a4b0-41a9-920e-b3e848646b0a", "btnProceed", "Proceed")
         Assert.Contains("<span id=""LabUpdate"">", strPage)
         Assert.Single(New TTS.Tasks().GetTasks(strTaskName:="Planning", gudAccountId:=strAccountId))
-        ' issue 28: one project for the whole plan, and a duration in weeks is kept (2w = 80 hours)
-        Assert.Single(New TTS.Projects().GetProjects(strProjectName:="Office move", gudAccountId:=strAccountId))
+        ' issue 28: the plan's project is saved once (so its number stays 1), and a duration in weeks is kept (2w = 80 hours)
+        Assert.Equal(1, New TTS.Projects().GetProjects(strProjectName:="Office move", gudAccountId:=strAccountId).Cast(Of TTS.Project).Single().ID)
         Assert.Equal(80, CInt(New TTS.Tasks().GetTasks(strTaskName:="Moving", gudAccountId:=strAccountId).Cast(Of TTS.Task).Single().Duration))
     End Sub
 End Class
