@@ -82,6 +82,9 @@ Public Class ProfileClientJobsTests
         Assert.Equal(77, Reload(objEmployee).ID)
         objBrowser.Get("ChangePassword.aspx")
         Assert.Contains("LabCurrent", objBrowser.PostForm("ChangePassword.aspx", "txtCurrentPassword", "wrong", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"))
+        ' a confirmation that differs from the new password changes nothing
+        objBrowser.PostForm("ChangePassword.aspx", "txtCurrentPassword", "secret", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new2", "imgupdate", "Update")
+        Assert.Equal("secret", objCrypt.PerformDecryption(Reload(objEmployee).Password))
         Assert.Equal("Record updated", Shown(objBrowser.PostForm("ChangePassword.aspx", "txtCurrentPassword", "secret", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"), "labupdate"))
         Assert.Equal("new1", objCrypt.PerformDecryption(Reload(objEmployee).Password))
         Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & "EmployeeLayout.asmx/GetColor"), HttpWebRequest)

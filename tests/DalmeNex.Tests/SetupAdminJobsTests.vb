@@ -87,12 +87,22 @@ Public Class SetupAdminJobsTests
         Dim strPage As String = objBrowser.PostBack("ApprovalDetial.aspx", "ddApprovalType", "b626ac64-a426-47b6-b119-b73d3a57c36d", "txtSequenceOrder", "3", "imgSave", "Save")
         Assert.Contains("This approval type is already in the list", strPage)
         Assert.Equal(intSteps + 2, New TTS.ApprovalDetials().GetApprovalDetials(gudAccountId:=strAccountId).Count)
+        ' Update Approval on a new approval, clicked twice, makes one approval
+        Dim intApprovals As Integer = New TTS.Approvals().GetApprovals(gudAccountId:=strAccountId).Count
+        objBrowser = Open("ApprovalDetial.aspx")
+        objBrowser.PostBack("ApprovalDetial.aspx", "txtName", "Twice", "btnUpdateApproval", "Update Approval")
+        objBrowser.PostBack("ApprovalDetial.aspx", "txtName", "Twice", "btnUpdateApproval", "Update Approval")
+        Assert.Equal(intApprovals + 1, New TTS.Approvals().GetApprovals(gudAccountId:=strAccountId).Count)
     End Sub
 
     <Fact>
     Public Sub TimesheetListsAndProjectLists()
         Assert.Contains("<td>Onsite</td>", AddRecord("WorkingType.aspx", "txtID", "9", "txtCode", "ON", "txtName", "Onsite", "txtSortOrder", "1", "radStatus", strActive))
         Assert.Contains("<td>Operations</td>", AddRecord("CostCenter.aspx", "txtID", "9", "txtCode", "OP", "txtName", "Operations", "txtSortOrder", "1", "radStatus", strActive))
+        ' exports: the PDF ends at its %%EOF, and a name with a comma stays one quoted CSV field
+        Assert.Contains("<td>Ops, North</td>", AddRecord("CostCenter.aspx", "txtID", "10", "txtCode", "ON", "txtName", "Ops, North", "radStatus", strActive))
+        Assert.EndsWith("%%EOF", Open("CostCenter.aspx").PostBack("CostCenter.aspx", "btnPDF.x", "1", "btnPDF.y", "1").TrimEnd())
+        Assert.Contains(",ON,""Ops, North"",", Open("CostCenter.aspx").PostBack("CostCenter.aspx", "btnCSV.x", "1", "btnCSV.y", "1"))
         Assert.Contains("<td>Fixed price</td>", AddRecord("ProjectType.aspx", "txtID", "9", "txtName", "Fixed price", "radStatus", strActive))
         ' a search of the project roles lists the match (issue 28: the filter named a column the list lacks)
         Assert.Contains("<td>Administrator</td>", Open("ProjectRole.aspx").PostBack("ProjectRole.aspx", "txtSearch", "Administrator", "btnSearch", "Search"))
