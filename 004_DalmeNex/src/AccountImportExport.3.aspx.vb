@@ -34,8 +34,8 @@ Partial Public Class AccountImportExport
         Dim objStr As New StringBuilder
         ' These are SQL select expressions, and each alias or column name becomes a CSV header;
         ' here the header line is "ProjectName,EmployeeName,EmailAddress". First and last names
-        ' are joined with no separator, so "Ann" and "Lee" give "AnnLee".
-        Dim DefaultColumns() As String = {"tblProject.ProjectName", "tblEmployee.FirstName + tblEmployee.LastName as EmployeeName", "tblEmployee.EmailAddress"}
+        ' are joined with a space, so "Ann" and "Lee" give "Ann Lee".
+        Dim DefaultColumns() As String = {"tblProject.ProjectName", "tblEmployee.FirstName + ' ' + tblEmployee.LastName as EmployeeName", "tblEmployee.EmailAddress"}
         ' Outer joins keep a team row even when its project or employee row is absent; those cells
         ' come out empty.
         Dim Join() As String = {"LEFT OUTER JOIN tblProject on tblProjectTeam.ProjectId = tblProject.ProjectId", "LEFT OUTER JOIN tblEmployee on tblProjectTeam.EmployeeId = tblEmployee.EmployeeId"}
@@ -107,7 +107,7 @@ Partial Public Class AccountImportExport
         Dim objTable As New DataTable
         Dim objProjectRoleRates As New ProjectRoleRates
         Dim objStr As New StringBuilder
-        Dim DefaultColumns() As String = {"tblProjectRole.Name as Role", "tblProject.ProjectName", "tblEmployee.FirstName + tblEmployee.LastName as EmployeeName", "tblEmployee.EmailAddress", "tblBillingRateType.Name as BillingType", "tblProjectRoleRateDetail.BillingRate", "tblProjectRoleRateDetail.NumberOfResources"}
+        Dim DefaultColumns() As String = {"tblProjectRole.Name as Role", "tblProject.ProjectName", "tblEmployee.FirstName + ' ' + tblEmployee.LastName as EmployeeName", "tblEmployee.EmailAddress", "tblBillingRateType.Name as BillingType", "tblProjectRoleRateDetail.BillingRate", "tblProjectRoleRateDetail.NumberOfResources"}
         ' The inner joins drop rates that have no detail, details without a role, and roles with
         ' no employees. A role with three employees yields three rows.
         Dim Join() As String = {"INNER JOIN tblProjectRoleRateDetail on tblProjectRoleRate.ProjectRoleRateId = tblProjectRoleRateDetail.ProjectRoleRateId", "INNER JOIN tblProjectRole on tblProjectRoleRateDetail.ProjectRoleId = tblProjectRole.ProjectRoleId ", "LEFT OUTER JOIN tblProject on tblProjectRoleRate.ProjectId = tblProject.ProjectId", "INNER JOIN tblProjectRoleEmployee on tblProjectRole.ProjectRoleId = tblProjectRoleEmployee.ProjectRoleId", "LEFT OUTER JOIN tblEmployee on tblProjectRoleEmployee.EmployeeId = tblEmployee.EmployeeId", "LEFT OUTER JOIN tblBillingRateType on tblProject.BillingRateTypeId = tblBillingRateType.BillingRateTypeId"}
@@ -219,7 +219,7 @@ Partial Public Class AccountImportExport
         Dim objTable As New DataTable
         Dim objTasks As New Tasks
         Dim objStr As New StringBuilder
-        Dim DefaultColumns() As String = {"tblTask.TaskName", "tblProject.ProjectName", "tblEmployee.FirstName + tblEmployee.LastName as EmployeeName", "tblEmployee.EmailAddress"}
+        Dim DefaultColumns() As String = {"tblTask.TaskName", "tblProject.ProjectName", "tblEmployee.FirstName + ' ' + tblEmployee.LastName as EmployeeName", "tblEmployee.EmailAddress"}
         ' The inner join to tblTaskTeam drops tasks with no team members.
         Dim Join() As String = {"LEFT OUTER JOIN tblProject on tblTask.ProjectId = tblProject.ProjectId", "INNER JOIN tblTaskTeam on tblTask.TaskId = tblTaskTeam.TaskId", "LEFT OUTER JOIN tblEmployee on tblTaskTeam.EmployeeId = tblEmployee.EmployeeId"}
 
@@ -274,7 +274,7 @@ Partial Public Class AccountImportExport
         Dim objStr As New StringBuilder
         ' CreationDate is not formatted in SQL, so it is written in the server culture's full
         ' date-time form.
-        Dim DefaultColumns() As String = {"tblEmployee.FirstName + tblEmployee.LastName as EmployeeName", "tblEmployeeTimeOff.CreationDate as TimeEntryDate", "tblEmployeeTimeOff.Description", "tblEmployeeTimeOff.DayOff", "tblEmployeeTimeOff.HoursOff", "tblStatus.Name as Status", "tblProject.ProjectName"}
+        Dim DefaultColumns() As String = {"tblEmployee.FirstName + ' ' + tblEmployee.LastName as EmployeeName", "tblEmployeeTimeOff.CreationDate as TimeEntryDate", "tblEmployeeTimeOff.Description", "tblEmployeeTimeOff.DayOff", "tblEmployeeTimeOff.HoursOff", "tblStatus.Name as Status", "tblProject.ProjectName"}
         Dim Join() As String = {"LEFT OUTER JOIN tblEmployee on tblEmployeeTimeOff.EmployeeId = tblEmployee.EmployeeId", "LEFT OUTER JOIN tblStatus on tblEmployeeTimeOff.StatusId = tblStatus.StatusId", "LEFT OUTER JOIN tblProject on tblEmployeeTimeOff.ProjectId = tblProject.ProjectId"}
 
         Try
@@ -330,7 +330,7 @@ Partial Public Class AccountImportExport
         Dim objTable As New DataTable
         Dim objTimeOffs As New EmployeeTimeOffs
         Dim objStr As New StringBuilder
-        Dim DefaultColumns() As String = {"tblEmployee.FirstName + tblEmployee.LastName as EmployeeName", "tblTimeOffPolicy.Name as TimeOffPolicy", "tblEmployeeTimeOff.Description", "LEFT(CONVERT(VARCHAR,tblEmployeeTimeOff.StartDate, 107), 12) as StartDate", "LEFT(CONVERT(VARCHAR,tblEmployeeTimeOff.EndDate, 107), 12) as EndDate", "tblEmployeeTimeOff.DayOff", "tblEmployeeTimeOff.HoursOff", "tblStatus.Name as Status", "tblProject.ProjectName", "tblEmployeeTimeOff.SubmittedDate as RequestSubmittedDate"}
+        Dim DefaultColumns() As String = {"tblEmployee.FirstName + ' ' + tblEmployee.LastName as EmployeeName", "tblTimeOffPolicy.Name as TimeOffPolicy", "tblEmployeeTimeOff.Description", "LEFT(CONVERT(VARCHAR,tblEmployeeTimeOff.StartDate, 107), 12) as StartDate", "LEFT(CONVERT(VARCHAR,tblEmployeeTimeOff.EndDate, 107), 12) as EndDate", "tblEmployeeTimeOff.DayOff", "tblEmployeeTimeOff.HoursOff", "tblStatus.Name as Status", "tblProject.ProjectName", "tblEmployeeTimeOff.SubmittedDate as RequestSubmittedDate"}
         ' The inner join to the approval table keeps only time off that has an approval row, and
         ' each approval row adds its own output row.
         Dim Join() As String = {"INNER JOIN tblEmployeeTimeOffAproval on tblEmployeeTimeOff.EmployeeTimeOffId = tblEmployeeTimeOffAproval.EmployeeTimeOffId", "LEFT OUTER JOIN tblEmployee on tblEmployeeTimeOff.EmployeeId = tblEmployee.EmployeeId", "LEFT OUTER JOIN tblStatus on tblEmployeeTimeOff.StatusId = tblStatus.StatusId", "LEFT OUTER JOIN tblProject on tblEmployeeTimeOff.ProjectId = tblProject.ProjectId", "LEFT OUTER JOIN tblTimeOffPolicy on tblEmployeeTimeOff.TimeOffPolicyId = tblTimeOffPolicy.TimeOffPolicyId"}

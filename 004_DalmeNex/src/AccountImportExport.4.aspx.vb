@@ -27,7 +27,7 @@ Partial Public Class AccountImportExport
         ' "Mon dd, yyyy", which is 12 characters, so LEFT keeps all of it. The comma inside it
         ' means those cells are always quoted.
         columns =
-            {"tblEmployee.FirstName + tblEmployee.LastName AS EmployeeName",
+            {"tblEmployee.FirstName + ' ' + tblEmployee.LastName AS EmployeeName",
               "tblProject.ProjectName",
               "tblExpense.Name as ExpenseName",
               "tblExpenseType.Name as ExpenseType",
