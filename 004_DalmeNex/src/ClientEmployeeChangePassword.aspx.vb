@@ -67,6 +67,7 @@ Partial Class ClientEmployeeChangePassword
     End Sub
 
     Private Sub imgupdate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles imgupdate.Click
+        If Not Page.IsValid Then Exit Sub
 
         If Session.Item("ses_object_type") = 1 Then
 

@@ -86,6 +86,7 @@ Public Class ResetCustomerPassword
     End Sub
 
     Private Sub imgupdate_Click(sender As Object, e As EventArgs) Handles imgupdate.Click
+        If Not Page.IsValid Then Exit Sub
 
         Try
             ' If the lookup fails, the redirect ends the response, so no password is saved.
