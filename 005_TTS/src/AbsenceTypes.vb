@@ -98,16 +98,16 @@ Public Class AbsenceTypes
         ' The match is exact, time part included. 1/1/1900 itself cannot be searched for,
         ' because it means no filter.
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreatedById = '" + SqlText(gudCreatedById) + "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModifyById = '" + SqlText(gudModifyById) + "'"
@@ -164,16 +164,16 @@ Public Class AbsenceTypes
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusId = '" + SqlText(gudStatusId) + "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".CreatedById = '" + SqlText(gudCreatedById) + "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTable + ".ModifyById = '" + SqlText(gudModifyById) + "'"

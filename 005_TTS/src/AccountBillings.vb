@@ -167,7 +167,7 @@ Public Class AccountBillings
             strWhere &= IIf(strWhere = "", "", " and ") & " " & tablename & ".card_holder_name like '%" & SqlText(strcard_holder_name) & "%'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & tablename & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & tablename & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudAccountId.Length > 0 Then
@@ -279,7 +279,7 @@ Public Class AccountBillings
             strWhere &= IIf(strWhere = "", "", " and ") & " " & tablename & ".card_holder_name like '%" & SqlText(strcard_holder_name) & "%'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & tablename & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & tablename & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudAccountId.Length > 0 Then

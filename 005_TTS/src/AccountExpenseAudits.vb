@@ -37,7 +37,7 @@ Public Class AccountExpenseAudits
         ' written as ISO 8601 text, which reads the same under any culture or language. It must
         ' equal the stored value exactly, time included.
         If dtUpdateDate <> #1/1/1900# Then
-            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
         ' Text filters match anywhere in the column, so "Total" becomes like '%Total%'.
         If strFieldName.Length > 0 Then
@@ -132,7 +132,7 @@ Public Class AccountExpenseAudits
             strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".AccountExpenseId = '" & Replace(gudAccountExpenseId, "'", "''") & "'"
         End If
         If dtUpdateDate <> #1/1/1900# Then
-            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
         If strFieldName.Length > 0 Then
             strWHERE += IIf(strWHERE = "", "", " and ") & " " & strTableName & ".FieldName like '%" & Replace(strFieldName, "'", "''") & "%'"

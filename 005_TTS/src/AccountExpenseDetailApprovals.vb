@@ -94,7 +94,7 @@ Public Class AccountExpenseDetailApprovals
         End If
 
         If dtApprovedOn <> #1/1/1900# Then
-            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ApprovedOn = '" & dtApprovedOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ApprovedOn = '" & Utilities.SqlDate(dtApprovedOn) & "'"
         End If
 
         If gudStatusId.Length > 0 Then
@@ -196,7 +196,7 @@ Public Class AccountExpenseDetailApprovals
         End If
 
         If dtApprovedOn <> #1/1/1900# Then
-            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ApprovedOn = '" & dtApprovedOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ApprovedOn = '" & Utilities.SqlDate(dtApprovedOn) & "'"
         End If
 
         If gudStatusId.Length > 0 Then

@@ -9,9 +9,6 @@ Public Class AccountExpenseDetailAttachments
         If value Is Nothing Then Return value
         Return value.Replace("'", "''")
     End Function
-    Private Shared Function SqlDate(ByVal value As Date) As String
-        Return value.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture)
-    End Function
     Public Overloads Function GetAccountExpenseDetailAttachmentDataTable(Optional ByVal bWithOutDelete As Boolean = True, Optional ByVal gudAccountExpenseDetailAttachmentId As String = "", Optional ByVal gudAccountExpenseDetailId As String = "", Optional ByVal strFileName As String = "", Optional ByVal strContentType As String = "", Optional ByVal n64Size As Long = 0, Optional ByVal intID As Integer = 0, Optional ByVal strComments As String = "", Optional ByVal gudStatusId As String = "", Optional ByVal dtStatusChangeDate As Date = #1/1/1900#, Optional ByVal dtCreationDate As Date = #1/1/1900#, Optional ByVal gudCreatedById As String = "", Optional ByVal dtModificationDate As Date = #1/1/1900#, Optional ByVal gudModifyById As String = "", Optional ByVal gudAccountId As String = "", Optional ByVal strAccountExpenseDetail As String = "", Optional ByVal strStatus As String = "", Optional ByVal strAccount As String = "", Optional ByVal strfield() As String = Nothing, Optional ByVal strJoin() As String = Nothing) As DataTable
         Dim SQLStr As String
         Dim _SQLStr As String
@@ -74,11 +71,11 @@ Public Class AccountExpenseDetailAttachments
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause & " " & c_strTableName & ".StatusChangeDate = '" & SqlDate(dtStatusChangeDate) & "'"
+            strWhereClause = strWhereClause & " " & c_strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause & " " & c_strTableName & ".CreationDate = '" & SqlDate(dtCreationDate) & "'"
+            strWhereClause = strWhereClause & " " & c_strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
@@ -86,7 +83,7 @@ Public Class AccountExpenseDetailAttachments
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause & " " & c_strTableName & ".ModificationDate = '" & SqlDate(dtModificationDate) & "'"
+            strWhereClause = strWhereClause & " " & c_strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
@@ -161,11 +158,11 @@ Public Class AccountExpenseDetailAttachments
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause & " " & c_strTableName & ".StatusChangeDate = '" & SqlDate(dtStatusChangeDate) & "'"
+            strWhereClause = strWhereClause & " " & c_strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause & " " & c_strTableName & ".CreationDate = '" & SqlDate(dtCreationDate) & "'"
+            strWhereClause = strWhereClause & " " & c_strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
@@ -173,7 +170,7 @@ Public Class AccountExpenseDetailAttachments
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause & " " & c_strTableName & ".ModificationDate = '" & SqlDate(dtModificationDate) & "'"
+            strWhereClause = strWhereClause & " " & c_strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")

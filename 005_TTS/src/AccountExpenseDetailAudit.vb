@@ -343,7 +343,7 @@ Inherits BaseTable
         ' The UpdateDate
         If dtUpdateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= " " & strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
 
         ' The ProjectId
@@ -458,7 +458,7 @@ Inherits BaseTable
         ' The UpdateDate
         If dtUpdateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= " " & strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
 
         ' The ProjectId

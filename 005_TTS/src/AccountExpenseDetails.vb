@@ -356,7 +356,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
 
         If dtExpenseEntryDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".ExpenseEntryDate = '" & dtExpenseEntryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".ExpenseEntryDate = '" & Utilities.SqlDate(dtExpenseEntryDate) & "'"
         End If
         If bReimburse Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -407,11 +407,11 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -420,7 +420,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -536,7 +536,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
 
         If dtExpenseEntryDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".ExpenseEntryDate = '" & dtExpenseEntryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".ExpenseEntryDate = '" & Utilities.SqlDate(dtExpenseEntryDate) & "'"
         End If
         If bReimburse Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -587,11 +587,11 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -600,7 +600,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")

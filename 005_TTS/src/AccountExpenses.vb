@@ -57,7 +57,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Description like '%" & Replace(strDescription, "'", "''") & "%'"
         End If
         If dtExpenseDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate = '" & dtExpenseDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate = '" & Utilities.SqlDate(dtExpenseDate) & "'"
         End If
         If gudReimbursementCurrencyId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId = '" & Replace(gudReimbursementCurrencyId, "'", "''") & "'"
@@ -69,16 +69,16 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -149,10 +149,10 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Description like '%" & Replace(strDescription, "'", "''") & "%'"
         End If
         If dtStartExpenseDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate >= '" & dtStartExpenseDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate >= '" & Utilities.SqlDate(dtStartExpenseDate) & "'"
         End If
         If dtEndExpenseDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate <= '" & dtEndExpenseDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate <= '" & Utilities.SqlDate(dtEndExpenseDate) & "'"
         End If
         If gudReimbursementCurrencyId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId = '" & Replace(gudReimbursementCurrencyId, "'", "''") & "'"
@@ -164,16 +164,16 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -220,7 +220,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Description like '%" & Replace(strDescription, "'", "''") & "%'"
         End If
         If dtExpenseDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate = '" & dtExpenseDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ExpenseDate = '" & Utilities.SqlDate(dtExpenseDate) & "'"
         End If
         If gudReimbursementCurrencyId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId = '" & Replace(gudReimbursementCurrencyId, "'", "''") & "'"
@@ -232,16 +232,16 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"

@@ -46,12 +46,12 @@ Public Class AccountInitials
 
         If dtStartDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " + strTableName + ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtExpiryDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".ExpiryDate = '" & dtExpiryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " + strTableName + ".ExpiryDate = '" & Utilities.SqlDate(dtExpiryDate) & "'"
         End If
 
         If intAccountId > 0 Then
@@ -66,7 +66,7 @@ Public Class AccountInitials
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " + strTableName + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If intNumberOfUser > 0 Then
@@ -81,7 +81,7 @@ Public Class AccountInitials
 
         If dtCreationDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " + strTableName + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If strPaymentCo.Length > 0 Then
@@ -126,12 +126,12 @@ Public Class AccountInitials
 
         If dtStartDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " + strTableName + ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtExpiryDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".ExpiryDate = '" & dtExpiryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " + strTableName + ".ExpiryDate = '" & Utilities.SqlDate(dtExpiryDate) & "'"
         End If
 
         If intAccountId > 0 Then
@@ -146,7 +146,7 @@ Public Class AccountInitials
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " + strTableName + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If intNumberOfUser > 0 Then
@@ -161,7 +161,7 @@ Public Class AccountInitials
 
         If dtCreationDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " + strTableName + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If strPaymentCo.Length > 0 Then

@@ -30,7 +30,7 @@ Partial Public Class Accounts
         If (dtStatusChangeDate <> #01/01/1900#) Then
             strWhere += IIf(strWhere = "", "", " and ")
             ' This is an exact equality on the full date and time value.
-            strWhere += " " & strTblName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTblName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If (strLoginId.Length > 0) Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -42,11 +42,11 @@ Partial Public Class Accounts
         End If
         If (dtStartDate <> #01/01/1900#) Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTblName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTblName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If (dtExpiryDate <> #01/01/1900#) Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTblName & ".ExpiryDate = '" & dtExpiryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTblName & ".ExpiryDate = '" & Utilities.SqlDate(dtExpiryDate) & "'"
         End If
         If (intNumberOfUser > 0) Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -74,7 +74,7 @@ Partial Public Class Accounts
         End If
         If (dtCreationDate <> #01/01/1900#) Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTblName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTblName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If (strStatus.Length > 0) Then
             strWhere += IIf(strWhere = "", "", " and ")

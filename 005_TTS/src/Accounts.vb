@@ -79,7 +79,7 @@ Partial Public Class Accounts
             strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If strLoginId.Length > 0 Then
             strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".LoginId like '%" & Replace(strLoginId, "'", "''") & "%'"
@@ -88,10 +88,10 @@ Partial Public Class Accounts
             strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".AccountTypeId = '" & Replace(gudAccountTypeId, "'", "''") & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
-            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtExpiryDate <> #1/1/1900# Then
-            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".ExpiryDate = '" & dtExpiryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".ExpiryDate = '" & Utilities.SqlDate(dtExpiryDate) & "'"
         End If
         If intNumberOfUser > 0 Then
             strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".NumberOfUser = " & intNumberOfUser & ""
@@ -112,7 +112,7 @@ Partial Public Class Accounts
             strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".PackageId = '" & Replace(gudPackageId, "'", "''") & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If strStatus.Length > 0 Then
             strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".StatusId in (Select StatusId from tblStatus where Name like '%" & Replace(strStatus, "'", "''") & "%')"

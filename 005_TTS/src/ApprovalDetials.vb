@@ -56,16 +56,16 @@ Public Class ApprovalDetials
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"
@@ -131,16 +131,16 @@ Public Class ApprovalDetials
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# AndAlso dtStatusChangeDate <> Nothing Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtCreationDate <> #1/1/1900# AndAlso dtCreationDate <> Nothing Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If dtModificationDate <> #1/1/1900# AndAlso dtModificationDate <> Nothing Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"

@@ -42,16 +42,16 @@ Public Class BillingTypes
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusId = '" & gudStatusId.Replace("'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreatedById = '" & gudCreatedById.Replace("'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModifyById = '" & gudModifyById.Replace("'", "''") & "'"
@@ -95,16 +95,16 @@ Public Class BillingTypes
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusId = '" & gudStatusId.Replace("'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreatedById = '" & gudCreatedById.Replace("'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModifyById = '" & gudModifyById.Replace("'", "''") & "'"

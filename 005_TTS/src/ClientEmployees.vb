@@ -132,11 +132,11 @@ Public Class ClientEmployees
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")
-            strWhereClause += " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")
-            strWhereClause += " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")
@@ -144,7 +144,7 @@ Public Class ClientEmployees
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")
-            strWhereClause += " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")
@@ -231,11 +231,11 @@ Public Class ClientEmployees
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")
-            strWhereClause += " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")
-            strWhereClause += " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")
@@ -243,7 +243,7 @@ Public Class ClientEmployees
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")
-            strWhereClause += " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ")

@@ -71,10 +71,10 @@ Public Class CurrencyExchangeRates
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ExchangeRate = " + dcExchangeRate.ToString + ""
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".EndDate = '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".EndDate = '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
         If gudBaseCurrencyId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".BaseCurrencyId = '" + gudBaseCurrencyId.Replace("'", "''") + "'"
@@ -83,16 +83,16 @@ Public Class CurrencyExchangeRates
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StatusId = '" + gudStatusId.Replace("'", "''") + "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".CreatedById = '" + gudCreatedById.Replace("'", "''") + "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ModifyById = '" + gudModifyById.Replace("'", "''") + "'"
@@ -158,10 +158,10 @@ Public Class CurrencyExchangeRates
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ExchangeRate = " + dcExchangeRate.ToString + ""
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".EndDate = '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".EndDate = '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
         If gudBaseCurrencyId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".BaseCurrencyId = '" + gudBaseCurrencyId.Replace("'", "''") + "'"
@@ -170,16 +170,16 @@ Public Class CurrencyExchangeRates
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StatusId = '" + gudStatusId.Replace("'", "''") + "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".CreatedById = '" + gudCreatedById.Replace("'", "''") + "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ModifyById = '" + gudModifyById.Replace("'", "''") + "'"

@@ -54,11 +54,11 @@ Public Class Departments
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -66,7 +66,7 @@ Public Class Departments
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -128,11 +128,11 @@ Public Class Departments
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -140,7 +140,7 @@ Public Class Departments
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            mParam += IIf(mParam = "", "", " and ") + " " + mTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then

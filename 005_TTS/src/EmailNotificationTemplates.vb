@@ -98,12 +98,12 @@ Public Class EmailNotificationTemplates
 
         If dtStatusChangeDate <> #1/1/1900# Then
             where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            where += " " + tblname + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            where += " " + tblname + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -113,7 +113,7 @@ Public Class EmailNotificationTemplates
 
         If dtModificationDate <> #1/1/1900# Then
             where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            where += " " + tblname + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -226,12 +226,12 @@ Public Class EmailNotificationTemplates
 
         If dtStatusChangeDate <> #1/1/1900# Then
             where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            where += " " + tblname + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            where += " " + tblname + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -241,7 +241,7 @@ Public Class EmailNotificationTemplates
 
         If dtModificationDate <> #1/1/1900# Then
             where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            where += " " + tblname + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then

@@ -58,11 +58,11 @@ Public Class EmailTags
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -70,7 +70,7 @@ Public Class EmailTags
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -130,11 +130,11 @@ Public Class EmailTags
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -142,7 +142,7 @@ Public Class EmailTags
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strW &= IIf(strW = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

@@ -42,15 +42,15 @@ Public Class EmployeeAttendances
         End If
         If dtAttendanceDate <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceDate = '" & dtAttendanceDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceDate = '" & Utilities.SqlDate(dtAttendanceDate) & "'"
         End If
         If dtAttendanceIn <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceIn = '" & dtAttendanceIn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceIn = '" & Utilities.SqlDate(dtAttendanceIn) & "'"
         End If
         If dtAttendanceOut <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceOut = '" & dtAttendanceOut.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceOut = '" & Utilities.SqlDate(dtAttendanceOut) & "'"
         End If
         If gudAbsenceTypeId.Length > 0 Then
 
@@ -62,11 +62,11 @@ Public Class EmployeeAttendances
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
 
@@ -74,7 +74,7 @@ Public Class EmployeeAttendances
         End If
         If dtModificationDate <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
 
@@ -125,15 +125,15 @@ Public Class EmployeeAttendances
         End If
         If dtAttendanceDate <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceDate = '" & dtAttendanceDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceDate = '" & Utilities.SqlDate(dtAttendanceDate) & "'"
         End If
         If dtAttendanceIn <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceIn = '" & dtAttendanceIn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceIn = '" & Utilities.SqlDate(dtAttendanceIn) & "'"
         End If
         If dtAttendanceOut <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceOut = '" & dtAttendanceOut.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".AttendanceOut = '" & Utilities.SqlDate(dtAttendanceOut) & "'"
         End If
         If gudAbsenceTypeId.Length > 0 Then
 
@@ -145,11 +145,11 @@ Public Class EmployeeAttendances
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
 
@@ -157,7 +157,7 @@ Public Class EmployeeAttendances
         End If
         If dtModificationDate <> #1/1/1900# Then
 
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
 

@@ -50,13 +50,13 @@ Public Class EmployeeTimeOffAprovals
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ApprovedById = '" & EscapeSql(gudApprovedById) & "'"
         End If
         If dtApprovedOn <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ApprovedOn = '" & dtApprovedOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ApprovedOn = '" & Utilities.SqlDate(dtApprovedOn) & "'"
         End If
         If gudRejectedById.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedById = '" & EscapeSql(gudRejectedById) & "'"
         End If
         If dtRejectedOn <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedOn = '" & dtRejectedOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedOn = '" & Utilities.SqlDate(dtRejectedOn) & "'"
         End If
         If strComments.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".Comments like '%" & EscapeSql(strComments) & "%'"
@@ -65,16 +65,16 @@ Public Class EmployeeTimeOffAprovals
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"
@@ -142,13 +142,13 @@ Public Class EmployeeTimeOffAprovals
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".SequenceOrder = " & intSequenceOrder & ""
         End If
         If dtApprovedOn <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ApprovedOn = '" & dtApprovedOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ApprovedOn = '" & Utilities.SqlDate(dtApprovedOn) & "'"
         End If
         If gudRejectedById.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedById = '" & EscapeSql(gudRejectedById) & "'"
         End If
         If dtRejectedOn <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedOn = '" & dtRejectedOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedOn = '" & Utilities.SqlDate(dtRejectedOn) & "'"
         End If
         If strComments.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".Comments like '%" & EscapeSql(strComments) & "%'"
@@ -157,16 +157,16 @@ Public Class EmployeeTimeOffAprovals
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"

@@ -49,7 +49,7 @@ Partial Public Class EmployeeTimeOffCarryFarwords
         End If
 
         If dtCarryFarwordDate <> #1/1/1900# Then
-            strSQLCriteria = strSQLCriteria & IIf(strSQLCriteria = "", "", " and ") & " " & strTableName & ".CarryFarwordDate = '" & dtCarryFarwordDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSQLCriteria = strSQLCriteria & IIf(strSQLCriteria = "", "", " and ") & " " & strTableName & ".CarryFarwordDate = '" & Utilities.SqlDate(dtCarryFarwordDate) & "'"
         End If
 
         If gudTimeOffTypeId.Length > 0 Then

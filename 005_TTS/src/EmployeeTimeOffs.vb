@@ -61,11 +61,11 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtStartDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If (dtEndDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".EndDate = '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".EndDate = '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
 
         If (intDayOff > 0) Then
@@ -89,11 +89,11 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtStatusChangeDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If (dtCreationDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If (gudCreatedById.Length > 0) Then
@@ -101,7 +101,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtModificationDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If (gudModifyById.Length > 0) Then
@@ -113,7 +113,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtSubmittedDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".SubmittedDate = '" & dtSubmittedDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".SubmittedDate = '" & Utilities.SqlDate(dtSubmittedDate) & "'"
         End If
 
         If (gudTimeOffPolicyId.Length > 0) Then
@@ -215,11 +215,11 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtStartDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StartDate >= '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StartDate >= '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If (dtEndDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".EndDate <= '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".EndDate <= '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
 
         If (intDayOff > 0) Then
@@ -243,11 +243,11 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtStatusChangeDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If (dtCreationDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If (gudCreatedById.Length > 0) Then
@@ -255,7 +255,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtModificationDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If (gudModifyById.Length > 0) Then
@@ -267,7 +267,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtSubmittedDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".SubmittedDate = '" & dtSubmittedDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".SubmittedDate = '" & Utilities.SqlDate(dtSubmittedDate) & "'"
         End If
 
         If (gudTimeOffPolicyId.Length > 0) Then
@@ -343,11 +343,11 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtStartDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If (dtEndDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".EndDate = '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".EndDate = '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
 
         If (intDayOff > 0) Then
@@ -375,11 +375,11 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtStatusChangeDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If (dtCreationDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If (gudCreatedById.Length > 0) Then
@@ -387,7 +387,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtModificationDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If (gudModifyById.Length > 0) Then
@@ -399,7 +399,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dtSubmittedDate <> #1/1/1900#) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".SubmittedDate = '" & dtSubmittedDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".SubmittedDate = '" & Utilities.SqlDate(dtSubmittedDate) & "'"
         End If
 
         If (gudTimeOffPolicyId.Length > 0) Then
@@ -650,10 +650,10 @@ Public Class EmployeeTimeOffs
 
         ' get sum of hoursoff to update
         Dim strSQL As String = ""
-        strSQL = "Select isnull(sum(HoursOff),0) as SunHoursOff from tblEmployeeTimeOff where EmployeeId ='" + SqlEscape(strEmployeeId) + "' and StartDate = '" & dtDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and EndDate = '" & dtDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and IsTimesheet =1"
+        strSQL = "Select isnull(sum(HoursOff),0) as SunHoursOff from tblEmployeeTimeOff where EmployeeId ='" + SqlEscape(strEmployeeId) + "' and StartDate = '" & Utilities.SqlDate(dtDate) & "' and EndDate = '" & Utilities.SqlDate(dtDate) & "' and IsTimesheet =1"
         intSumTimeOff = BaseTable.GetDataSet(strSQL).Tables(0).Rows(0).Item("SunHoursOff")
 
-        strSQL = "Delete from tblEmployeeTimeOff where EmployeeId ='" + SqlEscape(strEmployeeId) + "' and StartDate = '" & dtDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and EndDate = '" & dtDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and IsTimesheet =1"
+        strSQL = "Delete from tblEmployeeTimeOff where EmployeeId ='" + SqlEscape(strEmployeeId) + "' and StartDate = '" & Utilities.SqlDate(dtDate) & "' and EndDate = '" & Utilities.SqlDate(dtDate) & "' and IsTimesheet =1"
         ExecuteSQL(strSQL)
 
         Return intSumTimeOff

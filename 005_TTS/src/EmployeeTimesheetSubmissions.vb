@@ -52,7 +52,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay31 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day31 = '" & dtDay31.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day31 = '" & Utilities.SqlDate(dtDay31) & "'"
         End If
 
 
@@ -64,7 +64,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay30 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day30 = '" & dtDay30.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day30 = '" & Utilities.SqlDate(dtDay30) & "'"
         End If
 
 
@@ -76,7 +76,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay29 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day29 = '" & dtDay29.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day29 = '" & Utilities.SqlDate(dtDay29) & "'"
         End If
 
 
@@ -88,7 +88,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay28 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day28 = '" & dtDay28.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day28 = '" & Utilities.SqlDate(dtDay28) & "'"
         End If
 
 
@@ -100,7 +100,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay27 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day27 = '" & dtDay27.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day27 = '" & Utilities.SqlDate(dtDay27) & "'"
         End If
 
 
@@ -112,7 +112,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay26 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day26 = '" & dtDay26.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day26 = '" & Utilities.SqlDate(dtDay26) & "'"
         End If
 
 
@@ -124,7 +124,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay25 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day25 = '" & dtDay25.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day25 = '" & Utilities.SqlDate(dtDay25) & "'"
         End If
 
 
@@ -136,7 +136,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay24 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day24 = '" & dtDay24.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day24 = '" & Utilities.SqlDate(dtDay24) & "'"
         End If
 
 
@@ -148,7 +148,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay23 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day23 = '" & dtDay23.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day23 = '" & Utilities.SqlDate(dtDay23) & "'"
         End If
 
 
@@ -160,7 +160,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay22 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day22 = '" & dtDay22.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day22 = '" & Utilities.SqlDate(dtDay22) & "'"
         End If
 
 
@@ -172,7 +172,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay21 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day21 = '" & dtDay21.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day21 = '" & Utilities.SqlDate(dtDay21) & "'"
         End If
 
 
@@ -184,7 +184,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay20 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day20 = '" & dtDay20.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day20 = '" & Utilities.SqlDate(dtDay20) & "'"
         End If
 
 
@@ -196,7 +196,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay19 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day19 = '" & dtDay19.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day19 = '" & Utilities.SqlDate(dtDay19) & "'"
         End If
 
 
@@ -208,7 +208,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay18 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day18 = '" & dtDay18.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day18 = '" & Utilities.SqlDate(dtDay18) & "'"
         End If
 
 
@@ -220,7 +220,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay17 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day17 = '" & dtDay17.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day17 = '" & Utilities.SqlDate(dtDay17) & "'"
         End If
 
 
@@ -232,7 +232,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay16 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day16 = '" & dtDay16.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day16 = '" & Utilities.SqlDate(dtDay16) & "'"
         End If
 
 
@@ -244,7 +244,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay15 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day15 = '" & dtDay15.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day15 = '" & Utilities.SqlDate(dtDay15) & "'"
         End If
 
 
@@ -256,7 +256,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay14 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day14 = '" & dtDay14.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day14 = '" & Utilities.SqlDate(dtDay14) & "'"
         End If
 
 
@@ -268,7 +268,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay13 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day13 = '" & dtDay13.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day13 = '" & Utilities.SqlDate(dtDay13) & "'"
         End If
 
 
@@ -280,7 +280,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay12 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day12 = '" & dtDay12.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day12 = '" & Utilities.SqlDate(dtDay12) & "'"
         End If
 
 
@@ -292,7 +292,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay11 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day11 = '" & dtDay11.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day11 = '" & Utilities.SqlDate(dtDay11) & "'"
         End If
 
 
@@ -304,7 +304,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay10 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day10 = '" & dtDay10.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day10 = '" & Utilities.SqlDate(dtDay10) & "'"
         End If
 
 
@@ -316,7 +316,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay9 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day9 = '" & dtDay9.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day9 = '" & Utilities.SqlDate(dtDay9) & "'"
         End If
 
 
@@ -328,7 +328,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay8 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day8 = '" & dtDay8.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day8 = '" & Utilities.SqlDate(dtDay8) & "'"
         End If
 
 
@@ -340,7 +340,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay7 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day7 = '" & dtDay7.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day7 = '" & Utilities.SqlDate(dtDay7) & "'"
         End If
 
 
@@ -352,7 +352,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay6 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day6 = '" & dtDay6.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day6 = '" & Utilities.SqlDate(dtDay6) & "'"
         End If
 
 
@@ -364,7 +364,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay5 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day5 = '" & dtDay5.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day5 = '" & Utilities.SqlDate(dtDay5) & "'"
         End If
 
 
@@ -376,7 +376,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay4 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day4 = '" & dtDay4.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day4 = '" & Utilities.SqlDate(dtDay4) & "'"
         End If
 
 
@@ -388,7 +388,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay3 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day3 = '" & dtDay3.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day3 = '" & Utilities.SqlDate(dtDay3) & "'"
         End If
 
 
@@ -400,7 +400,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay2 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day2 = '" & dtDay2.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day2 = '" & Utilities.SqlDate(dtDay2) & "'"
         End If
 
 
@@ -412,7 +412,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay1 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day1 = '" & dtDay1.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day1 = '" & Utilities.SqlDate(dtDay1) & "'"
         End If
 
 
@@ -430,7 +430,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDateMonth <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".DateMonth = '" & dtDateMonth.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".DateMonth = '" & Utilities.SqlDate(dtDateMonth) & "'"
         End If
 
         If strEmployee.Length > 0 Then
@@ -484,7 +484,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay31 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day31 = '" & dtDay31.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day31 = '" & Utilities.SqlDate(dtDay31) & "'"
         End If
 
 
@@ -496,7 +496,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay30 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day30 = '" & dtDay30.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day30 = '" & Utilities.SqlDate(dtDay30) & "'"
         End If
 
 
@@ -508,7 +508,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay29 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day29 = '" & dtDay29.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day29 = '" & Utilities.SqlDate(dtDay29) & "'"
         End If
 
 
@@ -520,7 +520,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay28 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day28 = '" & dtDay28.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day28 = '" & Utilities.SqlDate(dtDay28) & "'"
         End If
 
 
@@ -532,7 +532,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay27 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day27 = '" & dtDay27.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day27 = '" & Utilities.SqlDate(dtDay27) & "'"
         End If
 
 
@@ -544,7 +544,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay26 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day26 = '" & dtDay26.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day26 = '" & Utilities.SqlDate(dtDay26) & "'"
         End If
 
 
@@ -556,7 +556,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay25 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day25 = '" & dtDay25.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day25 = '" & Utilities.SqlDate(dtDay25) & "'"
         End If
 
 
@@ -568,7 +568,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay24 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day24 = '" & dtDay24.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day24 = '" & Utilities.SqlDate(dtDay24) & "'"
         End If
 
 
@@ -580,7 +580,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay23 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day23 = '" & dtDay23.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day23 = '" & Utilities.SqlDate(dtDay23) & "'"
         End If
 
 
@@ -592,7 +592,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay22 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day22 = '" & dtDay22.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day22 = '" & Utilities.SqlDate(dtDay22) & "'"
         End If
 
 
@@ -604,7 +604,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay21 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day21 = '" & dtDay21.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day21 = '" & Utilities.SqlDate(dtDay21) & "'"
         End If
 
 
@@ -616,7 +616,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay20 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day20 = '" & dtDay20.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day20 = '" & Utilities.SqlDate(dtDay20) & "'"
         End If
 
 
@@ -628,7 +628,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay19 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day19 = '" & dtDay19.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day19 = '" & Utilities.SqlDate(dtDay19) & "'"
         End If
 
 
@@ -640,7 +640,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay18 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day18 = '" & dtDay18.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day18 = '" & Utilities.SqlDate(dtDay18) & "'"
         End If
 
 
@@ -652,7 +652,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay17 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day17 = '" & dtDay17.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day17 = '" & Utilities.SqlDate(dtDay17) & "'"
         End If
 
 
@@ -664,7 +664,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay16 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day16 = '" & dtDay16.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day16 = '" & Utilities.SqlDate(dtDay16) & "'"
         End If
 
 
@@ -676,7 +676,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay15 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day15 = '" & dtDay15.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day15 = '" & Utilities.SqlDate(dtDay15) & "'"
         End If
 
 
@@ -688,7 +688,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay14 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day14 = '" & dtDay14.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day14 = '" & Utilities.SqlDate(dtDay14) & "'"
         End If
 
 
@@ -700,7 +700,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay13 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day13 = '" & dtDay13.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day13 = '" & Utilities.SqlDate(dtDay13) & "'"
         End If
 
 
@@ -712,7 +712,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay12 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day12 = '" & dtDay12.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day12 = '" & Utilities.SqlDate(dtDay12) & "'"
         End If
 
 
@@ -724,7 +724,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay11 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day11 = '" & dtDay11.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day11 = '" & Utilities.SqlDate(dtDay11) & "'"
         End If
 
 
@@ -736,7 +736,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay10 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day10 = '" & dtDay10.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day10 = '" & Utilities.SqlDate(dtDay10) & "'"
         End If
 
 
@@ -748,7 +748,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay9 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day9 = '" & dtDay9.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day9 = '" & Utilities.SqlDate(dtDay9) & "'"
         End If
 
 
@@ -760,7 +760,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay8 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day8 = '" & dtDay8.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day8 = '" & Utilities.SqlDate(dtDay8) & "'"
         End If
 
 
@@ -772,7 +772,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay7 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day7 = '" & dtDay7.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day7 = '" & Utilities.SqlDate(dtDay7) & "'"
         End If
 
 
@@ -784,7 +784,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay6 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day6 = '" & dtDay6.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day6 = '" & Utilities.SqlDate(dtDay6) & "'"
         End If
 
 
@@ -796,7 +796,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay5 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day5 = '" & dtDay5.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day5 = '" & Utilities.SqlDate(dtDay5) & "'"
         End If
 
 
@@ -808,7 +808,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay4 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day4 = '" & dtDay4.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day4 = '" & Utilities.SqlDate(dtDay4) & "'"
         End If
 
 
@@ -820,7 +820,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay3 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day3 = '" & dtDay3.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day3 = '" & Utilities.SqlDate(dtDay3) & "'"
         End If
 
 
@@ -832,7 +832,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay2 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day2 = '" & dtDay2.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day2 = '" & Utilities.SqlDate(dtDay2) & "'"
         End If
 
 
@@ -844,7 +844,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dtDay1 <> #1/1/1900# Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Day1 = '" & dtDay1.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereString += " " + tableName + ".Day1 = '" & Utilities.SqlDate(dtDay1) & "'"
         End If
 
 

@@ -392,7 +392,7 @@ Public Class Employees
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If strLoginId.Length > 0 Then
@@ -492,12 +492,12 @@ Public Class Employees
 
         If dtHiredDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".HiredDate = '" & dtHiredDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".HiredDate = '" & Utilities.SqlDate(dtHiredDate) & "'"
         End If
 
         If dtTerminationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".TerminationDate = '" & dtTerminationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".TerminationDate = '" & Utilities.SqlDate(dtTerminationDate) & "'"
         End If
 
         If bForecPasswordChnage <> Nothing Then
@@ -537,12 +537,12 @@ Public Class Employees
 
         If dtBillingRateStartDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".BillingRateStartDate = '" & dtBillingRateStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".BillingRateStartDate = '" & Utilities.SqlDate(dtBillingRateStartDate) & "'"
         End If
 
         If dtBillingRateEndDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".BillingRateEndDate = '" & dtBillingRateEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".BillingRateEndDate = '" & Utilities.SqlDate(dtBillingRateEndDate) & "'"
         End If
 
         If strAccessAllowedFromIP.Length > 0 Then
@@ -572,7 +572,7 @@ Public Class Employees
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -582,7 +582,7 @@ Public Class Employees
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -871,7 +871,7 @@ Public Class Employees
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If strLoginId.Length > 0 Then
@@ -971,12 +971,12 @@ Public Class Employees
 
         If dtHiredDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".HiredDate = '" & dtHiredDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".HiredDate = '" & Utilities.SqlDate(dtHiredDate) & "'"
         End If
 
         If dtTerminationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".TerminationDate = '" & dtTerminationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".TerminationDate = '" & Utilities.SqlDate(dtTerminationDate) & "'"
         End If
 
         If bForecPasswordChnage <> Nothing Then
@@ -1016,12 +1016,12 @@ Public Class Employees
 
         If dtBillingRateStartDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".BillingRateStartDate = '" & dtBillingRateStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".BillingRateStartDate = '" & Utilities.SqlDate(dtBillingRateStartDate) & "'"
         End If
 
         If dtBillingRateEndDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".BillingRateEndDate = '" & dtBillingRateEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".BillingRateEndDate = '" & Utilities.SqlDate(dtBillingRateEndDate) & "'"
         End If
 
         If strAccessAllowedFromIP.Length > 0 Then
@@ -1051,7 +1051,7 @@ Public Class Employees
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -1061,7 +1061,7 @@ Public Class Employees
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

@@ -94,11 +94,11 @@ Public Class GeneralPreferencess
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
@@ -106,7 +106,7 @@ Public Class GeneralPreferencess
         End If
         If dtModificationDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
@@ -217,11 +217,11 @@ Public Class GeneralPreferencess
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
@@ -229,7 +229,7 @@ Public Class GeneralPreferencess
         End If
         If dtModificationDate <> #1/1/1900# Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")

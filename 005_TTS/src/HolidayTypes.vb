@@ -41,16 +41,16 @@ Public Class HolidayTypes
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".StatusId = '" & gudStatusId.Replace("'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".CreatedById = '" & gudCreatedById.Replace("'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".ModifyById = '" & gudModifyById.Replace("'", "''") & "'"
@@ -88,16 +88,16 @@ Public Class HolidayTypes
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".StatusId = '" & gudStatusId.Replace("'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".CreatedById = '" & gudCreatedById.Replace("'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTblName & ".ModifyById = '" & gudModifyById.Replace("'", "''") & "'"

@@ -84,7 +84,7 @@ Public Class Holidays
 
         ' dtHolidayDate
         If dtHolidayDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".HolidayDate" & " = '" & dtHolidayDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".HolidayDate" & " = '" & Utilities.SqlDate(dtHolidayDate) & "'"
         End If
 
         ' strDescription
@@ -104,12 +104,12 @@ Public Class Holidays
 
         ' dtStatusChangeDate
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".StatusChangeDate" & " = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".StatusChangeDate" & " = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         ' dtCreationDate
         If dtCreationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".CreationDate" & " = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".CreationDate" & " = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         ' gudCreatedBy
@@ -119,7 +119,7 @@ Public Class Holidays
 
         ' dtModificationDate
         If dtModificationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".ModificationDate" & " = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".ModificationDate" & " = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         ' gudModifyBy
@@ -199,7 +199,7 @@ Public Class Holidays
     '  weather between start date and end date holiday persent or not
     Public Function GetHoilidays(ByVal dtStartDate As Date, ByVal dtEndDate As Date, ByVal strAccountId As String) As ArrayList
         Dim strSQL As String
-        strSQL = "select * from tblHoliday where '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' <= HolidayDate and '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' >= HolidayDate and AccountId ='" & SqlQuote(strAccountId) & "' "
+        strSQL = "select * from tblHoliday where '" & Utilities.SqlDate(dtStartDate) & "' <= HolidayDate and '" & Utilities.SqlDate(dtEndDate) & "' >= HolidayDate and AccountId ='" & SqlQuote(strAccountId) & "' "
         Return Search(strSQL)
     End Function
 
@@ -235,7 +235,7 @@ Public Class Holidays
 
         ' dtHolidayDate
         If dtHolidayDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".HolidayDate" & " = '" & dtHolidayDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".HolidayDate" & " = '" & Utilities.SqlDate(dtHolidayDate) & "'"
         End If
 
         ' strDescription
@@ -255,12 +255,12 @@ Public Class Holidays
 
         ' dtStatusChangeDate
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".StatusChangeDate" & " = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".StatusChangeDate" & " = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         ' dtCreationDate
         If dtCreationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".CreationDate" & " = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".CreationDate" & " = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         ' gudCreatedBy
@@ -270,7 +270,7 @@ Public Class Holidays
 
         ' dtModificationDate
         If dtModificationDate <> #1/1/1900# Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".ModificationDate" & " = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & strTable & ".ModificationDate" & " = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         ' gudModifyBy

@@ -83,16 +83,16 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -172,16 +172,16 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"

@@ -82,7 +82,7 @@ Public Class Invoices
             strWHERE &= IIf(strWHERE = "", "", " and ")
             ' Equality on a date also compares the time part, so only an exact stored value
             ' matches.
-            strWHERE &= " " & strTBL & ".InvoiceDate = '" & dtInvoiceDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE &= " " & strTBL & ".InvoiceDate = '" & Utilities.SqlDate(dtInvoiceDate) & "'"
         End If
         If gudClientId.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
@@ -98,11 +98,11 @@ Public Class Invoices
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE &= " " & strTBL & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE &= " " & strTBL & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
@@ -110,7 +110,7 @@ Public Class Invoices
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE &= " " & strTBL & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
@@ -203,7 +203,7 @@ Public Class Invoices
         End If
         If dtInvoiceDate <> #1/1/1900# Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".InvoiceDate = '" & dtInvoiceDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE &= " " & strTBL & ".InvoiceDate = '" & Utilities.SqlDate(dtInvoiceDate) & "'"
         End If
         If gudClientId.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
@@ -219,11 +219,11 @@ Public Class Invoices
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE &= " " & strTBL & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE &= " " & strTBL & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
@@ -231,7 +231,7 @@ Public Class Invoices
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWHERE &= " " & strTBL & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")

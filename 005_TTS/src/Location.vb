@@ -220,16 +220,16 @@ Public Class Locations : Inherits BaseTable : Implements iExecutionPermitted
             strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"
@@ -283,16 +283,16 @@ Public Class Locations : Inherits BaseTable : Implements iExecutionPermitted
             strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereCondition = strWhereCondition & IIf(strWhereCondition = "", "", " and ") & " " & strBaseTable & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"

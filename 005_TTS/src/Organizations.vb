@@ -114,7 +114,7 @@ Public Class Organizations
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
 
-            strSqlWhere = strSqlWhere & IIf(strSqlWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSqlWhere = strSqlWhere & IIf(strSqlWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 
         End If
 
@@ -125,7 +125,7 @@ Public Class Organizations
         End If
         If dtModificationDate <> #1/1/1900# Then
 
-            strSqlWhere = strSqlWhere & IIf(strSqlWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSqlWhere = strSqlWhere & IIf(strSqlWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 
         End If
         If gudModifyById.Length > 0 Then
@@ -247,7 +247,7 @@ Public Class Organizations
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
 
-            strSqlWhere = strSqlWhere & IIf(strSqlWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSqlWhere = strSqlWhere & IIf(strSqlWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 
         End If
 
@@ -257,7 +257,7 @@ Public Class Organizations
         End If
         If dtModificationDate <> #1/1/1900# Then
 
-            strSqlWhere = strSqlWhere & IIf(strSqlWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSqlWhere = strSqlWhere & IIf(strSqlWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 
         End If
         If gudModifyById.Length > 0 Then

@@ -71,12 +71,12 @@ Public Class Prioritys
 
         If dtStatusChangeDate <> #1/1/1900# Then
             vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -86,7 +86,7 @@ Public Class Prioritys
 
         If dtModificationDate <> #1/1/1900# Then
             vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -156,12 +156,12 @@ Public Class Prioritys
 
         If dtStatusChangeDate <> #1/1/1900# Then
             vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -171,7 +171,7 @@ Public Class Prioritys
 
         If dtModificationDate <> #1/1/1900# Then
             vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

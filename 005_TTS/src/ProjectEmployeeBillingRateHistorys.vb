@@ -58,11 +58,11 @@ Public Class ProjectEmployeeBillingRateHistorys
         End If
 
         If dtStartDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtEnadDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".EnadDate = '" & dtEnadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".EnadDate = '" & Utilities.SqlDate(dtEnadDate) & "'"
         End If
 
         If gudStatusId.Length > 0 Then
@@ -70,11 +70,11 @@ Public Class ProjectEmployeeBillingRateHistorys
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -82,7 +82,7 @@ Public Class ProjectEmployeeBillingRateHistorys
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -145,16 +145,16 @@ Public Class ProjectEmployeeBillingRateHistorys
         End If
 
         If dtStartDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtEnadDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".EnadDate = '" & dtEnadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".EnadDate = '" & Utilities.SqlDate(dtEnadDate) & "'"
         End If
 
 
         If dtBetweenDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StartDate <= '" & dtBetweenDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & ObjTablename & ".EnadDate >= '" & dtBetweenDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StartDate <= '" & Utilities.SqlDate(dtBetweenDate) & "' and " & ObjTablename & ".EnadDate >= '" & Utilities.SqlDate(dtBetweenDate) & "'"
         End If
 
         If gudStatusId.Length > 0 Then
@@ -162,11 +162,11 @@ Public Class ProjectEmployeeBillingRateHistorys
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -174,7 +174,7 @@ Public Class ProjectEmployeeBillingRateHistorys
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

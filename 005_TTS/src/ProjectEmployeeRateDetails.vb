@@ -122,11 +122,11 @@ Public Class ProjectEmployeeRateDetails
         End If
         If dtStartDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".EndDate = '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".EndDate = '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
         If gudStatusId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -134,11 +134,11 @@ Public Class ProjectEmployeeRateDetails
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -146,7 +146,7 @@ Public Class ProjectEmployeeRateDetails
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -278,11 +278,11 @@ Public Class ProjectEmployeeRateDetails
         End If
         If dtStartDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".EndDate = '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".EndDate = '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
         If gudStatusId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -290,11 +290,11 @@ Public Class ProjectEmployeeRateDetails
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -302,7 +302,7 @@ Public Class ProjectEmployeeRateDetails
         End If
         If dtModificationDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")

@@ -79,16 +79,16 @@ Public Class ProjectEmployeeRates
 		' #1/1/1900# means no date filter, so that exact date can never be searched for. A given
 		' date is matched by equality, time of day included.
 		If dtStatusChangeDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 		End If
 		If dtCreationDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 		End If
 		If gudCreatedById.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreatedById = '" & gudCreatedById.Replace("'", "''") & "'"
 		End If
 		If dtModificationDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 		End If
 		If gudModifyById.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModifyById = '" & gudModifyById.Replace("'", "''") & "'"
@@ -165,16 +165,16 @@ Public Class ProjectEmployeeRates
 			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusId = '" & gudStatusId.Replace("'", "''") & "'"
 		End If
 		If dtStatusChangeDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 		End If
 		If dtCreationDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 		End If
 		If gudCreatedById.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".CreatedById = '" & gudCreatedById.Replace("'", "''") & "'"
 		End If
 		If dtModificationDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 		End If
 		If gudModifyById.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ModifyById = '" & gudModifyById.Replace("'", "''") & "'"

@@ -65,7 +65,7 @@ Public Class ProjectMilestones
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ID = " + CStr(intID) + ""
         End If
         If dtMilestoneDate <> #1/1/1900# Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".MilestoneDate = '" + dtMilestoneDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".MilestoneDate = '" + Utilities.SqlDate(dtMilestoneDate) + "'"
         End If
         If strMilestoneDescription.Length > 0 Then
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".MilestoneDescription like '%" + strMilestoneDescription.Replace("'", "''") + "%'"
@@ -83,16 +83,16 @@ Public Class ProjectMilestones
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".StatusId = '" + gudStatusId.Replace("'", "''") + "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
         If gudCreatedById.Length > 0 Then
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".CreatedById = '" + gudCreatedById.Replace("'", "''") + "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
         If gudModifyById.Length > 0 Then
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ModifyById = '" + gudModifyById.Replace("'", "''") + "'"
@@ -139,7 +139,7 @@ Public Class ProjectMilestones
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ID = " + CStr(intID) + ""
         End If
         If dtMilestoneDate <> #1/1/1900# Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".MilestoneDate = '" + dtMilestoneDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".MilestoneDate = '" + Utilities.SqlDate(dtMilestoneDate) + "'"
         End If
         If strMilestoneDescription.Length > 0 Then
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".MilestoneDescription like '%" + strMilestoneDescription.Replace("'", "''") + "%'"
@@ -157,16 +157,16 @@ Public Class ProjectMilestones
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".StatusId = '" + gudStatusId.Replace("'", "''") + "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
         If gudCreatedById.Length > 0 Then
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".CreatedById = '" + gudCreatedById.Replace("'", "''") + "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
         If gudModifyById.Length > 0 Then
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ModifyById = '" + gudModifyById.Replace("'", "''") + "'"

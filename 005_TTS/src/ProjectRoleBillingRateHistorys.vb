@@ -70,25 +70,25 @@ Public Class ProjectRoleBillingRateHistorys
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EmployeeRate = " & dcEmployeeRate & ""
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEnadDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EnadDate = '" & dtEnadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EnadDate = '" & Utilities.SqlDate(dtEnadDate) & "'"
         End If
         If gudStatusId.Length > 0 Then
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StatusId = '" & SqlText(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".CreatedById = '" & SqlText(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".ModifyById = '" & SqlText(gudModifyById) & "'"
@@ -119,7 +119,7 @@ Public Class ProjectRoleBillingRateHistorys
         Dim Strsql As String
         Strsql = "select  * from  tblProjectRoleBillingRateHistory where ProjectId = '" & SqlText(strProjectId) & "' and WorkTypeId = '" & SqlText(strWorkTypeId) & "' and  StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'"
 
-        Strsql = Strsql & " and StartDate <= '" & dtBetweenDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and  EnadDate >= '" & dtBetweenDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+        Strsql = Strsql & " and StartDate <= '" & Utilities.SqlDate(dtBetweenDate) & "' and  EnadDate >= '" & Utilities.SqlDate(dtBetweenDate) & "'"
 
         If strWorkTypeId <> "00000000-0000-0000-0000-000000000000" Then
 
@@ -161,25 +161,25 @@ Public Class ProjectRoleBillingRateHistorys
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EmployeeRate = " & dcEmployeeRate & ""
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEnadDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EnadDate = '" & dtEnadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EnadDate = '" & Utilities.SqlDate(dtEnadDate) & "'"
         End If
         If gudStatusId.Length > 0 Then
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StatusId = '" & SqlText(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".CreatedById = '" & SqlText(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".ModifyById = '" & SqlText(gudModifyById) & "'"

@@ -55,16 +55,16 @@ Public Class ProjectRoleEmployees
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & SqlText(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & SqlText(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & SqlText(gudModifyById) & "'"
@@ -124,16 +124,16 @@ Public Class ProjectRoleEmployees
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & SqlText(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & SqlText(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & SqlText(gudModifyById) & "'"

@@ -87,12 +87,12 @@ Public Class ProjectRoleRateDetails
 
         If dtStartDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".StartDate = " & "'" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".StartDate = " & "'" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtEndDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".EndDate = " & "'" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".EndDate = " & "'" & Utilities.SqlDate(dtEndDate) & "'"
         End If
 
         If gudStatusId.Length > 0 Then
@@ -102,12 +102,12 @@ Public Class ProjectRoleRateDetails
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".StatusChangeDate = " & "'" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".StatusChangeDate = " & "'" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".CreationDate = " & "'" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".CreationDate = " & "'" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -117,7 +117,7 @@ Public Class ProjectRoleRateDetails
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".ModificationDate = " & "'" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".ModificationDate = " & "'" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -231,12 +231,12 @@ Public Class ProjectRoleRateDetails
 
         If dtStartDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".StartDate = " & "'" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".StartDate = " & "'" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtEndDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".EndDate = " & "'" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".EndDate = " & "'" & Utilities.SqlDate(dtEndDate) & "'"
         End If
 
         If gudStatusId.Length > 0 Then
@@ -246,12 +246,12 @@ Public Class ProjectRoleRateDetails
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".StatusChangeDate = " & "'" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".StatusChangeDate = " & "'" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".CreationDate = " & "'" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".CreationDate = " & "'" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -261,7 +261,7 @@ Public Class ProjectRoleRateDetails
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".ModificationDate = " & "'" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTable & ".ModificationDate = " & "'" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

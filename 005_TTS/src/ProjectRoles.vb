@@ -53,11 +53,11 @@ Public Class ProjectRoles
         End If
         If Not dtStatusChangeDate = #1/1/1900# Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")
-            SubSQL = SubSQL & " " & TableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            SubSQL = SubSQL & " " & TableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If Not dtCreationDate = #1/1/1900# Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")
-            SubSQL = SubSQL & " " & TableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            SubSQL = SubSQL & " " & TableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")
@@ -65,7 +65,7 @@ Public Class ProjectRoles
         End If
         If Not dtModificationDate = #1/1/1900# Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")
-            SubSQL = SubSQL & " " & TableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            SubSQL = SubSQL & " " & TableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")
@@ -125,11 +125,11 @@ Public Class ProjectRoles
         End If
         If Not dtStatusChangeDate = #1/1/1900# Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")
-            SubSQL = SubSQL & " " & TableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            SubSQL = SubSQL & " " & TableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If Not dtCreationDate = #1/1/1900# Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")
-            SubSQL = SubSQL & " " & TableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            SubSQL = SubSQL & " " & TableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")
@@ -137,7 +137,7 @@ Public Class ProjectRoles
         End If
         If Not dtModificationDate = #1/1/1900# Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")
-            SubSQL = SubSQL & " " & TableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            SubSQL = SubSQL & " " & TableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             SubSQL = SubSQL + IIf(SubSQL = "", "", " and ")

@@ -61,11 +61,11 @@ Public Class ProjectTeams
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -73,7 +73,7 @@ Public Class ProjectTeams
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -134,11 +134,11 @@ Public Class ProjectTeams
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -146,7 +146,7 @@ Public Class ProjectTeams
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

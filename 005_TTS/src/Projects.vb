@@ -159,13 +159,13 @@ Public Class Projects
         If dtStartDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtDueDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".DueDate = '" & dtDueDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".DueDate = '" & Utilities.SqlDate(dtDueDate) & "'"
         End If
 
         If gudProjectStatusId.Length > 0 Then
@@ -246,13 +246,13 @@ Public Class Projects
         If dtStatusChangeDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -264,7 +264,7 @@ Public Class Projects
         If dtModificationDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -484,13 +484,13 @@ Public Class Projects
         If dtStartDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtDueDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".DueDate = '" & dtDueDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".DueDate = '" & Utilities.SqlDate(dtDueDate) & "'"
         End If
 
         If gudProjectStatusId.Length > 0 Then
@@ -568,13 +568,13 @@ Public Class Projects
         If dtStatusChangeDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -586,7 +586,7 @@ Public Class Projects
         If dtModificationDate <> #1/1/1900# Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria = strCriteria & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

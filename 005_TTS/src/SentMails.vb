@@ -63,7 +63,7 @@ Public Class SentMails
 
         If dtSentDateTime <> #1/1/1900# Then
             strBlank &= IIf(strBlank = "", "", " and ")
-            strBlank &= " " & strTableName & ".SentDateTime = '" & dtSentDateTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strBlank &= " " & strTableName & ".SentDateTime = '" & Utilities.SqlDate(dtSentDateTime) & "'"
         End If
 
         If bSentToAllUsers = True Then
@@ -131,7 +131,7 @@ Public Class SentMails
         End If
         If dtSentDateTime <> #1/1/1900# Then
             strBlank &= IIf(strBlank = "", "", " and ")
-            strBlank &= " " & strTableName & ".SentDateTime = '" & dtSentDateTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strBlank &= " " & strTableName & ".SentDateTime = '" & Utilities.SqlDate(dtSentDateTime) & "'"
         End If
         If bSentToAllUsers <> False Then
             strBlank &= IIf(strBlank = "", "", " and ")

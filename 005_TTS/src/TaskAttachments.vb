@@ -58,16 +58,16 @@ Public Class TaskAttachments
             strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " + strTable + ".StatusId = '" & SqlText(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " + strTable + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " + strTable + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " + strTable + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " + strTable + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " + strTable + ".CreatedById = '" & SqlText(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " + strTable + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " + strTable + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " + strTable + ".ModifyById = '" & SqlText(gudModifyById) & "'"
@@ -124,16 +124,16 @@ Public Class TaskAttachments
             strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " & strTable & ".StatusId = '" & SqlText(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " & strTable & ".CreatedById = '" & SqlText(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhereCondition = strWhereCondition + CStr(IIf(strWhereCondition = "", "", " and ")) + " " & strTable & ".ModifyById = '" & SqlText(gudModifyById) & "'"

@@ -47,25 +47,25 @@ Public Class TaskBillingRateHistorys
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EmployeeRate = " & dcEmployeeRate & ""
         End If
         If dtStartDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEnadDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EnadDate = '" & dtEnadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EnadDate = '" & Utilities.SqlDate(dtEnadDate) & "'"
         End If
         If gudStatusId.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -105,28 +105,28 @@ Public Class TaskBillingRateHistorys
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EmployeeRate = " & dcEmployeeRate & ""
         End If
         If dtStartDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEnadDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EnadDate = '" & dtEnadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EnadDate = '" & Utilities.SqlDate(dtEnadDate) & "'"
         End If
         If dtBetweenDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StartDate <= '" & dtBetweenDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & strTable & ".EnadDate >= '" & dtBetweenDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StartDate <= '" & Utilities.SqlDate(dtBetweenDate) & "' and " & strTable & ".EnadDate >= '" & Utilities.SqlDate(dtBetweenDate) & "'"
         End If
         If gudStatusId.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"

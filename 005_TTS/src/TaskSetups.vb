@@ -71,11 +71,11 @@ Public Class TaskSetups
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                  " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                  " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & _
@@ -83,7 +83,7 @@ Public Class TaskSetups
         End If
         If dtModificationDate <> #1/1/1900# Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                  " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & _
@@ -165,11 +165,11 @@ Public Class TaskSetups
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                  " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                  " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & _
@@ -177,7 +177,7 @@ Public Class TaskSetups
         End If
         If dtModificationDate <> #1/1/1900# Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                  " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & _

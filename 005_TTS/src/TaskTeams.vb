@@ -60,12 +60,12 @@ Public Class TaskTeams
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere = strWhere + " " + strTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere = strWhere + " " + strTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -75,7 +75,7 @@ Public Class TaskTeams
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere = strWhere + " " + strTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -145,12 +145,12 @@ Public Class TaskTeams
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere = strWhere + " " + strTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere = strWhere + " " + strTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -160,7 +160,7 @@ Public Class TaskTeams
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere = strWhere + IIf(strWhere = "", "", " and ")
-            strWhere = strWhere + " " + strTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strWhere = strWhere + " " + strTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then

@@ -251,14 +251,14 @@ Public Class TaskTypes
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         'CreationDate
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         'CreatedById
@@ -272,7 +272,7 @@ Public Class TaskTypes
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         'ModifyById
@@ -363,14 +363,14 @@ Public Class TaskTypes
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         'CreationDate
 
         If dtCreationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         'CreatedById
@@ -384,7 +384,7 @@ Public Class TaskTypes
 
         If dtModificationDate <> #1/1/1900# Then
             strWhere &= IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         'ModifyById

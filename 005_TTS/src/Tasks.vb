@@ -102,11 +102,11 @@ Public Class Tasks
         End If
 
         If dtStartDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtDueDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".DueDate = '" & dtDueDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".DueDate = '" & Utilities.SqlDate(dtDueDate) & "'"
         End If
 
         If gudTaskStatusId.Length > 0 Then
@@ -170,11 +170,11 @@ Public Class Tasks
         End If
 
         If dtBillingRateStartDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".BillingRateStartDate = '" & dtBillingRateStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".BillingRateStartDate = '" & Utilities.SqlDate(dtBillingRateStartDate) & "'"
         End If
 
         If dtBillingRateEndDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".BillingRateEndDate = '" & dtBillingRateEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".BillingRateEndDate = '" & Utilities.SqlDate(dtBillingRateEndDate) & "'"
         End If
 
         If gudStatusId.Length > 0 Then
@@ -182,11 +182,11 @@ Public Class Tasks
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -194,7 +194,7 @@ Public Class Tasks
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -318,11 +318,11 @@ Public Class Tasks
         End If
 
         If dtStartDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
 
         If dtDueDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".DueDate = '" & dtDueDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".DueDate = '" & Utilities.SqlDate(dtDueDate) & "'"
         End If
 
         If gudTaskStatusId.Length > 0 Then
@@ -386,11 +386,11 @@ Public Class Tasks
         End If
 
         If dtBillingRateStartDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".BillingRateStartDate = '" & dtBillingRateStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".BillingRateStartDate = '" & Utilities.SqlDate(dtBillingRateStartDate) & "'"
         End If
 
         If dtBillingRateEndDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".BillingRateEndDate = '" & dtBillingRateEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".BillingRateEndDate = '" & Utilities.SqlDate(dtBillingRateEndDate) & "'"
         End If
 
         If gudStatusId.Length > 0 Then
@@ -398,11 +398,11 @@ Public Class Tasks
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -410,7 +410,7 @@ Public Class Tasks
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

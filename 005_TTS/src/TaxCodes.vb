@@ -83,12 +83,12 @@ Public Class TaxCodes
         ' as ISO 8601 text in the invariant culture.
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -98,7 +98,7 @@ Public Class TaxCodes
 
         If dtModificationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -182,12 +182,12 @@ Public Class TaxCodes
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -197,7 +197,7 @@ Public Class TaxCodes
 
         If dtModificationDate <> #1/1/1900# Then
             strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause + " " & strTable & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause + " " & strTable & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then

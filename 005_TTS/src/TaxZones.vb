@@ -49,12 +49,12 @@ Public Class TaxZones
 
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
 
         If dtCreationDate <> #1/1/1900# Then
-            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
 
@@ -64,7 +64,7 @@ Public Class TaxZones
 
 
         If dtModificationDate <> #1/1/1900# Then
-            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
 
@@ -122,12 +122,12 @@ Public Class TaxZones
 
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
 
         If dtCreationDate <> #1/1/1900# Then
-            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
 
@@ -137,7 +137,7 @@ Public Class TaxZones
 
 
         If dtModificationDate <> #1/1/1900# Then
-            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition &= IIf(strCondition = "", "", " and ") & " " & TableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
 

@@ -91,7 +91,7 @@ Public Class TimeOffPolicyDetials
         If Not dtEffectiveDate = #1/1/1900# Then
 
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition + " " + strTable + ".EffectiveDate = '" & dtEffectiveDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition = strCondition + " " + strTable + ".EffectiveDate = '" & Utilities.SqlDate(dtEffectiveDate) & "'"
 
         End If
 
@@ -155,7 +155,7 @@ Public Class TimeOffPolicyDetials
         If Not dtStatusChangeDate = #1/1/1900# Then
 
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition + " " + strTable + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition = strCondition + " " + strTable + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 
         End If
 
@@ -163,7 +163,7 @@ Public Class TimeOffPolicyDetials
         If Not dtCreationDate = #1/1/1900# Then
 
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition + " " + strTable + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition = strCondition + " " + strTable + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 
         End If
 
@@ -179,7 +179,7 @@ Public Class TimeOffPolicyDetials
         If Not dtModificationDate = #1/1/1900# Then
 
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition + " " + strTable + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition = strCondition + " " + strTable + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 
         End If
 
@@ -308,7 +308,7 @@ Public Class TimeOffPolicyDetials
         If Not dtEffectiveDate = #1/1/1900# Then
 
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition + " " + strTable + ".EffectiveDate = '" & dtEffectiveDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition = strCondition + " " + strTable + ".EffectiveDate = '" & Utilities.SqlDate(dtEffectiveDate) & "'"
 
         End If
 
@@ -372,7 +372,7 @@ Public Class TimeOffPolicyDetials
         If Not dtStatusChangeDate = #1/1/1900# Then
 
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition + " " + strTable + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition = strCondition + " " + strTable + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 
         End If
 
@@ -380,7 +380,7 @@ Public Class TimeOffPolicyDetials
         If Not dtCreationDate = #1/1/1900# Then
 
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition + " " + strTable + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition = strCondition + " " + strTable + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 
         End If
 
@@ -396,7 +396,7 @@ Public Class TimeOffPolicyDetials
         If Not dtModificationDate = #1/1/1900# Then
 
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition + " " + strTable + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCondition = strCondition + " " + strTable + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 
         End If
 

@@ -130,12 +130,12 @@ Partial Public Class TimeOffSetups
 			' searched for. The match is exact equality, so the time part must match as well.
 			If dtStatusChangeDate <> #1/1/1900# Then
 				strWhere = strWhere + IIf(strWhere = "", "", " and ")
-				strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+				strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 			End If
 
 			If dtCreationDate <> #1/1/1900# Then
 				strWhere = strWhere + IIf(strWhere = "", "", " and ")
-				strWhere = strWhere & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+				strWhere = strWhere & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 			End If
 
 			If gudCreatedById.Length > 0 Then
@@ -145,7 +145,7 @@ Partial Public Class TimeOffSetups
 
 			If dtModificationDate <> #1/1/1900# Then
 				strWhere = strWhere + IIf(strWhere = "", "", " and ")
-				strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+				strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 			End If
 
 			If gudModifyById.Length > 0 Then
@@ -253,12 +253,12 @@ Partial Public Class TimeOffSetups
 
 		If dtStatusChangeDate <> #1/1/1900# Then
 			strWhere = strWhere + IIf(strWhere = "", "", " and ")
-			strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 		End If
 
 		If dtCreationDate <> #1/1/1900# Then
 			strWhere = strWhere + IIf(strWhere = "", "", " and ")
-			strWhere = strWhere & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere = strWhere & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 		End If
 
 		If gudCreatedById.Length > 0 Then
@@ -268,7 +268,7 @@ Partial Public Class TimeOffSetups
 
 		If dtModificationDate <> #1/1/1900# Then
 			strWhere = strWhere + IIf(strWhere = "", "", " and ")
-			strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 		End If
 
 		If gudModifyById.Length > 0 Then

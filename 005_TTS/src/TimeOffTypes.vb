@@ -35,16 +35,16 @@ Public Class TimeOffTypes
             strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
@@ -141,16 +141,16 @@ Public Class TimeOffTypes
             strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"

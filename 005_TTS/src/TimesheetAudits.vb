@@ -60,7 +60,7 @@ Public Class TimesheetAudits
         End If
         If dtUpdateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
         If strFieldName.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -124,7 +124,7 @@ Public Class TimesheetAudits
         End If
         If dtUpdateDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere += " " & strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
         If strFieldName.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")

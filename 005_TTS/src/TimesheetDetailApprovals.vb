@@ -74,7 +74,7 @@ Public Class TimesheetDetailApprovals
         End If
         If dtApprovedOn <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".ApprovedOn = '" & dtApprovedOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".ApprovedOn = '" & Utilities.SqlDate(dtApprovedOn) & "'"
         End If
         If gudStatusId.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -106,7 +106,7 @@ Public Class TimesheetDetailApprovals
         End If
         If dtRejectionOn <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".RejectionOn = '" & dtRejectionOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".RejectionOn = '" & Utilities.SqlDate(dtRejectionOn) & "'"
         End If
         If gudRejectedById.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -118,11 +118,11 @@ Public Class TimesheetDetailApprovals
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -130,7 +130,7 @@ Public Class TimesheetDetailApprovals
         End If
         If dtModificationDate <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -205,7 +205,7 @@ Public Class TimesheetDetailApprovals
         End If
         If dtApprovedOn <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".ApprovedOn = '" & dtApprovedOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".ApprovedOn = '" & Utilities.SqlDate(dtApprovedOn) & "'"
         End If
         If gudStatusId.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -237,7 +237,7 @@ Public Class TimesheetDetailApprovals
         End If
         If dtRejectionOn <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".RejectionOn = '" & dtRejectionOn.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".RejectionOn = '" & Utilities.SqlDate(dtRejectionOn) & "'"
         End If
         If gudRejectedById.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -249,11 +249,11 @@ Public Class TimesheetDetailApprovals
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -261,7 +261,7 @@ Public Class TimesheetDetailApprovals
         End If
         If dtModificationDate <> #1/1/1900# Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            lwhere += " " + strTableName + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")

@@ -87,7 +87,7 @@ Public Class TimesheetDetailAudits
     ' The date is written as ISO 8601 text in the invariant culture, and only an exact match on the stored value is
     ' returned.
     If Not dtUpdateDate = #1/1/1900# Then
-      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateDate = " & "'" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateDate = " & "'" & Utilities.SqlDate(dtUpdateDate) & "'"
     End If
 
     If Not gudProjectId.Length = 0 Then
@@ -172,7 +172,7 @@ Public Class TimesheetDetailAudits
     End If
 
     If Not dtUpdateDate = #1/1/1900# Then
-      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateDate = " & "'" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".UpdateDate = " & "'" & Utilities.SqlDate(dtUpdateDate) & "'"
     End If
 
     If Not gudProjectId.Length = 0 Then

@@ -68,12 +68,12 @@ Public Class TimesheetDetailTimeAudits
 
         If dtUpdateDate <> #1/1/1900# Then
             strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
-                    strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                    strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
 
         If dtTimesheetDate <> #1/1/1900# Then
             strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
-                    strTableName & ".TimesheetDate = '" & dtTimesheetDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                    strTableName & ".TimesheetDate = '" & Utilities.SqlDate(dtTimesheetDate) & "'"
         End If
 
         If dcTimeHours > 0 Then
@@ -146,12 +146,12 @@ Public Class TimesheetDetailTimeAudits
 
         If dtUpdateDate <> #1/1/1900# Then
             strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
-                    strTableName & ".UpdateDate = '" & dtUpdateDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                    strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
 
         If dtTimesheetDate <> #1/1/1900# Then
             strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
-                    strTableName & ".TimesheetDate = '" & dtTimesheetDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                    strTableName & ".TimesheetDate = '" & Utilities.SqlDate(dtTimesheetDate) & "'"
         End If
 
         If dcTimeHours > 0 Then

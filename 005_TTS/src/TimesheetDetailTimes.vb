@@ -59,22 +59,22 @@ Public Class TimesheetDetailTimes
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".AbsenceTypeId = '" & SqlEncode(gudAbsenceTypeId) & "'"
         End If
         If dtTimesheetDate <> Nothing Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimesheetDate = '" & dtTimesheetDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimesheetDate = '" & Utilities.SqlDate(dtTimesheetDate) & "'"
         End If
         If gudStatusId.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".StatusId = '" & SqlEncode(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> Nothing Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> Nothing Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".CreatedById = '" & SqlEncode(gudCreatedById) & "'"
         End If
         If dtModificationDate <> Nothing Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".ModifyById = '" & SqlEncode(gudModifyById) & "'"
@@ -141,22 +141,22 @@ Public Class TimesheetDetailTimes
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".AbsenceTypeId = '" & SqlEncode(gudAbsenceTypeId) & "'"
         End If
         If dtTimesheetDate <> Nothing AndAlso dtTimesheetDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimesheetDate = '" & dtTimesheetDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimesheetDate = '" & Utilities.SqlDate(dtTimesheetDate) & "'"
         End If
         If gudStatusId.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".StatusId = '" & SqlEncode(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> Nothing AndAlso dtStatusChangeDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> Nothing AndAlso dtCreationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".CreatedById = '" & SqlEncode(gudCreatedById) & "'"
         End If
         If dtModificationDate <> Nothing AndAlso dtModificationDate <> #1/1/1900# Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".ModifyById = '" & SqlEncode(gudModifyById) & "'"

@@ -136,16 +136,16 @@ Public Class TimesheetSetups
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".StatusId = '" & gudStatusId & "'"
     End If
     If dtStatusChangeDate <> #1/1/1900# Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
     End If
     If dtCreationDate <> #1/1/1900# Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
     End If
     If gudCreatedById.Length > 0 Then
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CreatedById = '" & gudCreatedById & "'"
     End If
     If dtModificationDate <> #1/1/1900# Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
     End If
     If gudModifyById.Length > 0 Then
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ModifyById = '" & gudModifyById & "'"
@@ -297,16 +297,16 @@ Public Class TimesheetSetups
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".StatusId = '" & gudStatusId & "'"
     End If
     If dtStatusChangeDate <> #1/1/1900# Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
     End If
     If dtCreationDate <> #1/1/1900# Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
     End If
     If gudCreatedById.Length > 0 Then
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CreatedById = '" & gudCreatedById & "'"
     End If
     If dtModificationDate <> #1/1/1900# Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
     End If
     If gudModifyById.Length > 0 Then
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ModifyById = '" & gudModifyById & "'"

@@ -103,13 +103,13 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId = '" & EscapeSql(gudEmployeeId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
         If dtTimeEntryDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & dtTimeEntryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & Utilities.SqlDate(dtTimeEntryDate) & "'"
         End If
         If dcTotalHours > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalHours = " & dcTotalHours & ""
@@ -121,16 +121,16 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"
@@ -187,10 +187,10 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectId = '" & EscapeSql(gudProjectId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
         If StatusId = "Both" Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -245,10 +245,10 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectId = '" & EscapeSql(gudProjectId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate <= '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
         If StatusId = "Both" Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -293,13 +293,13 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId = '" & EscapeSql(gudEmployeeId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
         End If
         If dtEndDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate = '" & dtEndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EndDate = '" & Utilities.SqlDate(dtEndDate) & "'"
         End If
         If dtTimeEntryDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & dtTimeEntryDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & Utilities.SqlDate(dtTimeEntryDate) & "'"
         End If
         If dcTotalHours > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalHours = " & dcTotalHours & ""
@@ -311,16 +311,16 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
         End If
         If dtStatusChangeDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".CreatedById = '" & EscapeSql(gudCreatedById) & "'"
         End If
         If dtModificationDate <> #1/1/1900# Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ModifyById = '" & EscapeSql(gudModifyById) & "'"

@@ -485,6 +485,14 @@ Public MustInherit Class Utilities
     End Function
 
     ''' <summary>
+    ''' Writes a date for a SQL text literal as ISO 8601 in the invariant culture, milliseconds
+    ''' included, so the database reads it the same under any culture or language setting.
+    ''' </summary>
+    Friend Shared Function SqlDate(ByVal dtValue As Date) As String
+        Return dtValue.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
     ''' Builds a query over tblStatus from the optional filters; with every argument left at its
     ''' default, all rows are returned.
     ''' </summary>

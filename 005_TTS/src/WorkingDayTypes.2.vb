@@ -129,16 +129,16 @@ Public Class WorkingDayTypes
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusId = '" + gudStatusId.Replace("'", "''") + "'"
 		End If
 		If dtStatusChangeDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 		End If
 		If dtCreationDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 		End If
 		If gudCreatedById.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".CreatedById = '" + gudCreatedById.Replace("'", "''") + "'"
 		End If
 		If dtModificationDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 		End If
 		If gudModifyById.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ModifyById = '" + gudModifyById.Replace("'", "''") + "'"
@@ -275,16 +275,16 @@ Public Class WorkingDayTypes
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusId = '" + gudStatusId.Replace("'", "''") + "'"
 		End If
 		If dtStatusChangeDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 		End If
 		If dtCreationDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 		End If
 		If gudCreatedById.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".CreatedById = '" + gudCreatedById.Replace("'", "''") + "'"
 		End If
 		If dtModificationDate <> #1/1/1900# Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 		End If
 		If gudModifyById.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ModifyById = '" + gudModifyById.Replace("'", "''") + "'"

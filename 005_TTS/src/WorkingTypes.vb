@@ -69,11 +69,11 @@ Public Class WorkingTypes
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -81,7 +81,7 @@ Public Class WorkingTypes
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -146,11 +146,11 @@ Public Class WorkingTypes
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -158,7 +158,7 @@ Public Class WorkingTypes
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then

@@ -202,7 +202,7 @@ Optional ByVal strfield() As String = Nothing, Optional ByVal strJoin() As Strin
 
         If dtSendTime <> #12/30/1899# Then
             strWhereClause &= IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause & " " & strTableName & ".SendTime = '" & dtSendTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause & " " & strTableName & ".SendTime = '" & Utilities.SqlDate(dtSendTime) & "'"
         End If
 
         If strParameterString.Length > 0 Then
@@ -280,7 +280,7 @@ Optional ByVal strfield() As String = Nothing, Optional ByVal strJoin() As Strin
 
         If dtSendTime <> #12/30/1899# Then
             strWhereClause &= IIf(strWhereClause = "", "", " and ")
-            strWhereClause = strWhereClause & " " & strTableName & ".SendTime = '" & dtSendTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strWhereClause = strWhereClause & " " & strTableName & ".SendTime = '" & Utilities.SqlDate(dtSendTime) & "'"
         End If
 
         If strParameterString.Length > 0 Then

@@ -82,16 +82,16 @@ Namespace Global.TTS
             If dtStatusChangeDate <> #1/1/1900# Then
                 ' This is an exact equality test, so the time part must match as well. The date
                 ' text is ISO 8601 text in the invariant culture.
-                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
             End If
             If dtCreationDate <> #1/1/1900# Then
-                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
             End If
             If gudCreatedById.Length > 0 Then
                 strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".CreatedById = '" + gudCreatedById.Replace("'", "''") + "'"
             End If
             If dtModificationDate <> #1/1/1900# Then
-                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
             End If
             If gudModifyById.Length > 0 Then
                 strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".ModifyById = '" + gudModifyById.Replace("'", "''") + "'"
@@ -157,16 +157,16 @@ Namespace Global.TTS
                 strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".StatusId = '" + gudStatusId.Replace("'", "''") + "'"
             End If
             If dtStatusChangeDate <> #1/1/1900# Then
-                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" + dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
             End If
             If dtCreationDate <> #1/1/1900# Then
-                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".CreationDate = '" + dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
             End If
             If gudCreatedById.Length > 0 Then
                 strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".CreatedById = '" + gudCreatedById.Replace("'", "''") + "'"
             End If
             If dtModificationDate <> #1/1/1900# Then
-                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".ModificationDate = '" + dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) + "'"
+                strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
             End If
             If gudModifyById.Length > 0 Then
                 strFilter += IIf(strFilter = "", "", " and ") + " " + strTableName + ".ModifyById = '" + gudModifyById.Replace("'", "''") + "'"

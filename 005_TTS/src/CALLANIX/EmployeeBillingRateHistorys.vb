@@ -106,11 +106,11 @@ Public Class EmployeeBillingRateHistorys
 
 		' Dates are written as quoted ISO 8601 text in the invariant culture.
 		If dtStartDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
 		End If
 
 		If dtEnadDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".EnadDate = '" & dtEnadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".EnadDate = '" & Utilities.SqlDate(dtEnadDate) & "'"
 		End If
 
 		If gudStatusId.Length > 0 then
@@ -118,11 +118,11 @@ Public Class EmployeeBillingRateHistorys
 		End If
 
 		If dtStatusChangeDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 		End If
 
 		If dtCreationDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 		End If
 
 		If gudCreatedById.Length > 0 then
@@ -130,7 +130,7 @@ Public Class EmployeeBillingRateHistorys
 		End If
 
 		If dtModificationDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 		End If
 
 		If gudModifyById.Length > 0 then
@@ -214,17 +214,17 @@ Public Class EmployeeBillingRateHistorys
 		End If
 
 		If dtStartDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StartDate = '" & dtStartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
 		End If
 
 		If dtEnadDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".EnadDate = '" & dtEnadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".EnadDate = '" & Utilities.SqlDate(dtEnadDate) & "'"
 		End If
 
 		' Keeps rows whose period contains the date, inclusive at both ends: a period from the 1st
 		' to the 31st matches both the 1st and the 31st.
 		If dtBetweenDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StartDate <= '" & dtBetweenDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & sname & ".EnadDate >= '" & dtBetweenDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StartDate <= '" & Utilities.SqlDate(dtBetweenDate) & "' and " & sname & ".EnadDate >= '" & Utilities.SqlDate(dtBetweenDate) & "'"
 		End If
 
 		If gudStatusId.Length > 0 then
@@ -232,11 +232,11 @@ Public Class EmployeeBillingRateHistorys
 		End If
 
 		If dtStatusChangeDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
 		End If
 
 		If dtCreationDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
 		End If
 
 		If gudCreatedById.Length > 0 then
@@ -244,7 +244,7 @@ Public Class EmployeeBillingRateHistorys
 		End If
 
 		If dtModificationDate <> #1/1/1900# then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
 		End If
 
 		If gudModifyById.Length > 0 then

@@ -278,11 +278,11 @@ Public Class EmployeeTypes
         ' Dates are compared for exact equality, time included.
         If dtStatusChangeDate <> New DateTime(1900, 1, 1) Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
-            strANDLogic = strANDLogic & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strANDLogic = strANDLogic & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> New DateTime(1900, 1, 1) Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
-            strANDLogic = strANDLogic & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strANDLogic = strANDLogic & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
@@ -290,7 +290,7 @@ Public Class EmployeeTypes
         End If
         If dtModificationDate <> New DateTime(1900, 1, 1) Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
-            strANDLogic = strANDLogic & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strANDLogic = strANDLogic & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
@@ -368,11 +368,11 @@ Public Class EmployeeTypes
         End If
         If dtStatusChangeDate <> New DateTime(1900, 1, 1) Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
-            strANDLogic = strANDLogic & " " & strTableName & ".StatusChangeDate = '" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strANDLogic = strANDLogic & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
         If dtCreationDate <> New DateTime(1900, 1, 1) Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
-            strANDLogic = strANDLogic & " " & strTableName & ".CreationDate = '" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strANDLogic = strANDLogic & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
         If gudCreatedById.Length > 0 Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
@@ -380,7 +380,7 @@ Public Class EmployeeTypes
         End If
         If dtModificationDate <> New DateTime(1900, 1, 1) Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
-            strANDLogic = strANDLogic & " " & strTableName & ".ModificationDate = '" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strANDLogic = strANDLogic & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
         If gudModifyById.Length > 0 Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)

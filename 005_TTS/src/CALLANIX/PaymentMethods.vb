@@ -93,12 +93,12 @@ Public Class PaymentMethods
         ' equality, so the time part must match as well.
         If dtStatusChangeDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".StatusChangeDate = " & "'" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSearch += " " & strTableName & ".StatusChangeDate = " & "'" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".CreationDate = " & "'" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSearch += " " & strTableName & ".CreationDate = " & "'" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -108,7 +108,7 @@ Public Class PaymentMethods
 
         If dtModificationDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".ModificationDate = " & "'" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSearch += " " & strTableName & ".ModificationDate = " & "'" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -196,12 +196,12 @@ Public Class PaymentMethods
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".StatusChangeDate = " & "'" & dtStatusChangeDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSearch += " " & strTableName & ".StatusChangeDate = " & "'" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".CreationDate = " & "'" & dtCreationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSearch += " " & strTableName & ".CreationDate = " & "'" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -211,7 +211,7 @@ Public Class PaymentMethods
 
         If dtModificationDate <> #1/1/1900# Then
             strSearch += IIf(strSearch = "", "", " and ")
-            strSearch += " " & strTableName & ".ModificationDate = " & "'" & dtModificationDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            strSearch += " " & strTableName & ".ModificationDate = " & "'" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
