@@ -417,7 +417,7 @@ Partial Public Class Accounts
             objDepartment.Name = "Департамент по умолчанию"
         Else
             objDepartment.Code = "Default"
-            objDepartment.Name = vbTab & "Default Department"
+            objDepartment.Name = "Default Department"
         End If
         objDepartment.CreatedById = New Guid("00000000-0000-0000-0000-000000000000")
         objDepartment.CreationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(ObjAccount.TimeZone().TimeZoneValue))

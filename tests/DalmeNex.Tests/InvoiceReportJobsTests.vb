@@ -189,7 +189,7 @@ Public Class InvoiceReportJobsTests
         Dim objClient As TTS.Client = New TTS.Clients().GetById(objProject.ClientId.ToString)
         Save(New TTS.ClientEmployees, New TTS.ClientEmployee With {.ClientId = objClient.ClientId, .FirstName = "Ext", .LastName = "User", .LoginId = "ext" & objClient.ClientName.Substring(7), .EmailAddress = "ext@example.test"})
         Assert.Contains("<td>" & objClient.ClientName & "</td>", RunReport(objBrowser, "AllClientsReport"))
-        Assert.Contains("<td>Default</td><td>" & vbTab & "Default Department</td>", RunReport(objBrowser, "AllDepartmentsReport"))
+        Assert.Contains("<td>Default</td><td>Default Department</td>", RunReport(objBrowser, "AllDepartmentsReport"))
         Assert.Contains("<td>" & objEmployee.LoginId & "</td>", RunReport(objBrowser, "AllEmployeesReport"))
         Assert.Contains("<td>Ext User</td>", RunReport(objBrowser, "AllExternalUsersReport", "ddClients", objClient.ClientId.ToString))
         Assert.Contains("<td>Default Location</td>", RunReport(objBrowser, "AllLocationsReport"))
