@@ -210,6 +210,10 @@ Partial Public Class Accounts
                         objExpense.ID = 13
                         objExpense.Name = "Платные"
                         objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                    Case 13
+                        objExpense.ID = 9
+                        objExpense.Name = "Другие"
+                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
                 End Select
             Else
                 Select Case i
@@ -260,6 +264,10 @@ Partial Public Class Accounts
                     Case 12
                         objExpense.ID = 13
                         objExpense.Name = "Toll"
+                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                    Case 13
+                        objExpense.ID = 9
+                        objExpense.Name = "Others"
                         objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
                 End Select
             End If

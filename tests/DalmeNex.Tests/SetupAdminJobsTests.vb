@@ -126,6 +126,8 @@ Public Class SetupAdminJobsTests
         Assert.Contains("<td>Sales tax 9</td>", AddRecord("TaxCode.aspx", "txtID", "9", "txtName", "Sales tax 9", "txtFormula", "20", "ddTaxZone", "d9e6c1f5-f3b3-438a-a2a6-695805d08856", "radStatus", strActive))
         Assert.Contains("<td>Taxi</td>", AddRecord("Expense.aspx", "txtID", "9", "txtName", "Taxi", "ddExpenseType", "417a1cd3-0af8-4944-8341-1eb34e5f75a8", "txtDefaultExpenseRate", "12.5", "radStatus", strActive))
         Assert.Contains("<td>Cheque</td>", AddRecord("PaymentMethod.aspx", "txtID", "9", "txtName", "Cheque", "radStatus", strActive))
+        ' a new account has the Others expense, of the Others type
+        Assert.Contains("<td>9</td><td>Others</td><td>Others</td>", Open("Expense.aspx").PostBack("Expense.aspx", "txtSearch", "Others", "btnSearch", "Search"))
         Assert.Equal(1, New TTS.TaxCodes().GetTaxCodeDataTable(strName:="Sales tax 9", gudAccountId:=strAccountId).Rows.Count)
         ' a required field left empty is refused in the browser by its validator
         Assert.Contains("id=""rfvName""", Open("TaxCode.aspx").PostBack("TaxCode.aspx", "btnAdd", "Add New"))
