@@ -78,7 +78,7 @@ Partial Public Class Accounts
                     Dim strEmailTo As String = objEmployee.EmailAddress
 
                     Dim objMailMessage As New MailMessage(New MailAddress(strEmailFrom.Trim()), New MailAddress(strEmailTo))
-                    objMailMessage.BodyEncoding = System.Text.Encoding.Default
+                    objMailMessage.BodyEncoding = System.Text.Encoding.UTF8
                     objMailMessage.Subject = "BraveTra Бесплатная Пробная Версия - www.webportal.example"
                     objMailMessage.Body = strBody
                     objMailMessage.Priority = MailPriority.Normal
@@ -89,7 +89,12 @@ Partial Public Class Accounts
                     client.Host = "mail.webportal.example"
                     client.UseDefaultCredentials = False
                     client.Credentials = SMTP_UserAuthentication
-                    client.Send(objMailMessage)
+                    Try
+                        client.Send(objMailMessage)
+                    Finally
+                        objMailMessage.Dispose()
+                        client.Dispose()
+                    End Try
             End Select
         Else
 
@@ -163,7 +168,12 @@ Partial Public Class Accounts
                     client.Host = "mail.webportal.example"
                     client.UseDefaultCredentials = False
                     client.Credentials = SMTP_UserAuthentication
-                    client.Send(objMailMessage)
+                    Try
+                        client.Send(objMailMessage)
+                    Finally
+                        objMailMessage.Dispose()
+                        client.Dispose()
+                    End Try
 
             End Select
 
@@ -752,7 +762,7 @@ Partial Public Class Accounts
             Dim strEmailTo As String = objEmployee.EmailAddress
 
             Dim objMailMessage As New MailMessage(New MailAddress(strEmailFrom.Trim()), New MailAddress(strEmailTo))
-            objMailMessage.BodyEncoding = System.Text.Encoding.Default
+            objMailMessage.BodyEncoding = System.Text.Encoding.UTF8
             objMailMessage.Subject = strSubject
             objMailMessage.Body = strBody
             objMailMessage.Priority = MailPriority.Normal
@@ -765,7 +775,12 @@ Partial Public Class Accounts
             client.UseDefaultCredentials = False
             client.Credentials = SMTP_UserAuthentication
 
-            client.Send(objMailMessage)
+            Try
+                client.Send(objMailMessage)
+            Finally
+                objMailMessage.Dispose()
+                client.Dispose()
+            End Try
 
         End If
 
