@@ -105,7 +105,7 @@ Partial Public Class Accounts
                     strFrom = "postmaster@vendor.example"
                     strTo = objAccount.EmailAddress
                     mailMsg = New MailMessage(New MailAddress(strFrom.Trim), New MailAddress(strTo))
-                    mailMsg.BodyEncoding = Encoding.Default
+                    mailMsg.BodyEncoding = Encoding.UTF8
                     mailMsg.Subject = "BraveTra Бесплатная 30 - дневная пробная версия - www.vendor.example"
                     mailMsg.Body = strEmailContent
                     mailMsg.Priority = MailPriority.Normal
@@ -196,7 +196,7 @@ Partial Public Class Accounts
                     strFrom = "postmaster@vendor.example"
                     strTo = objAccount.EmailAddress
                     mailMsg = New MailMessage(New MailAddress(strFrom.Trim), New MailAddress(strTo))
-                    mailMsg.BodyEncoding = Encoding.Default
+                    mailMsg.BodyEncoding = Encoding.UTF8
                     mailMsg.Subject = strSubject
                     mailMsg.Body = strEmail
                     mailMsg.Priority = MailPriority.Normal
@@ -399,7 +399,10 @@ Partial Public Class Accounts
             End If
 
         Catch ex As Exception
-
+            System.Diagnostics.Trace.TraceError(ex.ToString())
+        Finally
+            If mailMsg IsNot Nothing Then mailMsg.Dispose()
+            If smtpClient IsNot Nothing Then smtpClient.Dispose()
         End Try
 
 
