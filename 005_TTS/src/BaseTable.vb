@@ -51,6 +51,8 @@ Public Class BaseTable
             objConnection.Close()
         Catch eGeneralException As Exception
             Throw eGeneralException
+        Finally
+            objConnection.Close()
         End Try
         Return objDataSet
     End Function
@@ -78,6 +80,8 @@ Public Class BaseTable
             objConnection.Close()
         Catch eGeneralException As Exception
             Throw eGeneralException
+        Finally
+            objConnection.Close()
         End Try
         Return objDataSet
     End Function
@@ -105,6 +109,8 @@ Public Class BaseTable
             objConnection.Close()
         Catch eGeneralException As Exception
             Throw eGeneralException
+        Finally
+            objConnection.Close()
         End Try
         Return objDataSet
     End Function
@@ -143,6 +149,8 @@ Public Class BaseTable
             objConnection.Close()
         Catch eGeneralException As Exception
             Throw eGeneralException
+        Finally
+            objConnection.Close()
         End Try
         Return objDataSet
     End Function
@@ -167,6 +175,8 @@ Public Class BaseTable
             objConnection.Close()
         Catch eGeneralException As Exception
             Throw eGeneralException
+        Finally
+            objConnection.Close()
         End Try
         Return objArrayListSearch
     End Function
@@ -268,7 +278,7 @@ Public Class BaseTable
                 objConnectionIdentity = New SqlConnection(Utilities.GetConnectionString())
                 ' Open connection
                 objConnectionIdentity.Open()
-                strSQLIdentity = "Select IDENT_CURRENT('" & objSave.GetTableName() & "') "
+                strSQLIdentity = "Select @@IDENTITY "
                 objCommandIdentity = New SqlCommand(strSQLIdentity, objConnection)
                 objDataReaderIdentity = objCommandIdentity.ExecuteReader(CommandBehavior.CloseConnection)
                 objDataReaderIdentity.Read()
@@ -281,6 +291,9 @@ Public Class BaseTable
 
         Catch eGeneralException As Exception
             Throw eGeneralException
+        Finally
+            If Not objConnection Is Nothing Then objConnection.Close()
+            If Not objConnectionIdentity Is Nothing Then objConnectionIdentity.Close()
         End Try
         Return objSave
     End Function
@@ -292,9 +305,12 @@ Public Class BaseTable
         ' Open connection
         objConnection.Open()
         objCommand = New SqlCommand(Strsql, objConnection)
-        objCommand.ExecuteNonQuery()
-        objConnection.Close()
-        objCommand.Dispose()
+        Try
+            objCommand.ExecuteNonQuery()
+        Finally
+            objConnection.Close()
+            objCommand.Dispose()
+        End Try
         Return True
     End Function
 
@@ -446,6 +462,8 @@ Public Class BaseTable
             objTSError.Description = objTSError.Description + eGeneralException.Message
             objTSExceptions.Add(objTSError)
             Throw New TSException(objTSExceptions)
+        Finally
+            If Not objConnectionDeletePhysically Is Nothing Then objConnectionDeletePhysically.Close()
         End Try
     End Sub
 
@@ -473,6 +491,8 @@ Public Class BaseTable
                 objConnectionDeleteQuery.Close()
             Catch eGeneralException As Exception
                 Throw eGeneralException
+            Finally
+                objConnectionDeleteQuery.Close()
             End Try
             Return
         End If
@@ -518,6 +538,7 @@ Public Class BaseTable
             objCommand.Connection.Open()
             objDataReader = objCommand.ExecuteReader(CommandBehavior.CloseConnection)
         Catch eGeneralException As Exception
+            objCommand.Connection.Close()
             Throw eGeneralException
         End Try
 
@@ -527,6 +548,7 @@ Public Class BaseTable
         Dim strReplaceBody As String
         Dim strReplaceSubject As String
 
+        Try
         'Replace It with Actual Variables/Tags Names
         While objDataReader.Read()
             strSubject = objEmailNotificationTemplate.Subject
@@ -563,7 +585,9 @@ Public Class BaseTable
             End If
         End While
 
-        objCommand.Connection.Close()
+        Finally
+            objCommand.Connection.Close()
+        End Try
         colMailObjects = eLib.GetMultipleSentMailObjects(objSentMail)
         Return colMailObjects
 
