@@ -258,8 +258,8 @@ Public MustInherit Class BaseRecord
 					' Zero numbers, empty or whitespace-only text, and text equal to
 					' strDEFAULT_DATE all count as blank.
 					If (IsNumeric(objPropertiesBO(s).GetValue(Me)) AndAlso objPropertiesBO(s).GetValue(Me) = nZERO) _
-					  Or (Len(Trim(objPropertiesBO(s).GetValue(Me))) = 0) _
-					  Or (objPropertiesBO(s).GetValue(Me).ToString = strDEFAULT_DATE) Then
+					  OrElse (Len(Trim(objPropertiesBO(s).GetValue(Me))) = 0) _
+					  OrElse (If(TypeOf objPropertiesBO(s).GetValue(Me) Is Date, CDate(objPropertiesBO(s).GetValue(Me)).ToString("s"), objPropertiesBO(s).GetValue(Me).ToString) = strDEFAULT_DATE) Then
 						Dim objError As New TSError
 						objError.ErrorId = 3
 						objError.Title = "Value Required"
@@ -299,6 +299,7 @@ Public MustInherit Class BaseRecord
 		da = New SqlDataAdapter(sql, New SqlConnection(Utilities.GetConnectionString))
 		' Closing this reader also closes objConnection.
 		objDataReader = objCommand.ExecuteReader(CommandBehavior.CloseConnection)
+		Try
 		While objDataReader.Read()
 			Dim columnAtt As New ColumnAttribute
 			columnAtt.ColumnName = CType(objDataReader.Item("ColumnName"), String)
@@ -308,6 +309,9 @@ Public MustInherit Class BaseRecord
 			h.Add(objDataReader.Item("ColumnName"), columnAtt)
 			columnAtt = Nothing
 		End While
+		Finally
+			objDataReader.Close()
+		End Try
 		Return h
 	End Function
 
@@ -323,8 +327,8 @@ Public MustInherit Class BaseRecord
 		For i = 0 To j - 1
 			Dim s As String
 			s = objPropertiesBO(i).Name
-			' A property whose value is Nothing throws here.
-			s = s & ":" & objPropertiesBO(i).GetValue(Me).ToString
+			' A property whose value is Nothing is shown as empty text.
+			s = s & ":" & Convert.ToString(objPropertiesBO(i).GetValue(Me))
 			strReturn = strReturn & s & vbNewLine
 		Next
 		Return strReturn
