@@ -269,7 +269,7 @@ Public Class EmployeeTypes
         ' vendor and non-vendor types alike.
         If bIsVendor Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
-            strANDLogic = strANDLogic & " " & strTableName & ".IsVendor = " & bIsVendor & ""
+            strANDLogic = strANDLogic & " " & strTableName & ".IsVendor = " & If(bIsVendor, "1", "0") & ""
         End If
         If gudStatusId.Length > 0 Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
@@ -360,7 +360,7 @@ Public Class EmployeeTypes
         End If
         If bIsVendor Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
-            strANDLogic = strANDLogic & " " & strTableName & ".IsVendor = " & bIsVendor & ""
+            strANDLogic = strANDLogic & " " & strTableName & ".IsVendor = " & If(bIsVendor, "1", "0") & ""
         End If
         If gudStatusId.Length > 0 Then
             strANDLogic = CType(strANDLogic + IIf(strANDLogic = "", "", " and "), String)
