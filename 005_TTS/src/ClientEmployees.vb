@@ -35,7 +35,10 @@ Public Class ClientEmployees
         Dim strQuery As String
         strQuery = " Select * from " & objBaseRecordObject.GetTableName() & " where " & objBaseRecordObject.GetPrimaryFieldName() & " in (Select " & objBaseRecordObject.GetPrimaryFieldName() & " from " & objBaseRecordObject.GetTableName() & " where LoginId = '" & SqlEscape(strLoginId) & " ')and statusId ='ac0122d5-3eb2-4d37-adc4-ec6210805968'  and AccountId = '" & SqlEscape(strAccountId.ToString()) & "'"
         objList = Search(strQuery)
-        Return objList(0)
+        If objList.Count > 0 Then
+            Return objList(0)
+        End If
+        Return New ClientEmployee
     End Function
 
     Public Function LoginVerify(ByVal strLoginId As String, ByVal strPassword As String, Optional ByRef bAccountValid As Boolean = False) As ClientEmployee
