@@ -242,7 +242,7 @@ Public Class EmailServerInfos
         End If
         If bAllowEmail = True Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".AllowEmail = " & bAllowEmail & ""
+            strWhere += " " & strTable & ".AllowEmail =  1"
         End If
         If intSMTPPort > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -250,7 +250,7 @@ Public Class EmailServerInfos
         End If
         If bSTMPSSL = True Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".STMPSSL = " & bSTMPSSL & ""
+            strWhere += " " & strTable & ".STMPSSL =  1"
         End If
 
         strSQL = strSQL + IIf(strWhere = "", "", " where") + strWhere
