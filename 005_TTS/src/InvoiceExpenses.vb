@@ -16,7 +16,7 @@ Public Class InvoiceExpenses
         "FROM dbo.tblInvoiceExpense LEFT OUTER JOIN dbo.tblProject ON dbo.tblInvoiceExpense.ProjectId = dbo.tblProject.ProjectId LEFT" & _
         " OUTER JOIN dbo.tblExpenseType ON dbo.tblInvoiceExpense.ExpenseTypeId = dbo.tblExpenseType.ExpenseTypeId LEFT" & _
         " OUTER JOIN dbo.tblTaxCode ON dbo.tblInvoiceExpense.TaxCodeId = dbo.tblTaxCode.TaxCodeId LEFT" & _
-        " OUTER JOIN dbo.tblTaxCode AS tblTaxCode_1 ON dbo.tblInvoiceExpense.TaxCodeId = tblTaxCode_1.TaxCodeId LEFT" & _
+        " OUTER JOIN dbo.tblTaxCode AS tblTaxCode_1 ON dbo.tblInvoiceExpense.TaxCode1Id = tblTaxCode_1.TaxCodeId LEFT" & _
         " OUTER JOIN dbo.tblExpense ON dbo.tblInvoiceExpense.ExpenseId = dbo.tblExpense.ExpenseId" & _
         " WHERE (dbo.tblInvoiceExpense.InvoiceId = '" & Replace(strInvoiceId, "'", "''") & "') and (dbo.tblInvoiceExpense.StatusId <> '" & strStatusId & "') and " & _
         "dbo.tblInvoiceExpense.AccountId='" & Replace(strAccountId, "'", "''") & "'"
@@ -104,7 +104,7 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".InvoiceId in (Select InvoiceId from tblInvoice where Name like '%" & Replace(strInvoice, "'", "''") & "%')"
         End If
         If strProject.Length > 0 Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".ProjectId in (Select ProjectId from tblProject where Name like '%" & Replace(strProject, "'", "''") & "%')"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & Replace(strProject, "'", "''") & "%')"
         End If
         If strAccountExpense.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".AccountExpenseId in (Select AccountExpenseId from tblAccountExpense where Name like '%" & Replace(strAccountExpense, "'", "''") & "%')"
@@ -116,7 +116,7 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCodeId in (Select TaxCodeId from tblTaxCode where Name like '%" & Replace(strTaxCode, "'", "''") & "%')"
         End If
         If strTaxCode1.Length > 0 Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCode1Id in (Select TaxCode1Id from tblTaxCode1 where Name like '%" & Replace(strTaxCode1, "'", "''") & "%')"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCode1Id in (Select TaxCodeId from tblTaxCode where Name like '%" & Replace(strTaxCode1, "'", "''") & "%')"
         End If
         If strStatus.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusId in (Select StatusId from tblStatus where Name like '%" & Replace(strStatus, "'", "''") & "%')"
@@ -193,7 +193,7 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".InvoiceId in (Select InvoiceId from tblInvoice where Name like '%" & Replace(strInvoice, "'", "''") & "%')"
         End If
         If strProject.Length > 0 Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".ProjectId in (Select ProjectId from tblProject where Name like '%" & Replace(strProject, "'", "''") & "%')"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & Replace(strProject, "'", "''") & "%')"
         End If
         If strAccountExpense.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".AccountExpenseId in (Select AccountExpenseId from tblAccountExpense where Name like '%" & Replace(strAccountExpense, "'", "''") & "%')"
@@ -205,7 +205,7 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCodeId in (Select TaxCodeId from tblTaxCode where Name like '%" & Replace(strTaxCode, "'", "''") & "%')"
         End If
         If strTaxCode1.Length > 0 Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCode1Id in (Select TaxCode1Id from tblTaxCode1 where Name like '%" & Replace(strTaxCode1, "'", "''") & "%')"
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCode1Id in (Select TaxCodeId from tblTaxCode where Name like '%" & Replace(strTaxCode1, "'", "''") & "%')"
         End If
         If strStatus.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusId in (Select StatusId from tblStatus where Name like '%" & Replace(strStatus, "'", "''") & "%')"

@@ -51,8 +51,9 @@ Public Class InvoiceReportJobsTests
     End Function
 
     ' Generates invoice strNo on InvoiceAdd for the lines of objProject: rate 50 x 4 h with GST
-    ' (Net * 0.05) on each timesheet line, 50 billed on each expense line; returns the Invoice list.
-    Private Function GenerateInvoice(ByVal objBrowser As Browser, ByVal objProject As TTS.Project, ByVal strNo As String, ByVal dtDay As Date) As String
+    ' (Net * 0.05) on each timesheet line, 50 billed on each expense line, with strExpenseTax2 as
+    ' the expense lines' second tax when given; returns the Invoice list.
+    Private Function GenerateInvoice(ByVal objBrowser As Browser, ByVal objProject As TTS.Project, ByVal strNo As String, ByVal dtDay As Date, Optional ByVal strExpenseTax2 As String = Nothing) As String
         objBrowser.Get("InvoiceAdd.aspx")
         Submit(objBrowser, "InvoiceAdd.aspx", "txtInvoiceNo", strNo, "txtPONumber", "PO" & strNo, "txtInvoiceDate", dtDay.ToString("MM/dd/yyyy"),
             "ddClientName", objProject.ClientId.ToString, "ddProjectName", objProject.ProjectId.ToString, "txtBillingCycleStartDate", dtDay.ToString("MM/dd/yyyy"),
@@ -62,6 +63,7 @@ Public Class InvoiceReportJobsTests
         For Each strRow As String In {"ctl02", "ctl03"}
             lstChanges.AddRange({"grdTimeSheetBillingList$" & strRow & "$txtGridBillingRate", "50", "grdTimeSheetBillingList$" & strRow & "$txtGridBillingHours", "4",
                 "grdTimeSheetBillingList$" & strRow & "$ddGridTax1", strGst, "grdExpenseBillingList$" & strRow & "$txtGridBilledAmount", "50"})
+            If strExpenseTax2 IsNot Nothing Then lstChanges.AddRange({"grdExpenseBillingList$" & strRow & "$ddGridTax2", Regex.Match(objBrowser.strPage, "<option value=""([^""]+)"">" & strExpenseTax2 & "</option>").Groups(1).Value})
         Next
         Submit(objBrowser, "InvoiceAdd.aspx", lstChanges.ToArray())
         Return Submit(objBrowser, "InvoiceAdd.aspx", "btnSave", "Save")
@@ -170,7 +172,7 @@ Public Class InvoiceReportJobsTests
         Dim objBrowser As Browser = LogIn()
         Dim objProject As TTS.Project = MakeApprovedWork(#5/4/2020#)
         Dim strNo As String = NextNo()
-        GenerateInvoice(objBrowser, objProject, strNo, #5/4/2020#)
+        Dim strId As String = InvoiceId(GenerateInvoice(objBrowser, objProject, strNo, #5/4/2020#, "PST"), strNo)
         Dim strPage As String = objBrowser.Get("InvoiceTimesheet.aspx")
         Dim strRow As String = Regex.Match(strPage, "<tr>(?:(?!</tr>).)*<td>Design</td><td>" & strNo & "</td>(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value
         Assert.Matches("^<tr>\s*<td>04 May 2020</td>", strRow)
@@ -180,6 +182,8 @@ Public Class InvoiceReportJobsTests
         Assert.Contains("value=""" & strNo & """ name=""txtInvoiceNo""", objBrowser.strPage)
         strPage = objBrowser.Get("InvoiceExpense.aspx")
         Assert.Matches("<td>" & Regex.Escape(objProject.ProjectName) & "</td>(?:(?!</tr>).)*<td>" & strNo & "</td><td>50.00</td>", strPage)
+        ' an expense line's second tax is printed as its own, not as a copy of the first
+        Assert.Contains("<td>PST</td>", objBrowser.Get("InvoicePrint.aspx?InvoiceId=" & strId))
     End Sub
 
     <Fact>
