@@ -138,7 +138,7 @@ Public Class AccountExpenseDetailApprovals
         End If
 
         If strProject.Length > 0 Then
-            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" + Replace(strProject, "'", "''") + "%')"
+            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" + Replace(strProject, "'", "''") + "%')"
         End If
 
         If strAccount.Length > 0 Then
@@ -240,7 +240,7 @@ Public Class AccountExpenseDetailApprovals
         End If
 
         If strProject.Length > 0 Then
-            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" + Replace(strProject, "'", "''") + "%')"
+            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" + Replace(strProject, "'", "''") + "%')"
         End If
 
         If strAccount.Length > 0 Then

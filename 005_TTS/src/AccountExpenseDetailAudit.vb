@@ -408,7 +408,7 @@ Inherits BaseTable
         ' The Project
         If strProject.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & EscapeSql(strProject) & "%')"
+            strWhere &= " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & EscapeSql(strProject) & "%')"
         End If
 
         ' The Expense
@@ -518,7 +518,7 @@ Inherits BaseTable
         ' The Project
         If strProject.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & EscapeSql(strProject) & "%')"
+            strWhere &= " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & EscapeSql(strProject) & "%')"
         End If
 
         ' The Expense

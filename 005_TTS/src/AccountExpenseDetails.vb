@@ -448,7 +448,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If strProject.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & EscapeSql(strProject) & "%')"
+            strWhere += " " & strTable & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & EscapeSql(strProject) & "%')"
         End If
         If strTask.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -628,7 +628,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If strProject.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & EscapeSql(strProject) & "%')"
+            strWhere += " " & strTable & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & EscapeSql(strProject) & "%')"
         End If
         If strTask.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")

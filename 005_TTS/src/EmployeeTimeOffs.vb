@@ -145,7 +145,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (strProject.Length > 0) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where Name like '%" + SqlEscape(strProject) + "%')"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" + SqlEscape(strProject) + "%')"
         End If
 
         If bWithOutDelete Then
@@ -299,7 +299,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (strProject.Length > 0) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where Name like '%" + SqlEscape(strProject) + "%')"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" + SqlEscape(strProject) + "%')"
         End If
 
         If bWithOutDelete Then
@@ -431,7 +431,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (strProject.Length > 0) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where Name like '%" + SqlEscape(strProject) + "%')"
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" + SqlEscape(strProject) + "%')"
         End If
 
         If bWithOutDelete Then

@@ -260,7 +260,7 @@ Public Class InvoiceTimesheets
         End If
         If strProject.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & Replace(strProject, "'", "''") & "%')"
+            strCondition = strCondition & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & Replace(strProject, "'", "''") & "%')"
         End If
         If strTask.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")
@@ -444,7 +444,7 @@ Public Class InvoiceTimesheets
         End If
         If strProject.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & Replace(strProject, "'", "''") & "%')"
+            strCondition = strCondition & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & Replace(strProject, "'", "''") & "%')"
         End If
         If strTask.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")

@@ -98,7 +98,7 @@ Public Class ProjectAttachments
         If strProject.Length > 0 Then
             ' Name filters match on the related table's Name column through a subquery, so no
             ' join is needed for them.
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where Name like '%" & SqlText(strProject) & "%')"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & SqlText(strProject) & "%')"
         End If
         If strStatus.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusId in (Select StatusId from tblStatus where Name like '%" & SqlText(strStatus) & "%')"
@@ -175,7 +175,7 @@ Public Class ProjectAttachments
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".AccountId = '" & SqlText(gudAccountId) & "'"
         End If
         If strProject.Length > 0 Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where Name like '%" & SqlText(strProject) & "%')"
+            strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & SqlText(strProject) & "%')"
         End If
         If strStatus.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusId in (Select StatusId from tblStatus where Name like '%" & SqlText(strStatus) & "%')"

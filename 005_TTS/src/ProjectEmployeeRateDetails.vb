@@ -174,7 +174,7 @@ Public Class ProjectEmployeeRateDetails
         End If
         If strProject.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & strProject.Replace("'", "''") & "%')"
+            strWhere = strWhere & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & strProject.Replace("'", "''") & "%')"
         End If
         If strEmployee.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -330,7 +330,7 @@ Public Class ProjectEmployeeRateDetails
         End If
         If strProject.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & strProject.Replace("'", "''") & "%')"
+            strWhere = strWhere & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & strProject.Replace("'", "''") & "%')"
         End If
         If strEmployee.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")

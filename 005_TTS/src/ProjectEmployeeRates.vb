@@ -102,7 +102,7 @@ Public Class ProjectEmployeeRates
 			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".WorkTypeId in (Select WorkTypeId from tblWorkType where Name like '%" & strWorkType.Replace("'", "''") & "%')"
 		End If
 		If strProject.Length > 0 Then
-			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & strProject.Replace("'", "''") & "%')"
+			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & strProject.Replace("'", "''") & "%')"
 		End If
 		If strStatus.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusId in (Select StatusId from tblStatus where Name like '%" & strStatus.Replace("'", "''") & "%')"
@@ -186,7 +186,7 @@ Public Class ProjectEmployeeRates
 			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".WorkTypeId in (Select WorkTypeId from tblWorkType where Name like '%" & strWorkType.Replace("'", "''") & "%')"
 		End If
 		If strProject.Length > 0 Then
-			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & strProject.Replace("'", "''") & "%')"
+			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & strProject.Replace("'", "''") & "%')"
 		End If
 		If strStatus.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".StatusId in (Select StatusId from tblStatus where Name like '%" & strStatus.Replace("'", "''") & "%')"

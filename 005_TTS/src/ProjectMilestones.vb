@@ -101,7 +101,7 @@ Public Class ProjectMilestones
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".AccountId = '" + gudAccountId.Replace("'", "''") + "'"
         End If
         If strProject.Length > 0 Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ProjectId in (Select ProjectId from tblProject where Name like '%" + strProject.Replace("'", "''") + "%')"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" + strProject.Replace("'", "''") + "%')"
         End If
         If strStatus.Length > 0 Then
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".StatusId in (Select StatusId from tblStatus where Name like '%" + strStatus.Replace("'", "''") + "%')"
@@ -175,7 +175,7 @@ Public Class ProjectMilestones
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".AccountId = '" + gudAccountId.Replace("'", "''") + "'"
         End If
         If strProject.Length > 0 Then
-            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ProjectId in (Select ProjectId from tblProject where Name like '%" + strProject.Replace("'", "''") + "%')"
+            sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" + strProject.Replace("'", "''") + "%')"
         End If
         If strStatus.Length > 0 Then
             sWhere += IIf(sWhere = "", "", " and ") + " " + sTable + ".StatusId in (Select StatusId from tblStatus where Name like '%" + strStatus.Replace("'", "''") + "%')"

@@ -85,7 +85,7 @@ Public Class ProjectTeams
         End If
 
         If strProject.Length > 0 Then
-            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & EscapeSql(strProject) & "%')"
+            strWhereClause = strWhereClause + IIf(strWhereClause = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & EscapeSql(strProject) & "%')"
         End If
 
         If strEmployee.Length > 0 Then
@@ -158,7 +158,7 @@ Public Class ProjectTeams
         End If
 
         If strProject.Length > 0 Then
-            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & EscapeSql(strProject) & "%')"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & EscapeSql(strProject) & "%')"
         End If
 
         If strEmployee.Length > 0 Then

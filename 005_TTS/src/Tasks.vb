@@ -210,7 +210,7 @@ Public Class Tasks
         End If
 
         If strProject.Length > 0 Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (" & "Select ProjectId from tblProject where Name like '%" & strProject & "%')"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (" & "Select ProjectId from tblProject where ProjectName like '%" & strProject & "%')"
         End If
 
         If strParentTask.Length > 0 Then
@@ -422,7 +422,7 @@ Public Class Tasks
         End If
 
         If strProject.Length > 0 Then
-            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (" & "Select ProjectId from tblProject where Name like '%" & strProject & "%')"
+            strWhereCondition += IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (" & "Select ProjectId from tblProject where ProjectName like '%" & strProject & "%')"
         End If
 
         If strParentTask.Length > 0 Then

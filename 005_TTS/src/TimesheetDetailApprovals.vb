@@ -151,7 +151,7 @@ Public Class TimesheetDetailApprovals
         End If
         If strProject.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where Name like '%" + Replace(strProject, "'", "''") + "%')"
+            lwhere += " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" + Replace(strProject, "'", "''") + "%')"
         End If
         If strAccount.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -282,7 +282,7 @@ Public Class TimesheetDetailApprovals
         End If
         If strProject.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where Name like '%" + Replace(strProject, "'", "''") + "%')"
+            lwhere += " " + strTableName + ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" + Replace(strProject, "'", "''") + "%')"
         End If
         If strAccount.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")

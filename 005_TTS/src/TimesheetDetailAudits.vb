@@ -128,7 +128,7 @@ Public Class TimesheetDetailAudits
     End If
 
     If strProject.Length > 0 Then
-      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like " & "'%" & Replace(strProject, "'", "''") & "%')"
+      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like " & "'%" & Replace(strProject, "'", "''") & "%')"
     End If
 
     If strTask.Length > 0 Then
@@ -212,7 +212,7 @@ Public Class TimesheetDetailAudits
     End If
 
     If strProject.Length > 0 Then
-      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like " & "'%" & Replace(strProject, "'", "''") & "%')"
+      myWhereStatement += IIf(myWhereStatement = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like " & "'%" & Replace(strProject, "'", "''") & "%')"
     End If
 
     If strTask.Length > 0 Then

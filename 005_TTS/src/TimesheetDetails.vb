@@ -115,7 +115,7 @@ Public Class TimesheetDetails
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ClientId in (Select ClientId from tblClient where Name like '%" & EscapeSql(strClient) & "%')"
         End If
         If strProject.Length > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & EscapeSql(strProject) & "%')"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & EscapeSql(strProject) & "%')"
         End If
         If strTask.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".TaskId in (Select TaskId from tblTask where Name like '%" & EscapeSql(strTask) & "%')"
@@ -229,7 +229,7 @@ Public Class TimesheetDetails
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ClientId in (Select ClientId from tblClient where Name like '%" & EscapeSql(strClient) & "%')"
         End If
         If strProject.Length > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where Name like '%" & EscapeSql(strProject) & "%')"
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".ProjectId in (Select ProjectId from tblProject where ProjectName like '%" & EscapeSql(strProject) & "%')"
         End If
         If strTask.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".TaskId in (Select TaskId from tblTask where Name like '%" & EscapeSql(strTask) & "%')"
