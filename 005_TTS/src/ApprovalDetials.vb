@@ -80,10 +80,10 @@ Public Class ApprovalDetials
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalTypeId in (Select ApprovalTypeId from tblApprovalType where Name like '%" & EscapeSql(strApprovalType) & "%')"
         End If
         If strApprovalBySpecficEmploy.Length > 0 Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalBySpecficEmployId in (Select ApprovalBySpecficEmployId from tblApprovalBySpecficEmploy where Name like '%" & EscapeSql(strApprovalBySpecficEmploy) & "%')"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalBySpecficEmployee in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strApprovalBySpecficEmploy) & "%')"
         End If
         If strApprovalbyClientEmploy.Length > 0 Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalbyClientEmployId in (Select ApprovalbyClientEmployId from tblApprovalbyClientEmploy where Name like '%" & EscapeSql(strApprovalbyClientEmploy) & "%')"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalbyClientEmployee in (Select ClientEmployeeId from tblClientEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strApprovalbyClientEmploy) & "%')"
         End If
         If strStatus.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & EscapeSql(strStatus) & "%')"
@@ -155,10 +155,10 @@ Public Class ApprovalDetials
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalTypeId in (Select ApprovalTypeId from tblApprovalType where Name like '%" & EscapeSql(strApprovalType) & "%')"
         End If
         If strApprovalBySpecficEmploy.Length > 0 Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalBySpecficEmployId in (Select ApprovalBySpecficEmployId from tblApprovalBySpecficEmploy where Name like '%" & EscapeSql(strApprovalBySpecficEmploy) & "%')"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalBySpecficEmployee in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strApprovalBySpecficEmploy) & "%')"
         End If
         If strApprovalbyClientEmploy.Length > 0 Then
-            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalbyClientEmployId in (Select ApprovalbyClientEmployId from tblApprovalbyClientEmploy where Name like '%" & EscapeSql(strApprovalbyClientEmploy) & "%')"
+            strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".ApprovalbyClientEmployee in (Select ClientEmployeeId from tblClientEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strApprovalbyClientEmploy) & "%')"
         End If
         If strStatus.Length > 0 Then
             strWhereClause += IIf(strWhereClause = "", "", " and ") & " " & TableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & EscapeSql(strStatus) & "%')"
