@@ -86,10 +86,10 @@ Public Class EmployeeTimeOffAprovals
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".EmployeeTimeOffId in (Select EmployeeTimeOffId from tblEmployeeTimeOff where Name like '%" & EscapeSql(strEmployeeTimeOff) & "%')"
         End If
         If strApprovedBy.Length > 0 Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ApprovedById in (Select ApprovedById from tblApprovedBy where Name like '%" & EscapeSql(strApprovedBy) & "%')"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ApprovedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strApprovedBy) & "%')"
         End If
         If strRejectedBy.Length > 0 Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedById in (Select RejectedById from tblRejectedBy where Name like '%" & EscapeSql(strRejectedBy) & "%')"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strRejectedBy) & "%')"
         End If
         If strStatus.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & EscapeSql(strStatus) & "%')"
@@ -178,10 +178,10 @@ Public Class EmployeeTimeOffAprovals
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".EmployeeTimeOffId in (Select EmployeeTimeOffId from tblEmployeeTimeOff where Name like '%" & EscapeSql(strEmployeeTimeOff) & "%')"
         End If
         If strApprovedBy.Length > 0 Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ApprovedById in (Select ApprovedById from tblApprovedBy where Name like '%" & EscapeSql(strApprovedBy) & "%')"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".ApprovedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strApprovedBy) & "%')"
         End If
         If strRejectedBy.Length > 0 Then
-            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedById in (Select RejectedById from tblRejectedBy where Name like '%" & EscapeSql(strRejectedBy) & "%')"
+            filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".RejectedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" & EscapeSql(strRejectedBy) & "%')"
         End If
         If strStatus.Length > 0 Then
             filter = filter & IIf(filter = "", "", " and ") & " " & strTableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & EscapeSql(strStatus) & "%')"
