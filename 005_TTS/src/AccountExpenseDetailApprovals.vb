@@ -130,7 +130,7 @@ Public Class AccountExpenseDetailApprovals
         End If
 
         If strApprovedBy.Length > 0 Then
-            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ApprovedById in (Select ApprovedById from tblApprovedBy where Name like '%" + Replace(strApprovedBy, "'", "''") + "%')"
+            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ApprovedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strApprovedBy, "'", "''") + "%')"
         End If
 
         If strStatus.Length > 0 Then
@@ -232,7 +232,7 @@ Public Class AccountExpenseDetailApprovals
         End If
 
         If strApprovedBy.Length > 0 Then
-            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ApprovedById in (Select ApprovedById from tblApprovedBy where Name like '%" + Replace(strApprovedBy, "'", "''") + "%')"
+            strWhereCondition &= IIf(strWhereCondition = "", "", " and ") & " " & strTableName & ".ApprovedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strApprovedBy, "'", "''") + "%')"
         End If
 
         If strStatus.Length > 0 Then

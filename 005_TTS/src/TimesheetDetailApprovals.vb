@@ -143,7 +143,7 @@ Public Class TimesheetDetailApprovals
         End If
         If strApprovedBy.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".ApprovedById in (Select ApprovedById from tblApprovedBy where Name like '%" + Replace(strApprovedBy, "'", "''") + "%')"
+            lwhere += " " + strTableName + ".ApprovedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strApprovedBy, "'", "''") + "%')"
         End If
         If strStatus.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -167,7 +167,7 @@ Public Class TimesheetDetailApprovals
         End If
         If strRejectedBy.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".RejectedById in (Select RejectedById from tblRejectedBy where Name like '%" + Replace(strRejectedBy, "'", "''") + "%')"
+            lwhere += " " + strTableName + ".RejectedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strRejectedBy, "'", "''") + "%')"
         End If
         If strTimesheetStatus.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -274,7 +274,7 @@ Public Class TimesheetDetailApprovals
         End If
         If strApprovedBy.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".ApprovedById in (Select ApprovedById from tblApprovedBy where Name like '%" + Replace(strApprovedBy, "'", "''") + "%')"
+            lwhere += " " + strTableName + ".ApprovedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strApprovedBy, "'", "''") + "%')"
         End If
         If strStatus.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
@@ -298,7 +298,7 @@ Public Class TimesheetDetailApprovals
         End If
         If strRejectedBy.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
-            lwhere += " " + strTableName + ".RejectedById in (Select RejectedById from tblRejectedBy where Name like '%" + Replace(strRejectedBy, "'", "''") + "%')"
+            lwhere += " " + strTableName + ".RejectedById in (Select EmployeeId from tblEmployee where FirstName + ' ' + LastName like '%" + Replace(strRejectedBy, "'", "''") + "%')"
         End If
         If strTimesheetStatus.Length > 0 Then
             lwhere += IIf(lwhere = "", "", " and ")
