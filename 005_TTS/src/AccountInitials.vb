@@ -86,7 +86,7 @@ Public Class AccountInitials
 
         If strPaymentCo.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".PaymentCoId in (Select PaymentCoId from tblPaymentCo where Name like '%" + EscapeSql(strPaymentCo) + "%')"
+            strCriteria += " " + strTableName + ".PaymentCode in (Select PaymentCoId from tblPaymentCo where Name like '%" + EscapeSql(strPaymentCo) + "%')"
         End If
 
         If strStatus.Length > 0 Then
@@ -166,7 +166,7 @@ Public Class AccountInitials
 
         If strPaymentCo.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " + strTableName + ".PaymentCoId in (Select PaymentCoId from tblPaymentCo where Name like '%" + EscapeSql(strPaymentCo) + "%')"
+            strCriteria += " " + strTableName + ".PaymentCode in (Select PaymentCoId from tblPaymentCo where Name like '%" + EscapeSql(strPaymentCo) + "%')"
         End If
 
         If strStatus.Length > 0 Then
