@@ -88,7 +88,7 @@ Partial Public Class Accounts
         End If
         If (strPaymentCo.Length > 0) Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTblName & ".PaymentCoId in (Select PaymentCoId from tblPaymentCo where Name like '%" & Replace(strPaymentCo, "'", "''") & "%')"
+            strWhere += " " & strTblName & ".PaymentCode in (Select PaymentCoId from tblPaymentCo where Name like '%" & Replace(strPaymentCo, "'", "''") & "%')"
         End If
         If (strOrganizati.Length > 0) Then
             strWhere += IIf(strWhere = "", "", " and ")

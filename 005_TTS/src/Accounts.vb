@@ -121,7 +121,7 @@ Partial Public Class Accounts
             strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".AccountTypeId in (Select AccountTypeId from tblAccountType where Name like '%" & Replace(strAccountType, "'", "''") & "%')"
         End If
         If strPaymentCo.Length > 0 Then
-            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".PaymentCoId in (Select PaymentCoId from tblPaymentCo where Name like '%" & Replace(strPaymentCo, "'", "''") & "%')"
+            strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".PaymentCode in (Select PaymentCoId from tblPaymentCo where Name like '%" & Replace(strPaymentCo, "'", "''") & "%')"
         End If
         If strOrganizati.Length > 0 Then
             strAnd += IIf(strAnd = "", "", " and ") & " " & tablename & ".OrganizatiId in (Select OrganizatiId from tblOrganizati where Name like '%" & Replace(strOrganizati, "'", "''") & "%')"
