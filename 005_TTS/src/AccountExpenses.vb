@@ -63,7 +63,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId = '" & Replace(gudReimbursementCurrencyId, "'", "''") & "'"
         End If
         If dcTotalReimbursement > Nothing Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalReimbursement = " & dcTotalReimbursement & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalReimbursement = " & Utilities.SqlNumber(dcTotalReimbursement) & ""
         End If
         If gudStatusId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
@@ -158,7 +158,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId = '" & Replace(gudReimbursementCurrencyId, "'", "''") & "'"
         End If
         If dcTotalReimbursement > Nothing Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalReimbursement = " & dcTotalReimbursement & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalReimbursement = " & Utilities.SqlNumber(dcTotalReimbursement) & ""
         End If
         If gudStatusId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
@@ -226,7 +226,7 @@ Public Class AccountExpenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReimbursementCurrencyId = '" & Replace(gudReimbursementCurrencyId, "'", "''") & "'"
         End If
         If dcTotalReimbursement > Nothing Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalReimbursement = " & dcTotalReimbursement & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalReimbursement = " & Utilities.SqlNumber(dcTotalReimbursement) & ""
         End If
         If gudStatusId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"

@@ -493,6 +493,13 @@ Public MustInherit Class Utilities
     End Function
 
     ''' <summary>
+    ''' Writes a number for SQL text with a point as the decimal separator, under any culture.
+    ''' </summary>
+    Friend Shared Function SqlNumber(ByVal dcValue As Decimal) As String
+        Return dcValue.ToString(System.Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
     ''' Builds a query over tblStatus from the optional filters; with every argument left at its
     ''' default, all rows are returned.
     ''' </summary>
