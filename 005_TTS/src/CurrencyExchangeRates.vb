@@ -68,7 +68,7 @@ Public Class CurrencyExchangeRates
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".CurrencyId = '" + gudCurrencyId.Replace("'", "''") + "'"
         End If
         If dcExchangeRate > 0 Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ExchangeRate = " + dcExchangeRate.ToString + ""
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ExchangeRate = " + Utilities.SqlNumber(dcExchangeRate) + ""
         End If
         If dtStartDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
@@ -155,7 +155,7 @@ Public Class CurrencyExchangeRates
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".CurrencyId = '" + gudCurrencyId.Replace("'", "''") + "'"
         End If
         If dcExchangeRate > 0 Then
-            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ExchangeRate = " + dcExchangeRate.ToString + ""
+            strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".ExchangeRate = " + Utilities.SqlNumber(dcExchangeRate) + ""
         End If
         If dtStartDate <> #1/1/1900# Then
             strWhere += IIf(strWhere = "", "", " and ") + " " & strTableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
