@@ -361,7 +361,7 @@ Inherits BaseTable
         ' The Amount
         If dcAmount > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".Amount = " & dcAmount & ""
+            strWhere &= " " & strTableName & ".Amount = " & Utilities.SqlNumber(dcAmount) & ""
         End If
 
         ' The FieldName
@@ -476,7 +476,7 @@ Inherits BaseTable
         ' The Amount
         If dcAmount > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere &= " " & strTableName & ".Amount = " & dcAmount & ""
+            strWhere &= " " & strTableName & ".Amount = " & Utilities.SqlNumber(dcAmount) & ""
         End If
 
         ' The FieldName

@@ -374,7 +374,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If dcAmount > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".Amount = " & dcAmount
+            strWhere += " " & strTable & ".Amount = " & Utilities.SqlNumber(dcAmount)
         End If
         If gudTaxZoneId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -383,11 +383,11 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If dcTaxAmount > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".TaxAmount = " & dcTaxAmount
+            strWhere += " " & strTable & ".TaxAmount = " & Utilities.SqlNumber(dcTaxAmount)
         End If
         If dcNetAmount > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".NetAmount = " & dcNetAmount
+            strWhere += " " & strTable & ".NetAmount = " & Utilities.SqlNumber(dcNetAmount)
         End If
         If strQuantity.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -554,7 +554,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If dcAmount > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".Amount = " & dcAmount & ""
+            strWhere += " " & strTable & ".Amount = " & Utilities.SqlNumber(dcAmount) & ""
         End If
         If gudTaxZoneId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -563,11 +563,11 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If dcTaxAmount > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".TaxAmount = " & dcTaxAmount & ""
+            strWhere += " " & strTable & ".TaxAmount = " & Utilities.SqlNumber(dcTaxAmount) & ""
         End If
         If dcNetAmount > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".NetAmount = " & dcNetAmount & ""
+            strWhere += " " & strTable & ".NetAmount = " & Utilities.SqlNumber(dcNetAmount) & ""
         End If
         If strQuantity.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")

@@ -67,7 +67,7 @@ Public Class ApplicationPayments
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".PackageId = '" & Replace(gudPackageId, "'", "''") & "'"
         End If
         If dcAmount > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Amount = " & dcAmount & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Amount = " & Utilities.SqlNumber(dcAmount) & ""
         End If
 
         If strMonthlyPackage.Length > 0 Then
@@ -124,7 +124,7 @@ Public Class ApplicationPayments
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".PackageId = '" & Replace(gudPackageId, "'", "''") & "'"
         End If
         If dcAmount > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Amount = " & dcAmount & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Amount = " & Utilities.SqlNumber(dcAmount) & ""
         End If
 
         If strMonthlyPackage.Length > 0 Then

@@ -127,7 +127,7 @@ Public Class Clients
 
         If dcDefaultBillingRate > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTableName & ".DefaultBillingRate = " & dcDefaultBillingRate & ""
+            strWhere += " " & strTableName & ".DefaultBillingRate = " & Utilities.SqlNumber(dcDefaultBillingRate) & ""
         End If
 
         If strWebsite.Length > 0 Then
@@ -277,7 +277,7 @@ Public Class Clients
 
         If dcDefaultBillingRate > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTableName & ".DefaultBillingRate = " & dcDefaultBillingRate & ""
+            strWhere += " " & strTableName & ".DefaultBillingRate = " & Utilities.SqlNumber(dcDefaultBillingRate) & ""
         End If
 
         If strWebsite.Length > 0 Then

@@ -73,7 +73,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dcHoursOff > 0) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".HoursOff = " & dcHoursOff & ""
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".HoursOff = " & Utilities.SqlNumber(dcHoursOff) & ""
         End If
 
         If (strDescription.Length > 0) Then
@@ -227,7 +227,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dcHoursOff > 0) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".HoursOff = " & dcHoursOff & ""
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".HoursOff = " & Utilities.SqlNumber(dcHoursOff) & ""
         End If
 
         If (strDescription.Length > 0) Then
@@ -355,7 +355,7 @@ Public Class EmployeeTimeOffs
         End If
 
         If (dcHoursOff > 0) Then
-            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".HoursOff = " & dcHoursOff & ""
+            strCriteria += IIf(strCriteria = "", "", " and ") + " " + strTableName + ".HoursOff = " & Utilities.SqlNumber(dcHoursOff) & ""
         End If
 
         If (strDescription.Length > 0) Then

@@ -58,7 +58,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour31 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour31 = " & dcHour31 & ""
+            strWhereString += " " + tableName + ".Hour31 = " & Utilities.SqlNumber(dcHour31) & ""
         End If
 
 
@@ -70,7 +70,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour30 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour30 = " & dcHour30 & ""
+            strWhereString += " " + tableName + ".Hour30 = " & Utilities.SqlNumber(dcHour30) & ""
         End If
 
 
@@ -82,7 +82,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour29 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour29 = " & dcHour29 & ""
+            strWhereString += " " + tableName + ".Hour29 = " & Utilities.SqlNumber(dcHour29) & ""
         End If
 
 
@@ -94,7 +94,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour28 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour28 = " & dcHour28 & ""
+            strWhereString += " " + tableName + ".Hour28 = " & Utilities.SqlNumber(dcHour28) & ""
         End If
 
 
@@ -106,7 +106,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour27 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour27 = " & dcHour27 & ""
+            strWhereString += " " + tableName + ".Hour27 = " & Utilities.SqlNumber(dcHour27) & ""
         End If
 
 
@@ -118,7 +118,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour26 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour26 = " & dcHour26 & ""
+            strWhereString += " " + tableName + ".Hour26 = " & Utilities.SqlNumber(dcHour26) & ""
         End If
 
 
@@ -130,7 +130,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour25 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour25 = " & dcHour25 & ""
+            strWhereString += " " + tableName + ".Hour25 = " & Utilities.SqlNumber(dcHour25) & ""
         End If
 
 
@@ -142,7 +142,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour24 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour24 = " & dcHour24 & ""
+            strWhereString += " " + tableName + ".Hour24 = " & Utilities.SqlNumber(dcHour24) & ""
         End If
 
 
@@ -154,7 +154,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour23 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour23 = " & dcHour23 & ""
+            strWhereString += " " + tableName + ".Hour23 = " & Utilities.SqlNumber(dcHour23) & ""
         End If
 
 
@@ -166,7 +166,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour22 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour22 = " & dcHour22 & ""
+            strWhereString += " " + tableName + ".Hour22 = " & Utilities.SqlNumber(dcHour22) & ""
         End If
 
 
@@ -178,7 +178,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour21 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour21 = " & dcHour21 & ""
+            strWhereString += " " + tableName + ".Hour21 = " & Utilities.SqlNumber(dcHour21) & ""
         End If
 
 
@@ -190,7 +190,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour20 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour20 = " & dcHour20 & ""
+            strWhereString += " " + tableName + ".Hour20 = " & Utilities.SqlNumber(dcHour20) & ""
         End If
 
 
@@ -202,7 +202,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour19 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour19 = " & dcHour19 & ""
+            strWhereString += " " + tableName + ".Hour19 = " & Utilities.SqlNumber(dcHour19) & ""
         End If
 
 
@@ -214,7 +214,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour18 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour18 = " & dcHour18 & ""
+            strWhereString += " " + tableName + ".Hour18 = " & Utilities.SqlNumber(dcHour18) & ""
         End If
 
 
@@ -226,7 +226,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour17 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour17 = " & dcHour17 & ""
+            strWhereString += " " + tableName + ".Hour17 = " & Utilities.SqlNumber(dcHour17) & ""
         End If
 
 
@@ -238,7 +238,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour16 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour16 = " & dcHour16 & ""
+            strWhereString += " " + tableName + ".Hour16 = " & Utilities.SqlNumber(dcHour16) & ""
         End If
 
 
@@ -250,7 +250,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour15 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour15 = " & dcHour15 & ""
+            strWhereString += " " + tableName + ".Hour15 = " & Utilities.SqlNumber(dcHour15) & ""
         End If
 
 
@@ -262,7 +262,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour14 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour14 = " & dcHour14 & ""
+            strWhereString += " " + tableName + ".Hour14 = " & Utilities.SqlNumber(dcHour14) & ""
         End If
 
 
@@ -274,7 +274,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour13 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour13 = " & dcHour13 & ""
+            strWhereString += " " + tableName + ".Hour13 = " & Utilities.SqlNumber(dcHour13) & ""
         End If
 
 
@@ -286,7 +286,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour12 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour12 = " & dcHour12 & ""
+            strWhereString += " " + tableName + ".Hour12 = " & Utilities.SqlNumber(dcHour12) & ""
         End If
 
 
@@ -298,7 +298,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour11 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour11 = " & dcHour11 & ""
+            strWhereString += " " + tableName + ".Hour11 = " & Utilities.SqlNumber(dcHour11) & ""
         End If
 
 
@@ -310,7 +310,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour10 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour10 = " & dcHour10 & ""
+            strWhereString += " " + tableName + ".Hour10 = " & Utilities.SqlNumber(dcHour10) & ""
         End If
 
 
@@ -322,7 +322,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour9 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour9 = " & dcHour9 & ""
+            strWhereString += " " + tableName + ".Hour9 = " & Utilities.SqlNumber(dcHour9) & ""
         End If
 
 
@@ -334,7 +334,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour8 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour8 = " & dcHour8 & ""
+            strWhereString += " " + tableName + ".Hour8 = " & Utilities.SqlNumber(dcHour8) & ""
         End If
 
 
@@ -346,7 +346,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour7 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour7 = " & dcHour7 & ""
+            strWhereString += " " + tableName + ".Hour7 = " & Utilities.SqlNumber(dcHour7) & ""
         End If
 
 
@@ -358,7 +358,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour6 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour6 = " & dcHour6 & ""
+            strWhereString += " " + tableName + ".Hour6 = " & Utilities.SqlNumber(dcHour6) & ""
         End If
 
 
@@ -370,7 +370,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour5 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour5 = " & dcHour5 & ""
+            strWhereString += " " + tableName + ".Hour5 = " & Utilities.SqlNumber(dcHour5) & ""
         End If
 
 
@@ -382,7 +382,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour4 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour4 = " & dcHour4 & ""
+            strWhereString += " " + tableName + ".Hour4 = " & Utilities.SqlNumber(dcHour4) & ""
         End If
 
 
@@ -394,7 +394,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour3 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour3 = " & dcHour3 & ""
+            strWhereString += " " + tableName + ".Hour3 = " & Utilities.SqlNumber(dcHour3) & ""
         End If
 
 
@@ -406,7 +406,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour2 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour2 = " & dcHour2 & ""
+            strWhereString += " " + tableName + ".Hour2 = " & Utilities.SqlNumber(dcHour2) & ""
         End If
 
 
@@ -418,7 +418,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour1 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour1 = " & dcHour1 & ""
+            strWhereString += " " + tableName + ".Hour1 = " & Utilities.SqlNumber(dcHour1) & ""
         End If
 
 
@@ -490,7 +490,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour31 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour31 = " & dcHour31 & ""
+            strWhereString += " " + tableName + ".Hour31 = " & Utilities.SqlNumber(dcHour31) & ""
         End If
 
 
@@ -502,7 +502,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour30 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour30 = " & dcHour30 & ""
+            strWhereString += " " + tableName + ".Hour30 = " & Utilities.SqlNumber(dcHour30) & ""
         End If
 
 
@@ -514,7 +514,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour29 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour29 = " & dcHour29 & ""
+            strWhereString += " " + tableName + ".Hour29 = " & Utilities.SqlNumber(dcHour29) & ""
         End If
 
 
@@ -526,7 +526,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour28 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour28 = " & dcHour28 & ""
+            strWhereString += " " + tableName + ".Hour28 = " & Utilities.SqlNumber(dcHour28) & ""
         End If
 
 
@@ -538,7 +538,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour27 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour27 = " & dcHour27 & ""
+            strWhereString += " " + tableName + ".Hour27 = " & Utilities.SqlNumber(dcHour27) & ""
         End If
 
 
@@ -550,7 +550,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour26 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour26 = " & dcHour26 & ""
+            strWhereString += " " + tableName + ".Hour26 = " & Utilities.SqlNumber(dcHour26) & ""
         End If
 
 
@@ -562,7 +562,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour25 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour25 = " & dcHour25 & ""
+            strWhereString += " " + tableName + ".Hour25 = " & Utilities.SqlNumber(dcHour25) & ""
         End If
 
 
@@ -574,7 +574,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour24 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour24 = " & dcHour24 & ""
+            strWhereString += " " + tableName + ".Hour24 = " & Utilities.SqlNumber(dcHour24) & ""
         End If
 
 
@@ -586,7 +586,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour23 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour23 = " & dcHour23 & ""
+            strWhereString += " " + tableName + ".Hour23 = " & Utilities.SqlNumber(dcHour23) & ""
         End If
 
 
@@ -598,7 +598,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour22 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour22 = " & dcHour22 & ""
+            strWhereString += " " + tableName + ".Hour22 = " & Utilities.SqlNumber(dcHour22) & ""
         End If
 
 
@@ -610,7 +610,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour21 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour21 = " & dcHour21 & ""
+            strWhereString += " " + tableName + ".Hour21 = " & Utilities.SqlNumber(dcHour21) & ""
         End If
 
 
@@ -622,7 +622,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour20 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour20 = " & dcHour20 & ""
+            strWhereString += " " + tableName + ".Hour20 = " & Utilities.SqlNumber(dcHour20) & ""
         End If
 
 
@@ -634,7 +634,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour19 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour19 = " & dcHour19 & ""
+            strWhereString += " " + tableName + ".Hour19 = " & Utilities.SqlNumber(dcHour19) & ""
         End If
 
 
@@ -646,7 +646,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour18 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour18 = " & dcHour18 & ""
+            strWhereString += " " + tableName + ".Hour18 = " & Utilities.SqlNumber(dcHour18) & ""
         End If
 
 
@@ -658,7 +658,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour17 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour17 = " & dcHour17 & ""
+            strWhereString += " " + tableName + ".Hour17 = " & Utilities.SqlNumber(dcHour17) & ""
         End If
 
 
@@ -670,7 +670,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour16 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour16 = " & dcHour16 & ""
+            strWhereString += " " + tableName + ".Hour16 = " & Utilities.SqlNumber(dcHour16) & ""
         End If
 
 
@@ -682,7 +682,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour15 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour15 = " & dcHour15 & ""
+            strWhereString += " " + tableName + ".Hour15 = " & Utilities.SqlNumber(dcHour15) & ""
         End If
 
 
@@ -694,7 +694,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour14 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour14 = " & dcHour14 & ""
+            strWhereString += " " + tableName + ".Hour14 = " & Utilities.SqlNumber(dcHour14) & ""
         End If
 
 
@@ -706,7 +706,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour13 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour13 = " & dcHour13 & ""
+            strWhereString += " " + tableName + ".Hour13 = " & Utilities.SqlNumber(dcHour13) & ""
         End If
 
 
@@ -718,7 +718,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour12 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour12 = " & dcHour12 & ""
+            strWhereString += " " + tableName + ".Hour12 = " & Utilities.SqlNumber(dcHour12) & ""
         End If
 
 
@@ -730,7 +730,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour11 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour11 = " & dcHour11 & ""
+            strWhereString += " " + tableName + ".Hour11 = " & Utilities.SqlNumber(dcHour11) & ""
         End If
 
 
@@ -742,7 +742,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour10 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour10 = " & dcHour10 & ""
+            strWhereString += " " + tableName + ".Hour10 = " & Utilities.SqlNumber(dcHour10) & ""
         End If
 
 
@@ -754,7 +754,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour9 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour9 = " & dcHour9 & ""
+            strWhereString += " " + tableName + ".Hour9 = " & Utilities.SqlNumber(dcHour9) & ""
         End If
 
 
@@ -766,7 +766,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour8 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour8 = " & dcHour8 & ""
+            strWhereString += " " + tableName + ".Hour8 = " & Utilities.SqlNumber(dcHour8) & ""
         End If
 
 
@@ -778,7 +778,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour7 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour7 = " & dcHour7 & ""
+            strWhereString += " " + tableName + ".Hour7 = " & Utilities.SqlNumber(dcHour7) & ""
         End If
 
 
@@ -790,7 +790,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour6 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour6 = " & dcHour6 & ""
+            strWhereString += " " + tableName + ".Hour6 = " & Utilities.SqlNumber(dcHour6) & ""
         End If
 
 
@@ -802,7 +802,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour5 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour5 = " & dcHour5 & ""
+            strWhereString += " " + tableName + ".Hour5 = " & Utilities.SqlNumber(dcHour5) & ""
         End If
 
 
@@ -814,7 +814,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour4 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour4 = " & dcHour4 & ""
+            strWhereString += " " + tableName + ".Hour4 = " & Utilities.SqlNumber(dcHour4) & ""
         End If
 
 
@@ -826,7 +826,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour3 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour3 = " & dcHour3 & ""
+            strWhereString += " " + tableName + ".Hour3 = " & Utilities.SqlNumber(dcHour3) & ""
         End If
 
 
@@ -838,7 +838,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour2 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour2 = " & dcHour2 & ""
+            strWhereString += " " + tableName + ".Hour2 = " & Utilities.SqlNumber(dcHour2) & ""
         End If
 
 
@@ -850,7 +850,7 @@ Public Class EmployeeTimesheetSubmissions
 
         If dcHour1 > 0 Then
             strWhereString += IIf(strWhereString = "", "", " and ")
-            strWhereString += " " + tableName + ".Hour1 = " & dcHour1 & ""
+            strWhereString += " " + tableName + ".Hour1 = " & Utilities.SqlNumber(dcHour1) & ""
         End If
 
 

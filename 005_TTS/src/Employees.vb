@@ -522,7 +522,7 @@ Public Class Employees
 
         If dcEmployeeRate > Nothing Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhere = strWhere & " " & strTable & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
 
         If gudBillingRateCurrencyId.Length > 0 Then
@@ -532,7 +532,7 @@ Public Class Employees
 
         If dcBillingRate > Nothing Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".BillingRate = " & dcBillingRate & ""
+            strWhere = strWhere & " " & strTable & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
 
         If dtBillingRateStartDate <> #1/1/1900# Then
@@ -1001,7 +1001,7 @@ Public Class Employees
 
         If dcEmployeeRate > Nothing Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhere = strWhere & " " & strTable & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
 
         If gudBillingRateCurrencyId.Length > 0 Then
@@ -1011,7 +1011,7 @@ Public Class Employees
 
         If dcBillingRate > Nothing Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".BillingRate = " & dcBillingRate & ""
+            strWhere = strWhere & " " & strTable & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
 
         If dtBillingRateStartDate <> #1/1/1900# Then

@@ -58,7 +58,7 @@ Public Class Expenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".ExpenseTypeId = '" & SqlText(gudExpenseTypeId) & "'"
         End If
         If dcDefaultExpenseRate > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DefaultExpenseRate = " & dcDefaultExpenseRate & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DefaultExpenseRate = " & Utilities.SqlNumber(dcDefaultExpenseRate) & ""
         End If
         If bDisabledEditingOfRate = True Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DisabledEditingOfRate = " & bDisabledEditingOfRate & ""
@@ -126,7 +126,7 @@ Public Class Expenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".ExpenseTypeId = '" & SqlText(gudExpenseTypeId) & "'"
         End If
         If dcDefaultExpenseRate > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DefaultExpenseRate = " & dcDefaultExpenseRate & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DefaultExpenseRate = " & Utilities.SqlNumber(dcDefaultExpenseRate) & ""
         End If
         If bDisabledEditingOfRate = True Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DisabledEditingOfRate = " & bDisabledEditingOfRate & ""

@@ -68,7 +68,7 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".Description like '%" & Replace(strDescription, "'", "''") & "%'"
         End If
         If dcActualAmount > 0 Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".ActualAmount = " & dcActualAmount & ""
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".ActualAmount = " & Utilities.SqlNumber(dcActualAmount) & ""
         End If
         If gudTaxCodeId.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCodeId = '" & Replace(gudTaxCodeId, "'", "''") & "'"
@@ -77,7 +77,7 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCode1Id = '" & Replace(gudTaxCode1Id, "'", "''") & "'"
         End If
         If dcBillableAmount > 0 Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".BillableAmount = " & dcBillableAmount & ""
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".BillableAmount = " & Utilities.SqlNumber(dcBillableAmount) & ""
         End If
         If gudStatusId.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
@@ -157,7 +157,7 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".Description like '%" & Replace(strDescription, "'", "''") & "%'"
         End If
         If dcActualAmount > 0 Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".ActualAmount = " & dcActualAmount & ""
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".ActualAmount = " & Utilities.SqlNumber(dcActualAmount) & ""
         End If
         If gudTaxCodeId.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCodeId = '" & Replace(gudTaxCodeId, "'", "''") & "'"
@@ -166,7 +166,7 @@ Public Class InvoiceExpenses
             str += IIf(str = "", "", " and ") + " " + tbasename + ".TaxCode1Id = '" & Replace(gudTaxCode1Id, "'", "''") & "'"
         End If
         If dcBillableAmount > 0 Then
-            str += IIf(str = "", "", " and ") + " " + tbasename + ".BillableAmount = " & dcBillableAmount & ""
+            str += IIf(str = "", "", " and ") + " " + tbasename + ".BillableAmount = " & Utilities.SqlNumber(dcBillableAmount) & ""
         End If
         If gudStatusId.Length > 0 Then
             str += IIf(str = "", "", " and ") + " " + tbasename + ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"

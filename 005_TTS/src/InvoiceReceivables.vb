@@ -38,13 +38,13 @@ Public Class InvoiceReceivables
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".InvoiceId = '" & EscapeSql(gudInvoiceId) & "'"
         End If
         If dcTotalAmount > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalAmount = " & dcTotalAmount & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalAmount = " & Utilities.SqlNumber(dcTotalAmount) & ""
         End If
         If dcReceiveAmount > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReceiveAmount = " & dcReceiveAmount & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReceiveAmount = " & Utilities.SqlNumber(dcReceiveAmount) & ""
         End If
         If dcBalanceAmount > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".BalanceAmount = " & dcBalanceAmount & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".BalanceAmount = " & Utilities.SqlNumber(dcBalanceAmount) & ""
         End If
         If bPaymentRecevied Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".PaymentRecevied =  1"
@@ -99,13 +99,13 @@ Public Class InvoiceReceivables
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".InvoiceId = '" & EscapeSql(gudInvoiceId) & "'"
         End If
         If dcTotalAmount > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalAmount = " & dcTotalAmount & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalAmount = " & Utilities.SqlNumber(dcTotalAmount) & ""
         End If
         If dcReceiveAmount > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReceiveAmount = " & dcReceiveAmount & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".ReceiveAmount = " & Utilities.SqlNumber(dcReceiveAmount) & ""
         End If
         If dcBalanceAmount > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".BalanceAmount = " & dcBalanceAmount & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".BalanceAmount = " & Utilities.SqlNumber(dcBalanceAmount) & ""
         End If
         If bPaymentRecevied Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".PaymentRecevied = " & bPaymentRecevied & ""

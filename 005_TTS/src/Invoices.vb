@@ -124,19 +124,19 @@ Public Class Invoices
         ' negative total never filters.
         If dcSubTotal > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".SubTotal = " & dcSubTotal & ""
+            strWHERE &= " " & strTBL & ".SubTotal = " & Utilities.SqlNumber(dcSubTotal) & ""
         End If
         If dcTax1 > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".Tax1 = " & dcTax1 & ""
+            strWHERE &= " " & strTBL & ".Tax1 = " & Utilities.SqlNumber(dcTax1) & ""
         End If
         If dcTax2 > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".Tax2 = " & dcTax2 & ""
+            strWHERE &= " " & strTBL & ".Tax2 = " & Utilities.SqlNumber(dcTax2) & ""
         End If
         If dcGrandTotal > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".GrandTotal = " & dcGrandTotal & ""
+            strWHERE &= " " & strTBL & ".GrandTotal = " & Utilities.SqlNumber(dcGrandTotal) & ""
         End If
         If gudCurrrencyId.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
@@ -243,19 +243,19 @@ Public Class Invoices
         End If
         If dcSubTotal > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".SubTotal = " & dcSubTotal & ""
+            strWHERE &= " " & strTBL & ".SubTotal = " & Utilities.SqlNumber(dcSubTotal) & ""
         End If
         If dcGrandTotal > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".GrandTotal = " & dcGrandTotal & ""
+            strWHERE &= " " & strTBL & ".GrandTotal = " & Utilities.SqlNumber(dcGrandTotal) & ""
         End If
         If dcTax1 > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".Tax1 = " & dcTax1 & ""
+            strWHERE &= " " & strTBL & ".Tax1 = " & Utilities.SqlNumber(dcTax1) & ""
         End If
         If dcTax2 > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".Tax2 = " & dcTax2 & ""
+            strWHERE &= " " & strTBL & ".Tax2 = " & Utilities.SqlNumber(dcTax2) & ""
         End If
         If gudCurrrencyId.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")

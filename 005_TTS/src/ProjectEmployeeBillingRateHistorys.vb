@@ -50,11 +50,11 @@ Public Class ProjectEmployeeBillingRateHistorys
         End If
 
         If dcBillingRate > 0 Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".BillingRate = " & dcBillingRate & ""
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
 
         If dcEmployeeRate > 0 Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
 
         If dtStartDate <> #1/1/1900# Then
@@ -137,11 +137,11 @@ Public Class ProjectEmployeeBillingRateHistorys
         End If
 
         If dcBillingRate > 0 Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".BillingRate = " & dcBillingRate & ""
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
 
         If dcEmployeeRate > 0 Then
-            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhere += Microsoft.VisualBasic.IIf(strWhere = "", "", " and ") & " " & ObjTablename & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
 
         If dtStartDate <> #1/1/1900# Then

@@ -106,11 +106,11 @@ Public Class ProjectEmployeeRateDetails
         End If
         If dcBillingRate > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".BillingRate = " & dcBillingRate & ""
+            strWhere = strWhere & " " & strTableName & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
         If dcEmployeeRate > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhere = strWhere & " " & strTableName & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
         If gudProjectId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
@@ -262,11 +262,11 @@ Public Class ProjectEmployeeRateDetails
         End If
         If dcBillingRate > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".BillingRate = " & dcBillingRate & ""
+            strWhere = strWhere & " " & strTableName & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
         If dcEmployeeRate > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhere = strWhere & " " & strTableName & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
         If gudProjectId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")

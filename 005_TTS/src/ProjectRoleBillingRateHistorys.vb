@@ -64,10 +64,10 @@ Public Class ProjectRoleBillingRateHistorys
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".ProjectRoleId = '" & SqlText(gudProjectRoleId) & "'"
         End If
         If dcBillingRate > 0 Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".BillingRate = " & dcBillingRate & ""
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
         If dcEmployeeRate > 0 Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
         If dtStartDate <> #1/1/1900# Then
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
@@ -155,10 +155,10 @@ Public Class ProjectRoleBillingRateHistorys
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".ProjectRoleId = '" & SqlText(gudProjectRoleId) & "'"
         End If
         If dcBillingRate > 0 Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".BillingRate = " & dcBillingRate & ""
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
         If dcEmployeeRate > 0 Then
-            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
         If dtStartDate <> #1/1/1900# Then
             strWhereCluase += IIf(strWhereCluase = "", "", " and ") & " " & tableName & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"

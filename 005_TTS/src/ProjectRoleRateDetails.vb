@@ -67,7 +67,7 @@ Public Class ProjectRoleRateDetails
 
         If dcBillingRate > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".BillingRate = " & dcBillingRate & ""
+            strWhere += " " & strTable & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
 
         If gudEmployeeRateCurrencyId.Length > 0 Then
@@ -77,7 +77,7 @@ Public Class ProjectRoleRateDetails
 
         If dcEmployeeRate > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhere += " " & strTable & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
 
         If bSelected Then
@@ -211,7 +211,7 @@ Public Class ProjectRoleRateDetails
 
         If dcBillingRate > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".BillingRate = " & dcBillingRate & ""
+            strWhere += " " & strTable & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
 
         If gudEmployeeRateCurrencyId.Length > 0 Then
@@ -221,7 +221,7 @@ Public Class ProjectRoleRateDetails
 
         If dcEmployeeRate > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".EmployeeRate = " & dcEmployeeRate & ""
+            strWhere += " " & strTable & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
 
         If bSelected Then

@@ -222,7 +222,7 @@ Public Class Projects
         If dcDefaultBillingRate > 0 Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".DefaultBillingRate = " & dcDefaultBillingRate & ""
+            strCriteria = strCriteria & " " & strTableName & ".DefaultBillingRate = " & Utilities.SqlNumber(dcDefaultBillingRate) & ""
         End If
 
         If gudProjectBillingTypeId.Length > 0 Then
@@ -544,7 +544,7 @@ Public Class Projects
         If dcDefaultBillingRate > 0 Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".DefaultBillingRate = " & dcDefaultBillingRate & ""
+            strCriteria = strCriteria & " " & strTableName & ".DefaultBillingRate = " & Utilities.SqlNumber(dcDefaultBillingRate) & ""
         End If
 
         If gudProjectBillingTypeId.Length > 0 Then

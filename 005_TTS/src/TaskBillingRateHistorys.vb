@@ -41,10 +41,10 @@ Public Class TaskBillingRateHistorys
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".TaskId = '" & Replace(gudTaskId, "'", "''") & "'"
         End If
         If dcBillingRate > 0 Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".BillingRate = " & dcBillingRate & ""
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
         If dcEmployeeRate > 0 Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EmployeeRate = " & dcEmployeeRate & ""
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
         If dtStartDate <> #1/1/1900# Then
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"
@@ -96,13 +96,13 @@ Public Class TaskBillingRateHistorys
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".TaskBillingRateHistoryId = '" & Replace(gudTaskBillingRateHistoryId, "'", "''") & "'"
         End If
         If dcBillingRate > 0 Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".BillingRate = " & dcBillingRate & ""
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
         If gudTaskId.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".TaskId = '" & Replace(gudTaskId, "'", "''") & "'"
         End If
         If dcEmployeeRate > 0 Then
-            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EmployeeRate = " & dcEmployeeRate & ""
+            strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
         If dtStartDate <> #1/1/1900# Then
             strFilter += IIf(strFilter = "", "", " and ") & " " & strTable & ".StartDate = '" & Utilities.SqlDate(dtStartDate) & "'"

@@ -78,7 +78,7 @@ Public Class TimesheetDetailTimeAudits
 
         If dcTimeHours > 0 Then
             strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
-                    strTableName & ".TimeHours = " & dcTimeHours & ""
+                    strTableName & ".TimeHours = " & Utilities.SqlNumber(dcTimeHours) & ""
         End If
 
         If strFieldName.Length > 0 Then
@@ -156,7 +156,7 @@ Public Class TimesheetDetailTimeAudits
 
         If dcTimeHours > 0 Then
             strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
-                    strTableName & ".TotalTime = " & dcTimeHours & ""
+                    strTableName & ".TotalTime = " & Utilities.SqlNumber(dcTimeHours) & ""
         End If
 
         If strFieldName.Length > 0 Then

@@ -44,13 +44,13 @@ Public Class TimesheetDetailTimes
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimesheetDetailId = '" & SqlEncode(gudTimesheetDetailId) & "'"
         End If
         If dcEmployeeCost > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".EmployeeCost = " & dcEmployeeCost & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".EmployeeCost = " & Utilities.SqlNumber(dcEmployeeCost) & ""
         End If
         If dcBillingCost > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".BillingCost = " & dcBillingCost & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".BillingCost = " & Utilities.SqlNumber(dcBillingCost) & ""
         End If
         If dcTimeHours > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimeHours = " & dcTimeHours & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimeHours = " & Utilities.SqlNumber(dcTimeHours) & ""
         End If
         If strDescription.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".Description like '%" & SqlEncode(strDescription) & "%'"
@@ -119,16 +119,16 @@ Public Class TimesheetDetailTimes
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimesheetDetailTimeId = '" & SqlEncode(gudTimesheetDetailTimeId) & "'"
         End If
         If dcEmployeeCost > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".EmployeeCost = " & dcEmployeeCost & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".EmployeeCost = " & Utilities.SqlNumber(dcEmployeeCost) & ""
         End If
         If dcBillingCost > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".BillingCost = " & dcBillingCost & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".BillingCost = " & Utilities.SqlNumber(dcBillingCost) & ""
         End If
         If gudTimesheetDetailId.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimesheetDetailId = '" & SqlEncode(gudTimesheetDetailId) & "'"
         End If
         If dcTimeHours > 0 Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimeHours = " & dcTimeHours & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".TimeHours = " & Utilities.SqlNumber(dcTimeHours) & ""
         End If
         If strDescription.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & objBaseRecordObject.GetTableName() & ".Description like '%" & SqlEncode(strDescription) & "%'"

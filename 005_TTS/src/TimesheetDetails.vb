@@ -66,20 +66,20 @@ Public Class TimesheetDetails
         End If
 
         If dcBillableHours > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".BillableHours = " & dcBillableHours & ""
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".BillableHours = " & Utilities.SqlNumber(dcBillableHours) & ""
         End If
 
         If dcBillingRate > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".BillingRate = " & dcBillingRate & ""
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
 
         If dcEmployeeRate > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".EmployeeRate = " & dcEmployeeRate & ""
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
 
 
         If dcNonBillableHours > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".NonBillableHours = " & dcNonBillableHours & ""
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".NonBillableHours = " & Utilities.SqlNumber(dcNonBillableHours) & ""
         End If
         If gudStatusId.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"
@@ -182,17 +182,17 @@ Public Class TimesheetDetails
         End If
 
         If dcBillableHours > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".BillableHours = " & dcBillableHours & ""
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".BillableHours = " & Utilities.SqlNumber(dcBillableHours) & ""
         End If
         If dcNonBillableHours > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".NonBillableHours = " & dcNonBillableHours & ""
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".NonBillableHours = " & Utilities.SqlNumber(dcNonBillableHours) & ""
         End If
         If dcBillingRate > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".BillingRate = " & dcBillingRate & ""
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
         End If
 
         If dcEmployeeRate > 0 Then
-            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".EmployeeRate = " & dcEmployeeRate & ""
+            strCondition += IIf(strCondition = "", "", " and ") & " " & strTableName & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
         End If
 
         If gudStatusId.Length > 0 Then

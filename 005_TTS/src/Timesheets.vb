@@ -112,7 +112,7 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & Utilities.SqlDate(dtTimeEntryDate) & "'"
         End If
         If dcTotalHours > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalHours = " & dcTotalHours & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalHours = " & Utilities.SqlNumber(dcTotalHours) & ""
         End If
         If strDescription.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Description like '%" & EscapeSql(strDescription) & "%'"
@@ -302,7 +302,7 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TimeEntryDate = '" & Utilities.SqlDate(dtTimeEntryDate) & "'"
         End If
         If dcTotalHours > 0 Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalHours = " & dcTotalHours & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".TotalHours = " & Utilities.SqlNumber(dcTotalHours) & ""
         End If
         If strDescription.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".Description like '%" & EscapeSql(strDescription) & "%'"

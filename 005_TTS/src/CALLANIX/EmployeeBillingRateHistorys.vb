@@ -97,11 +97,11 @@ Public Class EmployeeBillingRateHistorys
 
 		' Rates are written as unquoted numeric literals.
 		If dcBillingRate > 0 then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".BillingRate = " & dcBillingRate & ""
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
 		End If
 
 		If dcEmployeeRate > 0 then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".EmployeeRate = " & dcEmployeeRate & ""
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
 		End If
 
 		' Dates are written as quoted ISO 8601 text in the invariant culture.
@@ -206,11 +206,11 @@ Public Class EmployeeBillingRateHistorys
 		End If
 
 		If dcBillingRate > 0 then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".BillingRate = " & dcBillingRate & ""
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".BillingRate = " & Utilities.SqlNumber(dcBillingRate) & ""
 		End If
 
 		If dcEmployeeRate > 0 then
-			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".EmployeeRate = " & dcEmployeeRate & ""
+			strSearch = strSearch & IIf( strSearch = "", "", " and ") & " " & sname & ".EmployeeRate = " & Utilities.SqlNumber(dcEmployeeRate) & ""
 		End If
 
 		If dtStartDate <> #1/1/1900# then
