@@ -540,7 +540,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If bReimburse Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".Reimburse = " & bReimburse & ""
+            strWhere += " " & strTable & ".Reimburse = " & If(bReimburse, "1", "0") & ""
         End If
         If gudPaymentMethodId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -576,7 +576,7 @@ Optional ByVal intId As Integer = 0, Optional ByVal strAccountExpense As String 
         End If
         If bBillable Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " & strTable & ".Billable = " & bBillable & ""
+            strWhere += " " & strTable & ".Billable = " & If(bBillable, "1", "0") & ""
         End If
         If gudStatusId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")

@@ -53,7 +53,7 @@ Public Class Approvals
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ApprovalId = '" & gudApprovalId & "'"
         End If
         If bIsTimeOff <> Nothing Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".IsTimeOff = " & bIsTimeOff & ""
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".IsTimeOff = " & If(bIsTimeOff, "1", "0") & ""
         End If
         If strName.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".Name like '%" & strName & "%'"
@@ -125,7 +125,7 @@ Public Class Approvals
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ApprovalId = '" & gudApprovalId & "'"
         End If
         If bIsTimeOff <> Nothing Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".IsTimeOff = " & bIsTimeOff & ""
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".IsTimeOff = " & If(bIsTimeOff, "1", "0") & ""
         End If
         If strName.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".Name like '%" & strName & "%'"

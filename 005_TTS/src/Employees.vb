@@ -502,7 +502,7 @@ Public Class Employees
 
         If bForecPasswordChnage <> Nothing Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".ForecPasswordChnage = " & bForecPasswordChnage & ""
+            strWhere = strWhere & " " & strTable & ".ForecPasswordChnage = " & If(bForecPasswordChnage, "1", "0") & ""
         End If
 
         If gudWorkTypeId.Length > 0 Then
@@ -552,7 +552,7 @@ Public Class Employees
 
         If bShowPic <> Nothing Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".ShowPic = " & bShowPic & ""
+            strWhere = strWhere & " " & strTable & ".ShowPic = " & If(bShowPic, "1", "0") & ""
         End If
 
         If strColor.Length > 0 Then
@@ -981,7 +981,7 @@ Public Class Employees
 
         If bForecPasswordChnage <> Nothing Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".ForecPasswordChnage = " & bForecPasswordChnage & ""
+            strWhere = strWhere & " " & strTable & ".ForecPasswordChnage = " & If(bForecPasswordChnage, "1", "0") & ""
         End If
 
         If gudWorkTypeId.Length > 0 Then
@@ -1031,7 +1031,7 @@ Public Class Employees
 
         If bShowPic <> Nothing Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTable & ".ShowPic = " & bShowPic & ""
+            strWhere = strWhere & " " & strTable & ".ShowPic = " & If(bShowPic, "1", "0") & ""
         End If
 
         If strColor.Length > 0 Then

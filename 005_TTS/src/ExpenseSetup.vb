@@ -263,10 +263,10 @@ Public Class ExpenseSetups
         ' Only True adds a filter. Passing False cannot select rows where the flag is off; it
         ' returns both kinds.
         If bShowClientInExpenseSheet Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ShowClientInExpenseSheet = " & bShowClientInExpenseSheet & ""
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ShowClientInExpenseSheet = " & If(bShowClientInExpenseSheet, "1", "0") & ""
         End If
         If bShowTaskinExpenseSheet Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ShowTaskinExpenseSheet = " & bShowTaskinExpenseSheet & ""
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ShowTaskinExpenseSheet = " & If(bShowTaskinExpenseSheet, "1", "0") & ""
         End If
         If strExpenseSheetPrintFooter.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ExpenseSheetPrintFooter like '%" & Replace(strExpenseSheetPrintFooter, "'", "''") & "%'"
@@ -328,10 +328,10 @@ Public Class ExpenseSetups
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ExpenseSetupId = '" & Replace(gudExpenseSetupId, "'", "''") & "'"
         End If
         If bShowClientInExpenseSheet Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ShowClientInExpenseSheet = " & bShowClientInExpenseSheet & ""
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ShowClientInExpenseSheet = " & If(bShowClientInExpenseSheet, "1", "0") & ""
         End If
         If bShowTaskinExpenseSheet Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ShowTaskinExpenseSheet = " & bShowTaskinExpenseSheet & ""
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ShowTaskinExpenseSheet = " & If(bShowTaskinExpenseSheet, "1", "0") & ""
         End If
         If strExpenseSheetPrintFooter.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".ExpenseSheetPrintFooter like '%" & Replace(strExpenseSheetPrintFooter, "'", "''") & "%'"

@@ -61,10 +61,10 @@ Public Class Expenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DefaultExpenseRate = " & Utilities.SqlNumber(dcDefaultExpenseRate) & ""
         End If
         If bDisabledEditingOfRate = True Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DisabledEditingOfRate = " & bDisabledEditingOfRate & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DisabledEditingOfRate = " & If(bDisabledEditingOfRate, "1", "0") & ""
         End If
         If bBillable = True Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".Billable = " & bBillable & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".Billable = " & If(bBillable, "1", "0") & ""
         End If
         If gudStatusId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".StatusId = '" & SqlText(gudStatusId) & "'"
@@ -129,10 +129,10 @@ Public Class Expenses
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DefaultExpenseRate = " & Utilities.SqlNumber(dcDefaultExpenseRate) & ""
         End If
         If bDisabledEditingOfRate = True Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DisabledEditingOfRate = " & bDisabledEditingOfRate & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".DisabledEditingOfRate = " & If(bDisabledEditingOfRate, "1", "0") & ""
         End If
         If bBillable = True Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".Billable = " & bBillable & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".Billable = " & If(bBillable, "1", "0") & ""
         End If
         If gudStatusId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strt & ".StatusId = '" & SqlText(gudStatusId) & "'"

@@ -34,31 +34,31 @@ Public Class GeneralPreferencess
         End If
         If bEnablePasswordComplexity <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".EnablePasswordComplexity = " & bEnablePasswordComplexity & ""
+            strCriteria += " " & strTable & ".EnablePasswordComplexity = " & If(bEnablePasswordComplexity, "1", "0") & ""
         End If
         If bLockSubmittedRecords <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".LockSubmittedRecords = " & bLockSubmittedRecords & ""
+            strCriteria += " " & strTable & ".LockSubmittedRecords = " & If(bLockSubmittedRecords, "1", "0") & ""
         End If
         If bLockInApprovalApprovedRecords <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".LockInApprovalApprovedRecords = " & bLockInApprovalApprovedRecords & ""
+            strCriteria += " " & strTable & ".LockInApprovalApprovedRecords = " & If(bLockInApprovalApprovedRecords, "1", "0") & ""
         End If
         If bUseElectronicSignature <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".UseElectronicSignature = " & bUseElectronicSignature & ""
+            strCriteria += " " & strTable & ".UseElectronicSignature = " & If(bUseElectronicSignature, "1", "0") & ""
         End If
         If bShowAdditionalDepartmentInformationInEmployee <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ShowAdditionalDepartmentInformationInEmployee = " & bShowAdditionalDepartmentInformationInEmployee & ""
+            strCriteria += " " & strTable & ".ShowAdditionalDepartmentInformationInEmployee = " & If(bShowAdditionalDepartmentInformationInEmployee, "1", "0") & ""
         End If
         If bShowEmployeeNameWithCode <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ShowEmployeeNameWithCode = " & bShowEmployeeNameWithCode & ""
+            strCriteria += " " & strTable & ".ShowEmployeeNameWithCode = " & If(bShowEmployeeNameWithCode, "1", "0") & ""
         End If
         If bShowDisableEmployeesInReport <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ShowDisableEmployeesInReport = " & bShowDisableEmployeesInReport & ""
+            strCriteria += " " & strTable & ".ShowDisableEmployeesInReport = " & If(bShowDisableEmployeesInReport, "1", "0") & ""
         End If
         If intPasswordExpiryPeriod > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
@@ -86,7 +86,7 @@ Public Class GeneralPreferencess
         End If
         If bShowCompanyOwnLogo <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ShowCompanyOwnLogo = " & bShowCompanyOwnLogo & ""
+            strCriteria += " " & strTable & ".ShowCompanyOwnLogo = " & If(bShowCompanyOwnLogo, "1", "0") & ""
         End If
         If gudStatusId.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
@@ -157,31 +157,31 @@ Public Class GeneralPreferencess
         End If
         If bEnablePasswordComplexity <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".EnablePasswordComplexity = " & bEnablePasswordComplexity & ""
+            strCriteria += " " & strTable & ".EnablePasswordComplexity = " & If(bEnablePasswordComplexity, "1", "0") & ""
         End If
         If bLockSubmittedRecords <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".LockSubmittedRecords = " & bLockSubmittedRecords & ""
+            strCriteria += " " & strTable & ".LockSubmittedRecords = " & If(bLockSubmittedRecords, "1", "0") & ""
         End If
         If bLockInApprovalApprovedRecords <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".LockInApprovalApprovedRecords = " & bLockInApprovalApprovedRecords & ""
+            strCriteria += " " & strTable & ".LockInApprovalApprovedRecords = " & If(bLockInApprovalApprovedRecords, "1", "0") & ""
         End If
         If bUseElectronicSignature <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".UseElectronicSignature = " & bUseElectronicSignature & ""
+            strCriteria += " " & strTable & ".UseElectronicSignature = " & If(bUseElectronicSignature, "1", "0") & ""
         End If
         If bShowAdditionalDepartmentInformationInEmployee <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ShowAdditionalDepartmentInformationInEmployee = " & bShowAdditionalDepartmentInformationInEmployee & ""
+            strCriteria += " " & strTable & ".ShowAdditionalDepartmentInformationInEmployee = " & If(bShowAdditionalDepartmentInformationInEmployee, "1", "0") & ""
         End If
         If bShowEmployeeNameWithCode <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ShowEmployeeNameWithCode = " & bShowEmployeeNameWithCode & ""
+            strCriteria += " " & strTable & ".ShowEmployeeNameWithCode = " & If(bShowEmployeeNameWithCode, "1", "0") & ""
         End If
         If bShowDisableEmployeesInReport <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ShowDisableEmployeesInReport = " & bShowDisableEmployeesInReport & ""
+            strCriteria += " " & strTable & ".ShowDisableEmployeesInReport = " & If(bShowDisableEmployeesInReport, "1", "0") & ""
         End If
         If intPasswordExpiryPeriod > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")
@@ -209,7 +209,7 @@ Public Class GeneralPreferencess
         End If
         If bShowCompanyOwnLogo <> False Then
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria += " " & strTable & ".ShowCompanyOwnLogo = " & bShowCompanyOwnLogo & ""
+            strCriteria += " " & strTable & ".ShowCompanyOwnLogo = " & If(bShowCompanyOwnLogo, "1", "0") & ""
         End If
         If gudStatusId.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ")

@@ -108,7 +108,7 @@ Public Class InvoiceReceivables
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".BalanceAmount = " & Utilities.SqlNumber(dcBalanceAmount) & ""
         End If
         If bPaymentRecevied Then
-            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".PaymentRecevied = " & bPaymentRecevied & ""
+            strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".PaymentRecevied = " & If(bPaymentRecevied, "1", "0") & ""
         End If
         If gudStatusId.Length > 0 Then
             strWhere &= IIf(strWhere = "", "", " and ") & " " & strTableName & ".StatusId = '" & EscapeSql(gudStatusId) & "'"

@@ -45,25 +45,25 @@ Public Class InvoiceSetups
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".InvoiceSetupId = '" & SqlText(gudInvoiceSetupId) & "'"
         End If
         If bShowProjectNameInInvoiceReport Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowProjectNameInInvoiceReport = " & bShowProjectNameInInvoiceReport & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowProjectNameInInvoiceReport = " & If(bShowProjectNameInInvoiceReport, "1", "0") & ""
         End If
         If bShowBillingRateInInvoiceReport Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowBillingRateInInvoiceReport = " & bShowBillingRateInInvoiceReport & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowBillingRateInInvoiceReport = " & If(bShowBillingRateInInvoiceReport, "1", "0") & ""
         End If
         If bShowEntryDateInInvoiceReport Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowEntryDateInInvoiceReport = " & bShowEntryDateInInvoiceReport & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowEntryDateInInvoiceReport = " & If(bShowEntryDateInInvoiceReport, "1", "0") & ""
         End If
         If bShowEmployeeNameInInvoiceReport Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowEmployeeNameInInvoiceReport = " & bShowEmployeeNameInInvoiceReport & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowEmployeeNameInInvoiceReport = " & If(bShowEmployeeNameInInvoiceReport, "1", "0") & ""
         End If
         If bShowWorkTypeInInvoiceDescription Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowWorkTypeInInvoiceDescription = " & bShowWorkTypeInInvoiceDescription & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowWorkTypeInInvoiceDescription = " & If(bShowWorkTypeInInvoiceDescription, "1", "0") & ""
         End If
         If bRoundOffTaxValueInInvoice Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".RoundOffTaxValueInInvoice = " & bRoundOffTaxValueInInvoice & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".RoundOffTaxValueInInvoice = " & If(bRoundOffTaxValueInInvoice, "1", "0") & ""
         End If
         If bInvoiceNoPrefix Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".InvoiceNoPrefix = " & bInvoiceNoPrefix & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".InvoiceNoPrefix = " & If(bInvoiceNoPrefix, "1", "0") & ""
         End If
         If gudInvoiceBillingTypeId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".InvoiceBillingTypeId = '" & SqlText(gudInvoiceBillingTypeId) & "'"
@@ -132,31 +132,31 @@ Public Class InvoiceSetups
         End If
         If bShowProjectNameInInvoiceReport Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".ShowProjectNameInInvoiceReport = " & bShowProjectNameInInvoiceReport & ""
+            strWhere = strWhere & " " & strTableName & ".ShowProjectNameInInvoiceReport = " & If(bShowProjectNameInInvoiceReport, "1", "0") & ""
         End If
         If bShowBillingRateInInvoiceReport Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".ShowBillingRateInInvoiceReport = " & bShowBillingRateInInvoiceReport & ""
+            strWhere = strWhere & " " & strTableName & ".ShowBillingRateInInvoiceReport = " & If(bShowBillingRateInInvoiceReport, "1", "0") & ""
         End If
         If bShowEntryDateInInvoiceReport Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".ShowEntryDateInInvoiceReport = " & bShowEntryDateInInvoiceReport & ""
+            strWhere = strWhere & " " & strTableName & ".ShowEntryDateInInvoiceReport = " & If(bShowEntryDateInInvoiceReport, "1", "0") & ""
         End If
         If bShowEmployeeNameInInvoiceReport Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".ShowEmployeeNameInInvoiceReport = " & bShowEmployeeNameInInvoiceReport & ""
+            strWhere = strWhere & " " & strTableName & ".ShowEmployeeNameInInvoiceReport = " & If(bShowEmployeeNameInInvoiceReport, "1", "0") & ""
         End If
         If bShowWorkTypeInInvoiceDescription Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".ShowWorkTypeInInvoiceDescription = " & bShowWorkTypeInInvoiceDescription & ""
+            strWhere = strWhere & " " & strTableName & ".ShowWorkTypeInInvoiceDescription = " & If(bShowWorkTypeInInvoiceDescription, "1", "0") & ""
         End If
         If bRoundOffTaxValueInInvoice Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".RoundOffTaxValueInInvoice = " & bRoundOffTaxValueInInvoice & ""
+            strWhere = strWhere & " " & strTableName & ".RoundOffTaxValueInInvoice = " & If(bRoundOffTaxValueInInvoice, "1", "0") & ""
         End If
         If bInvoiceNoPrefix Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")
-            strWhere = strWhere & " " & strTableName & ".InvoiceNoPrefix = " & bInvoiceNoPrefix & ""
+            strWhere = strWhere & " " & strTableName & ".InvoiceNoPrefix = " & If(bInvoiceNoPrefix, "1", "0") & ""
         End If
         If gudInvoiceBillingTypeId.Length > 0 Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ")

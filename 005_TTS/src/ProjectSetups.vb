@@ -58,31 +58,31 @@ Public Class ProjectSetups
         End If
 
         If (bAutoGenerateProjectCode) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AutoGenerateProjectCode = " & bAutoGenerateProjectCode & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AutoGenerateProjectCode = " & If(bAutoGenerateProjectCode, "1", "0") & ""
         End If
 
         If (bShowCompletedProjectInProjectList) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowCompletedProjectInProjectList = " & bShowCompletedProjectInProjectList & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowCompletedProjectInProjectList = " & If(bShowCompletedProjectInProjectList, "1", "0") & ""
         End If
 
         If (bShowClientDepartmentInProject) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowClientDepartmentInProject = " & bShowClientDepartmentInProject & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowClientDepartmentInProject = " & If(bShowClientDepartmentInProject, "1", "0") & ""
         End If
 
         If (bIncludeCurrentYearInProjectCode) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".IncludeCurrentYearInProjectCode = " & bIncludeCurrentYearInProjectCode & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".IncludeCurrentYearInProjectCode = " & If(bIncludeCurrentYearInProjectCode, "1", "0") & ""
         End If
 
         If (bAutomaticallyIncludeAdministratorInProjectTeam) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AutomaticallyIncludeAdministratorInProjectTeam = " & bAutomaticallyIncludeAdministratorInProjectTeam & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AutomaticallyIncludeAdministratorInProjectTeam = " & If(bAutomaticallyIncludeAdministratorInProjectTeam, "1", "0") & ""
         End If
 
         If (bShowDisableProjectInReport) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowDisableProjectInReport = " & bShowDisableProjectInReport & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowDisableProjectInReport = " & If(bShowDisableProjectInReport, "1", "0") & ""
         End If
 
         If (bProjectTemplateMandatory) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectTemplateMandatory = " & bProjectTemplateMandatory & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectTemplateMandatory = " & If(bProjectTemplateMandatory, "1", "0") & ""
         End If
 
         If (strProjectCodePrefix.Length > 0) Then
@@ -158,31 +158,31 @@ Public Class ProjectSetups
         End If
 
         If (bAutoGenerateProjectCode) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AutoGenerateProjectCode = " & bAutoGenerateProjectCode & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AutoGenerateProjectCode = " & If(bAutoGenerateProjectCode, "1", "0") & ""
         End If
 
         If (bShowCompletedProjectInProjectList) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowCompletedProjectInProjectList = " & bShowCompletedProjectInProjectList & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowCompletedProjectInProjectList = " & If(bShowCompletedProjectInProjectList, "1", "0") & ""
         End If
 
         If (bShowClientDepartmentInProject) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowClientDepartmentInProject = " & bShowClientDepartmentInProject & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowClientDepartmentInProject = " & If(bShowClientDepartmentInProject, "1", "0") & ""
         End If
 
         If (bIncludeCurrentYearInProjectCode) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".IncludeCurrentYearInProjectCode = " & bIncludeCurrentYearInProjectCode & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".IncludeCurrentYearInProjectCode = " & If(bIncludeCurrentYearInProjectCode, "1", "0") & ""
         End If
 
         If (bAutomaticallyIncludeAdministratorInProjectTeam) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AutomaticallyIncludeAdministratorInProjectTeam = " & bAutomaticallyIncludeAdministratorInProjectTeam & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".AutomaticallyIncludeAdministratorInProjectTeam = " & If(bAutomaticallyIncludeAdministratorInProjectTeam, "1", "0") & ""
         End If
 
         If (bShowDisableProjectInReport) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowDisableProjectInReport = " & bShowDisableProjectInReport & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ShowDisableProjectInReport = " & If(bShowDisableProjectInReport, "1", "0") & ""
         End If
 
         If (bProjectTemplateMandatory) Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectTemplateMandatory = " & bProjectTemplateMandatory & ""
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectTemplateMandatory = " & If(bProjectTemplateMandatory, "1", "0") & ""
         End If
 
         If (strProjectCodePrefix.Length > 0) Then

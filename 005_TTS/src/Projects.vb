@@ -215,7 +215,7 @@ Public Class Projects
         If bCompleted = True Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".Completed = " & bCompleted & ""
+            strCriteria = strCriteria & " " & strTableName & ".Completed = " & If(bCompleted, "1", "0") & ""
         End If
 
         ' Only rates above 0 are filtered on, because 0 is the unset value.
@@ -538,7 +538,7 @@ Public Class Projects
         If bCompleted = True Then
 
             strCriteria += IIf(strCriteria = "", "", " and ")
-            strCriteria = strCriteria & " " & strTableName & ".Completed = " & bCompleted & ""
+            strCriteria = strCriteria & " " & strTableName & ".Completed = " & If(bCompleted, "1", "0") & ""
         End If
 
         If dcDefaultBillingRate > 0 Then

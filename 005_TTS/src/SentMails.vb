@@ -135,7 +135,7 @@ Public Class SentMails
         End If
         If bSentToAllUsers <> False Then
             strBlank &= IIf(strBlank = "", "", " and ")
-            strBlank &= " " & strTableName & ".SentToAllUsers = " & bSentToAllUsers & ""
+            strBlank &= " " & strTableName & ".SentToAllUsers = " & If(bSentToAllUsers, "1", "0") & ""
         End If
         If strEmailAddresses.Length > 0 Then
             strBlank &= IIf(strBlank = "", "", " and ")

@@ -113,7 +113,7 @@ Partial Public Class TimeOffSetups
 			' is False.
 			If bShowProjectForTimeOff = True Then
 				strWhere = strWhere + IIf(strWhere = "", "", " and ")
-				strWhere = strWhere & " " & strTableName & ".ShowProjectForTimeOff = " & bShowProjectForTimeOff & ""
+				strWhere = strWhere & " " & strTableName & ".ShowProjectForTimeOff = " & If(bShowProjectForTimeOff, "1", "0") & ""
 			End If
 
 			If gudShowTimeOffTypeId.Length > 0 Then
@@ -238,7 +238,7 @@ Partial Public Class TimeOffSetups
 
 		If bShowProjectForTimeOff = True Then
 			strWhere = strWhere + IIf(strWhere = "", "", " and ")
-			strWhere = strWhere & " " & strTableName & ".ShowProjectForTimeOff = " & bShowProjectForTimeOff & ""
+			strWhere = strWhere & " " & strTableName & ".ShowProjectForTimeOff = " & If(bShowProjectForTimeOff, "1", "0") & ""
 		End If
 
 		If gudShowTimeOffTypeId.Length > 0 Then

@@ -135,7 +135,7 @@ Public Class TimeOffTypes
         End If
         If bIsRequestRequired Then
             ' Concatenating a Boolean writes its text form, which is always True here.
-            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".IsRequestRequired = " & bIsRequestRequired & ""
+            strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".IsRequestRequired = " & If(bIsRequestRequired, "1", "0") & ""
         End If
         If gudStatusId.Length > 0 Then
             strCriteria += IIf(strCriteria = "", "", " and ") & " " & tblName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"

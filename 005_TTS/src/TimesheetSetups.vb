@@ -61,46 +61,46 @@ Public Class TimesheetSetups
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".TimesheetSetupId = '" & gudTimesheetSetupId & "'"
     End If
     If bShowClockStartEnd = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowClockStartEnd = " & bShowClockStartEnd & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowClockStartEnd = " & If(bShowClockStartEnd, "1", "0") & ""
     End If
     If bShowClientinTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowClientinTimesheet = " & bShowClientinTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowClientinTimesheet = " & If(bShowClientinTimesheet, "1", "0") & ""
     End If
     If bShowDescriptioninWeekView = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowDescriptioninWeekView = " & bShowDescriptioninWeekView & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowDescriptioninWeekView = " & If(bShowDescriptioninWeekView, "1", "0") & ""
     End If
     If bShowCompletedProjectinTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCompletedProjectinTimesheet = " & bShowCompletedProjectinTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCompletedProjectinTimesheet = " & If(bShowCompletedProjectinTimesheet, "1", "0") & ""
     End If
     If bShowCompletedTaskinTimeSheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCompletedTaskinTimeSheet = " & bShowCompletedTaskinTimeSheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCompletedTaskinTimeSheet = " & If(bShowCompletedTaskinTimeSheet, "1", "0") & ""
     End If
     If bShowWorkTypeinTimeSheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowWorkTypeinTimeSheet = " & bShowWorkTypeinTimeSheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowWorkTypeinTimeSheet = " & If(bShowWorkTypeinTimeSheet, "1", "0") & ""
     End If
     If bShowCostCenterinTimeSheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCostCenterinTimeSheet = " & bShowCostCenterinTimeSheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCostCenterinTimeSheet = " & If(bShowCostCenterinTimeSheet, "1", "0") & ""
     End If
     If bShowTimeOffinTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowTimeOffinTimesheet = " & bShowTimeOffinTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowTimeOffinTimesheet = " & If(bShowTimeOffinTimesheet, "1", "0") & ""
     End If
     If bShowCopyTimesheetButton = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCopyTimesheetButton = " & bShowCopyTimesheetButton & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCopyTimesheetButton = " & If(bShowCopyTimesheetButton, "1", "0") & ""
     End If
     If bShowCopyActivitiesButtonInTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCopyActivitiesButtonInTimesheet = " & bShowCopyActivitiesButtonInTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCopyActivitiesButtonInTimesheet = " & If(bShowCopyActivitiesButtonInTimesheet, "1", "0") & ""
     End If
     If bEnableOfflineTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".EnableOfflineTimesheet = " & bEnableOfflineTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".EnableOfflineTimesheet = " & If(bEnableOfflineTimesheet, "1", "0") & ""
     End If
     If bShowAllinApprovalPopup = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowAllinApprovalPopup = " & bShowAllinApprovalPopup & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowAllinApprovalPopup = " & If(bShowAllinApprovalPopup, "1", "0") & ""
     End If
     If bShowTaskPercentageInTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowTaskPercentageInTimesheet = " & bShowTaskPercentageInTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowTaskPercentageInTimesheet = " & If(bShowTaskPercentageInTimesheet, "1", "0") & ""
     End If
     If bCalculateTaskPercentageAutomatically = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CalculateTaskPercentageAutomatically = " & bCalculateTaskPercentageAutomatically & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CalculateTaskPercentageAutomatically = " & If(bCalculateTaskPercentageAutomatically, "1", "0") & ""
     End If
     If intNumberOfBlankRowsinTimesheet > 0 Then
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".NumberOfBlankRowsinTimesheet = " & intNumberOfBlankRowsinTimesheet & ""
@@ -222,46 +222,46 @@ Public Class TimesheetSetups
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".TimesheetSetupId = '" & gudTimesheetSetupId & "'"
     End If
     If bShowClockStartEnd = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowClockStartEnd = " & bShowClockStartEnd & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowClockStartEnd = " & If(bShowClockStartEnd, "1", "0") & ""
     End If
     If bShowClientinTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowClientinTimesheet = " & bShowClientinTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowClientinTimesheet = " & If(bShowClientinTimesheet, "1", "0") & ""
     End If
     If bShowDescriptioninWeekView = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowDescriptioninWeekView = " & bShowDescriptioninWeekView & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowDescriptioninWeekView = " & If(bShowDescriptioninWeekView, "1", "0") & ""
     End If
     If bShowCompletedProjectinTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCompletedProjectinTimesheet = " & bShowCompletedProjectinTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCompletedProjectinTimesheet = " & If(bShowCompletedProjectinTimesheet, "1", "0") & ""
     End If
     If bShowCompletedTaskinTimeSheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCompletedTaskinTimeSheet = " & bShowCompletedTaskinTimeSheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCompletedTaskinTimeSheet = " & If(bShowCompletedTaskinTimeSheet, "1", "0") & ""
     End If
     If bShowWorkTypeinTimeSheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowWorkTypeinTimeSheet = " & bShowWorkTypeinTimeSheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowWorkTypeinTimeSheet = " & If(bShowWorkTypeinTimeSheet, "1", "0") & ""
     End If
     If bShowCostCenterinTimeSheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCostCenterinTimeSheet = " & bShowCostCenterinTimeSheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCostCenterinTimeSheet = " & If(bShowCostCenterinTimeSheet, "1", "0") & ""
     End If
     If bShowTimeOffinTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowTimeOffinTimesheet = " & bShowTimeOffinTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowTimeOffinTimesheet = " & If(bShowTimeOffinTimesheet, "1", "0") & ""
     End If
     If bShowCopyTimesheetButton = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCopyTimesheetButton = " & bShowCopyTimesheetButton & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCopyTimesheetButton = " & If(bShowCopyTimesheetButton, "1", "0") & ""
     End If
     If bShowCopyActivitiesButtonInTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCopyActivitiesButtonInTimesheet = " & bShowCopyActivitiesButtonInTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowCopyActivitiesButtonInTimesheet = " & If(bShowCopyActivitiesButtonInTimesheet, "1", "0") & ""
     End If
     If bEnableOfflineTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".EnableOfflineTimesheet = " & bEnableOfflineTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".EnableOfflineTimesheet = " & If(bEnableOfflineTimesheet, "1", "0") & ""
     End If
     If bShowAllinApprovalPopup = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowAllinApprovalPopup = " & bShowAllinApprovalPopup & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowAllinApprovalPopup = " & If(bShowAllinApprovalPopup, "1", "0") & ""
     End If
     If bShowTaskPercentageInTimesheet = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowTaskPercentageInTimesheet = " & bShowTaskPercentageInTimesheet & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".ShowTaskPercentageInTimesheet = " & If(bShowTaskPercentageInTimesheet, "1", "0") & ""
     End If
     If bCalculateTaskPercentageAutomatically = True Then
-      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CalculateTaskPercentageAutomatically = " & bCalculateTaskPercentageAutomatically & ""
+      str = str + IIf(str = "", "", " and ") & " " & strTableName & ".CalculateTaskPercentageAutomatically = " & If(bCalculateTaskPercentageAutomatically, "1", "0") & ""
     End If
     If intNumberOfBlankRowsinTimesheet > 0 Then
       str = str + IIf(str = "", "", " and ") & " " & strTableName & ".NumberOfBlankRowsinTimesheet = " & intNumberOfBlankRowsinTimesheet & ""

@@ -96,34 +96,34 @@ Public Class WorkingDayTypes
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WeekStartDayId = '" + gudWeekStartDayId.Replace("'", "''") + "'"
 		End If
 		If bLockAllPreviousTimesheets = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".LockAllPreviousTimesheets = " & bLockAllPreviousTimesheets & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".LockAllPreviousTimesheets = " & If(bLockAllPreviousTimesheets, "1", "0") & ""
 		End If
 		If bLockAllNextTimesheets = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".LockAllNextTimesheets = " & bLockAllNextTimesheets & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".LockAllNextTimesheets = " & If(bLockAllNextTimesheets, "1", "0") & ""
 		End If
 		If bEnableBalanceValidationForTimeOff = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".EnableBalanceValidationForTimeOff = " & bEnableBalanceValidationForTimeOff & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".EnableBalanceValidationForTimeOff = " & If(bEnableBalanceValidationForTimeOff, "1", "0") & ""
 		End If
 		If bWorkingDayMonday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayMonday = " & bWorkingDayMonday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayMonday = " & If(bWorkingDayMonday, "1", "0") & ""
 		End If
 		If bWorkingDayTuesday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayTuesday = " & bWorkingDayTuesday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayTuesday = " & If(bWorkingDayTuesday, "1", "0") & ""
 		End If
 		If bWorkingDayWednesday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayWednesday = " & bWorkingDayWednesday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayWednesday = " & If(bWorkingDayWednesday, "1", "0") & ""
 		End If
 		If bWorkingDayThursday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayThursday = " & bWorkingDayThursday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayThursday = " & If(bWorkingDayThursday, "1", "0") & ""
 		End If
 		If bWorkingDayFriday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayFriday = " & bWorkingDayFriday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayFriday = " & If(bWorkingDayFriday, "1", "0") & ""
 		End If
 		If bWorkingDaySaturday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDaySaturday = " & bWorkingDaySaturday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDaySaturday = " & If(bWorkingDaySaturday, "1", "0") & ""
 		End If
 		If bWorkingDaySunday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDaySunday = " & bWorkingDaySunday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDaySunday = " & If(bWorkingDaySunday, "1", "0") & ""
 		End If
 		If gudStatusId.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusId = '" + gudStatusId.Replace("'", "''") + "'"
@@ -242,34 +242,34 @@ Public Class WorkingDayTypes
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WeekStartDayId = '" + gudWeekStartDayId.Replace("'", "''") + "'"
 		End If
 		If bLockAllPreviousTimesheets = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".LockAllPreviousTimesheets = " & bLockAllPreviousTimesheets & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".LockAllPreviousTimesheets = " & If(bLockAllPreviousTimesheets, "1", "0") & ""
 		End If
 		If bLockAllNextTimesheets = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".LockAllNextTimesheets = " & bLockAllNextTimesheets & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".LockAllNextTimesheets = " & If(bLockAllNextTimesheets, "1", "0") & ""
 		End If
 		If bEnableBalanceValidationForTimeOff = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".EnableBalanceValidationForTimeOff = " & bEnableBalanceValidationForTimeOff & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".EnableBalanceValidationForTimeOff = " & If(bEnableBalanceValidationForTimeOff, "1", "0") & ""
 		End If
 		If bWorkingDayMonday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayMonday = " & bWorkingDayMonday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayMonday = " & If(bWorkingDayMonday, "1", "0") & ""
 		End If
 		If bWorkingDayTuesday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayTuesday = " & bWorkingDayTuesday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayTuesday = " & If(bWorkingDayTuesday, "1", "0") & ""
 		End If
 		If bWorkingDayWednesday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayWednesday = " & bWorkingDayWednesday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayWednesday = " & If(bWorkingDayWednesday, "1", "0") & ""
 		End If
 		If bWorkingDayThursday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayThursday = " & bWorkingDayThursday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayThursday = " & If(bWorkingDayThursday, "1", "0") & ""
 		End If
 		If bWorkingDayFriday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayFriday = " & bWorkingDayFriday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDayFriday = " & If(bWorkingDayFriday, "1", "0") & ""
 		End If
 		If bWorkingDaySaturday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDaySaturday = " & bWorkingDaySaturday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDaySaturday = " & If(bWorkingDaySaturday, "1", "0") & ""
 		End If
 		If bWorkingDaySunday = True Then
-			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDaySunday = " & bWorkingDaySunday & ""
+			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".WorkingDaySunday = " & If(bWorkingDaySunday, "1", "0") & ""
 		End If
 		If gudStatusId.Length > 0 Then
 			strWhere += IIf(strWhere = "", "", " and ") + " " + strTableName + ".StatusId = '" + gudStatusId.Replace("'", "''") + "'"

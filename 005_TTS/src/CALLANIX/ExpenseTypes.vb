@@ -76,7 +76,7 @@ Public Class ExpenseTypes
 
         ' Only True filters; False cannot be used to select rows where the flag is off.
         If bIsShowQuantity = True Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".IsShowQuantity = " & bIsShowQuantity & ""
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".IsShowQuantity = " & If(bIsShowQuantity, "1", "0") & ""
         End If
 
         If strQuantityCaption.Length > 0 Then
@@ -170,7 +170,7 @@ Public Class ExpenseTypes
         End If
 
         If bIsShowQuantity = True Then
-            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".IsShowQuantity = " & bIsShowQuantity & ""
+            strWhere += IIf(strWhere = "", "", " and ") & " " & strTable & ".IsShowQuantity = " & If(bIsShowQuantity, "1", "0") & ""
         End If
 
         If strQuantityCaption.Length > 0 Then
