@@ -126,7 +126,10 @@ Public Class Employees
         'ac0122d5-3eb2-4d37-adc4-ec6210805968 for  active
 
         arList = Search(strSQL)
-        Return DirectCast(arList(0), Employee)
+        If arList.Count > 0 Then
+            Return DirectCast(arList(0), Employee)
+        End If
+        Return New Employee
     End Function
     '*********************************************************
     ' Functionality: To find the active employee for a login ID and check the account expiry.
