@@ -134,9 +134,8 @@ Public Module eLib
 
             Try
 
-                ' Only this branch applies the stored port and SSL setting and uses UTF-8. The
-                ' other branch uses the client's default port, no SSL setting, and the system
-                ' default encoding for the body.
+                ' Only this branch applies the stored port and SSL setting. The other branch uses
+                ' the client's default port and no SSL setting.
                 If nIsDownloadVersion Then
 
                     objMessage.From = New MailAddress(objEmailServerInfo.RequestMailTo, "BraveTra", System.Text.Encoding.UTF8)
@@ -164,7 +163,7 @@ Public Module eLib
 
                     Dim objNewMailMessage = New MailMessage(New System.Net.Mail.MailAddress(strFromAddress.Trim), New System.Net.Mail.MailAddress(strToAddress))
 
-                    objNewMailMessage.BodyEncoding = System.Text.Encoding.Default
+                    objNewMailMessage.BodyEncoding = System.Text.Encoding.UTF8
                     objNewMailMessage.Subject = objSentMail.Subject
                     objNewMailMessage.Body = objSentMail.Body
                     objNewMailMessage.Priority = MailPriority.Normal
@@ -177,7 +176,12 @@ Public Module eLib
                     objMailClient.Host = objEmailServerInfo.SMTPServerName
                     objMailClient.UseDefaultCredentials = False
                     objMailClient.Credentials = objSMTPUserInfo
-                    objMailClient.Send(objNewMailMessage)
+                    Try
+                        objMailClient.Send(objNewMailMessage)
+                    Finally
+                        objNewMailMessage.Dispose()
+                        objMailClient.Dispose()
+                    End Try
 
                 End If
             Catch ex As Exception
@@ -194,6 +198,9 @@ Public Module eLib
 
                 aryErrors.Add(objError)
 
+            Finally
+                objMessage.Dispose()
+                objSmtpServer.Dispose()
             End Try
 
         End If
