@@ -202,7 +202,7 @@ Public Class TimesheetDetailTimes
     Public Function GetTimesheetDetailTimesUsingEmpId(ByRef dd As Date, ByRef empid As String) As ArrayList
         Dim strSQL As String
         strSQL = " SELECT dbo.tblTimesheetDetailTime.* FROM dbo.tblTimesheetDetailTime INNER JOIN dbo.tblTimesheetDetail ON dbo.tblTimesheetDetailTime.TimesheetDetailId = dbo.tblTimesheetDetail.TimesheetDetailId INNER JOIN    dbo.tblTimesheet ON dbo.tblTimesheetDetail.TimesheetId = dbo.tblTimesheet.TimesheetId where tblTimeSheet.EmployeeId = '" & SqlEncode(empid) & "' " _
-                & "AND tblTimeSheetDetailTime.TimeSheetDate = '" & dd & "' "
+                & "AND tblTimeSheetDetailTime.TimeSheetDate = '" & Utilities.SqlDate(dd) & "' "
 
         GetTimesheetDetailTimesUsingEmpId = Search(strSQL)
     End Function
@@ -409,11 +409,21 @@ Public Class TimesheetDetailTimes
             SetEmployeeTimesheetSubmissionDate(objEmployeeTimesheetSubmission, objTimesheetDetailTimeNew.TimesheetDate, objTimesheetDetailTimeNew.TimeHours)
             objEmployeeTimesheetSubmissions.Save(objEmployeeTimesheetSubmission, False)
         ElseIf objTimesheetDetailTimeNew.TimesheetDate <> objTimesheetDetailTimeOld.TimesheetDate Or objTimesheetDetailTimeOld.TimeHours <> objTimesheetDetailTimeNew.TimeHours Then
+            Dim dcOldHours As Decimal = objTimesheetDetailTimeOld.TimeHours
+            If objTimesheetDetailTimeNew.TimesheetDate <> objTimesheetDetailTimeOld.TimesheetDate Then
+                objEmployeeTimesheetSubmission = objEmployeeTimesheetSubmissions.GetEmployeeTimesheetSubmission(objTimesheetDetailTimeOld.TimesheetDetail().Timesheet().EmployeeId.ToString(), objTimesheetDetailTimeOld.AccountId.ToString(), objTimesheetDetailTimeOld.TimesheetDate)
+                objEmployeeTimesheetSubmission.AccountId = objTimesheetDetailTimeOld.AccountId
+                objEmployeeTimesheetSubmission.EmployeeId = objTimesheetDetailTimeOld.TimesheetDetail().Timesheet().EmployeeId
+                objEmployeeTimesheetSubmission.DateMonth = objTimesheetDetailTimeOld.TimesheetDate.Month.ToString() & "/1/" & objTimesheetDetailTimeOld.TimesheetDate.Year.ToString()
+                SetEmployeeTimesheetSubmissionDate(objEmployeeTimesheetSubmission, objTimesheetDetailTimeOld.TimesheetDate, 0, objTimesheetDetailTimeOld.TimeHours)
+                objEmployeeTimesheetSubmissions.Save(objEmployeeTimesheetSubmission, False)
+                dcOldHours = 0
+            End If
             objEmployeeTimesheetSubmission = objEmployeeTimesheetSubmissions.GetEmployeeTimesheetSubmission(objTimesheetDetailTimeNew.TimesheetDetail().Timesheet().EmployeeId.ToString(), objTimesheetDetailTimeNew.AccountId.ToString(), objTimesheetDetailTimeNew.TimesheetDate)
             objEmployeeTimesheetSubmission.AccountId = objTimesheetDetailTimeNew.AccountId
             objEmployeeTimesheetSubmission.EmployeeId = objTimesheetDetailTimeNew.TimesheetDetail().Timesheet().EmployeeId
             objEmployeeTimesheetSubmission.DateMonth = objTimesheetDetailTimeNew.TimesheetDate.Month.ToString() & "/1/" & objTimesheetDetailTimeNew.TimesheetDate.Year.ToString()
-            SetEmployeeTimesheetSubmissionDate(objEmployeeTimesheetSubmission, objTimesheetDetailTimeNew.TimesheetDate, objTimesheetDetailTimeNew.TimeHours, objTimesheetDetailTimeOld.TimeHours)
+            SetEmployeeTimesheetSubmissionDate(objEmployeeTimesheetSubmission, objTimesheetDetailTimeNew.TimesheetDate, objTimesheetDetailTimeNew.TimeHours, dcOldHours)
             objEmployeeTimesheetSubmissions.Save(objEmployeeTimesheetSubmission, False)
         End If
     End Sub
