@@ -78,7 +78,7 @@ Public MustInherit Class Utilities
     Public Const timeofftype_employee As String = "c786cadc-3cd6-4cc1-a7eb-e071d1e99dfe"
 
     'Timeentry mode
-    Public Const timeentrymode_period As String = " 79a310f4-d604-49d2-b583-0dd6aa5b33ba"
+    Public Const timeentrymode_period As String = "79a310f4-d604-49d2-b583-0dd6aa5b33ba"
 
 
     'Email Templates; notifications
@@ -516,12 +516,12 @@ Public MustInherit Class Utilities
 
         If bReturnEnablesEM Then
             ' Keeps only rows of the application status type whose Name does not start with "Del".
-            strSearchQuery += " where  Name not like 'Del%' and StatusTypeId = '" & status_application & "' "
+            strSearchQuery += If(strSearchQuery.ToLower().Contains(" where "), " and ", " where ") & " Name not like 'Del%' and StatusTypeId = '" & status_application & "' "
         End If
 
         If strStatusType <> "" Then
             ' Quotes in the type id are doubled for the same reason as the id filter above.
-            strSearchQuery += " Where StatusTypeId = '" & Replace(strStatusType, "'", "''") & "'"
+            strSearchQuery += If(strSearchQuery.ToLower().Contains(" where "), " and ", " Where ") & "StatusTypeId = '" & Replace(strStatusType, "'", "''") & "'"
         End If
 
         Return BaseTable.Search(strSearchQuery, New Global.TTS.Status)
@@ -575,7 +575,7 @@ Public MustInherit Class Utilities
                 ' The minute digits are read as a whole number, so "7.3" means 7 hours 3 minutes
                 ' and gives 7.05, not 7.5. Minutes are not limited to 59, so "1.75" gives 1 + 1.25
                 ' = 2.25.
-                ConvertHoursIntoDecimal = CInt(strHours(0)) + (CInt(strHours(1)) * 100) / 60 / 100
+                ConvertHoursIntoDecimal = If(strHours(0).Length > 0, CInt(strHours(0)), 0) + (CInt(strHours(1)) * 100) / 60 / 100
             Else
                 ' No minute part is present, so the result is the hour count alone, e.g. "8" gives
                 ' 8.
