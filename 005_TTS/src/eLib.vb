@@ -197,6 +197,7 @@ Public Module eLib
                 objError.Description = objError.Description & ex.Message
 
                 aryErrors.Add(objError)
+                System.Diagnostics.Trace.TraceError(objError.Description)
 
             Finally
                 objMessage.Dispose()
@@ -396,6 +397,10 @@ Public Module eLib
 
             nCloseDelimiterPosition = InStr(nCountTagInSentence, strSentence, strCLOSE_DELIMITER)
 
+            If nCloseDelimiterPosition = 0 Then
+                Exit For
+            End If
+
             strTagName = Mid(strSentence, nCountTagInSentence + 2, nCloseDelimiterPosition - nCountTagInSentence - 2)
 
             nCountTagInSentence = nCloseDelimiterPosition
@@ -456,6 +461,9 @@ Public Module eLib
             objEmailTag = Nothing
         Next
 
+        objcmd.Connection.Close()
+        objConnection.Close()
+
         Return aryTags
 
 
@@ -514,7 +522,7 @@ Public Module eLib
 
                 ' Each table is listed once. Every name is followed by ", ", and the final ", " is
                 ' cut off after the loop.
-                If InStr(strTableName, aryTags(nIndex).TableName.ToString) = 0 Then
+                If InStr(", " & strTableName, ", " & aryTags(nIndex).TableName.ToString & ", ") = 0 Then
                     strTableName = strTableName & aryTags(nIndex).TableName.ToString & ", "
                 End If
             End If
