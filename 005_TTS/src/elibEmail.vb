@@ -164,8 +164,14 @@ Public Class elibEmail
                 arlError.Add(objError)
 
                 Throw New TSException(arlError)
+            Finally
+                mymessage.Dispose()
+                mailobj.Dispose()
             End Try
 
+        Else
+            mymessage.Dispose()
+            mailobj.Dispose()
         End If
 
         Return hasBeenSent
@@ -346,6 +352,7 @@ Public Class elibEmail
         Connection = New SqlConnection(Utilities.GetConnectionString)
         Connection.Open()
         CommandThing = New SqlCommand(strSQL, Connection)
+        Connection.Close()
 
         Dim strTemp, strFinal As String
         strEmailTitle = "" : strEmailBody = ""
@@ -365,6 +372,7 @@ Public Class elibEmail
 
             ' Find End
             intEndPos = InStr(intStartPos, EmailSubjectnBody, strCLOSE_DELIMITER, vbBinaryCompare)
+            If intEndPos = 0 Then Exit For
 
             ' get Seach criteria
             strTemp = Mid(EmailSubjectnBody, intStartPos + 2, intEndPos - intStartPos - 2)
@@ -416,6 +424,7 @@ Public Class elibEmail
             arlEmailTag.Add(objEmailTag)
             objEmailTag = Nothing
         Next
+        command.Connection.Close()
         Return arlEmailTag
     End Function
     ''' <summary>
@@ -457,8 +466,8 @@ Public Class elibEmail
             If strPart2 <> "" Then
                 If EmailSubjectnBody <> "" Then EmailSubjectnBody = EmailSubjectnBody & ","
                 EmailSubjectnBody = EmailSubjectnBody & strName & " As " & strPart2
-                ' The duplicate check is a substring test against the table list built so far.
-                If InStr(strTables, arlEmailTag(I).TableName.ToString) = 0 Then
+                ' The duplicate check looks for the whole table name in the list built so far.
+                If InStr(", " & strTables, ", " & arlEmailTag(I).TableName.ToString & ", ") = 0 Then
                     strTables = strTables & arlEmailTag(I).TableName.ToString & ", "
                 End If
             End If
