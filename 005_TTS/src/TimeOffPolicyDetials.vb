@@ -505,8 +505,8 @@ Public Class TimeOffPolicyDetials
                 Or Not NewPolicy.InitialSetToHours = oldPolicy.InitialSetToHours Then
 
                 Dim intNewAvailable As Integer = 0
-                intNewAvailable = (objEmployeeTimeOffStatus.Available + NewPolicy.InitialSetToHours)
-                objEmployeeTimeOffStatus.Available += NewPolicy.InitialSetToHours
+                intNewAvailable = (objEmployeeTimeOffStatus.Available + NewPolicy.InitialSetToHours - oldPolicy.InitialSetToHours)
+                objEmployeeTimeOffStatus.Available += NewPolicy.InitialSetToHours - oldPolicy.InitialSetToHours
                 If intNewAvailable > NewPolicy.MaximumAvailableHour Then
                     objEmployeeTimeOffStatus.Available = NewPolicy.MaximumAvailableHour
                 End If

@@ -236,7 +236,16 @@ Public Class ExpenseTimeOffJobsTests
         Dim strUrl As String = "EmployeeTimeOffStatus.aspx?EmployeeId=" & objAdded.EmployeeId.ToString()
         Assert.Equal(colDetails.Count, Regex.Matches(objBrowser.Get(strUrl), "<td>[^<]+</td><td>40</td><td>0</td><td>40</td>").Count)
         Assert.Equal(colDetails.Count, Regex.Matches(objBrowser.PostBack(strUrl, "btnResetPolicy", "Reset Policy"), "<td>[^<]+</td><td>48</td><td>0</td><td>48</td><td>40</td>").Count)
-        Dim strPage As String = objBrowser.Get("Employees.aspx")
+        ' Issue 32: a higher maximum on the policy leaves the balance as Reset left it
+        Dim strPage As String = objBrowser.Get("TimeOffPolicies.aspx")
+        strPage = objBrowser.PostForm("TimeOffPolicies.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", Regex.Match(strPage, strPolicy & "[\s\S]*?(Select\$\d+)").Groups(1).Value)
+        Dim lstChanges As New List(Of String)({"imgupdate", "Update"})
+        For Each objMatch As Match In Regex.Matches(strPage, "name=""(grdTimeOffType\$ctl\d+\$txtMaximumAvailableHour)""")
+            lstChanges.AddRange({objMatch.Groups(1).Value, "300"})
+        Next
+        objBrowser.PostForm("TimeOffPolicies.aspx", lstChanges.ToArray())
+        Assert.Equal(colDetails.Count, Regex.Matches(objBrowser.Get(strUrl), "<td>[^<]+</td><td>48</td><td>0</td><td>48</td><td>40</td>").Count)
+        strPage = objBrowser.Get("Employees.aspx")
         strPage = objBrowser.PostForm("Employees.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", Regex.Match(strPage, strEmployeeId & "[\s\S]*?(Select\$\d+)").Groups(1).Value)
         Assert.Matches("selected=""selected"" value=""" & objMine.TimeOffApprovalTypeId.ToString() & """>Specific Employee", strPage)
         objBrowser.PostForm("Employees.aspx", "ddTimeOffPolicy", OptionValue(strPage, "ddTimeOffPolicy", strPolicy), "imgupdate", "Update")
