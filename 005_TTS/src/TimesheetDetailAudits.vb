@@ -25,7 +25,7 @@ Public Class TimesheetDetailAudits
     & " left outer join tblTask on  tblTimesheetDetailAudit.TaskId = tblTask.TaskId  " _
     & " left outer join tblEmployee on tblTimesheetDetailAudit.UpdateById  = tblEmployee.EmployeeId  " _
  & " where tblTimesheetDetail.TimesheetId = '" + Replace(strTimesheetId, "'", "''") + "' " _
- & " and tblTimesheetDetailAudit.AccountId = '" + Replace(strAccountId, "'", "''") + "' order by UpdateDate"
+ & " and tblTimesheetDetailAudit.AccountId = '" + Replace(strAccountId, "'", "''") + "' order by tblTimesheetDetailAudit.UpdateDate"
     
     dt = GetDataSet(strStatement).Tables(0)
     Return dt
@@ -34,8 +34,8 @@ Public Class TimesheetDetailAudits
   ''' <summary>
   ''' Every filter is optional and the filters are combined with AND. An empty string, a zero
   ''' TotalTime or 1/1/1900 means that filter is skipped. Text fields match anywhere in the value
-  ''' via LIKE '%...%'. The name filters match ids through subqueries on the related table's Name
-  ''' column.
+  ''' via LIKE '%...%'. The name filters match ids through subqueries on the related table's name
+  ''' columns.
   ''' </summary>
   Public Function GetTimesheetDetailAuditDataTable(Optional ByVal gudTimesheetDetailAuditId As String = "", Optional ByVal gudTimesheetDetailId As String = "", Optional ByVal dtUpdateDate As DateTime = #1/1/1900#, Optional ByVal gudProjectId As String = "", Optional ByVal gudTaskId As String = "", Optional ByVal dcTotalTime As Decimal = 0, Optional ByVal strFieldName As String = "", Optional ByVal strOldValue As String = "", Optional ByVal strNewValue As String = "", Optional ByVal gudUpdateById As String = "", Optional ByVal gudAccountId As String = "", Optional ByVal strTimesheetDetail As String = "", Optional ByVal strProject As String = "", Optional ByVal strTask As String = "", Optional ByVal strUpdateBy As String = "", Optional ByVal strAccount As String = "", Optional ByVal strfield() As String = Nothing, Optional ByVal strJoin() As String = Nothing) As DataTable
 
