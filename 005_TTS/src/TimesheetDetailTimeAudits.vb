@@ -156,7 +156,7 @@ Public Class TimesheetDetailTimeAudits
 
         If dcTimeHours > 0 Then
             strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
-                    strTableName & ".TotalTime = " & Utilities.SqlNumber(dcTimeHours) & ""
+                    strTableName & ".TimeHours = " & Utilities.SqlNumber(dcTimeHours) & ""
         End If
 
         If strFieldName.Length > 0 Then
