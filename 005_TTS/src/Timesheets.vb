@@ -184,7 +184,7 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId = '" & EscapeSql(gudEmployeeId) & "'"
         End If
         If gudProjectId <> "00000000-0000-0000-0000-000000000000" Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectId = '" & EscapeSql(gudProjectId) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " tblTimesheetDetail.ProjectId = '" & EscapeSql(gudProjectId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & Utilities.SqlDate(dtStartDate) & "'"
@@ -242,7 +242,7 @@ Public Class Timesheets
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".EmployeeId = '" & EscapeSql(gudEmployeeId) & "'"
         End If
         If gudProjectId <> "00000000-0000-0000-0000-000000000000" Then
-            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".ProjectId = '" & EscapeSql(gudProjectId) & "'"
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " tblTimesheetDetail.ProjectId = '" & EscapeSql(gudProjectId) & "'"
         End If
         If dtStartDate <> #1/1/1900# Then
             strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & strTableName & ".StartDate >= '" & Utilities.SqlDate(dtStartDate) & "'"
@@ -436,18 +436,6 @@ Public Class Timesheets
                 objTimesheetAudit.FieldName = "Total Duration"
                 objTimesheetAudit.NewValue = objCurrentTimesheet.TotalDuration.ToString
                 objTimesheetAudit.OldValue = objOldTimesheet.TotalDuration.ToString
-                objTimesheetAudit.UpdateById = objCurrentTimesheet.ModifyById
-                objTimesheetAudit.UpdateDate = Now
-                objTimesheetAudits.Save(objTimesheetAudit, False)
-                objTimesheetAudit = Nothing
-            End If
-            If objCurrentTimesheet.TotalHours <> objOldTimesheet.TotalHours Then
-                Dim objTimesheetAudit As New TimesheetAudit
-                objTimesheetAudit.TimesheetId = objCurrentTimesheet.TimesheetId
-                objTimesheetAudit.AccountId = objCurrentTimesheet.AccountId
-                objTimesheetAudit.FieldName = "Total Hours"
-                objTimesheetAudit.NewValue = objCurrentTimesheet.TotalHours.ToString
-                objTimesheetAudit.OldValue = objOldTimesheet.TotalHours.ToString
                 objTimesheetAudit.UpdateById = objCurrentTimesheet.ModifyById
                 objTimesheetAudit.UpdateDate = Now
                 objTimesheetAudits.Save(objTimesheetAudit, False)

@@ -104,6 +104,9 @@ Public Class TimesheetJobsTests
         Assert.Contains("value=""7:15"" name=""Grd$ctl02$txtDay1Hours""", strPage)
         Assert.Equal(7.25D, Detail(strPage, 2).BillableHours)
         Assert.Equal(7.25D, Detail(strPage, 2).Timesheet().TotalHours)
+        ' Issue 32: the change of the total hours is audited once
+        Assert.Single(Regex.Matches(objBrowser.Get("TimesheetAduit.aspx?TimesheetId=" & Detail(strPage, 2).TimesheetId.ToString), "<td>Total Hours</td>"))
+        objBrowser.strPage = strPage
         strPage = objBrowser.PostForm("TimesheetDaily.aspx", "txtAttendanceIn", "09:00", "txtAttendanceOut", "17:30", "radStatus", gudActive.ToString, "imgSave", "Save")
         Assert.Contains("9:00:00 AM 5:30:00 PM Present Enable", Regex.Replace(strPage, "<[^>]+>|\s+", " ").Replace("   ", " ").Replace("  ", " "))
         Dim objAttendance As TTS.EmployeeAttendance = New TTS.EmployeeAttendances().GetEmployeeAttendances(True, "", objMine.EmployeeId.ToString, Today.AddDays(-7))(0)
