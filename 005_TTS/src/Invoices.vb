@@ -140,7 +140,7 @@ Public Class Invoices
         End If
         If gudCurrrencyId.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".CurrrencyId = '" & SqlText(gudCurrrencyId) & "'"
+            strWHERE &= " " & strTBL & ".CurrencyId = '" & SqlText(gudCurrrencyId) & "'"
         End If
         If strClient.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
@@ -158,7 +158,7 @@ Public Class Invoices
         End If
         If strCurrrency.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".CurrrencyId in (Select CurrrencyId from tblCurrrency where Name like '%" & SqlText(strCurrrency) & "%')"
+            strWHERE &= " " & strTBL & ".CurrencyId in (Select CurrencyId from tblCurrency where Name like '%" & SqlText(strCurrrency) & "%')"
         End If
 
         ' True by default, so callers get the exclusion unless they pass False. Rows with this one
@@ -259,7 +259,7 @@ Public Class Invoices
         End If
         If gudCurrrencyId.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".CurrrencyId = '" & SqlText(gudCurrrencyId) & "'"
+            strWHERE &= " " & strTBL & ".CurrencyId = '" & SqlText(gudCurrrencyId) & "'"
         End If
         If strClient.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
@@ -275,7 +275,7 @@ Public Class Invoices
         End If
         If strCurrrency.Length > 0 Then
             strWHERE &= IIf(strWHERE = "", "", " and ")
-            strWHERE &= " " & strTBL & ".CurrrencyId in (Select CurrrencyId from tblCurrrency where Name like '%" & SqlText(strCurrrency) & "%')"
+            strWHERE &= " " & strTBL & ".CurrencyId in (Select CurrencyId from tblCurrency where Name like '%" & SqlText(strCurrrency) & "%')"
         End If
 
         If bWithOutDelete Then
