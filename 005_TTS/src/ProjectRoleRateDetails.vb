@@ -52,7 +52,7 @@ Public Class ProjectRoleRateDetails
 
         If gudPorjectRoleId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTable + ".PorjectRoleId = " + "'" + gudPorjectRoleId.Replace("'", "''") + "'"
+            strWhere += " " + strTable + ".ProjectRoleId = " + "'" + gudPorjectRoleId.Replace("'", "''") + "'"
         End If
 
         If intNumberOfResources > 0 Then
@@ -135,7 +135,7 @@ Public Class ProjectRoleRateDetails
         End If
         If strPorjectRole.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTable + ".PorjectRoleId in (Select PorjectRoleId from tblPorjectRole where Name like '%" + strPorjectRole.Replace("'", "''") + "%')"
+            strWhere += " " + strTable + ".ProjectRoleId in (Select ProjectRoleId from tblProjectRole where Name like '%" + strPorjectRole.Replace("'", "''") + "%')"
         End If
         If strBillingRateCurrency.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
@@ -196,7 +196,7 @@ Public Class ProjectRoleRateDetails
 
         If gudPorjectRoleId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTable + ".PorjectRoleId = " + "'" + gudPorjectRoleId.Replace("'", "''") + "'"
+            strWhere += " " + strTable + ".ProjectRoleId = " + "'" + gudPorjectRoleId.Replace("'", "''") + "'"
         End If
 
         If intNumberOfResources > 0 Then
@@ -279,7 +279,7 @@ Public Class ProjectRoleRateDetails
         End If
         If strPorjectRole.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " " + strTable + ".PorjectRoleId in (Select PorjectRoleId from tblPorjectRole where Name like '%" + strPorjectRole.Replace("'", "''") + "%')"
+            strWhere += " " + strTable + ".ProjectRoleId in (Select ProjectRoleId from tblProjectRole where Name like '%" + strPorjectRole.Replace("'", "''") + "%')"
         End If
         If strBillingRateCurrency.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
