@@ -272,7 +272,7 @@ Public Class InvoiceTimesheets
         End If
         If strTaxCodeI.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".TaxCodeIId in (Select TaxCodeIId from tblTaxCodeI where Name like '%" & Replace(strTaxCodeI, "'", "''") & "%')"
+            strCondition = strCondition & " " & strTableName & ".TaxCodeId1 in (Select TaxCodeId from tblTaxCode where Name like '%" & Replace(strTaxCodeI, "'", "''") & "%')"
         End If
         If strStatus.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")
@@ -456,7 +456,7 @@ Public Class InvoiceTimesheets
         End If
         If strTaxCodeI.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".TaxCodeIId in (Select TaxCodeIId from tblTaxCodeI where Name like '%" & Replace(strTaxCodeI, "'", "''") & "%')"
+            strCondition = strCondition & " " & strTableName & ".TaxCodeId1 in (Select TaxCodeId from tblTaxCode where Name like '%" & Replace(strTaxCodeI, "'", "''") & "%')"
         End If
         If strStatus.Length > 0 Then
             strCondition += IIf(strCondition = "", "", " and ")
