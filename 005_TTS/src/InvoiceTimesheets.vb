@@ -216,12 +216,12 @@ Public Class InvoiceTimesheets
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".StatusChangeDate = '" & (dtStatusChangeDate) & "'"
+            strCondition = strCondition & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".CreationDate = '" & (dtCreationDate) & "'"
+            strCondition = strCondition & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -231,7 +231,7 @@ Public Class InvoiceTimesheets
 
         If dtModificationDate <> #1/1/1900# Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".ModificationDate = '" & (dtModificationDate) & "'"
+            strCondition = strCondition & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -251,7 +251,7 @@ Public Class InvoiceTimesheets
 
         If dtTimesheetDate <> #1/1/1900# Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".TimesheetDate = '" & (dtTimesheetDate) & "'"
+            strCondition = strCondition & " " & strTableName & ".TimesheetDate = '" & Utilities.SqlDate(dtTimesheetDate) & "'"
         End If
 
         If strInvoice.Length > 0 Then
@@ -400,12 +400,12 @@ Public Class InvoiceTimesheets
 
         If dtStatusChangeDate <> #1/1/1900# Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".StatusChangeDate = '" & (dtStatusChangeDate) & "'"
+            strCondition = strCondition & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".CreationDate = '" & (dtCreationDate) & "'"
+            strCondition = strCondition & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
@@ -415,7 +415,7 @@ Public Class InvoiceTimesheets
 
         If dtModificationDate <> #1/1/1900# Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".ModificationDate = '" & (dtModificationDate) & "'"
+            strCondition = strCondition & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
@@ -435,7 +435,7 @@ Public Class InvoiceTimesheets
 
         If dtTimesheetDate <> #1/1/1900# Then
             strCondition += IIf(strCondition = "", "", " and ")
-            strCondition = strCondition & " " & strTableName & ".TimesheetDate = '" & (dtTimesheetDate) & "'"
+            strCondition = strCondition & " " & strTableName & ".TimesheetDate = '" & Utilities.SqlDate(dtTimesheetDate) & "'"
         End If
 
         If strInvoice.Length > 0 Then
