@@ -168,7 +168,7 @@ Public Class Holidays
         Dim ht As ArrayList
         strSQL = "SELECT * FROM " & objBaseRecordObject.GetTableName()
 
-        strSQL = strSQL & " where Convert(DateTime, convert(char,DatePart(MM,HolidayDate))+'/'+DateName(DD,HolidayDate)+'/'+DateName(YYYY,HolidayDate)) = '" & dtHolidayDate.ToShortDateString & "'"
+        strSQL = strSQL & " where Convert(DateTime, convert(char,DatePart(MM,HolidayDate))+'/'+DateName(DD,HolidayDate)+'/'+DateName(YYYY,HolidayDate)) = '" & Utilities.SqlDate(dtHolidayDate.Date) & "'"
         strSQL = strSQL & " and AccountId = '" & SqlQuote(strAccountId) & "' and HolidayTypeId = '" & SqlQuote(strHolidayTypeId) & "'"
         ht = Search(strSQL)
         If ht.Count > 0 Then
@@ -187,8 +187,8 @@ Public Class Holidays
         Dim strWhereClause As String = ""
         Dim ht As ArrayList
         strSQL = "SELECT * FROM " & objBaseRecordObject.GetTableName()
-        strSQL = strSQL & " where Convert(DateTime, convert(char,DatePart(MM,HolidayDate))+'/'+DateName(DD,HolidayDate)+'/'+DateName(YYYY,HolidayDate)) >= '" & dtStartHolidayDate.ToShortDateString & "'"
-        strSQL = strSQL & " and  Convert(DateTime, convert(char,DatePart(MM,HolidayDate))+'/'+DateName(DD,HolidayDate)+'/'+DateName(YYYY,HolidayDate)) <= '" & dtEndHolidayDate.ToShortDateString & "'"
+        strSQL = strSQL & " where Convert(DateTime, convert(char,DatePart(MM,HolidayDate))+'/'+DateName(DD,HolidayDate)+'/'+DateName(YYYY,HolidayDate)) >= '" & Utilities.SqlDate(dtStartHolidayDate.Date) & "'"
+        strSQL = strSQL & " and  Convert(DateTime, convert(char,DatePart(MM,HolidayDate))+'/'+DateName(DD,HolidayDate)+'/'+DateName(YYYY,HolidayDate)) <= '" & Utilities.SqlDate(dtEndHolidayDate.Date) & "'"
         strSQL = strSQL & " and AccountId = '" & SqlQuote(strAccountId) & "' and HolidayTypeId = '" & SqlQuote(strHolidayTypeId) & "'"
         strSQL = strSQL & " ORDER BY HoliDayDate "
         ht = Search(strSQL)
