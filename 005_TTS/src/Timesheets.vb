@@ -60,7 +60,7 @@ Public Class Timesheets
         Dim strQuery As String
         Dim objTimesheetArraylist As ArrayList
 
-        strQuery = "  SELECT * FROM tblTimesheet  WHERE '" & dtDate.ToShortDateString & "' between Startdate AND EndDate and AccountId = '" & EscapeSql(strAccountId) & "' " & " and EmployeeId = '" & EscapeSql(strEmployeeId) & "' ORDER BY CreationDate"
+        strQuery = "  SELECT * FROM tblTimesheet  WHERE '" & Utilities.SqlDate(dtDate.Date) & "' between Startdate AND EndDate and AccountId = '" & EscapeSql(strAccountId) & "' " & " and EmployeeId = '" & EscapeSql(strEmployeeId) & "' ORDER BY CreationDate"
         objTimesheetArraylist = Search(strQuery)
         If objTimesheetArraylist.Count > 0 Then
             objTimesheet = objTimesheetArraylist(0)
