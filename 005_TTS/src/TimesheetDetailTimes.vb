@@ -398,34 +398,26 @@ Public Class TimesheetDetailTimes
     End Function
 
     Private Sub SaveEmployeeTimesheetSubmission(ByVal objTimesheetDetailTimeNew As TimesheetDetailTime, ByVal objTimesheetDetailTimeOld As TimesheetDetailTime)
+        If objTimesheetDetailTimeNew.TimesheetDetailTimeId.ToString() = "00000000-0000-0000-0000-000000000000" Then
+            AddEmployeeTimesheetSubmissionHours(objTimesheetDetailTimeNew, objTimesheetDetailTimeNew.TimeHours)
+        ElseIf objTimesheetDetailTimeNew.TimesheetDate <> objTimesheetDetailTimeOld.TimesheetDate Then
+            AddEmployeeTimesheetSubmissionHours(objTimesheetDetailTimeOld, 0, objTimesheetDetailTimeOld.TimeHours)
+            AddEmployeeTimesheetSubmissionHours(objTimesheetDetailTimeNew, objTimesheetDetailTimeNew.TimeHours)
+        ElseIf objTimesheetDetailTimeOld.TimeHours <> objTimesheetDetailTimeNew.TimeHours Then
+            AddEmployeeTimesheetSubmissionHours(objTimesheetDetailTimeNew, objTimesheetDetailTimeNew.TimeHours, objTimesheetDetailTimeOld.TimeHours)
+        End If
+    End Sub
+
+    Private Sub AddEmployeeTimesheetSubmissionHours(ByVal objTimesheetDetailTime As TimesheetDetailTime, ByVal dcHours As Decimal, Optional ByVal dcOldHours As Decimal = 0)
         Dim objEmployeeTimesheetSubmission As New EmployeeTimesheetSubmission
         Dim objEmployeeTimesheetSubmissions As New EmployeeTimesheetSubmissions
 
-        If objTimesheetDetailTimeNew.TimesheetDetailTimeId.ToString() = "00000000-0000-0000-0000-000000000000" Then
-            objEmployeeTimesheetSubmission = objEmployeeTimesheetSubmissions.GetEmployeeTimesheetSubmission(objTimesheetDetailTimeNew.TimesheetDetail().Timesheet().EmployeeId.ToString(), objTimesheetDetailTimeNew.AccountId.ToString(), objTimesheetDetailTimeNew.TimesheetDate)
-            objEmployeeTimesheetSubmission.AccountId = objTimesheetDetailTimeNew.AccountId
-            objEmployeeTimesheetSubmission.EmployeeId = objTimesheetDetailTimeNew.TimesheetDetail().Timesheet().EmployeeId
-            objEmployeeTimesheetSubmission.DateMonth = objTimesheetDetailTimeNew.TimesheetDate.Month.ToString() & "/1/" & objTimesheetDetailTimeNew.TimesheetDate.Year.ToString()
-            SetEmployeeTimesheetSubmissionDate(objEmployeeTimesheetSubmission, objTimesheetDetailTimeNew.TimesheetDate, objTimesheetDetailTimeNew.TimeHours)
-            objEmployeeTimesheetSubmissions.Save(objEmployeeTimesheetSubmission, False)
-        ElseIf objTimesheetDetailTimeNew.TimesheetDate <> objTimesheetDetailTimeOld.TimesheetDate Or objTimesheetDetailTimeOld.TimeHours <> objTimesheetDetailTimeNew.TimeHours Then
-            Dim dcOldHours As Decimal = objTimesheetDetailTimeOld.TimeHours
-            If objTimesheetDetailTimeNew.TimesheetDate <> objTimesheetDetailTimeOld.TimesheetDate Then
-                objEmployeeTimesheetSubmission = objEmployeeTimesheetSubmissions.GetEmployeeTimesheetSubmission(objTimesheetDetailTimeOld.TimesheetDetail().Timesheet().EmployeeId.ToString(), objTimesheetDetailTimeOld.AccountId.ToString(), objTimesheetDetailTimeOld.TimesheetDate)
-                objEmployeeTimesheetSubmission.AccountId = objTimesheetDetailTimeOld.AccountId
-                objEmployeeTimesheetSubmission.EmployeeId = objTimesheetDetailTimeOld.TimesheetDetail().Timesheet().EmployeeId
-                objEmployeeTimesheetSubmission.DateMonth = objTimesheetDetailTimeOld.TimesheetDate.Month.ToString() & "/1/" & objTimesheetDetailTimeOld.TimesheetDate.Year.ToString()
-                SetEmployeeTimesheetSubmissionDate(objEmployeeTimesheetSubmission, objTimesheetDetailTimeOld.TimesheetDate, 0, objTimesheetDetailTimeOld.TimeHours)
-                objEmployeeTimesheetSubmissions.Save(objEmployeeTimesheetSubmission, False)
-                dcOldHours = 0
-            End If
-            objEmployeeTimesheetSubmission = objEmployeeTimesheetSubmissions.GetEmployeeTimesheetSubmission(objTimesheetDetailTimeNew.TimesheetDetail().Timesheet().EmployeeId.ToString(), objTimesheetDetailTimeNew.AccountId.ToString(), objTimesheetDetailTimeNew.TimesheetDate)
-            objEmployeeTimesheetSubmission.AccountId = objTimesheetDetailTimeNew.AccountId
-            objEmployeeTimesheetSubmission.EmployeeId = objTimesheetDetailTimeNew.TimesheetDetail().Timesheet().EmployeeId
-            objEmployeeTimesheetSubmission.DateMonth = objTimesheetDetailTimeNew.TimesheetDate.Month.ToString() & "/1/" & objTimesheetDetailTimeNew.TimesheetDate.Year.ToString()
-            SetEmployeeTimesheetSubmissionDate(objEmployeeTimesheetSubmission, objTimesheetDetailTimeNew.TimesheetDate, objTimesheetDetailTimeNew.TimeHours, dcOldHours)
-            objEmployeeTimesheetSubmissions.Save(objEmployeeTimesheetSubmission, False)
-        End If
+        objEmployeeTimesheetSubmission = objEmployeeTimesheetSubmissions.GetEmployeeTimesheetSubmission(objTimesheetDetailTime.TimesheetDetail().Timesheet().EmployeeId.ToString(), objTimesheetDetailTime.AccountId.ToString(), objTimesheetDetailTime.TimesheetDate)
+        objEmployeeTimesheetSubmission.AccountId = objTimesheetDetailTime.AccountId
+        objEmployeeTimesheetSubmission.EmployeeId = objTimesheetDetailTime.TimesheetDetail().Timesheet().EmployeeId
+        objEmployeeTimesheetSubmission.DateMonth = objTimesheetDetailTime.TimesheetDate.Month.ToString() & "/1/" & objTimesheetDetailTime.TimesheetDate.Year.ToString()
+        SetEmployeeTimesheetSubmissionDate(objEmployeeTimesheetSubmission, objTimesheetDetailTime.TimesheetDate, dcHours, dcOldHours)
+        objEmployeeTimesheetSubmissions.Save(objEmployeeTimesheetSubmission, False)
     End Sub
 
     Private Sub SetEmployeeTimesheetSubmissionDate(ByRef objEmployeeTimesheetSubmission As EmployeeTimesheetSubmission, ByVal dtDate As Date, ByVal dcHours As Decimal, Optional ByVal dcOldHours As Decimal = 0)
