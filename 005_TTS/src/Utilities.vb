@@ -511,17 +511,21 @@ Public MustInherit Class Utilities
         ' no id is given.
         If Not bReturnAll Or strStatusId.Length > 0 Then
             ' Single quotes in the id are doubled so they stay inside the SQL string literal.
-            strSearchQuery += " where StatusId = '" & Replace(strStatusId, "'", "''") & "'"
+            strSearchCriteria = "StatusId = '" & Replace(strStatusId, "'", "''") & "'"
         End If
 
         If bReturnEnablesEM Then
             ' Keeps only rows of the application status type whose Name does not start with "Del".
-            strSearchQuery += If(strSearchQuery.ToLower().Contains(" where "), " and ", " where ") & " Name not like 'Del%' and StatusTypeId = '" & status_application & "' "
+            strSearchCriteria += IIf(strSearchCriteria = "", "", " and ") & "Name not like 'Del%' and StatusTypeId = '" & status_application & "'"
         End If
 
         If strStatusType <> "" Then
             ' Quotes in the type id are doubled for the same reason as the id filter above.
-            strSearchQuery += If(strSearchQuery.ToLower().Contains(" where "), " and ", " Where ") & "StatusTypeId = '" & Replace(strStatusType, "'", "''") & "'"
+            strSearchCriteria += IIf(strSearchCriteria = "", "", " and ") & "StatusTypeId = '" & Replace(strStatusType, "'", "''") & "'"
+        End If
+
+        If strSearchCriteria <> "" Then
+            strSearchQuery += " where " & strSearchCriteria
         End If
 
         Return BaseTable.Search(strSearchQuery, New Global.TTS.Status)
