@@ -370,7 +370,6 @@ Public Module eLib
         Dim nCount As Integer = objDataAdapter.Fill(objEmailTagDataSet, "tblEmailTag")
         Dim objConnection As New System.Data.SqlClient.SqlConnection(Utilities.GetConnectionString)
         Dim objDataReader As SqlDataReader
-        objConnection.Open()
         Dim objCommand As New SqlCommand(strSQL, objConnection)
         Dim strTagName As String = ""
         condition = ""
@@ -462,7 +461,6 @@ Public Module eLib
         Next
 
         objcmd.Connection.Close()
-        objConnection.Close()
 
         Return aryTags
 

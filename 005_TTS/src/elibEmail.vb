@@ -350,9 +350,7 @@ Public Class elibEmail
         SqlDA = New SqlDataAdapter(strSQL, New SqlConnection(Utilities.GetConnectionString))
         rowCount = SqlDA.Fill(ds, "tblEmailTag")
         Connection = New SqlConnection(Utilities.GetConnectionString)
-        Connection.Open()
         CommandThing = New SqlCommand(strSQL, Connection)
-        Connection.Close()
 
         Dim strTemp, strFinal As String
         strEmailTitle = "" : strEmailBody = ""
