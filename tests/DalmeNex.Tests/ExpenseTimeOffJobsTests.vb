@@ -236,7 +236,7 @@ Public Class ExpenseTimeOffJobsTests
         Dim strUrl As String = "EmployeeTimeOffStatus.aspx?EmployeeId=" & objAdded.EmployeeId.ToString()
         Assert.Equal(colDetails.Count, Regex.Matches(objBrowser.Get(strUrl), "<td>[^<]+</td><td>40</td><td>0</td><td>40</td>").Count)
         Assert.Equal(colDetails.Count, Regex.Matches(objBrowser.PostBack(strUrl, "btnResetPolicy", "Reset Policy"), "<td>[^<]+</td><td>48</td><td>0</td><td>48</td><td>40</td>").Count)
-        ' Issue 32: a higher maximum on the policy leaves the balance as Reset left it
+        ' a higher maximum on the policy leaves the balance as Reset left it
         Dim strPage As String = objBrowser.Get("TimeOffPolicies.aspx")
         strPage = objBrowser.PostForm("TimeOffPolicies.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", Regex.Match(strPage, strPolicy & "[\s\S]*?(Select\$\d+)").Groups(1).Value)
         Dim lstChanges As New List(Of String)({"imgupdate", "Update"})

@@ -1,4 +1,4 @@
-' Jobs of issue 14 over HTTP: invoices from approved timesheets and expenses (create, print, edit,
+' Invoice and report jobs over HTTP: invoices from approved timesheets and expenses (create, print, edit,
 ' receive payment, review the invoiced lines) and the report pages.
 <Collection("site")>
 Public Class InvoiceReportJobsTests

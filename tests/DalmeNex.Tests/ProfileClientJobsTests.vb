@@ -1,4 +1,4 @@
-' Dashboard, own profile, employees and clients jobs over HTTP (issue 13).
+' Dashboard, own profile, employees and clients jobs over HTTP.
 <Collection("site")>
 Public Class ProfileClientJobsTests
     Private Shared ReadOnly gudActive As New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
@@ -58,7 +58,7 @@ Public Class ProfileClientJobsTests
         Assert.Contains("<span id=""tagHeader_labHeader"">Dashboard</span>", strPage)
         Assert.Contains("Dash task renamed", strPage)
         Assert.Equal("Dash task renamed", New TTS.Tasks().GetById(objTask.TaskId.ToString()).TaskName)
-        ' issue 28: a blank ID (as shown for ID 0) updates and keeps the team member's creation record
+        ' a blank ID (as shown for ID 0) updates and keeps the team member's creation record
         objBrowser.Get("TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString())
         Assert.Contains("Dashboard</span>", objBrowser.PostForm("TaskUpdate.aspx?TaskId=" & objTask.TaskId.ToString(), "txtID", "", "txtTaskName", "Dash task blank id", "imgupdate", "Update"))
         Assert.Equal(0, New TTS.Tasks().GetById(objTask.TaskId.ToString()).ID)

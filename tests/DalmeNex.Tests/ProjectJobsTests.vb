@@ -1,4 +1,4 @@
-' Jobs of issue 12: projects (milestones, files, Gantt), project billing rates and role staffing,
+' Project jobs: projects (milestones, files, Gantt), project billing rates and role staffing,
 ' the tasks of a project, my projects / my tasks, project export; run over HTTP behind the licence check.
 <Collection("site")>
 Public Class ProjectJobsTests
@@ -67,7 +67,7 @@ Public Class ProjectJobsTests
     Public Sub ManageProjects()
         Dim objBrowser As Browser = LoggedIn()
         Dim objProject As TTS.Project = AddProject(objBrowser, "Bridge" & DateTime.Now.Ticks, "Finance", "Operations")
-        ' listed once, under its own department (issue 25: not once per department of its client)
+        ' listed once, under its own department, not once per department of its client
         Assert.Single(Regex.Matches(objBrowser.strPage, "<td>" & objProject.ProjectName & "</td>"))
         Assert.Matches("(?s)<td>" & objProject.ProjectName & "</td>(?:(?!</tr>).)*<td>Operations</td>", objBrowser.strPage)
         Assert.Equal(#3/31/2025#, objProject.DueDate)
@@ -77,7 +77,7 @@ Public Class ProjectJobsTests
         objBrowser.PostBack(strUrl, "btnAdd", "Add New")
         Assert.Contains("<td>Design done</td>", objBrowser.PostBack(strUrl, "txtID", "2", "txtMilestoneDate", "02/14/2025", "txtMilestoneDescription", "Design done", "radStatus", strEnable, "imgSave", "Save"))
         Assert.Equal(New String() {"Default", "Design done"}, New TTS.ProjectMilestones().GetProjectMilestones(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.ProjectMilestone).Select(Function(o) o.MilestoneDescription).OrderBy(Function(o) o).ToArray())
-        ' the PDF export ends at the PDF's own end (issue 28: no text written after it)
+        ' the PDF export ends at the PDF's own end: no text written after it
         Assert.EndsWith("%%EOF", objBrowser.PostBack(strUrl, "btnPDF.x", "3", "btnPDF.y", "3").TrimEnd())
         strUrl = "ProjectAttachment.aspx?ProjectId=" & objProject.ProjectId.ToString
         objBrowser.Get(strUrl)
@@ -107,7 +107,7 @@ Public Class ProjectJobsTests
         Assert.Contains(">spec.txt</a>", objBrowser.PostFile(strUrl, "afufile", "spec.txt", Encoding.UTF8.GetBytes("the spec"), "txtID", "1", "txtComments", "Spec", "radStatus", strEnable, "imgSave", "Save"))
         Assert.Single(New TTS.TaskAttachments().GetTaskAttachments(gudTaskId:=objTask.TaskId.ToString))
         Assert.Equal("the spec", objBrowser.Get(Link(objBrowser.strPage, "spec.txt")))
-        ' issue 28: an update of the comment alone keeps the file; the export keeps the priority and
+        ' an update of the comment alone keeps the file; the export keeps the priority and
         ' drops the parent id; a search with * does not fail; a delete saves no blank task
         objBrowser.Get(strUrl)
         objBrowser.PostForm(strUrl, "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$0")
@@ -164,9 +164,9 @@ Public Class ProjectJobsTests
         Dim intBlank As Integer = New TTS.Projects().GetProjects(gudAccountId:=Guid.Empty.ToString).Count
         Dim strUrl As String = "EmployeeTask.aspx?ProjectId=" & objProject.ProjectId.ToString
         Assert.Contains(strUrl, objBrowser.Get("EmployeeProject.aspx"))
-        ' a search finds the project (issue 28: the filter named a column the grid lacks)
+        ' a search finds the project
         Assert.Contains("<td>" & objProject.ProjectName & "</td>", objBrowser.PostBack("EmployeeProject.aspx", "txtSearch", objProject.ProjectName, "btnSearch", "Search"))
-        ' save & add more proposes the next number (issue 28: it was cleared at once, so the next project was saved as 0)
+        ' save & add more proposes the next number, not 0
         objBrowser.PostBack("EmployeeProject.aspx", "btnAdd", "Add New")
         Assert.Matches("value=""\d+""[^>]*name=""txtID""", objBrowser.PostForm("EmployeeProject.aspx", "ddClient", objProject.ClientId.ToString, "txtProjectName", "More" & DateTime.Now.Ticks, "txtStartDate", "01/06/2025", "txtDueDate", "03/31/2025", "radStatus", strEnable, "btnSaveMore", "Save & add more"))
         objBrowser.Get(strUrl)

@@ -104,11 +104,11 @@ Public Class SetupAdminJobsTests
         Assert.EndsWith("%%EOF", Open("CostCenter.aspx").PostBack("CostCenter.aspx", "btnPDF.x", "1", "btnPDF.y", "1").TrimEnd())
         Assert.Contains(",ON,""Ops, North"",", Open("CostCenter.aspx").PostBack("CostCenter.aspx", "btnCSV.x", "1", "btnCSV.y", "1"))
         Assert.Contains("<td>Fixed price</td>", AddRecord("ProjectType.aspx", "txtID", "9", "txtName", "Fixed price", "radStatus", strActive))
-        ' a search of the project roles lists the match (issue 28: the filter named a column the list lacks)
+        ' a search of the project roles lists the match
         Assert.Contains("<td>Administrator</td>", Open("ProjectRole.aspx").PostBack("ProjectRole.aspx", "txtSearch", "Administrator", "btnSearch", "Search"))
         Assert.Contains("<td>Top urgent</td>", AddRecord("Priority.aspx", "txtID", "9", "txtName", "Top urgent", "txtPriorityOrder", "1", "radStatus", strActive))
         Assert.Equal(1, New TTS.Prioritys().GetPriorityDataTable(strName:="Top urgent", gudAccountId:=strAccountId).Rows.Count)
-        ' Issue 28: a period type's initial day (Mon dd, yyyy) keeps its comma inside a quoted CSV field; the PDF ends with its own end.
+        ' a period type's initial day (Mon dd, yyyy) keeps its comma inside a quoted CSV field; the PDF ends with its own end.
         Call New TTS.TimesheetPeriodTypes().Save(New TTS.TimesheetPeriodType With {.TimesheetPeriodTypeId = Guid.NewGuid(), .Name = "Fortnight", .InitialDayPeriod = #3/3/2025#, .InitialDayMonth = #1/1/1900#, .StatusId = New Guid(strActive), .StatusChangeDate = Now, .CreationDate = Now, .ModificationDate = Now, .AccountId = objMine.AccountId}, False, True)
         Dim objBrowser As Browser = Open("TimesheetPeriodType.aspx")
         Assert.Contains(vbCrLf & """Fortnight"",""Mar 03, 2025"",", objBrowser.PostForm("TimesheetPeriodType.aspx", "btnCSV.x", "1", "btnCSV.y", "1"))
@@ -217,7 +217,7 @@ Public Class SetupAdminJobsTests
         Dim strPolicy As String = CType(New TTS.TimeOffPolicys().GetById(objMine.EmployeeTimeOffPolicyId.ToString()), TTS.TimeOffPolicy).Name
         Dim strApproval As String = CType(New TTS.Approvals().GetById(objMine.TimeOffApprovalTypeId.ToString()), TTS.Approval).Name
         Assert.Contains("," & strPolicy & "," & objMine.JobTitle & "," & strApproval & "," & objMine.CountryId.ToString(), strCsvText)
-        ' issue 28: the QuickBooks employee list spaces the parts of the name
+        ' the QuickBooks employee list spaces the parts of the name
         objBrowser = Open("AccountImportExport.aspx")
         objBrowser.PostBack("AccountImportExport.aspx", "radImportExport", "Export", "radFileType", "35eee98e-4a3f-4a3b-a839-b71fbd596868")
         Assert.Contains("EMP" & vbTab & objMine.FirstName & " " & objMine.LastName & vbTab, objBrowser.PostBack("AccountImportExport.aspx", "radImportExport", "Export", "radFileType", "35eee98e-4a3f-4a3b-a839-b71fbd596868", "ddDataSource", "76bd1778-afa8-4692-a4ae-7ab072b8722f", "btnProceed", "Proceed"))
@@ -230,7 +230,7 @@ Public Class SetupAdminJobsTests
         strPage = objBrowser.PostFile("AccountImportExport.aspx", "FileUpload", "plan.mpp", Encoding.UTF8.GetBytes("ID,Name,OutlineLevel,Start,Finish,Duration" & vbLf & "0,Office move,0,2026-03-02,2026-03-27,20d" & vbLf & "1,Planning,1,2026-03-02,2026-03-06,5d" & vbLf & "2,Moving,1,2026-03-09,2026-03-20,2w" & vbLf), "radImportExport", "Import", "radFileType", "170ab591-ab34-4e56-b445-cd4ac47230a2", "ddDataSource", "45724f01-a4b0-41a9-920e-b3e848646b0a", "btnProceed", "Proceed")
         Assert.Contains("<span id=""LabUpdate"">", strPage)
         Assert.Single(New TTS.Tasks().GetTasks(strTaskName:="Planning", gudAccountId:=strAccountId))
-        ' issue 28: the plan's project is saved once (so its number stays 1), and a duration in weeks is kept (2w = 80 hours)
+        ' the plan's project is saved once (so its number stays 1), and a duration in weeks is kept (2w = 80 hours)
         Assert.Equal(1, New TTS.Projects().GetProjects(strProjectName:="Office move", gudAccountId:=strAccountId).Cast(Of TTS.Project).Single().ID)
         Assert.Equal(80, CInt(New TTS.Tasks().GetTasks(strTaskName:="Moving", gudAccountId:=strAccountId).Cast(Of TTS.Task).Single().Duration))
     End Sub

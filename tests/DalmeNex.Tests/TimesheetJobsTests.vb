@@ -104,7 +104,7 @@ Public Class TimesheetJobsTests
         Assert.Contains("value=""7:15"" name=""Grd$ctl02$txtDay1Hours""", strPage)
         Assert.Equal(7.25D, Detail(strPage, 2).BillableHours)
         Assert.Equal(7.25D, Detail(strPage, 2).Timesheet().TotalHours)
-        ' Issue 32: the change of the total hours is audited once
+        ' the change of the total hours is audited once
         Assert.Single(Regex.Matches(objBrowser.Get("TimesheetAduit.aspx?TimesheetId=" & Detail(strPage, 2).TimesheetId.ToString), "<td>Total Hours</td>"))
         objBrowser.strPage = strPage
         strPage = objBrowser.PostForm("TimesheetDaily.aspx", "txtAttendanceIn", "09:00", "txtAttendanceOut", "17:30", "radStatus", gudActive.ToString, "imgSave", "Save")
@@ -114,7 +114,7 @@ Public Class TimesheetJobsTests
         objBrowser.PostForm("TimesheetDaily.aspx", "btnAdd", "Add New")
         strPage = objBrowser.PostForm("TimesheetDaily.aspx", "txtAttendanceIn", "18:00", "imgSave", "Save")
         Assert.Contains("id=""lblMoreThanOneRecord""", strPage)
-        ' Issue 28: two-week periods whose week starts the day after today's weekday (every day a working day): today's
+        ' two-week periods whose week starts the day after today's weekday (every day a working day): today's
         ' period holds today, and seven steps back (the day before that period) save into the two weeks before it.
         Dim objTwoWeeks As TTS.Employee = objSite.MakeAccount()
         colTasks = MakeTasks(objTwoWeeks, "F" & DateTime.Now.Ticks Mod 100000)
@@ -229,7 +229,7 @@ Public Class TimesheetJobsTests
         strPage = objBrowser.PostForm("Timesheet.aspx", "btnAudit", "Audit")
         Assert.Contains("TimesheetAduit.aspx?TimesheetId=" & strTimesheetId, objBrowser.strLastUrl)
         Assert.Contains("Submitted", strPage)
-        ' Issue 28: the audit date (Mon dd, yyyy) keeps its comma inside a quoted CSV field; a search with brackets or an
+        ' the audit date (Mon dd, yyyy) keeps its comma inside a quoted CSV field; a search with brackets or an
         ' asterisk is a plain search; the PDF ends with the PDF's own end, nothing written after it.
         Dim strAuditUrl As String = objBrowser.strLastUrl.Replace(SiteFixture.strBase, "")
         Assert.Matches("\r\n""\w{3} \d\d, \d{4}"",""", objBrowser.PostForm(strAuditUrl, "btnCSV.x", "1", "btnCSV.y", "1"))
