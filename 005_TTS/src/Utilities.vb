@@ -250,7 +250,7 @@ Public MustInherit Class Utilities
     Public Const role_client_employee As String = "aaa2552d-ac40-45a1-be0c-0a4afec8ceda"
     Public Const role_application_administrator As String = "40660cae-ea8f-420c-966f-eb0d1eb4a023"
     Public Const role_employee As String = "5159c39b-159f-458e-9ea2-e8eb529a728f"
-    Public Const role_managaer As String = "3134980e-432f-4fda-a0b3-8a4196c02d0f"
+    Public Const role_manager As String = "3134980e-432f-4fda-a0b3-8a4196c02d0f"
 
     'permission
     Public Const permission_delete As String = "3a79aae7-a2a2-47fc-9280-0e78de992ce5"
@@ -287,9 +287,9 @@ Public MustInherit Class Utilities
     'Menu
     Public Const menu_mywork_my_task As String = "3ed72067-97b7-442e-91e6-0e8b51b0fd43"
     Public Const menu_mywork_my_timesheet As String = "2ea342c9-0d6f-40c8-ac7e-7f2ef8c47cc6"
-    Public Const menu_mywork_expense_approva1 As String = "c9359a71-8008-4000-aa28-9a76d766cbd2"
-    Public Const menu_mywork_timeoff_approva1 As String = "820a68e3-c484-4f2c-bab9-aa7c21a08d16"
-    Public Const menu_mywork_timesheet_approva1 As String = "930dd0c8-5ffa-4a46-b205-8ffd81455a10"
+    Public Const menu_mywork_expense_approval As String = "c9359a71-8008-4000-aa28-9a76d766cbd2"
+    Public Const menu_mywork_timeoff_approval As String = "820a68e3-c484-4f2c-bab9-aa7c21a08d16"
+    Public Const menu_mywork_timesheet_approval As String = "930dd0c8-5ffa-4a46-b205-8ffd81455a10"
     Public Const menu_mywork_manage_approval As String = "c3d4c6eb-9b29-4a01-ab57-a5ff9091eaa1"
     Public Const menu_mywork_my_timeoff As String = "c5e5e97d-66fe-48c0-bafe-a91747a8ba4e"
     Public Const menu_mywork_my_expense_sheet As String = "132e2cb6-2eb9-4ce8-8698-afbdc48543d2"

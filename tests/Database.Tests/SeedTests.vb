@@ -33,7 +33,7 @@ Public Class SeedTests
         Assert.Subset(New HashSet(Of String)(colGroups), New HashSet(Of String)({"My Work", "Management", "Reports", "Administration"}))
         Dim objApproval As TTS.MenuItem = Nothing
         For Each objItem As TTS.MenuItem In New TTS.MenuItems().GetEmployeeMenuItems("", True)
-            If objItem.MenuItemId = New Guid(TTS.Utilities.menu_mywork_timesheet_approva1) Then objApproval = objItem
+            If objItem.MenuItemId = New Guid(TTS.Utilities.menu_mywork_timesheet_approval) Then objApproval = objItem
         Next
         Assert.NotNull(objApproval)
         Assert.Equal(New Guid(TTS.Utilities.menu_mywork_manage_approval), objApproval.ParentMenuItemId)
