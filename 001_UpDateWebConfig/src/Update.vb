@@ -6,7 +6,7 @@ Imports System.Xml
 
 Public Class Update
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub Update_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.Focus()
     End Sub
 
@@ -17,15 +17,15 @@ Public Class Update
         ' backslash.
         XMLdoc.Load(path + "Web.config")
         'Find Connection String and set the proper attribute 
-        Dim ConnectionStringsSection As XmlNode = XMLdoc.SelectSingleNode("/configuration/connectionStrings/add[@name='BraveTraGuidConnectionString']")
+        Dim ConnectionStringElement As XmlNode = XMLdoc.SelectSingleNode("/configuration/connectionStrings/add[@name='BraveTraGuidConnectionString']")
         ' A missing entry is skipped without notice, and the file is still saved below.
-        If Not (ConnectionStringsSection Is Nothing) Then
-            ConnectionStringsSection.Attributes("connectionString").Value = "Data Source=" + txtInstanceName.Text.ToString + ";Database=BraveTraV2;Integrated Security=True"
+        If Not (ConnectionStringElement Is Nothing) Then
+            ConnectionStringElement.Attributes("connectionString").Value = "Data Source=" + txtInstanceName.Text + ";Database=BraveTraV2;Integrated Security=True"
         End If
         'Find the connection string in appSettings and set its value
-        Dim AppSettingsSection As XmlNode = XMLdoc.SelectSingleNode("/configuration/appSettings/add[@key='connString']")
-        If Not (AppSettingsSection Is Nothing) Then
-            AppSettingsSection.Attributes("value").Value = "Data Source=" + txtInstanceName.Text.ToString + ";Database=BraveTraV2;Integrated Security=True"
+        Dim ConnStringSetting As XmlNode = XMLdoc.SelectSingleNode("/configuration/appSettings/add[@key='connString']")
+        If Not (ConnStringSetting Is Nothing) Then
+            ConnStringSetting.Attributes("value").Value = "Data Source=" + txtInstanceName.Text + ";Database=BraveTraV2;Integrated Security=True"
         End If
         XMLdoc.Save(path + "Web.config")
     End Sub
@@ -58,11 +58,11 @@ Public Class Update
         If System.IO.File.Exists(filePath) Then
             System.IO.File.Delete(filePath)
         End If
-        Dim fs As FileStream = New FileStream(path + "UpdateConfig.txt", FileMode.Create, FileAccess.Write)
+        Dim fs As FileStream = New FileStream(filePath, FileMode.Create, FileAccess.Write)
         Dim sw As StreamWriter = New StreamWriter(fs)
         'Write into file
         sw.BaseStream.Seek(0, SeekOrigin.End)
-        sw.WriteLine(txtInstanceName.Text.ToString)
+        sw.WriteLine(txtInstanceName.Text)
         sw.Flush()
         sw.Close()
         fs.Close()

@@ -3,10 +3,9 @@ Imports System.IO
 Public Class SQLConfiguration
     Private Sub SQLConfiguration_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Try
-            Dim theVersion As System.Version = Environment.OSVersion.Version
-            Dim RegPath As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\BraveTra Inc.\BraveTra Download\")
-            Dim Path As String = CStr(RegPath.GetValue("Path"))
-            RegPath.Close()
+            Dim RegKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\BraveTra Inc.\BraveTra Download\")
+            Dim Path As String = CStr(RegKey.GetValue("Path"))
+            RegKey.Close()
             Dim SQLInstance As String
             Using sr As StreamReader = New StreamReader(Path & "UpdateConfig.txt")
                 SQLInstance = sr.ReadLine()
@@ -21,7 +20,7 @@ Public Class SQLConfiguration
             ProcessInfo.FileName = "SQLCMD"
             ' Quotes are stripped from the server name so it cannot close the quoted -S argument
             ' early.
-            ProcessInfo.Arguments = "-S " & Chr(34) & Replace(SQLInstance, Chr(34), "") & Chr(34) & " -i " & Chr(34) & Path & "BraveTraDataBaseScript.sql" & Chr(34) & " -o " & Chr(34) & Path & "SQLOutput.txt" & Chr(34)
+            ProcessInfo.Arguments = "-S " & ControlChars.Quote & Replace(SQLInstance, ControlChars.Quote, "") & ControlChars.Quote & " -i " & ControlChars.Quote & Path & "BraveTraDataBaseScript.sql" & ControlChars.Quote & " -o " & ControlChars.Quote & Path & "SQLOutput.txt" & ControlChars.Quote
             ProcessInfo.WorkingDirectory = ""
             ProcessInfo.Verb = "runas"
             ' Not awaited: closing the form ends the app while SQLCMD keeps running.
