@@ -22,16 +22,16 @@ Public Class Audio
    Category("Data")> _
     Public Overridable Property Source() As String
         Get
-            Dim de As String = ""
+            Dim strSource As String = ""
             ' ResolveClientUrl turns an app-relative path into one relative to the page. If
             ' resolving throws, the raw stored value is returned instead.
             Try
-                de = Me.ViewState("Source")
-                Return Page.ResolveClientUrl(de)
+                strSource = Me.ViewState("Source")
+                Return Page.ResolveClientUrl(strSource)
             Catch ex As Exception
 
             End Try
-            Return de
+            Return strSource
         End Get
         Set(ByVal value As String)
             Me.ViewState("Source") = value

@@ -176,7 +176,7 @@ Public Overridable Property CssClass() As String
             ' the inline script runs.
             csb.Append(vbCrLf & "<script>" & vbCrLf & "(function() {" & vbCrLf)
             csb.Append("var myCanvas = document.getElementById(""" & ClientID & """);" & vbCrLf)
-            csb.Append("var myContext = myCanvas.getContext(""" & "2d" & """);" & vbCrLf)
+            csb.Append("var myContext = myCanvas.getContext(""2d"");" & vbCrLf)
             csb.Append("var myImg = new Image();" & vbCrLf)
             csb.Append("myImg.src = """ & BgImgPath & """;" & vbCrLf)
             ' Drawing waits for onload because drawImage on an image that has not finished loading

@@ -61,13 +61,12 @@ Public Class Html5Select
     <DefaultValue("")> _
     <BindableAttribute(True)> _
     <CategoryAttribute("Behavior")> _
-    <DescriptionAttribute("Defines one or more forms the input field belongs to.")> _
+    <DescriptionAttribute("Text of an option with an empty value, added as the first item of the list when set.")> _
     Public Overridable Property EmptyText() As String
         Get
             ' Returns Nothing, not an empty string, when never set. The render check therefore
             ' tests both.
-            Dim sStr As String = ViewState("EmptyText")
-            Return sStr
+            Return ViewState("EmptyText")
         End Get
         Set(ByVal Value As String)
             ViewState("EmptyText") = Value
@@ -79,8 +78,7 @@ Public Class Html5Select
      <DescriptionAttribute("Defines one or more forms the input field belongs to.")> _
      Public Overridable Property Form() As String
         Get
-            Dim sStr As String = ViewState("Form")
-            Return sStr
+            Return ViewState("Form")
         End Get
         Set(ByVal Value As String)
             ViewState("Form") = Value

@@ -25,8 +25,7 @@ Public MustInherit Class MediaElement
         Get
             ' This is Nothing until a subclass sets it. Any stored value is lower-case "video"
             ' or "audio".
-            Dim s As String = Me.ViewState("Type")
-            Return s
+            Return Me.ViewState("Type")
         End Get
         Set(ByVal Value As String)
             ' Setting Nothing throws here, because ToLower is called on the value.

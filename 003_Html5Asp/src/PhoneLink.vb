@@ -50,9 +50,7 @@ Public Class PhoneLink
             ' Passing True makes AddAttribute HTML-encode the whole href, Text included.
             writer.AddAttribute(HtmlTextWriterAttribute.Href, "tel:" + Text, True)
         Else
-            ' Tel is trimmed a second time here. A blank or all-space Tel already fell back to
-            ' Text.
-            writer.AddAttribute(HtmlTextWriterAttribute.Href, "tel:" + Tel.Trim(), True)
+            writer.AddAttribute(HtmlTextWriterAttribute.Href, "tel:" + tmpTel, True)
         End If
     End Sub
 
