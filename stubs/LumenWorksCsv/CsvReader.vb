@@ -167,7 +167,7 @@ Namespace LumenWorks.Framework.IO.Csv
                         intPos = 0
                         Continue Do
                     End If
-                    objFields.Add(If(bQuoted, objField.ToString(), objField.ToString().Trim(" "c, vbTab(0))))
+                    objFields.Add(If(bQuoted, objField.ToString(), objField.ToString().Trim(" "c, ControlChars.Tab)))
                     Exit Do
                 End If
                 Dim chrC As Char = strLine(intPos)
@@ -183,14 +183,14 @@ Namespace LumenWorks.Framework.IO.Csv
                         objField.Append(chrC)
                     End If
                 ElseIf chrC = chrDelimiter Then
-                    objFields.Add(If(bQuoted, objField.ToString(), objField.ToString().Trim(" "c, vbTab(0))))
+                    objFields.Add(If(bQuoted, objField.ToString(), objField.ToString().Trim(" "c, ControlChars.Tab)))
                     objField.Clear()
                     bQuoted = False
                 ElseIf chrC = DefaultQuote AndAlso objField.ToString().Trim().Length = 0 AndAlso Not bQuoted Then
                     objField.Clear()
                     bQuoted = True
                     bInQuotes = True
-                ElseIf bQuoted AndAlso (chrC = " "c OrElse chrC = vbTab(0)) Then
+                ElseIf bQuoted AndAlso (chrC = " "c OrElse chrC = ControlChars.Tab) Then
                     ' spaces after a closing quote are dropped
                 Else
                     objField.Append(chrC)

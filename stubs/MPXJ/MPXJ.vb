@@ -385,7 +385,7 @@ Namespace net.sf.mpxj
         ''' <summary>Text of a plan file; a binary .mpp is refused.</summary>
         Friend Function Decode(bytData As Byte()) As String
             If bytData.Length >= 8 AndAlso bytData(0) = &HD0 AndAlso bytData(1) = &HCF AndAlso bytData(2) = &H11 AndAlso bytData(3) = &HE0 Then
-                Throw New MPXJException("Binary Microsoft Project (.mpp) files cannot be read here; upload the plan as a plan file (CSV with the columns ID,Name,OutlineLevel,Start,Finish,Duration,PercentComplete,Notes).")
+                Throw New MPXJException("Binary Microsoft Project (.mpp) files cannot be read here; upload the plan as a plan file (CSV with the columns " & String.Join(",", Columns) & ").")
             End If
             Using objReader As New StreamReader(New MemoryStream(bytData), Encoding.UTF8, True)
                 Return objReader.ReadToEnd()

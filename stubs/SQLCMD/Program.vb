@@ -70,7 +70,7 @@ Module Program
     Private Function SplitBatches(strScript As String) As List(Of String)
         Dim lst As New List(Of String)
         Dim sb As New StringBuilder()
-        For Each strLine As String In strScript.Replace(vbCrLf, vbLf).Split(ChrW(10))
+        For Each strLine As String In strScript.Replace(vbCrLf, vbLf).Split(ControlChars.Lf)
             Dim m As Match = Regex.Match(strLine, "^\s*GO(?:\s+(\d+))?\s*(?:--.*)?$", RegexOptions.IgnoreCase)
             If m.Success Then
                 Dim n As Integer = If(m.Groups(1).Success, CInt(m.Groups(1).Value), 1)

@@ -67,7 +67,7 @@ Public Module Program
                     Dim arr As Byte() = u.Receive(ep)
                     If arr.Length = 0 Then Continue While
                     Dim strInstance As String = "MSSQLSERVER"
-                    If arr(0) = 4 AndAlso arr.Length > 1 Then strInstance = Encoding.ASCII.GetString(arr, 1, arr.Length - 1).TrimEnd(ChrW(0)).ToUpperInvariant()
+                    If arr(0) = 4 AndAlso arr.Length > 1 Then strInstance = Encoding.ASCII.GetString(arr, 1, arr.Length - 1).TrimEnd(ControlChars.NullChar).ToUpperInvariant()
                     If arr(0) < 2 OrElse arr(0) > 4 Then Continue While
                     Dim strReply As String = "ServerName;" & Dns.GetHostName() & ";InstanceName;" & strInstance & ";IsClustered;No;Version;15.0.2000.5;tcp;" & m_iPort & ";;"
                     Dim arrText As Byte() = Encoding.ASCII.GetBytes(strReply)

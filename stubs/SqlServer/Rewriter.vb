@@ -73,7 +73,7 @@ Public Module Rewriter
                 While j < s.Length AndAlso Char.IsWhiteSpace(s(j)) : j += 1 : End While
                 lst.Add(New Tok(TokKind.Ws, s.Substring(i, j - i)))
             ElseIf c = "-"c AndAlso j < s.Length AndAlso s(j) = "-"c Then
-                While j < s.Length AndAlso s(j) <> vbLf(0) : j += 1 : End While
+                While j < s.Length AndAlso s(j) <> ControlChars.Lf : j += 1 : End While
                 lst.Add(New Tok(TokKind.Comment, s.Substring(i, j - i)))
             ElseIf c = "/"c AndAlso j < s.Length AndAlso s(j) = "*"c Then
                 Dim k As Integer = s.IndexOf("*/", j + 1)
@@ -338,7 +338,6 @@ Public Module Rewriter
 
     Private Function Word(t As Tok) As String
         Select Case t.Text.ToUpperInvariant()
-            Case "NOLOCK" : Return t.Text
             Case "CURRENT_TIMESTAMP" : Return "dbo.tds_datetime(localtimestamp)"
         End Select
         Return t.Text
@@ -439,7 +438,7 @@ Public Module Rewriter
                         Return "CAST(extract(epoch from date_trunc('" & strTrunc & "', CAST(" & y & " AS timestamp)) - date_trunc('" & strTrunc & "', CAST(" & x & " AS timestamp))) / " & iUnit & If(p = "milliseconds", " * 1000", "") & " AS integer)"
                 End Select
             Case "CONVERT", "TRY_CONVERT"
-                Dim typ As SqlType = SqlType.Parse(String.Join("", c.Toks.Skip(a(0)(0)).Take(a(0)(1) - a(0)(0)).Select(Function(t) If(t.Kind = TokKind.QIdent, t.Text, t.Text))))
+                Dim typ As SqlType = SqlType.Parse(String.Join("", c.Toks.Skip(a(0)(0)).Take(a(0)(1) - a(0)(0)).Select(Function(t) t.Text)))
                 Dim iStyle As Integer = If(a.Count > 2, CInt(Expr(c, a(2)(0), a(2)(1))), -1)
                 Return Convert(typ, An(1), iStyle)
             Case "CAST", "TRY_CAST"

@@ -233,7 +233,7 @@ Public Module TdsValues
                             Case Else : Return BitConverter.ToInt64(arr, 0)
                         End Select
                     Case &H68 : Return arr(0) <> 0
-                    Case &H6D : Return If(n = 4, CDbl(BitConverter.ToSingle(arr, 0)), BitConverter.ToDouble(arr, 0))
+                    Case &H6D : Return If(n = 4, BitConverter.ToSingle(arr, 0), BitConverter.ToDouble(arr, 0))
                     Case &H6E
                         If n = 4 Then Return CDec(BitConverter.ToInt32(arr, 0)) / 10000D
                         Dim l As Long = (CLng(BitConverter.ToInt32(arr, 0)) << 32) Or BitConverter.ToUInt32(arr, 4)
@@ -252,8 +252,7 @@ Public Module TdsValues
                 Dim arr As Byte() = r.Take(n - 1)
                 Dim arrFull(15) As Byte
                 Array.Copy(arr, arrFull, Math.Min(arr.Length, 12))
-                Dim d As New Decimal(BitConverter.ToInt32(arrFull, 0), BitConverter.ToInt32(arrFull, 4), BitConverter.ToInt32(arrFull, 8), bSign = 0, bScale)
-                Return d
+                Return New Decimal(BitConverter.ToInt32(arrFull, 0), BitConverter.ToInt32(arrFull, 4), BitConverter.ToInt32(arrFull, 8), bSign = 0, bScale)
             Case &H28 ' DATE
                 Dim n As Integer = r.B()
                 If n = 0 Then Return DBNull.Value
