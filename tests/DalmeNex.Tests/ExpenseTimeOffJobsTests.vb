@@ -190,7 +190,7 @@ Public Class ExpenseTimeOffJobsTests
             objBrowser.Get("EmployeeTimeOffApproval.aspx")
             Assert.Contains("Record updated", Decide(objBrowser, "EmployeeTimeOffApproval.aspx", strChoice, strRow:=strDescription))
             Dim objTimeOff As TTS.EmployeeTimeOff = TimeOff(strDescription)
-            Assert.Equal(New Guid(If(strChoice = "rbApproved", gudApproved.ToString(), "8acad98c-b189-40fc-9448-625495d14b75")), objTimeOff.StatusId)
+            Assert.Equal(If(strChoice = "rbApproved", gudApproved, New Guid("8acad98c-b189-40fc-9448-625495d14b75")), objTimeOff.StatusId)
             Assert.Equal(objBalance.Consumed + If(strChoice = "rbApproved", 16, 0), Balance(objTimeOff.TimeOffTypeId).Consumed)
         Next
         ' sick leave needs no request: approved on Save, its hours taken from the balance once, Submit taking none

@@ -28,7 +28,7 @@ Public Class ProjectJobsTests
         Dim objClient As New TTS.Client
         objClient.ClientName = "Client" & DateTime.Now.Ticks
         objClient.AccountId = objEmployee.AccountId
-        objClient.StatusId = New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
+        objClient.StatusId = New Guid(strEnable)
         objClient.CountryId = New Guid("6a9e498e-0168-455e-9750-28063d5dc2b4")
         objClient.BillingRateCurrencyId = New Guid("5b5e4c3c-1a9a-4548-8fc9-4c6e31cb935a")
         objClient.CreationDate = Now : objClient.StatusChangeDate = Now
