@@ -42,7 +42,7 @@ Partial Public Class Accounts
     Private Sub SaveTimeOffType(ByVal ObjAccount As Account)
         ' The policy must be saved first because every detail row below stores its id. This call
         ' also fills gudTimeOffPolicyId for the employee.
-        Dim guid As Guid = SaveTimeOffPolicy(ObjAccount)
+        Dim gudPolicyId As Guid = SaveTimeOffPolicy(ObjAccount)
         Dim ObjTimeOffObjs As TimeOffTypes = New TimeOffTypes
         For I = 1 To 6
             Dim ObjTimeOff As TimeOffType = New TimeOffType
@@ -97,7 +97,7 @@ Partial Public Class Accounts
             ObjTimeOff.StatusId = New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968")
             ObjTimeOff = ObjTimeOffObjs.Save(ObjTimeOff)
             ' Runs after the type's Save so the detail row gets the saved TimeOffTypeId.
-            SaveTimeOffPolicyDetial(ObjAccount, ObjTimeOff, guid)
+            SaveTimeOffPolicyDetial(ObjAccount, ObjTimeOff, gudPolicyId)
             ObjTimeOff = Nothing
         Next
     End Sub
@@ -348,7 +348,7 @@ Partial Public Class Accounts
         gudEmployeeId = ObjEmployee.EmployeeId
         SaveSetEmployeeTimeOffStatusRecords(ObjEmployee)
 
-        GetEmployeeOwnRates(ObjEmployee)
+        SaveEmployeeBillingRateHistory(ObjEmployee)
 
         ' Only this account type triggers SendEmail; for every other type no email is sent here.
         If ObjAccount.AccountTypeId.ToString = "6c4255f1-91c1-46b0-b0f9-dd183e6426bb" Then
@@ -362,7 +362,7 @@ Partial Public Class Accounts
     ''' Writes the first rate-history row from the saved employee's rates and dates. It needs
     ''' EmployeeId, so it can run only after the employee Save.
     ''' </summary>
-    Private Sub GetEmployeeOwnRates(ByVal objEmployee As Employee)
+    Private Sub SaveEmployeeBillingRateHistory(ByVal objEmployee As Employee)
         Dim obj As EmployeeBillingRateHistory = New EmployeeBillingRateHistory
         Dim objs As EmployeeBillingRateHistorys = New EmployeeBillingRateHistorys
         obj.EmployeeId = objEmployee.EmployeeId

@@ -165,110 +165,110 @@ Partial Public Class Accounts
                         objExpense.Name = "Воздушные путешествия"
                         ' Looks the type up in storage once per item, using the Name set on the
                         ' line above, so Name has to be assigned before this call.
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 2
                         objExpense.ID = 2
                         objExpense.Name = "Авто Прокат"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 3
                         objExpense.ID = 3
                         objExpense.Name = "Автомобиль Пробег"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 4
                         objExpense.ID = 4
                         objExpense.Name = "развлечения"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 5
                         objExpense.ID = 5
                         objExpense.Name = "еда"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 6
                         objExpense.ID = 6
                         objExpense.Name = "газ"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 7
                         objExpense.ID = 7
                         objExpense.Name = "отель"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 8
                         objExpense.ID = 8
                         objExpense.Name = "парковка"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 9
                         objExpense.ID = 10
                         objExpense.Name = "принадлежностей"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 10
                         objExpense.ID = 11
                         objExpense.Name = "такси"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 11
                         objExpense.ID = 12
                         objExpense.Name = "телефон"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 12
                         objExpense.ID = 13
                         objExpense.Name = "Платные"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 13
                         objExpense.ID = 9
                         objExpense.Name = "Другие"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                 End Select
             Else
                 Select Case i
                     Case 1
                         objExpense.ID = 1
                         objExpense.Name = "Air Travel"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 2
                         objExpense.ID = 2
                         objExpense.Name = "Auto Rental"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 3
                         objExpense.ID = 3
                         objExpense.Name = "Car Mileage"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 4
                         objExpense.ID = 4
                         objExpense.Name = "Entertainment"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 5
                         objExpense.ID = 5
                         objExpense.Name = "Food"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 6
                         objExpense.ID = 6
                         objExpense.Name = "Gas"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 7
                         objExpense.ID = 7
                         objExpense.Name = "Hotel"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 8
                         objExpense.ID = 8
                         objExpense.Name = "Parking"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 9
                         objExpense.ID = 10
                         objExpense.Name = "Supplies"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 10
                         objExpense.ID = 11
                         objExpense.Name = "Taxi"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 11
                         objExpense.ID = 12
                         objExpense.Name = "Telephone"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 12
                         objExpense.ID = 13
                         objExpense.Name = "Toll"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                     Case 13
                         objExpense.ID = 9
                         objExpense.Name = "Others"
-                        objExpense.ExpenseTypeId = SaveGetExpenseType(ObjAccount.AccountId.ToString, objExpense.Name)
+                        objExpense.ExpenseTypeId = GetExpenseTypeIdByName(ObjAccount.AccountId.ToString, objExpense.Name)
                 End Select
             End If
 
@@ -285,7 +285,7 @@ Partial Public Class Accounts
     ''' ExpenseType, so the expense ends up pointing at no saved type. If names are duplicated, the
     ''' order of the returned list decides which one wins.
     ''' </summary>
-    Private Function SaveGetExpenseType(ByVal strAccountId As String, ByVal strExpenseName As String) As Guid
+    Private Function GetExpenseTypeIdByName(ByVal strAccountId As String, ByVal strExpenseName As String) As Guid
         Dim objExpenseType As New ExpenseType
         Dim objExpenseTypes As New ExpenseTypes
         Dim arrExpenseTypes As New ArrayList

@@ -35,20 +35,20 @@ Public Class EmailNotificationTemplates
                                       Optional ByVal strJoin() As String = Nothing) As DataTable
 
         Dim dt As DataTable
-        Dim ReqTable As String = " SELECT "
-        Dim tblname As String = objBaseRecordObject.GetTableName
-        Dim where As String = ""
+        Dim strSQL As String = " SELECT "
+        Dim strTableName As String = objBaseRecordObject.GetTableName
+        Dim strWhere As String = ""
 
         'select the requested fields
         If strfield Is Nothing Then
-            ReqTable += " * FROM " + objBaseRecordObject.GetTableName
+            strSQL += " * FROM " + objBaseRecordObject.GetTableName
         Else
             Dim nIndex As Integer = 0
             For Each strItem As String In strfield
                 If nIndex = strfield.Count - 1 Then
-                    ReqTable += strItem + " FROM " + objBaseRecordObject.GetTableName
+                    strSQL += strItem + " FROM " + objBaseRecordObject.GetTableName
                 Else
-                    ReqTable += strItem + ", "
+                    strSQL += strItem + ", "
                 End If
                 nIndex += 1
             Next
@@ -57,111 +57,111 @@ Public Class EmailNotificationTemplates
         'add joins
         If strJoin IsNot Nothing Then
             For Each strJoinItem As String In strJoin
-                ReqTable += " " + strJoinItem
+                strSQL += " " + strJoinItem
             Next
         End If
 
         If gudEmailNotificationId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".EmailNotificationId = '" + SqlEncode(gudEmailNotificationId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".EmailNotificationId = '" + SqlEncode(gudEmailNotificationId) + "'"
         End If
 
         If strSubject.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".Subject like '%" + SqlEncode(strSubject) + "%'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".Subject like '%" + SqlEncode(strSubject) + "%'"
         End If
 
         If strBody.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".Body like '%" + SqlEncode(strBody) + "%'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".Body like '%" + SqlEncode(strBody) + "%'"
         End If
 
         If gudRecipientTypeId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".RecipientTypeId = '" + SqlEncode(gudRecipientTypeId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".RecipientTypeId = '" + SqlEncode(gudRecipientTypeId) + "'"
         End If
 
         If gudRecipientId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".RecipientId = '" + SqlEncode(gudRecipientId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".RecipientId = '" + SqlEncode(gudRecipientId) + "'"
         End If
 
         If strDescription.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".Description like '%" + SqlEncode(strDescription) + "%'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".Description like '%" + SqlEncode(strDescription) + "%'"
         End If
 
         If gudStatusId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusId = '" + SqlEncode(gudStatusId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".StatusId = '" + SqlEncode(gudStatusId) + "'"
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".CreatedById = '" + SqlEncode(gudCreatedById) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".CreatedById = '" + SqlEncode(gudCreatedById) + "'"
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".ModifyById = '" + SqlEncode(gudModifyById) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".ModifyById = '" + SqlEncode(gudModifyById) + "'"
         End If
 
         If gudAccountId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".AccountId = '" + SqlEncode(gudAccountId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".AccountId = '" + SqlEncode(gudAccountId) + "'"
         End If
 
         If strEmailNotification.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".EmailNotificationId in (Select EmailNotificationId from tblEmailNotification where Name like '%" + SqlEncode(strEmailNotification) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".EmailNotificationId in (Select EmailNotificationId from tblEmailNotification where Name like '%" + SqlEncode(strEmailNotification) + "%')"
         End If
 
         If strRecipientType.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".RecipientTypeId in (Select RecipientTypeId from tblRecipientType where Name like '%" + SqlEncode(strRecipientType) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".RecipientTypeId in (Select RecipientTypeId from tblRecipientType where Name like '%" + SqlEncode(strRecipientType) + "%')"
         End If
 
         If strRecipient.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".RecipientId in (Select RecipientId from tblRecipient where Name like '%" + SqlEncode(strRecipient) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".RecipientId in (Select RecipientId from tblRecipient where Name like '%" + SqlEncode(strRecipient) + "%')"
         End If
 
         If strStatus.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusId in (Select StatusId from tblStatus where Name like '%" + SqlEncode(strStatus) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".StatusId in (Select StatusId from tblStatus where Name like '%" + SqlEncode(strStatus) + "%')"
         End If
 
         If strAccount.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".AccountId in (Select AccountId from tblAccount where Name like '%" + SqlEncode(strAccount) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".AccountId in (Select AccountId from tblAccount where Name like '%" + SqlEncode(strAccount) + "%')"
         End If
 
         If bWithOutDelete Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'"
         End If
 
         'build sql statement
-        ReqTable += IIf(where = "", "", " where") + where
-        ReqTable += " ORDER BY " + tblname + ".CreationDate "
+        strSQL += IIf(strWhere = "", "", " where") + strWhere
+        strSQL += " ORDER BY " + strTableName + ".CreationDate "
 
         'find records
-        dt = GetDataSet(ReqTable).Tables(0)
+        dt = GetDataSet(strSQL).Tables(0)
         Return dt
     End Function
 
@@ -185,111 +185,111 @@ Public Class EmailNotificationTemplates
                                       Optional ByVal strStatus As String = "", _
                                       Optional ByVal strAccount As String = "") As ArrayList
 
-        Dim ReqTable As String = " SELECT * FROM " + objBaseRecordObject.GetTableName
-        Dim tblname As String = objBaseRecordObject.GetTableName
-        Dim where As String = ""
+        Dim strSQL As String = " SELECT * FROM " + objBaseRecordObject.GetTableName
+        Dim strTableName As String = objBaseRecordObject.GetTableName
+        Dim strWhere As String = ""
 
         If gudEmailNotificationId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".EmailNotificationId = '" + SqlEncode(gudEmailNotificationId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".EmailNotificationId = '" + SqlEncode(gudEmailNotificationId) + "'"
         End If
 
         If strSubject.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".Subject like '%" + SqlEncode(strSubject) + "%'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".Subject like '%" + SqlEncode(strSubject) + "%'"
         End If
 
         If strBody.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".Body like '%" + SqlEncode(strBody) + "%'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".Body like '%" + SqlEncode(strBody) + "%'"
         End If
 
         If gudRecipientTypeId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".RecipientTypeId = '" + SqlEncode(gudRecipientTypeId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".RecipientTypeId = '" + SqlEncode(gudRecipientTypeId) + "'"
         End If
 
         If gudRecipientId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".RecipientId = '" + SqlEncode(gudRecipientId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".RecipientId = '" + SqlEncode(gudRecipientId) + "'"
         End If
 
         If strDescription.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".Description like '%" + SqlEncode(strDescription) + "%'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".Description like '%" + SqlEncode(strDescription) + "%'"
         End If
 
         If gudStatusId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusId = '" + SqlEncode(gudStatusId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".StatusId = '" + SqlEncode(gudStatusId) + "'"
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".StatusChangeDate = '" + Utilities.SqlDate(dtStatusChangeDate) + "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".CreationDate = '" + Utilities.SqlDate(dtCreationDate) + "'"
         End If
 
         If gudCreatedById.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".CreatedById = '" + SqlEncode(gudCreatedById) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".CreatedById = '" + SqlEncode(gudCreatedById) + "'"
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".ModificationDate = '" + Utilities.SqlDate(dtModificationDate) + "'"
         End If
 
         If gudModifyById.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".ModifyById = '" + SqlEncode(gudModifyById) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".ModifyById = '" + SqlEncode(gudModifyById) + "'"
         End If
 
         If gudAccountId.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".AccountId = '" + SqlEncode(gudAccountId) + "'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".AccountId = '" + SqlEncode(gudAccountId) + "'"
         End If
 
         If strEmailNotification.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".EmailNotificationId in (Select EmailNotificationId from tblEmailNotification where Name like '%" + SqlEncode(strEmailNotification) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".EmailNotificationId in (Select EmailNotificationId from tblEmailNotification where Name like '%" + SqlEncode(strEmailNotification) + "%')"
         End If
 
         If strRecipientType.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".RecipientTypeId in (Select RecipientTypeId from tblRecipientType where Name like '%" + SqlEncode(strRecipientType) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".RecipientTypeId in (Select RecipientTypeId from tblRecipientType where Name like '%" + SqlEncode(strRecipientType) + "%')"
         End If
 
         If strRecipient.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".RecipientId in (Select RecipientId from tblRecipient where Name like '%" + SqlEncode(strRecipient) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".RecipientId in (Select RecipientId from tblRecipient where Name like '%" + SqlEncode(strRecipient) + "%')"
         End If
 
         If strStatus.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusId in (Select StatusId from tblStatus where Name like '%" + SqlEncode(strStatus) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".StatusId in (Select StatusId from tblStatus where Name like '%" + SqlEncode(strStatus) + "%')"
         End If
 
         If strAccount.Length > 0 Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".AccountId in (Select AccountId from tblAccount where Name like '%" + SqlEncode(strAccount) + "%')"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".AccountId in (Select AccountId from tblAccount where Name like '%" + SqlEncode(strAccount) + "%')"
         End If
 
         If bWithOutDelete Then
-            where += IIf(where = "", "", " and ")
-            where += " " + tblname + ".StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'"
+            strWhere += IIf(strWhere = "", "", " and ")
+            strWhere += " " + strTableName + ".StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'"
         End If
 
         'build sql statement
-        ReqTable += IIf(where = "", "", " where") + where
-        ReqTable += " ORDER BY " + tblname + ".CreationDate "
+        strSQL += IIf(strWhere = "", "", " where") + strWhere
+        strSQL += " ORDER BY " + strTableName + ".CreationDate "
 
         'find record
-        Return Search(ReqTable)
+        Return Search(strSQL)
     End Function
 
 End Class

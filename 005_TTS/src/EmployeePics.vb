@@ -11,14 +11,14 @@ Public Class EmployeePics
         If (strfield Is Nothing) Then
             strSQL &= " * FROM " & Me.objBaseRecordObject.GetTableName
         Else
-            Dim strFldCount As Integer = 0
+            Dim intFieldIndex As Integer = 0
             For Each strfld In strfield
-                If strFldCount = strfield.Count - 1 Then
+                If intFieldIndex = strfield.Count - 1 Then
                     strSQL &= strfld & " FROM " & Me.objBaseRecordObject.GetTableName
                 Else
                     strSQL &= strfld & ", "
                 End If
-                strFldCount += 1
+                intFieldIndex += 1
             Next
         End If
         If Not (strJoin Is Nothing) Then

@@ -1201,9 +1201,9 @@ Public Class Employees
         strSQL = _
          " Select isnull(MAX(ID),0) AS ID  from " & objBaseRecordObject.GetTableName() & " where " & _
          "statusId <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'  and AccountId = '" & SqlQuote(strAccountId.ToString) & "'"
-        Dim dtSet As DataSet
-        dtSet = GetDataSet(strSQL)
-        Dim Row As DataRow = dtSet.Tables(0).Rows(0)
+        Dim dsData As DataSet
+        dsData = GetDataSet(strSQL)
+        Dim Row As DataRow = dsData.Tables(0).Rows(0)
         intID = CType(Row("ID"), Integer)
         Return intID
     End Function

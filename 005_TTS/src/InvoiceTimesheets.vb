@@ -9,10 +9,10 @@ Public Class InvoiceTimesheets
 
     Public Function GetInvoiceTimeSheetByDataTableForPrintVersion(ByVal strInvoiceId As String, ByVal strAccountId As String) As DataTable
         Dim DT As New DataTable
-        Dim strFilter As String = ""
+        Dim strSQL As String = ""
         Dim StrStatus As String = "30c0ecbb-ef4c-405f-96c1-e18f5be92439"
 
-        strFilter = " SELECT dbo.tblProject.ProjectName, dbo.tblTask.TaskName, " _
+        strSQL = " SELECT dbo.tblProject.ProjectName, dbo.tblTask.TaskName, " _
                     & "dbo.tblTaxCode.Name AS TaxCode1, tblTaxCode_1.Name AS TaxCode2, dbo.tblInvoiceTimesheet.Description, " _
                     & "dbo.tblInvoiceTimesheet.ActualBillingRate,  " _
                     & "dbo.tblInvoiceTimesheet.BillingRate, dbo.tblInvoiceTimesheet.ActualHours, dbo.tblInvoiceTimesheet.BillHours, " _
@@ -24,69 +24,69 @@ Public Class InvoiceTimesheets
                     & " WHERE (dbo.tblInvoiceTimesheet.InvoiceId = '" & Replace(strInvoiceId, "'", "''") & "') and (dbo.tblInvoiceTimesheet.StatusId <> '" & StrStatus & "') and dbo.tblInvoiceTimesheet.AccountId='" & Replace(strAccountId, "'", "''") & "'"
 
 
-        strFilter = strFilter & " ORDER BY dbo.tblInvoiceTimesheet.CreationDate "
+        strSQL = strSQL & " ORDER BY dbo.tblInvoiceTimesheet.CreationDate "
 
-        DT = GetDataSet(strFilter).Tables(0)
+        DT = GetDataSet(strSQL).Tables(0)
         Return DT
     End Function
 
 
-    Public Function GetInvoiceTimesheetbyDataTable(ByVal strAccountIdByVal As String, ByVal strClinetId As String, ByVal strProjectId As String, ByVal strParentTaskId As String, ByVal strBillingCycleStartDate As String, ByVal strBillingCycleEndDate As String) As DataTable
+    Public Function GetInvoiceTimesheetbyDataTable(ByVal strAccountId As String, ByVal strClinetId As String, ByVal strProjectId As String, ByVal strParentTaskId As String, ByVal strBillingCycleStartDate As String, ByVal strBillingCycleEndDate As String) As DataTable
         Dim DT As New DataTable
-        Dim strFilter As String = ""
+        Dim strSQL As String = ""
         Dim StrStatus As String = "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36"
 
-        strFilter = "SELECT  Max(dbo.tblTimesheetDetail.ClientId) AS ClientId, dbo.tblTimesheetDetail.ProjectId , dbo.tblTimesheetDetail.TaskId , Max(dbo.tblTimesheet.StartDate) AS TimesheetDate, " _
+        strSQL = "SELECT  Max(dbo.tblTimesheetDetail.ClientId) AS ClientId, dbo.tblTimesheetDetail.ProjectId , dbo.tblTimesheetDetail.TaskId , Max(dbo.tblTimesheet.StartDate) AS TimesheetDate, " _
                     & " SUM(CASE WHEN dbo.tblTimesheetDetail.BillableHours > 0 THEN dbo.tblTimesheetDetailTime.TimeHours ELSE 0 END) AS BillableHours, SUM(dbo.tblTimesheetDetail.NonBillableHours) AS NonBillableHours, " _
                     & " Max(isnull(dbo.tblTimesheetDetailtime.BillingRate,0)) AS BillingRate" _
                     & " FROM dbo.tblTimesheetDetail left outer JOIN dbo.tblTimesheetDetailTime ON dbo.tblTimesheetDetail.TimesheetDetailId = dbo.tblTimesheetDetailTime.TimesheetDetailId" _
                     & " left outer JOIN dbo.tblTimesheet ON dbo.tblTimesheetDetail.TimesheetId = dbo.tblTimesheet.TimesheetId left outer JOIN " _
                     & " dbo.tblTask on dbo.tblTimesheetDetail.TaskId = dbo.tblTask.TaskId" _
-                    & " where dbo.tblTimesheetDetail.StatusId = '" & StrStatus & "' AND dbo.tblTimesheetDetail.AccountId='" & Replace(strAccountIdByVal, "'", "''") & "' AND dbo.tblTimesheetDetail.ClientId ='" & Replace(strClinetId, "'", "''") & "'"
+                    & " where dbo.tblTimesheetDetail.StatusId = '" & StrStatus & "' AND dbo.tblTimesheetDetail.AccountId='" & Replace(strAccountId, "'", "''") & "' AND dbo.tblTimesheetDetail.ClientId ='" & Replace(strClinetId, "'", "''") & "'"
 
         If strProjectId <> "00000000-0000-0000-0000-000000000000" Then
-            strFilter = strFilter & " and dbo.tblTimesheetDetail.ProjectId = '" & Replace(strProjectId, "'", "''") & "'"
+            strSQL = strSQL & " and dbo.tblTimesheetDetail.ProjectId = '" & Replace(strProjectId, "'", "''") & "'"
         End If
         If strParentTaskId <> "00000000-0000-0000-0000-000000000000" Then
-            strFilter = strFilter & " and dbo.tblTask.ParentTaskId = '" & Replace(strParentTaskId, "'", "''") & "'"
+            strSQL = strSQL & " and dbo.tblTask.ParentTaskId = '" & Replace(strParentTaskId, "'", "''") & "'"
         End If
         If strBillingCycleStartDate.Length > 0 Then
-            strFilter = strFilter & " and dbo.tblTimesheetDetailtime.TimesheetDate >= '" & Replace(strBillingCycleStartDate, "'", "''") & "'"
+            strSQL = strSQL & " and dbo.tblTimesheetDetailtime.TimesheetDate >= '" & Replace(strBillingCycleStartDate, "'", "''") & "'"
         End If
         If strBillingCycleEndDate.Length > 0 Then
-            strFilter = strFilter & " and dbo.tblTimesheetDetailtime.TimesheetDate <='" & Replace(strBillingCycleEndDate, "'", "''") & "'"
+            strSQL = strSQL & " and dbo.tblTimesheetDetailtime.TimesheetDate <='" & Replace(strBillingCycleEndDate, "'", "''") & "'"
         End If
 
-        strFilter = strFilter & " GROUP BY dbo.tblTimesheetDetail.ProjectId, dbo.tblTimesheetDetail.TaskId"
-        DT = GetDataSet(strFilter).Tables(0)
+        strSQL = strSQL & " GROUP BY dbo.tblTimesheetDetail.ProjectId, dbo.tblTimesheetDetail.TaskId"
+        DT = GetDataSet(strSQL).Tables(0)
         Return DT
     End Function
 
     Public Function GetInvoiceExpenseByDataTable(ByVal strAccountId As String, ByVal strClinetId As String, ByVal strProjectId As String, ByVal strBillingCycleStartDate As String, ByVal strBillingCycleEndDate As String, StrCurrencyId As String) As DataTable
         Dim DT As New DataTable
-        Dim strFilter As String = ""
+        Dim strSQL As String = ""
         Dim StrStatus As String = "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36"
 
-        strFilter = " SELECT dbo.tblAccountExpenseDetail.ClientId, dbo.tblAccountExpenseDetail.ProjectId,(dbo.tblAccountExpenseDetail.CurrencyId) AS CurrencyId, (dbo.tblAccountExpenseDetail.Amount) AS NetAmount, (dbo.tblExpense.ExpenseId) AS ExpenseId, (dbo.tblExpense.ExpenseTypeId)  AS ExpenseTypeId, " _
+        strSQL = " SELECT dbo.tblAccountExpenseDetail.ClientId, dbo.tblAccountExpenseDetail.ProjectId,(dbo.tblAccountExpenseDetail.CurrencyId) AS CurrencyId, (dbo.tblAccountExpenseDetail.Amount) AS NetAmount, (dbo.tblExpense.ExpenseId) AS ExpenseId, (dbo.tblExpense.ExpenseTypeId)  AS ExpenseTypeId, " _
             & "(dbo.tblAccountExpense.ExpenseDate) AS ExpenseDate" _
             & " FROM dbo.tblAccountExpenseDetail Left Outer JOIN dbo.tblExpense ON dbo.tblAccountExpenseDetail.ExpenseId = dbo.tblExpense.ExpenseId Left Outer JOIN dbo.tblAccountExpense ON dbo.tblAccountExpenseDetail.AccountExpenseId = dbo.tblAccountExpense.AccountExpenseId" _
             & " where dbo.tblAccountExpenseDetail.AccountId='" & Replace(strAccountId, "'", "''") & "' AND dbo.tblAccountExpenseDetail.StatusId = '" & StrStatus & "' AND dbo.tblAccountExpenseDetail.ClientId='" & Replace(strClinetId, "'", "''") & "'"
 
         If strProjectId <> "00000000-0000-0000-0000-000000000000" Then
-            strFilter = strFilter & " and dbo.tblAccountExpenseDetail.ProjectId = '" & Replace(strProjectId, "'", "''") & "'"
+            strSQL = strSQL & " and dbo.tblAccountExpenseDetail.ProjectId = '" & Replace(strProjectId, "'", "''") & "'"
         End If
         If strBillingCycleStartDate.Length > 0 Then
-            strFilter = strFilter & " and dbo.tblAccountExpense.ExpenseDate> = '" & Replace(strBillingCycleStartDate, "'", "''") & "'"
+            strSQL = strSQL & " and dbo.tblAccountExpense.ExpenseDate> = '" & Replace(strBillingCycleStartDate, "'", "''") & "'"
         End If
         If strBillingCycleEndDate.Length > 0 Then
-            strFilter = strFilter & " and dbo.tblAccountExpense.ExpenseDate <='" & Replace(strBillingCycleEndDate, "'", "''") & "'"
+            strSQL = strSQL & " and dbo.tblAccountExpense.ExpenseDate <='" & Replace(strBillingCycleEndDate, "'", "''") & "'"
         End If
 
         If StrCurrencyId.Length > 0 Then
-            strFilter = strFilter & " and dbo.tblAccountExpenseDetail.CurrencyId ='" & Replace(StrCurrencyId, "'", "''") & "'"
+            strSQL = strSQL & " and dbo.tblAccountExpenseDetail.CurrencyId ='" & Replace(StrCurrencyId, "'", "''") & "'"
         End If
 
-        DT = GetDataSet(strFilter).Tables(0)
+        DT = GetDataSet(strSQL).Tables(0)
 
         Return DT
     End Function

@@ -22,18 +22,18 @@ Public Class Prioritys
 
         Dim dtReturn As DataTable
 
-        Dim vcWhere As String = " SELECT "
+        Dim strSQL As String = " SELECT "
         Dim strTableName As String = objBaseRecordObject.GetTableName
-        Dim vcWhereCaulse As String = ""
+        Dim strWhere As String = ""
         If strfield Is Nothing Then
-            vcWhere = vcWhere & " * FROM " & objBaseRecordObject.GetTableName
+            strSQL = strSQL & " * FROM " & objBaseRecordObject.GetTableName
         Else
             Dim intIndexStr As Integer = 0
             For Each strString As String In strfield
                 If intIndexStr = strfield.Count - 1 Then
-                    vcWhere = vcWhere & strString & " FROM " & objBaseRecordObject.GetTableName
+                    strSQL = strSQL & strString & " FROM " & objBaseRecordObject.GetTableName
                 Else
-                    vcWhere = vcWhere & strString & ", "
+                    strSQL = strSQL & strString & ", "
                 End If
                 intIndexStr = intIndexStr + 1
             Next
@@ -41,79 +41,79 @@ Public Class Prioritys
 
         If Not strJoin Is Nothing Then
             For Each strString As String In strJoin
-                vcWhere = vcWhere & " " & strString
+                strSQL = strSQL & " " & strString
             Next
         End If
         If gudPriorityId.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".PriorityId = '" & Replace(gudPriorityId, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".PriorityId = '" & Replace(gudPriorityId, "'", "''") & "'"
         End If
 
         If intID > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ID = " & intID & ""
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".ID = " & intID & ""
         End If
 
         If strName.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".Name like '%" & Replace(strName, "'", "''") & "%'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".Name like '%" & Replace(strName, "'", "''") & "%'"
         End If
 
         If intPriorityOrder > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".PriorityOrder = " & intPriorityOrder & ""
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".PriorityOrder = " & intPriorityOrder & ""
         End If
 
         If gudStatusId.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
         End If
         If gudAccountId.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".AccountId = '" & Replace(gudAccountId, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".AccountId = '" & Replace(gudAccountId, "'", "''") & "'"
         End If
         If strStatus.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & Replace(strStatus, "'", "''") & "%')"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & Replace(strStatus, "'", "''") & "%')"
         End If
         If strAccount.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".AccountId in (Select AccountId from tblAccount where Name like '%" & Replace(strAccount, "'", "''") & "%')"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".AccountId in (Select AccountId from tblAccount where Name like '%" & Replace(strAccount, "'", "''") & "%')"
         End If
         If bWithOutDelete = True Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'"
         End If
 
 
-        vcWhere = vcWhere + IIf(vcWhereCaulse = "", "", " where") + vcWhereCaulse
-        vcWhere = vcWhere & " ORDER BY " & strTableName & ".CreationDate  DESC"
-        dtReturn = MyBase.GetDataSet(vcWhere).Tables(0)
+        strSQL = strSQL + IIf(strWhere = "", "", " where") + strWhere
+        strSQL = strSQL & " ORDER BY " & strTableName & ".CreationDate  DESC"
+        dtReturn = MyBase.GetDataSet(strSQL).Tables(0)
         Return dtReturn
     End Function
     Public Function GetPrioritys(Optional ByVal bWithOutDelete As Boolean = True, _
@@ -125,80 +125,80 @@ Public Class Prioritys
     Optional ByVal gudAccountId As String = "", _
     Optional ByVal strStatus As String = "", Optional ByVal strAccount As String = "") As ArrayList
 
-        Dim vcWhere As String = " SELECT * FROM " & objBaseRecordObject.GetTableName
+        Dim strSQL As String = " SELECT * FROM " & objBaseRecordObject.GetTableName
         Dim strTableName As String = objBaseRecordObject.GetTableName
-        Dim vcWhereCaulse As String = ""
+        Dim strWhere As String = ""
 
         If gudPriorityId.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".PriorityId = '" & Replace(gudPriorityId, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".PriorityId = '" & Replace(gudPriorityId, "'", "''") & "'"
         End If
 
         If intID > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ID = " & intID & ""
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".ID = " & intID & ""
         End If
 
         If strName.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".Name like '%" & Replace(strName, "'", "''") & "%'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".Name like '%" & Replace(strName, "'", "''") & "%'"
         End If
 
         If intPriorityOrder > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".PriorityOrder = " & intPriorityOrder & ""
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".PriorityOrder = " & intPriorityOrder & ""
         End If
 
         If gudStatusId.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".StatusId = '" & Replace(gudStatusId, "'", "''") & "'"
         End If
 
         If dtStatusChangeDate <> #1/1/1900# Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".StatusChangeDate = '" & Utilities.SqlDate(dtStatusChangeDate) & "'"
         End If
 
         If dtCreationDate <> #1/1/1900# Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".CreationDate = '" & Utilities.SqlDate(dtCreationDate) & "'"
         End If
 
         If gudCreatedById.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".CreatedById = '" & Replace(gudCreatedById, "'", "''") & "'"
         End If
 
         If dtModificationDate <> #1/1/1900# Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".ModificationDate = '" & Utilities.SqlDate(dtModificationDate) & "'"
         End If
 
         If gudModifyById.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".ModifyById = '" & Replace(gudModifyById, "'", "''") & "'"
         End If
         If gudAccountId.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".AccountId = '" & Replace(gudAccountId, "'", "''") & "'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".AccountId = '" & Replace(gudAccountId, "'", "''") & "'"
         End If
         If strStatus.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & Replace(strStatus, "'", "''") & "%')"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".StatusId in (Select StatusId from tblStatus where Name like '%" & Replace(strStatus, "'", "''") & "%')"
         End If
         If strAccount.Length > 0 Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".AccountId in (Select AccountId from tblAccount where Name like '%" & Replace(strAccount, "'", "''") & "%')"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".AccountId in (Select AccountId from tblAccount where Name like '%" & Replace(strAccount, "'", "''") & "%')"
         End If
         If bWithOutDelete = True Then
-            vcWhereCaulse = vcWhereCaulse + IIf(vcWhereCaulse = "", "", " and ")
-            vcWhereCaulse = vcWhereCaulse & " " & strTableName & ".StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'"
+            strWhere = strWhere + IIf(strWhere = "", "", " and ")
+            strWhere = strWhere & " " & strTableName & ".StatusId  <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'"
         End If
 
 
-        vcWhere = vcWhere + IIf(vcWhereCaulse = "", "", " where") + vcWhereCaulse
-        vcWhere = vcWhere & " ORDER BY " & strTableName & ".CreationDate  DESC"
-        Return MyBase.Search(vcWhere)
+        strSQL = strSQL + IIf(strWhere = "", "", " where") + strWhere
+        strSQL = strSQL & " ORDER BY " & strTableName & ".CreationDate  DESC"
+        Return MyBase.Search(strSQL)
 
     End Function
 
@@ -207,9 +207,9 @@ Public Class Prioritys
 
     Public Function IDCheck(ByVal nID As Integer, ByVal strAccountId As String) As Boolean
         Dim ReturnClass As New ArrayList
-        Dim vcCaulse As String = " Select * from " & objBaseRecordObject.GetTableName & " where ID = " & nID.ToString() & " and statusId <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'  and AccountId = '" & Replace(strAccountId.ToString(), "'", "''") & "'"
+        Dim strSQL As String = " Select * from " & objBaseRecordObject.GetTableName & " where ID = " & nID.ToString() & " and statusId <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'  and AccountId = '" & Replace(strAccountId.ToString(), "'", "''") & "'"
 
-        ReturnClass = MyBase.Search(vcCaulse)
+        ReturnClass = MyBase.Search(strSQL)
 
         If ReturnClass.Count > 0 Then
             Return True
@@ -219,9 +219,9 @@ Public Class Prioritys
 
     End Function
     Public Function IDCheck(ByVal strAccountId As String) As Integer
-        Dim vcCaulse As String = " Select isnull(MAX(ID),0) AS ID  from " & objBaseRecordObject.GetTableName & " where statusId <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'  and AccountId = '" & Replace(strAccountId.ToString(), "'", "''") & "'"
+        Dim strSQL As String = " Select isnull(MAX(ID),0) AS ID  from " & objBaseRecordObject.GetTableName & " where statusId <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'  and AccountId = '" & Replace(strAccountId.ToString(), "'", "''") & "'"
 
-        Return CType(MyBase.GetDataSet(vcCaulse).Tables(0).Rows(0).Item("ID"), Integer)
+        Return CType(MyBase.GetDataSet(strSQL).Tables(0).Rows(0).Item("ID"), Integer)
 
     End Function
 #End Region

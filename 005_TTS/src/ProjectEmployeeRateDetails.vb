@@ -73,14 +73,14 @@ Public Class ProjectEmployeeRateDetails
         If strfield Is Nothing Then
             strSQL = strSQL & " * FROM " & objBaseRecordObject.GetTableName()
         Else
-            Dim strCount As Integer = 0
+            Dim intFieldIndex As Integer = 0
             For Each strfieldname In strfield
-                If strCount = strfield.Count - 1 Then
+                If intFieldIndex = strfield.Count - 1 Then
                     strSQL = strSQL & strfieldname & " FROM " & objBaseRecordObject.GetTableName()
                 Else
                     strSQL = strSQL & strfieldname & ", "
                 End If
-                strCount += 1
+                intFieldIndex += 1
             Next
 
         End If

@@ -31,21 +31,21 @@ Public Class Tasks
         Dim strQuery As String = " SELECT "
         Dim strTableName As String = objBaseRecordObject.GetTableName()
         Dim strWhereCondition As String = ""
-        Dim strCount As Integer
+        Dim intFieldIndex As Integer
         Dim field As String
         Dim join As String
 
         If strfield Is Nothing Then
             strQuery = strQuery & " * FROM " & objBaseRecordObject.GetTableName()
         Else
-            strCount = 0
+            intFieldIndex = 0
             For Each field In strfield
-                If (strCount = strfield.Count - 1) Then
+                If (intFieldIndex = strfield.Count - 1) Then
                     strQuery = strQuery & field & " FROM " & objBaseRecordObject.GetTableName()
                 Else
                     strQuery = strQuery & field & ", "
                 End If
-                strCount = strCount + 1
+                intFieldIndex = intFieldIndex + 1
             Next
         End If
 

@@ -466,16 +466,16 @@ Public Class TimeOffPolicyDetials
     End Function
     Public Overrides Function Save(ByRef objSave As BaseRecord, Optional ByVal bIsReturnObjectRequired As Boolean = True, Optional ByVal bIsGuidPK As Boolean = True) As Object
 
-        Dim dtRecord As New TimeOffPolicyDetial
+        Dim objRecord As New TimeOffPolicyDetial
         Dim objOldRecord As New TimeOffPolicyDetial
-        dtRecord = objSave
+        objRecord = objSave
 
-        If Not dtRecord.TimeOffPolicyDetialId.ToString() = "00000000-0000-0000-0000-000000000000" Then
-            objOldRecord = MyBase.GetById(dtRecord.TimeOffPolicyDetialId.ToString())
-            UpdateEmployeeTimeOffStatus(objOldRecord, dtRecord)
+        If Not objRecord.TimeOffPolicyDetialId.ToString() = "00000000-0000-0000-0000-000000000000" Then
+            objOldRecord = MyBase.GetById(objRecord.TimeOffPolicyDetialId.ToString())
+            UpdateEmployeeTimeOffStatus(objOldRecord, objRecord)
         End If
-        dtRecord = MyBase.Save(dtRecord, bIsReturnObjectRequired, bIsGuidPK)
-        Return dtRecord
+        objRecord = MyBase.Save(objRecord, bIsReturnObjectRequired, bIsGuidPK)
+        Return objRecord
 
     End Function
 

@@ -42,12 +42,12 @@ Public Class TimeZones
         ' filters must not be Nothing, because .Length is read on them. An empty string or a zero
         ' byte skips that filter, so a value of 0 can never be filtered on.
         Dim dtbData As DataTable
-        Dim strSQL, strWhereClause9 As String
-        Dim strField8, strJoin8 As String
+        Dim strSQL, strWhereClause As String
+        Dim strFieldItem, strJoinItem As String
 
         strSQL = " SELECT "
 
-        strWhereClause9 = ""
+        strWhereClause = ""
         'start a basic sql statement
 
         Dim sTableName As String = objBaseRecordObject.GetTableName
@@ -56,14 +56,14 @@ Public Class TimeZones
             strSQL &= " * FROM " & objBaseRecordObject.GetTableName()
         Else
             Dim i As Integer = 0
-            For Each strField8 In strfield
+            For Each strFieldItem In strfield
                 ' Only the last column is followed by FROM. For example, {"Name","TimeZoneValue"}
                 ' gives SELECT Name, TimeZoneValue FROM tblTimeZone. An empty array adds neither
                 ' columns nor FROM.
                 If i = strfield.Count - 1 Then
-                    strSQL &= strField8 & " FROM " & objBaseRecordObject.GetTableName()
+                    strSQL &= strFieldItem & " FROM " & objBaseRecordObject.GetTableName()
                 Else
-                    strSQL &= strField8 & ", "
+                    strSQL &= strFieldItem & ", "
                 End If
                 i = i + 1
             Next
@@ -71,10 +71,10 @@ Public Class TimeZones
 
 
         If Not IsNothing(strJoin) Then
-            For Each strJoin8 In strJoin
+            For Each strJoinItem In strJoin
                 ' Each join entry is added as given, after FROM and before WHERE, so it must be a
                 ' complete join clause.
-                strSQL &= " " & strJoin8
+                strSQL &= " " & strJoinItem
             Next
         End If
 
@@ -83,27 +83,27 @@ Public Class TimeZones
 
         If gudTimeZoneId.Length > 0 Then
             ' The first condition gets no leading "and"; each later one is joined with "and".
-            strWhereClause9 &= IIf(strWhereClause9 = "", "", " and ") & " " & sTableName & ".TimeZoneId = '" & gudTimeZoneId.Replace("'", "''") & "'"
+            strWhereClause &= IIf(strWhereClause = "", "", " and ") & " " & sTableName & ".TimeZoneId = '" & gudTimeZoneId.Replace("'", "''") & "'"
         End If
 
 
         If strName.Length > 0 Then
             ' This is a substring match. Quotes are doubled so the text stays in one literal:
             ' O'Neil becomes like '%O''Neil%'.
-            strWhereClause9 &= IIf(strWhereClause9 = "", "", " and ") & " " & sTableName & ".Name like '%" & strName.Replace("'", "''") & "%'"
+            strWhereClause &= IIf(strWhereClause = "", "", " and ") & " " & sTableName & ".Name like '%" & strName.Replace("'", "''") & "%'"
         End If
 
 
         If byValue > 0 Then
-            strWhereClause9 &= IIf(strWhereClause9 = "", "", " and ") & " " & sTableName & ".Value = " & byValue & ""
+            strWhereClause &= IIf(strWhereClause = "", "", " and ") & " " & sTableName & ".Value = " & byValue & ""
         End If
 
         If byValueMin > 0 Then
-            strWhereClause9 &= IIf(strWhereClause9 = "", "", " and ") & " " & sTableName & ".ValueMin = " & byValueMin & ""
+            strWhereClause &= IIf(strWhereClause = "", "", " and ") & " " & sTableName & ".ValueMin = " & byValueMin & ""
         End If
 
         'now add the where clause to sql
-        strSQL &= IIf(strWhereClause9 = "", "", " where") & strWhereClause9
+        strSQL &= IIf(strWhereClause = "", "", " where") & strWhereClause
         ' The Name ordering is added with or without filters.
         strSQL &= " ORDER BY " & sTableName & ".Name "
 

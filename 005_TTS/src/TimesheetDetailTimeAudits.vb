@@ -29,21 +29,21 @@ Public Class TimesheetDetailTimeAudits
                                 Optional ByVal strJoin() As String = Nothing _
                                 ) As System.Data.DataTable
 
-        Dim strFields As String = " SELECT "
+        Dim strSQL As String = " SELECT "
         Dim strTableName As String = objBaseRecordObject.GetTableName
-        Dim strParam As String = ""
+        Dim strWhere As String = ""
         Dim iCount As Integer
 
         If strfield Is Nothing Then
-            strFields = strFields & " * FROM " & objBaseRecordObject.GetTableName
+            strSQL = strSQL & " * FROM " & objBaseRecordObject.GetTableName
         Else
             iCount = 0
             For Each strfld As String In strfield
                 If iCount = strfield.Count - 1 Then
-                    strFields = strFields & strfld & " FROM " & objBaseRecordObject.GetTableName
+                    strSQL = strSQL & strfld & " FROM " & objBaseRecordObject.GetTableName
 
                 Else
-                    strFields = strFields & strfld & ", "
+                    strSQL = strSQL & strfld & ", "
                 End If
                 iCount = iCount + 1
 
@@ -52,63 +52,63 @@ Public Class TimesheetDetailTimeAudits
 
         If Not strJoin Is Nothing Then
             For Each strElement As String In strJoin
-                strFields = strFields & " " & strElement
+                strSQL = strSQL & " " & strElement
             Next
         End If
 
         If gudTimesheetDetailTimeAuditId.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".TimesheetDetailTimeAuditId = '" & gudTimesheetDetailTimeAuditId.Replace("'", "''") & "'"
         End If
 
         If gudTimesheetDetailTimeId.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".TimesheetDetailTimeId = '" & gudTimesheetDetailTimeId.Replace("'", "''") & "'"
         End If
 
         If dtUpdateDate <> #1/1/1900# Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
 
         If dtTimesheetDate <> #1/1/1900# Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".TimesheetDate = '" & Utilities.SqlDate(dtTimesheetDate) & "'"
         End If
 
         If dcTimeHours > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".TimeHours = " & Utilities.SqlNumber(dcTimeHours) & ""
         End If
 
         If strFieldName.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".FieldName like '%" & strFieldName.Replace("'", "''") & "%'"
         End If
 
         If strOldValue.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".OldValue like '%" & strOldValue.Replace("'", "''") & "%'"
         End If
 
         If strNewValue.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".NewValue like '%" & strNewValue.Replace("'", "''") & "%'"
         End If
 
         If gudUpdateById.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".UpdateById = '" & gudUpdateById.Replace("'", "''") & "'"
         End If
 
         If gudAccountId.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".AccountId = '" & gudAccountId.Replace("'", "''") & "'"
         End If
 
-        strFields = strFields & IIf(strParam = "", "", " where") & strParam
+        strSQL = strSQL & IIf(strWhere = "", "", " where") & strWhere
         Dim dt As System.Data.DataTable
-        dt = GetDataSet(strFields).Tables(0)
+        dt = GetDataSet(strSQL).Tables(0)
 
         Return dt
     End Function
@@ -130,63 +130,63 @@ Public Class TimesheetDetailTimeAudits
                                Optional ByVal gudAccountId As String = "" _
                                ) As System.Collections.ArrayList
 
-        Dim strFields As String = " SELECT * FROM " & objBaseRecordObject.GetTableName
+        Dim strSQL As String = " SELECT * FROM " & objBaseRecordObject.GetTableName
         Dim strTableName As String = objBaseRecordObject.GetTableName
-        Dim strParam As String = ""
+        Dim strWhere As String = ""
 
         If gudTimesheetDetailTimeAuditId.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".TimesheetDetailTimeAuditId = '" & gudTimesheetDetailTimeAuditId.Replace("'", "''") & "'"
         End If
 
         If gudTimesheetDetailTimeId.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".TimesheetDetailTimeId = '" & gudTimesheetDetailTimeId.Replace("'", "''") & "'"
         End If
 
         If dtUpdateDate <> #1/1/1900# Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".UpdateDate = '" & Utilities.SqlDate(dtUpdateDate) & "'"
         End If
 
         If dtTimesheetDate <> #1/1/1900# Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".TimesheetDate = '" & Utilities.SqlDate(dtTimesheetDate) & "'"
         End If
 
         If dcTimeHours > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".TimeHours = " & Utilities.SqlNumber(dcTimeHours) & ""
         End If
 
         If strFieldName.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".FieldName like '%" & strFieldName.Replace("'", "''") & "%'"
         End If
 
         If strOldValue.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".OldValue like '%" & strOldValue.Replace("'", "''") & "%'"
         End If
 
         If strNewValue.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".NewValue like '%" & strNewValue.Replace("'", "''") & "%'"
         End If
 
         If gudUpdateById.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".UpdateById = '" & gudUpdateById.Replace("'", "''") & "'"
         End If
 
         If gudAccountId.Length > 0 Then
-            strParam = strParam & IIf(strParam = "", "", " and ") & " " & _
+            strWhere = strWhere & IIf(strWhere = "", "", " and ") & " " & _
                     strTableName & ".AccountId = '" & gudAccountId.Replace("'", "''") & "'"
         End If
 
-        strFields = strFields & IIf(strParam = "", "", " where") & strParam
+        strSQL = strSQL & IIf(strWhere = "", "", " where") & strWhere
 
-        Return Me.Search(strFields)
+        Return Me.Search(strSQL)
     End Function
 
     ''' <summary>   

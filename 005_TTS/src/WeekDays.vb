@@ -87,12 +87,12 @@ Public Class WeekDays
         ' Builds SELECT, columns, FROM, joins, WHERE, ORDER BY in that order. The filter strings
         ' must not be Nothing.
         Dim dtbData As DataTable
-        Dim strSQL, strWhereClause9 As String
-        Dim strField8, strJoin8 As String
+        Dim strSQL, strWhereClause As String
+        Dim strFieldItem, strJoinItem As String
 
         strSQL = " SELECT "
 
-        strWhereClause9 = ""
+        strWhereClause = ""
         'start a basic sql statement
 
         Dim sTableName As String = objBaseRecordObject.GetTableName
@@ -101,13 +101,13 @@ Public Class WeekDays
             strSQL &= " * FROM " & objBaseRecordObject.GetTableName()
         Else
             Dim i As Integer = 0
-            For Each strField8 In strfield
+            For Each strFieldItem In strfield
                 ' FROM follows only the last column; an empty array leaves the query with no
                 ' column list and no FROM.
                 If i = strfield.Count - 1 Then
-                    strSQL &= strField8 & " FROM " & objBaseRecordObject.GetTableName()
+                    strSQL &= strFieldItem & " FROM " & objBaseRecordObject.GetTableName()
                 Else
-                    strSQL &= strField8 & ", "
+                    strSQL &= strFieldItem & ", "
                 End If
                 i = i + 1
             Next
@@ -115,9 +115,9 @@ Public Class WeekDays
 
 
         If Not IsNothing(strJoin) Then
-            For Each strJoin8 In strJoin
+            For Each strJoinItem In strJoin
                 ' Join entries are added verbatim after FROM, so each must be a whole join clause.
-                strSQL &= " " & strJoin8
+                strSQL &= " " & strJoinItem
             Next
         End If
 
@@ -125,17 +125,17 @@ Public Class WeekDays
         'check the parameters and modify the sql accordingly
 
         If gudWeekDayId.Length > 0 Then
-            strWhereClause9 &= IIf(strWhereClause9 = "", "", " and ") & " " & sTableName & ".WeekDayId = '" & gudWeekDayId.Replace("'", "''") & "'"
+            strWhereClause &= IIf(strWhereClause = "", "", " and ") & " " & sTableName & ".WeekDayId = '" & gudWeekDayId.Replace("'", "''") & "'"
         End If
 
 
         If strName.Length > 0 Then
-            strWhereClause9 &= IIf(strWhereClause9 = "", "", " and ") & " " & sTableName & ".Name like '%" & strName.Replace("'", "''") & "%'"
+            strWhereClause &= IIf(strWhereClause = "", "", " and ") & " " & sTableName & ".Name like '%" & strName.Replace("'", "''") & "%'"
         End If
 
 
         'now add the where clause to sql
-        strSQL &= IIf(strWhereClause9 = "", "", " where") & strWhereClause9
+        strSQL &= IIf(strWhereClause = "", "", " where") & strWhereClause
         ' Sorted by Name, not SortOrder, so rows do not follow the order GetWeekDays uses.
         strSQL &= " ORDER BY " & sTableName & ".Name "
 
