@@ -12,7 +12,6 @@ Public Class AccountExpenseDetailAttachments
     Public Overloads Function GetAccountExpenseDetailAttachmentDataTable(Optional ByVal bWithOutDelete As Boolean = True, Optional ByVal gudAccountExpenseDetailAttachmentId As String = "", Optional ByVal gudAccountExpenseDetailId As String = "", Optional ByVal strFileName As String = "", Optional ByVal strContentType As String = "", Optional ByVal n64Size As Long = 0, Optional ByVal intID As Integer = 0, Optional ByVal strComments As String = "", Optional ByVal gudStatusId As String = "", Optional ByVal dtStatusChangeDate As Date = #1/1/1900#, Optional ByVal dtCreationDate As Date = #1/1/1900#, Optional ByVal gudCreatedById As String = "", Optional ByVal dtModificationDate As Date = #1/1/1900#, Optional ByVal gudModifyById As String = "", Optional ByVal gudAccountId As String = "", Optional ByVal strAccountExpenseDetail As String = "", Optional ByVal strStatus As String = "", Optional ByVal strAccount As String = "", Optional ByVal strfield() As String = Nothing, Optional ByVal strJoin() As String = Nothing) As DataTable
         Dim SQLStr As String
         Dim _SQLStr As String
-        Dim strResult As DataTable
         Dim strWhereClause As String
         SQLStr = " SELECT "
         Dim c_strTableName As String = objBaseRecordObject.GetTableName
@@ -111,9 +110,7 @@ Public Class AccountExpenseDetailAttachments
         End If
         SQLStr = SQLStr + IIf(strWhereClause = "", "", " where") + strWhereClause
         SQLStr = SQLStr + " ORDER BY " & c_strTableName & ".CreationDate "
-        strResult = BaseTable.GetDataSet(SQLStr).Tables(0)
-
-        Return strResult
+        Return BaseTable.GetDataSet(SQLStr).Tables(0)
     End Function
     Public Overloads Function GetAccountExpenseDetailAttachments(Optional ByVal bWithOutDelete As Boolean = True, Optional ByVal gudAccountExpenseDetailAttachmentId As String = "", Optional ByVal gudAccountExpenseDetailId As String = "", Optional ByVal strFileName As String = "", Optional ByVal strContentType As String = "", Optional ByVal n64Size As Long = 0, Optional ByVal intID As Integer = 0, Optional ByVal strComments As String = "", Optional ByVal gudStatusId As String = "", Optional ByVal dtStatusChangeDate As Date = #1/1/1900#, Optional ByVal dtCreationDate As Date = #1/1/1900#, Optional ByVal gudCreatedById As String = "", Optional ByVal dtModificationDate As Date = #1/1/1900#, Optional ByVal gudModifyById As String = "", Optional ByVal gudAccountId As String = "", Optional ByVal strAccountExpenseDetail As String = "", Optional ByVal strStatus As String = "", Optional ByVal strAccount As String = "") As ArrayList
         Dim SQLStr As String

@@ -207,7 +207,7 @@ Public Class EmailNotificationTemplate : Inherits BaseRecord
     Public Overrides Function Copy(Optional bClone As Boolean = False) As Object
         Dim objEmailNotificationTemplate As New EmailNotificationTemplate
         If bClone Then Clone(objEmailNotificationTemplate)
-        Return CType(objEmailNotificationTemplate, Object)
+        Return objEmailNotificationTemplate
     End Function
     ''' <summary>
     ''' This is a literal, so renaming the collection class does not update it.

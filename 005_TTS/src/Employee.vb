@@ -128,7 +128,7 @@ Public Class Employee
             Return (m_gudEmployeeId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudEmployeeId = CType(Value, Guid)
+            m_gudEmployeeId = Value
         End Set
     End Property
 
@@ -137,7 +137,7 @@ Public Class Employee
             Return (m_strFirstName)
         End Get
         Set(ByVal Value As String)
-            m_strFirstName = CType(Value, String)
+            m_strFirstName = Value
         End Set
     End Property
 
@@ -146,7 +146,7 @@ Public Class Employee
             Return (m_strMiddleInitial)
         End Get
         Set(ByVal Value As String)
-            m_strMiddleInitial = CType(Value, String)
+            m_strMiddleInitial = Value
         End Set
     End Property
 
@@ -155,7 +155,7 @@ Public Class Employee
             Return (m_strLastName)
         End Get
         Set(ByVal Value As String)
-            m_strLastName = CType(Value, String)
+            m_strLastName = Value
         End Set
     End Property
 
@@ -164,7 +164,7 @@ Public Class Employee
             Return (m_strAddress1)
         End Get
         Set(ByVal Value As String)
-            m_strAddress1 = CType(Value, String)
+            m_strAddress1 = Value
         End Set
     End Property
 
@@ -173,7 +173,7 @@ Public Class Employee
             Return (m_strAddress2)
         End Get
         Set(ByVal Value As String)
-            m_strAddress2 = CType(Value, String)
+            m_strAddress2 = Value
         End Set
     End Property
 
@@ -182,7 +182,7 @@ Public Class Employee
             Return (m_strCity)
         End Get
         Set(ByVal Value As String)
-            m_strCity = CType(Value, String)
+            m_strCity = Value
         End Set
     End Property
 
@@ -191,7 +191,7 @@ Public Class Employee
             Return (m_strState)
         End Get
         Set(ByVal Value As String)
-            m_strState = CType(Value, String)
+            m_strState = Value
         End Set
     End Property
 
@@ -200,7 +200,7 @@ Public Class Employee
             Return (m_strEmailAddress)
         End Get
         Set(ByVal Value As String)
-            m_strEmailAddress = CType(Value, String)
+            m_strEmailAddress = Value
         End Set
     End Property
 
@@ -209,7 +209,7 @@ Public Class Employee
             Return (m_gudStatusId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudStatusId = CType(Value, Guid)
+            m_gudStatusId = Value
         End Set
     End Property
 
@@ -218,7 +218,7 @@ Public Class Employee
             Return (m_dtStatusChangeDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtStatusChangeDate = CType(Value, DateTime)
+            m_dtStatusChangeDate = Value
         End Set
     End Property
 
@@ -227,7 +227,7 @@ Public Class Employee
             Return (m_strLoginId)
         End Get
         Set(ByVal Value As String)
-            m_strLoginId = CType(Value, String)
+            m_strLoginId = Value
         End Set
     End Property
 
@@ -236,7 +236,7 @@ Public Class Employee
             Return (m_strPassword)
         End Get
         Set(ByVal Value As String)
-            m_strPassword = CType(Value, String)
+            m_strPassword = Value
         End Set
     End Property
 
@@ -245,7 +245,7 @@ Public Class Employee
             Return (m_gudEmployeeTypeId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudEmployeeTypeId = CType(Value, Guid)
+            m_gudEmployeeTypeId = Value
         End Set
     End Property
 
@@ -254,7 +254,7 @@ Public Class Employee
             Return (m_strZip)
         End Get
         Set(ByVal Value As String)
-            m_strZip = CType(Value, String)
+            m_strZip = Value
         End Set
     End Property
 
@@ -263,7 +263,7 @@ Public Class Employee
             Return (m_strHomePhone)
         End Get
         Set(ByVal Value As String)
-            m_strHomePhone = CType(Value, String)
+            m_strHomePhone = Value
         End Set
     End Property
 
@@ -272,7 +272,7 @@ Public Class Employee
             Return (m_strCellPhone)
         End Get
         Set(ByVal Value As String)
-            m_strCellPhone = CType(Value, String)
+            m_strCellPhone = Value
         End Set
     End Property
 
@@ -281,7 +281,7 @@ Public Class Employee
             Return (m_gudAccountId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudAccountId = CType(Value, Guid)
+            m_gudAccountId = Value
         End Set
     End Property
 
@@ -290,7 +290,7 @@ Public Class Employee
             Return (m_intID)
         End Get
         Set(ByVal Value As Integer)
-            m_intID = CType(Value, Integer)
+            m_intID = Value
         End Set
     End Property
 
@@ -299,7 +299,7 @@ Public Class Employee
             Return (m_gudCountryId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudCountryId = CType(Value, Guid)
+            m_gudCountryId = Value
         End Set
     End Property
     Public Property WorkingDayTypeId() As Guid
@@ -307,7 +307,7 @@ Public Class Employee
             Return (m_gudWorkingDayTypeId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudWorkingDayTypeId = CType(Value, Guid)
+            m_gudWorkingDayTypeId = Value
         End Set
     End Property
     Public Property WorkPhoneNo() As String
@@ -315,7 +315,7 @@ Public Class Employee
             Return (m_strWorkPhoneNo)
         End Get
         Set(ByVal Value As String)
-            m_strWorkPhoneNo = CType(Value, String)
+            m_strWorkPhoneNo = Value
         End Set
     End Property
     ''' <summary>
@@ -333,7 +333,7 @@ Public Class Employee
             Return (m_gudTimezoneId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudTimezoneId = CType(Value, Guid)
+            m_gudTimezoneId = Value
         End Set
     End Property
 
@@ -342,7 +342,7 @@ Public Class Employee
             Return (m_strJobTitle)
         End Get
         Set(ByVal Value As String)
-            m_strJobTitle = CType(Value, String)
+            m_strJobTitle = Value
         End Set
     End Property
 
@@ -351,7 +351,7 @@ Public Class Employee
             Return (m_gudDepartmentId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudDepartmentId = CType(Value, Guid)
+            m_gudDepartmentId = Value
         End Set
     End Property
 
@@ -360,7 +360,7 @@ Public Class Employee
             Return (m_gudAdditionalDepartmentId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudAdditionalDepartmentId = CType(Value, Guid)
+            m_gudAdditionalDepartmentId = Value
         End Set
     End Property
 
@@ -369,7 +369,7 @@ Public Class Employee
             Return (m_gudEmployeeManagerId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudEmployeeManagerId = CType(Value, Guid)
+            m_gudEmployeeManagerId = Value
         End Set
     End Property
 
@@ -378,7 +378,7 @@ Public Class Employee
             Return (m_gudLocationId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudLocationId = CType(Value, Guid)
+            m_gudLocationId = Value
         End Set
     End Property
 
@@ -387,7 +387,7 @@ Public Class Employee
             Return (m_gudEmployeeStatusId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudEmployeeStatusId = CType(Value, Guid)
+            m_gudEmployeeStatusId = Value
         End Set
     End Property
 
@@ -396,7 +396,7 @@ Public Class Employee
             Return (m_gudEmployeeTimeOffPolicyId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudEmployeeTimeOffPolicyId = CType(Value, Guid)
+            m_gudEmployeeTimeOffPolicyId = Value
         End Set
     End Property
 
@@ -405,7 +405,7 @@ Public Class Employee
             Return (m_gudTimeOffApprovalTypeId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudTimeOffApprovalTypeId = CType(Value, Guid)
+            m_gudTimeOffApprovalTypeId = Value
         End Set
     End Property
 
@@ -414,7 +414,7 @@ Public Class Employee
             Return (m_gudHolidayTypeId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudHolidayTypeId = CType(Value, Guid)
+            m_gudHolidayTypeId = Value
         End Set
     End Property
 
@@ -423,7 +423,7 @@ Public Class Employee
             Return (m_dtHiredDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtHiredDate = CType(Value, DateTime)
+            m_dtHiredDate = Value
         End Set
     End Property
 
@@ -432,7 +432,7 @@ Public Class Employee
             Return (m_dtTerminationDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtTerminationDate = CType(Value, DateTime)
+            m_dtTerminationDate = Value
         End Set
     End Property
 
@@ -441,7 +441,7 @@ Public Class Employee
             Return (m_bForecPasswordChnage)
         End Get
         Set(ByVal Value As Boolean)
-            m_bForecPasswordChnage = CType(Value, Boolean)
+            m_bForecPasswordChnage = Value
         End Set
     End Property
 
@@ -450,7 +450,7 @@ Public Class Employee
             Return (m_gudWorkTypeId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudWorkTypeId = CType(Value, Guid)
+            m_gudWorkTypeId = Value
         End Set
     End Property
 
@@ -459,7 +459,7 @@ Public Class Employee
             Return (m_gudBillingTypeId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudBillingTypeId = CType(Value, Guid)
+            m_gudBillingTypeId = Value
         End Set
     End Property
 
@@ -468,7 +468,7 @@ Public Class Employee
             Return (m_gudEmployeeRateCurrencyId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudEmployeeRateCurrencyId = CType(Value, Guid)
+            m_gudEmployeeRateCurrencyId = Value
         End Set
     End Property
 
@@ -477,7 +477,7 @@ Public Class Employee
             Return (m_dcEmployeeRate)
         End Get
         Set(ByVal Value As Decimal)
-            m_dcEmployeeRate = CType(Value, Decimal)
+            m_dcEmployeeRate = Value
         End Set
     End Property
 
@@ -486,7 +486,7 @@ Public Class Employee
             Return (m_gudBillingRateCurrencyId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudBillingRateCurrencyId = CType(Value, Guid)
+            m_gudBillingRateCurrencyId = Value
         End Set
     End Property
 
@@ -495,7 +495,7 @@ Public Class Employee
             Return (m_dcBillingRate)
         End Get
         Set(ByVal Value As Decimal)
-            m_dcBillingRate = CType(Value, Decimal)
+            m_dcBillingRate = Value
         End Set
     End Property
 
@@ -504,7 +504,7 @@ Public Class Employee
             Return (m_dtBillingRateStartDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtBillingRateStartDate = CType(Value, DateTime)
+            m_dtBillingRateStartDate = Value
         End Set
     End Property
 
@@ -513,7 +513,7 @@ Public Class Employee
             Return (m_dtBillingRateEndDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtBillingRateEndDate = CType(Value, DateTime)
+            m_dtBillingRateEndDate = Value
         End Set
     End Property
 
@@ -522,7 +522,7 @@ Public Class Employee
             Return (m_strAccessAllowedFromIP)
         End Get
         Set(ByVal Value As String)
-            m_strAccessAllowedFromIP = CType(Value, String)
+            m_strAccessAllowedFromIP = Value
         End Set
     End Property
 
@@ -531,7 +531,7 @@ Public Class Employee
             Return (m_bShowPic)
         End Get
         Set(ByVal Value As Boolean)
-            m_bShowPic = CType(Value, Boolean)
+            m_bShowPic = Value
         End Set
     End Property
 
@@ -540,7 +540,7 @@ Public Class Employee
             Return (m_strColor)
         End Get
         Set(ByVal Value As String)
-            m_strColor = CType(Value, String)
+            m_strColor = Value
         End Set
     End Property
     Public Property Code() As String
@@ -548,7 +548,7 @@ Public Class Employee
             Return (m_strCode)
         End Get
         Set(ByVal Value As String)
-            m_strCode = CType(Value, String)
+            m_strCode = Value
         End Set
     End Property
     Public Property Layout() As String
@@ -556,7 +556,7 @@ Public Class Employee
             Return (m_strLayout)
         End Get
         Set(ByVal Value As String)
-            m_strLayout = CType(Value, String)
+            m_strLayout = Value
         End Set
     End Property
 
@@ -565,7 +565,7 @@ Public Class Employee
             Return (m_strLayoutLeft)
         End Get
         Set(ByVal Value As String)
-            m_strLayoutLeft = CType(Value, String)
+            m_strLayoutLeft = Value
         End Set
     End Property
 
@@ -574,7 +574,7 @@ Public Class Employee
             Return (m_strLayoutTop)
         End Get
         Set(ByVal Value As String)
-            m_strLayoutTop = CType(Value, String)
+            m_strLayoutTop = Value
         End Set
     End Property
 
@@ -583,7 +583,7 @@ Public Class Employee
             Return (m_dtCreationDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtCreationDate = CType(Value, DateTime)
+            m_dtCreationDate = Value
         End Set
     End Property
 
@@ -592,7 +592,7 @@ Public Class Employee
             Return (m_gudCreatedById)
         End Get
         Set(ByVal Value As Guid)
-            m_gudCreatedById = CType(Value, Guid)
+            m_gudCreatedById = Value
         End Set
     End Property
 
@@ -601,7 +601,7 @@ Public Class Employee
             Return (m_dtModificationDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtModificationDate = CType(Value, DateTime)
+            m_dtModificationDate = Value
         End Set
     End Property
 
@@ -610,7 +610,7 @@ Public Class Employee
             Return (m_gudModifyById)
         End Get
         Set(ByVal Value As Guid)
-            m_gudModifyById = CType(Value, Guid)
+            m_gudModifyById = Value
         End Set
     End Property
 

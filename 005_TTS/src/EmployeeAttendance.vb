@@ -65,7 +65,7 @@ Public Class EmployeeAttendance
             Return (m_gudEmployeeAttendanceId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudEmployeeAttendanceId = CType(Value, Guid)
+            m_gudEmployeeAttendanceId = Value
         End Set
     End Property
 
@@ -74,7 +74,7 @@ Public Class EmployeeAttendance
             Return (m_gudEmployeeId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudEmployeeId = CType(Value, Guid)
+            m_gudEmployeeId = Value
         End Set
     End Property
 
@@ -83,7 +83,7 @@ Public Class EmployeeAttendance
             Return (m_dtAttendanceDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtAttendanceDate = CType(Value, DateTime)
+            m_dtAttendanceDate = Value
         End Set
     End Property
 
@@ -92,7 +92,7 @@ Public Class EmployeeAttendance
             Return (m_dtAttendanceIn)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtAttendanceIn = CType(Value, DateTime)
+            m_dtAttendanceIn = Value
         End Set
     End Property
     Public Property GeoLocation() As String
@@ -100,7 +100,7 @@ Public Class EmployeeAttendance
             Return (m_strGeoLocation)
         End Get
         Set(ByVal Value As String)
-            m_strGeoLocation = CType(Value, String)
+            m_strGeoLocation = Value
         End Set
     End Property
     Public Property Latitude() As String
@@ -108,7 +108,7 @@ Public Class EmployeeAttendance
             Return (m_strLatitude)
         End Get
         Set(ByVal Value As String)
-            m_strLatitude = CType(Value, String)
+            m_strLatitude = Value
         End Set
     End Property
     Public Property Longitude() As String
@@ -116,7 +116,7 @@ Public Class EmployeeAttendance
             Return (m_strlongitude)
         End Get
         Set(ByVal Value As String)
-            m_strlongitude = CType(Value, String)
+            m_strlongitude = Value
         End Set
     End Property
     Public Property AttendanceOut() As DateTime
@@ -124,7 +124,7 @@ Public Class EmployeeAttendance
             Return (m_dtAttendanceOut)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtAttendanceOut = CType(Value, DateTime)
+            m_dtAttendanceOut = Value
         End Set
     End Property
 
@@ -133,7 +133,7 @@ Public Class EmployeeAttendance
             Return (m_gudAbsenceTypeId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudAbsenceTypeId = CType(Value, Guid)
+            m_gudAbsenceTypeId = Value
         End Set
     End Property
 
@@ -142,7 +142,7 @@ Public Class EmployeeAttendance
             Return (m_gudStatusId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudStatusId = CType(Value, Guid)
+            m_gudStatusId = Value
         End Set
     End Property
 
@@ -151,7 +151,7 @@ Public Class EmployeeAttendance
             Return (m_dtStatusChangeDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtStatusChangeDate = CType(Value, DateTime)
+            m_dtStatusChangeDate = Value
         End Set
     End Property
 
@@ -160,7 +160,7 @@ Public Class EmployeeAttendance
             Return (m_dtCreationDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtCreationDate = CType(Value, DateTime)
+            m_dtCreationDate = Value
         End Set
     End Property
 
@@ -169,7 +169,7 @@ Public Class EmployeeAttendance
             Return (m_gudCreatedById)
         End Get
         Set(ByVal Value As Guid)
-            m_gudCreatedById = CType(Value, Guid)
+            m_gudCreatedById = Value
         End Set
     End Property
 
@@ -178,7 +178,7 @@ Public Class EmployeeAttendance
             Return (m_dtModificationDate)
         End Get
         Set(ByVal Value As DateTime)
-            m_dtModificationDate = CType(Value, DateTime)
+            m_dtModificationDate = Value
         End Set
     End Property
 
@@ -187,7 +187,7 @@ Public Class EmployeeAttendance
             Return (m_gudModifyById)
         End Get
         Set(ByVal Value As Guid)
-            m_gudModifyById = CType(Value, Guid)
+            m_gudModifyById = Value
         End Set
     End Property
 
@@ -196,7 +196,7 @@ Public Class EmployeeAttendance
             Return (m_gudAccountId)
         End Get
         Set(ByVal Value As Guid)
-            m_gudAccountId = CType(Value, Guid)
+            m_gudAccountId = Value
         End Set
     End Property
 

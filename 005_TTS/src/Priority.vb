@@ -154,7 +154,7 @@ Public Class Priority
         ' GetById returns something other than an Employee.
         If m_objCreatedBy Is Nothing Then
             Dim objEmployees As New Employees
-            m_objCreatedBy = CType(objEmployees.GetById(CType(m_gudCreatedById.ToString, String)), TTS.Employee)
+            m_objCreatedBy = CType(objEmployees.GetById(m_gudCreatedById.ToString), TTS.Employee)
         End If
         CreatedBy = m_objCreatedBy
     End Function
@@ -163,7 +163,7 @@ Public Class Priority
         ' Same lazy load as CreatedBy, keyed by ModifyById.
         If m_objModifyBy Is Nothing Then
             Dim objEmployees As New Employees
-            m_objModifyBy = CType(objEmployees.GetById(CType(m_gudModifyById.ToString, String)), TTS.Employee)
+            m_objModifyBy = CType(objEmployees.GetById(m_gudModifyById.ToString), TTS.Employee)
         End If
         ModifyBy = m_objModifyBy
     End Function
@@ -172,7 +172,7 @@ Public Class Priority
         ' Same lazy load, keyed by AccountId; CType throws if the result is not an Account.
         If m_objAccount Is Nothing Then
             Dim objAccounts As New Accounts
-            m_objAccount = CType(objAccounts.GetById(CType(m_gudAccountId.ToString, String)), TTS.Account)
+            m_objAccount = CType(objAccounts.GetById(m_gudAccountId.ToString), TTS.Account)
         End If
         Account = m_objAccount
     End Function

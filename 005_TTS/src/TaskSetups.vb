@@ -55,11 +55,11 @@ Public Class TaskSetups
         End If
         If bShowProjectNameInTask = True Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".ShowProjectNameInTask = " & CType(bShowProjectNameInTask, String) & ""
+                  " " & strTableName & ".ShowProjectNameInTask = " & bShowProjectNameInTask & ""
         End If
         If bShowClientNameInTask = True Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".ShowClientNameInTask = " & CType(bShowClientNameInTask, String) & ""
+                  " " & strTableName & ".ShowClientNameInTask = " & bShowClientNameInTask & ""
         End If
         If gudSortTaskById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & _
@@ -149,11 +149,11 @@ Public Class TaskSetups
         End If
         If bShowProjectNameInTask = True Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".ShowProjectNameInTask = " & CType(bShowProjectNameInTask, String) & ""
+                  " " & strTableName & ".ShowProjectNameInTask = " & bShowProjectNameInTask & ""
         End If
         If bShowClientNameInTask = True Then
             strFilter += IIf(strFilter = "", "", " and ") & _
-                  " " & strTableName & ".ShowClientNameInTask = " & CType(bShowClientNameInTask, String) & ""
+                  " " & strTableName & ".ShowClientNameInTask = " & bShowClientNameInTask & ""
         End If
         If gudSortTaskById.Length > 0 Then
             strFilter += IIf(strFilter = "", "", " and ") & _

@@ -166,8 +166,7 @@ Public Class TaskType
     '''  Return Complete TableLevel ClassName
     ''' </summary>
     Public Overrides Function GetTableLevelClassName() As String
-        Dim strClassName As String = "TaskTypes"
-        Return strClassName
+        Return "TaskTypes"
     End Function
 End Class
 

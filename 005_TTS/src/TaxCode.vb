@@ -195,7 +195,6 @@ Public Class TaxCode
     '''  Return Complete TableLevel ClassName
     ''' </summary>
     Public Overrides Function GetTableLevelClassName() As String
-        Dim strClassName As String = "TaxCodes"
-        Return strClassName
+        Return "TaxCodes"
     End Function
 End Class

@@ -198,8 +198,7 @@ Public Class WorkingTypes
 
     Public Function IDCheck(ByVal strAccountId As String) As Integer
         Dim strSQL As String = " Select isnull(MAX(ID),0) AS ID  from " + objBaseRecordObject.GetTableName + " where statusId <> '30c0ecbb-ef4c-405f-96c1-e18f5be92439'  and AccountId = '" + EscapeSql(strAccountId.ToString) + "'"
-        Dim strID As Integer = GetDataSet(strSQL).Tables(0).Rows(0).Item("ID")
-        Return strID
+        Return GetDataSet(strSQL).Tables(0).Rows(0).Item("ID")
     End Function
 
     Private Shared Function EscapeSql(ByVal strValue As String) As String
