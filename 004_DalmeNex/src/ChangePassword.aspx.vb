@@ -20,11 +20,11 @@ Public Class ChangePassword
         LoadTag()
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)
         Try
-            If Session("ses_object_type") = 1 Then
+            If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
                 objEmployee = CType(Session("ses_objEmployee"), TTS.Employee)
                 GoTo lup
             End If
-            If Session("ses_object_type") = 2 Then
+            If Session("ses_object_type") = TTS.Utilities.object_type_client_employee Then
                 objClientEmployee = CType(Session("ses_objClientEmployee"), TTS.ClientEmployee)
                 GoTo lup
             End If
@@ -33,9 +33,9 @@ Public Class ChangePassword
             Response.Redirect("ErrorPage.aspx")
         End Try
 lup:
-        If Session("ses_object_type") = 1 Then
+        If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
             GeneralPreferences = CType(GeneralPreferencess.GetById(Session("ses_objEmployee").AccountId.ToString), TTS.GeneralPreferences)
-        ElseIf Session("ses_object_type") = 2 Then
+        ElseIf Session("ses_object_type") = TTS.Utilities.object_type_client_employee Then
             GeneralPreferences = CType(GeneralPreferencess.GetById(Session("ses_objClientEmployee").AccountId.ToString), TTS.GeneralPreferences)
         End If
 
@@ -74,9 +74,9 @@ lup:
         If Not Page.IsValid Then
             Exit Sub
         End If
-        If Session("ses_object_type") = 1 Then
+        If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
             Dim strCurrentPassword As String = Decryption.PerformDecryption(objEmployee.Password)
-            If Trim(txtCurrentPassword.Text.ToString) = CStr(strCurrentPassword) Then
+            If Trim(txtCurrentPassword.Text.ToString) = strCurrentPassword Then
                 objEmployee.Password = Decryption.PerformEncryption(TxtNewPassword.Text.ToString)
                 SaveValues()
                 labupdate.Visible = True
@@ -84,9 +84,9 @@ lup:
             Else
                 LabCurrent.Visible = True
             End If
-        ElseIf Session("ses_object_type") = 2 Then
+        ElseIf Session("ses_object_type") = TTS.Utilities.object_type_client_employee Then
             Dim strCurrentPassword As String = Decryption.PerformDecryption(objClientEmployee.Password)
-            If Trim(txtCurrentPassword.Text.ToString) = CStr(strCurrentPassword) Then
+            If Trim(txtCurrentPassword.Text.ToString) = strCurrentPassword Then
                 objClientEmployee.Password = Decryption.PerformEncryption(TxtNewPassword.Text.ToString)
                 SaveValues()
                 labupdate.Visible = True
@@ -100,9 +100,9 @@ lup:
 
     Private Sub SaveValues()
         Try
-            If Session("ses_object_type") = 1 Then
+            If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
                 objEmployee = objEmployees.Save(objEmployee, True, True)
-            ElseIf Session("ses_object_type") = 2 Then
+            ElseIf Session("ses_object_type") = TTS.Utilities.object_type_client_employee Then
                 objClientEmployee = objClientEmployees.Save(objClientEmployee, True, True)
             End If
         Catch ex As TTS.TSException
@@ -112,9 +112,9 @@ lup:
     End Sub
 
     Private Sub btnback_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnback.Click
-        If Session("ses_object_type") = 1 Then
+        If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
             Response.Redirect("Dashboard.aspx")
-        ElseIf Session("ses_object_type") = 2 Then
+        ElseIf Session("ses_object_type") = TTS.Utilities.object_type_client_employee Then
             Response.Redirect("TimesheetApproval.aspx")
         End If
 

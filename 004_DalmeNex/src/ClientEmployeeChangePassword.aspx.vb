@@ -25,9 +25,9 @@ Partial Class ClientEmployeeChangePassword
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)
 
         Try
-            If Session.Item("ses_object_type") = 1 Then
+            If Session.Item("ses_object_type") = TTS.Utilities.object_type_employee Then
                 objEmployee = CType(Session.Item("ses_objEmployee"), Employee)
-            ElseIf Session.Item("ses_object_type") = 2 Then
+            ElseIf Session.Item("ses_object_type") = TTS.Utilities.object_type_client_employee Then
                 objClientEmployee = DirectCast(Session.Item("ses_objClientEmployee"), TTS.ClientEmployee)
             End If
         Catch ex As Exception
@@ -69,7 +69,7 @@ Partial Class ClientEmployeeChangePassword
     Private Sub imgupdate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles imgupdate.Click
         If Not Page.IsValid Then Exit Sub
 
-        If Session.Item("ses_object_type") = 1 Then
+        If Session.Item("ses_object_type") = TTS.Utilities.object_type_employee Then
 
             If Trim(txtCurrentPassword.Text.ToString) = objEncryption.PerformDecryption(objEmployee.Password) Then
                 objEmployee.Password = objEncryption.PerformEncryption(Trim(TxtNewPassword.Text.ToString))
@@ -83,7 +83,7 @@ Partial Class ClientEmployeeChangePassword
                 LabCurrent.Visible = True
             End If
 
-        ElseIf Session.Item("ses_object_type") = 2 Then
+        ElseIf Session.Item("ses_object_type") = TTS.Utilities.object_type_client_employee Then
 
             If Trim(txtCurrentPassword.Text.ToString) = objEncryption.PerformDecryption(objClientEmployee.Password) Then
                 objClientEmployee.Password = objEncryption.PerformEncryption(Trim(TxtNewPassword.Text.ToString))
@@ -103,10 +103,10 @@ Partial Class ClientEmployeeChangePassword
     Private Sub SaveValues()
 
         Try
-            If Session.Item("ses_object_type") = 1 Then
+            If Session.Item("ses_object_type") = TTS.Utilities.object_type_employee Then
                 objEmployee = objEmployees.Save(objEmployee, True, True)
 
-            ElseIf Session.Item("ses_object_type") = 2 Then
+            ElseIf Session.Item("ses_object_type") = TTS.Utilities.object_type_client_employee Then
                 objClientEmployee = objClientEmployees.Save(objClientEmployee, True, True)
 
             End If

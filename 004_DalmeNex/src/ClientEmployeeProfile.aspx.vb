@@ -21,9 +21,9 @@ Public Class ClientEmployeeProfile : Inherits System.Web.UI.Page
         objClientEmployee = CType(Session("ses_objClientEmployee"), TTS.ClientEmployee)
         ' Type 1 takes preferences from the employee account, type 2 from the client employee
         ' account; any other value keeps the new empty instance.
-        If Session("ses_object_type") = 1 Then
+        If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
             GeneralPreferences = CType(GeneralPreferencess.GetById(Session("ses_objEmployee").AccountId.ToString()), TTS.GeneralPreferences)
-        ElseIf Session("ses_object_type") = 2 Then
+        ElseIf Session("ses_object_type") = TTS.Utilities.object_type_client_employee Then
             GeneralPreferences = CType(GeneralPreferencess.GetById(Session("ses_objClientEmployee").AccountId.ToString()), TTS.GeneralPreferences)
         End If
         If Not IsPostBack Then

@@ -23,10 +23,10 @@ Public Class LeftMenu
         ' Employees and managers keep their record under different session keys. Any other type
         ' keeps the empty default setup. The setup is fetched by account, so everyone in that
         ' account shares it.
-        If Session("ses_object_type") = 1 Then
+        If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
             '+++++++++++++++++++++ OBJECT TYPE EMPLOYEE ++++++++++++++++++++++++++++++++++
             objTimesheetSetup = CType(objTimesheetSetups.GetById(CType(Session("ses_objEmployee"), Object).AccountId.ToString), TimesheetSetup)
-        ElseIf Session("ses_object_type") = 2 Then
+        ElseIf Session("ses_object_type") = TTS.Utilities.object_type_client_employee Then
             '+++++++++++++++++++++ OBJECT TYPE Manager/Acount Admin ++++++++++++++++++++++++++++++++++
             objTimesheetSetup = CType(objTimesheetSetups.GetById(CType(Session("ses_objClientEmployee"), Object).AccountId.ToString), TimesheetSetup)
         End If

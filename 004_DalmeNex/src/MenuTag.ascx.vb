@@ -16,12 +16,12 @@ Public Class MenuTag
             Dim arGroups, arItems, arSubItems As ArrayList
             Dim strUserId, strAccountId As String
             Dim sbMenu As New StringBuilder
-            If Session("ses_object_type") = 1 Then
+            If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
                 '+++++++++++++++++++++ OBJECT TYPE EMPLOYEE ++++++++++++++++++++++++++++++++++
                 strUserId = Session("ses_objEmployee").EmployeeId.ToString
                 strAccountId = Session("ses_objEmployee").AccountId.ToString
                 arGroups = objMenuGroups.GetEmployeeMenuGroup(strUserId, strAccountId)
-            ElseIf Session("ses_object_type") = 2 Then
+            ElseIf Session("ses_object_type") = TTS.Utilities.object_type_client_employee Then
                 '+++++++++++++++++++++ OBJECT TYPE CLIENT EMPLOYEE ++++++++++++++++++++++++++++++++++
                 strUserId = Session("ses_objClientEmployee").ClientEmployeeId.ToString
                 strAccountId = Session("ses_objClientEmployee").AccountId.ToString
@@ -34,14 +34,14 @@ Public Class MenuTag
             For Each objMenuGroup As TTS.MenuGroup In arGroups
                 Dim strGroupId As String = objMenuGroup.MenuGroupId.ToString
                 sbMenu.Append("<li" & ActiveClass(strGroupId.ToLower = strMenuId.ToLower) & "><span>" & HttpUtility.HtmlEncode(objMenuGroup.Name) & "</span><ul>")
-                If Session("ses_object_type") = 1 Then
+                If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
                     arItems = objMenuItems.GetMenuItems(strGroupId, strUserId, strAccountId)
                 Else
                     arItems = objMenuItems.GetClientEmployeeMenuItems(strGroupId, strUserId, strAccountId)
                 End If
                 For Each objMenuItem As TTS.MenuItem In arItems
                     sbMenu.Append("<li" & ActiveClass(strGroupId.ToLower = strMenuId.ToLower And objMenuItem.Name = strMenuItem) & ">" & MenuLink(objMenuItem))
-                    If Session("ses_object_type") = 1 Then
+                    If Session("ses_object_type") = TTS.Utilities.object_type_employee Then
                         arSubItems = objMenuItems.GetMenuSubItems(strGroupId, objMenuItem.MenuItemId.ToString, strUserId, strAccountId)
                     Else
                         arSubItems = objMenuItems.GetClientEmployeeMenuSubItems(strGroupId, objMenuItem.MenuItemId.ToString, strUserId, strAccountId)

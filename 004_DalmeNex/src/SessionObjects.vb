@@ -2,8 +2,8 @@
 Public Class SessionObjects
     Public Class My
         Public Enum Enum_ObjectType
-            Employee = 1
-            ClientEmployee = 2
+            Employee = TTS.Utilities.object_type_employee
+            ClientEmployee = TTS.Utilities.object_type_client_employee
         End Enum
     End Class
 End Class
