@@ -69,15 +69,15 @@ Partial Public Class AccountImportExport
                 dt = objExpense.GetAccountExpenseDataTableForCSVExport(
                     True,
                     "", "",
-                       "", Convert.ToDateTime(txtStartDate.Text.ToString), Convert.ToDateTime(txtDueDate.Text.ToString),
+                       "", Convert.ToDateTime(txtStartDate.Text), Convert.ToDateTime(txtDueDate.Text),
                        "", 0.0D, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString,
                 "", "", "", "", columns, tables)
             Else
                 ' This call is the same as the one above, except the selected employee is passed.
                 dt = objExpense.GetAccountExpenseDataTableForCSVExport(
                     True,
-                    "", ddEmployee.SelectedValue.ToString,
-                       "", Convert.ToDateTime(txtStartDate.Text.ToString), Convert.ToDateTime(txtDueDate.Text.ToString),
+                    "", ddEmployee.SelectedValue,
+                       "", Convert.ToDateTime(txtStartDate.Text), Convert.ToDateTime(txtDueDate.Text),
                        "", 0.0D, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString,
                 "", "", "", "", columns, tables)
             End If
@@ -140,10 +140,10 @@ Partial Public Class AccountImportExport
 
         Dim objTimesheet As New TTS.Timesheets
         Dim billingType, approvalType, employeeId, projectId As String
-        billingType = radBillingType.SelectedValue.ToString
-        approvalType = radApprovalType.SelectedValue.ToString
-        employeeId = ddEmployee.SelectedValue.ToString
-        projectId = ddProject.SelectedValue.ToString
+        billingType = radBillingType.SelectedValue
+        approvalType = radApprovalType.SelectedValue
+        employeeId = ddEmployee.SelectedValue
+        projectId = ddProject.SelectedValue
 
 
         Dim dt As DataTable
@@ -152,7 +152,7 @@ Partial Public Class AccountImportExport
         Try
             ' A blank or unparseable date makes Convert.ToDateTime throw. That exception is caught
             ' below and sends the user to the error page.
-            dt = objTimesheet.GetTimesheetDataTableForCSVExport(employeeId, projectId, Convert.ToDateTime(txtStartDate.Text.ToString), Convert.ToDateTime(txtDueDate.Text.ToString),
+            dt = objTimesheet.GetTimesheetDataTableForCSVExport(employeeId, projectId, Convert.ToDateTime(txtStartDate.Text), Convert.ToDateTime(txtDueDate.Text),
                                                                 billingType, approvalType, Session("ses_objEmployee").AccountId.ToString)
 
         Catch ex As Exception
@@ -203,19 +203,19 @@ Partial Public Class AccountImportExport
     ''' ImportCSVusingQuickbook
     ''' </summary>
     Private Sub ImportCSVusingQuickbook()
-        ' This local hides the page-level FileName field, which the CSV imports set instead.
-        Dim FileName As String
+        ' The FileName local below hides the page-level field, which the CSV imports set instead.
+        Dim FilePath As String
         If (FileUpload1.HasFile) Then
 
             Dim Extension As String = System.IO.Path.GetExtension(FileUpload1.PostedFile.FileName)
             ' The client's file name is never used in the saved path. Only .xls or .xlsx is kept
             ' as an extension. Any other upload gets no matching connection string, so ConStr
             ' stays empty and Open fails.
-            Dim FilePath As String = Guid.NewGuid().ToString("N") & If(Extension = ".xls" OrElse Extension = ".xlsx", Extension, "")
+            Dim FileName As String = Guid.NewGuid().ToString("N") & If(Extension = ".xls" OrElse Extension = ".xlsx", Extension, "")
             Dim FolderPath As String = ConfigurationManager.AppSettings("FolderPath")
-            FileName = Server.MapPath(FolderPath & FilePath)
+            FilePath = Server.MapPath(FolderPath & FileName)
 
-            FileUpload1.SaveAs(FileName)
+            FileUpload1.SaveAs(FilePath)
             Dim ConStr As String = ""
 
             Select Case Extension
@@ -227,7 +227,7 @@ Partial Public Class AccountImportExport
 
             ' This fills {0} in the configured connection string with the saved file path and {1}
             ' with "Yes".
-            ConStr = String.Format(ConStr, FileName, "Yes")
+            ConStr = String.Format(ConStr, FilePath, "Yes")
             Dim connExcel As New OleDb.OleDbConnection(ConStr)
             Dim cmdExcel As New OleDb.OleDbCommand()
 
@@ -263,36 +263,36 @@ Partial Public Class AccountImportExport
                     ' The ID is recomputed for every row, after the previous row's save, rather
                     ' than once per import. Skipped rows do not use up a number.
                     objClient.ID = objClients.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
-                    Dim dr As String
+                    Dim strCellValue As String
                     Dim FieldHeader As String
 
                     For l = 0 To dtExcel.Columns.Count - 1
-                        dr = ""
+                        strCellValue = ""
                         FieldHeader = dtExcel.Columns(l).ColumnName
                         ' Only these header names are read. Any other column in the sheet is
                         ' ignored.
                         Select Case FieldHeader
                             Case "Customer"
-                                dr = dtExcel.Rows(t)(l).ToString()
-                                objClient.ClientNick = dr
+                                strCellValue = dtExcel.Rows(t)(l).ToString()
+                                objClient.ClientNick = strCellValue
                             Case "Company"
-                                dr = dtExcel.Rows(t)(l).ToString()
+                                strCellValue = dtExcel.Rows(t)(l).ToString()
                                 ' The fallback only sees a nick if the Customer column comes
                                 ' before the Company column in the sheet. Otherwise ClientNick is
                                 ' still unset at this point.
-                                If dr = "" Then
-                                    dr = objClient.ClientNick
+                                If strCellValue = "" Then
+                                    strCellValue = objClient.ClientNick
                                 End If
-                                objClient.ClientName = dr
+                                objClient.ClientName = strCellValue
                             Case "Address"
-                                dr = dtExcel.Rows(t)(l).ToString()
-                                objClient.Address1 = dr
+                                strCellValue = dtExcel.Rows(t)(l).ToString()
+                                objClient.Address1 = strCellValue
                             Case "Phone"
-                                dr = dtExcel.Rows(t)(l).ToString()
-                                objClient.Telephone1 = dr
+                                strCellValue = dtExcel.Rows(t)(l).ToString()
+                                objClient.Telephone1 = strCellValue
                             Case "Email"
-                                dr = dtExcel.Rows(t)(l).ToString()
-                                objClient.EmailAddress = dr
+                                strCellValue = dtExcel.Rows(t)(l).ToString()
+                                objClient.EmailAddress = strCellValue
                         End Select
                     Next
 
@@ -304,8 +304,8 @@ Partial Public Class AccountImportExport
                 connExcel.Close()
             Next
             ' The uploaded copy is removed once every sheet has been read.
-            If (IO.File.Exists(FileName)) Then
-                IO.File.Delete(FileName)
+            If (IO.File.Exists(FilePath)) Then
+                IO.File.Delete(FilePath)
             End If
         End If
     End Sub
@@ -315,7 +315,7 @@ Partial Public Class AccountImportExport
     ''' </summary>
     Private Sub Import_CSV_Department()
         If (FileUpload2.HasFile) Then
-            Dim NoColumnHeader As Boolean = True
+            Dim HasHeaderRow As Boolean = True
             Dim dt As DataTable
             ' The saved copy always gets a .csv name, whatever the uploaded extension.
             FileName = Guid.NewGuid().ToString("N") & ".csv"
@@ -324,18 +324,18 @@ Partial Public Class AccountImportExport
             Dim FilePath As String = Server.MapPath(FolderPath & FileName)
 
             FileUpload2.SaveAs(FilePath)
-            FileName = FilePath.ToString
+            FileName = FilePath
 
             dt = New System.Data.DataTable()
-            For Each colString As String In getColumns(NoColumnHeader)
+            For Each colString As String In getColumns(HasHeaderRow)
                 dt.Columns.Add(colString)
             Next
 
             Dim ReadFromFile As New System.IO.StreamReader(FileName)
 
-            ' When NoColumnHeader is True the first line is discarded. Column names always come
+            ' When HasHeaderRow is True the first line is discarded. Column names always come
             ' from getColumns, never from the file.
-            If NoColumnHeader = True Then
+            If HasHeaderRow = True Then
                 ReadFromFile.ReadLine()
             End If
             Dim line As String = ReadFromFile.ReadLine()
@@ -359,25 +359,25 @@ Partial Public Class AccountImportExport
                 objDepartment.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                 ' The ID is recomputed for every row, after the previous row's save.
                 objDepartment.ID = objDepartments.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
-                Dim dr As String
+                Dim strCellValue As String
                 Dim FieldHeader As String
 
                 For i = 0 To dt.Columns.Count - 1
-                    dr = ""
+                    strCellValue = ""
                     FieldHeader = dt.Columns(i).ColumnName
                     Select Case FieldHeader
                         Case "Code"
-                            dr = dt.Rows(j)(i).ToString()
-                            objDepartment.Code = dr
+                            strCellValue = dt.Rows(j)(i).ToString()
+                            objDepartment.Code = strCellValue
                         Case "Name"
-                            dr = dt.Rows(j)(i).ToString()
-                            objDepartment.Name = dr
+                            strCellValue = dt.Rows(j)(i).ToString()
+                            objDepartment.Name = strCellValue
                         Case "DepartmentStatus"
-                            dr = dt.Rows(j)(i).ToString()
+                            strCellValue = dt.Rows(j)(i).ToString()
                             ' Only the exact text "Disable" picks the first status. Any other
                             ' value, including an empty cell, gets the same status id that
                             ' imported clients receive.
-                            If dr = "Disable" Then
+                            If strCellValue = "Disable" Then
                                 objDepartment.StatusId = Guid.Parse("c641060a-18cc-4b9d-8ff5-c4a602d22477")
                             Else
                                 objDepartment.StatusId = Guid.Parse("ac0122d5-3eb2-4d37-adc4-ec6210805968")
@@ -410,7 +410,7 @@ Partial Public Class AccountImportExport
             Dim FilePath As String = Server.MapPath(FolderPath & FileName)
 
             FileUpload2.SaveAs(FilePath)
-            FileName = FilePath.ToString
+            FileName = FilePath
 
             ' True means the first record holds the header names that are matched below. The
             ' reader is disposed when the block ends, which releases the file before it is

@@ -32,13 +32,13 @@ Partial Public Class AccountImportExport
         ' These aliases become the IIF column names in the header line, so renaming an alias
         ' changes the field the importing program reads.
         Dim strSelectColumns() As String = {"tblClient.ClientName as NAME", "tblClient.Id as REFNUM", "tblClient.ClientName as COMPANYNAME", "tblClient.EmailAddress AS EMAIL", "tblClient.Address1 AS BADDR1", "tblClient.Address2 AS BADDR2", "tblClient.Telephone1 AS PHONE1", "tblClient.Telephone2 AS PHONE2", "tblClient.Fax AS FAXNUM", "tblClient.Description as NOTEPAD"}
-        Dim strSelectGrouping() As String = {""}
+        Dim strJoin() As String = {""}
         dt = New DataTable
         sb = New System.Text.StringBuilder
         Try
             ' Rows are limited to the signed-in employee's AccountId; if the session object is
             ' missing, the exception is caught below.
-            dt = objClient.GetClientDataTable(True, String.Empty, 0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, 0, String.Empty, String.Empty, String.Empty, #1/1/1900#, #1/1/1900#, String.Empty, #1/1/1900#, String.Empty, Session("ses_objEmployee").AccountId.ToString, String.Empty, String.Empty, String.Empty, strSelectColumns, strSelectGrouping, String.Empty)
+            dt = objClient.GetClientDataTable(True, String.Empty, 0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, 0, String.Empty, String.Empty, String.Empty, #1/1/1900#, #1/1/1900#, String.Empty, #1/1/1900#, String.Empty, Session("ses_objEmployee").AccountId.ToString, String.Empty, String.Empty, String.Empty, strSelectColumns, strJoin, String.Empty)
         Catch ex As Exception
             Session("ses_objException") = ex
             ' Redirect ends the response, so the loops below never run after a failed query.
@@ -94,11 +94,11 @@ Partial Public Class AccountImportExport
         Dim sb As System.Text.StringBuilder
         ' The NAME, FIRSTNAME, MIDINIT and LASTNAME aliases are the EMP header fields.
         Dim strSelectColumns() As String = {"tblEmployee.FirstName + ' ' + ISNULL(NULLIF(tblEmployee.MiddleInitial, '') + ' ', '') + tblEmployee.LastName AS NAME", "tblEmployee.FirstName AS FIRSTNAME", "tblEmployee.MiddleInitial AS MIDINIT", "tblEmployee.LastName AS LASTNAME", "tblEmployee.EmailAddress AS EMAIL", "tblEmployee.Address1 AS ADDR1", "tblEmployee.CellPhone as PHONE1", "tblEmployee.WorkPhoneNo as PHONE2"}
-        Dim strSelectGrouping() As String = {""}
+        Dim strJoin() As String = {""}
         dt = New DataTable
         sb = New System.Text.StringBuilder
         Try
-            dt = objEmployee.GetEmployeeDataTable(True, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, #1/1/1900#, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, Session("ses_objEmployee").AccountId.ToString, 0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, #1/1/1900#, #1/1/1900#, False, String.Empty, String.Empty, String.Empty, 0, String.Empty, 0, #1/1/1900#, #1/1/1900#, String.Empty, False, String.Empty, String.Empty, String.Empty, #1/1/1900#, String.Empty, #1/1/1900#, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, strSelectColumns, strSelectGrouping)
+            dt = objEmployee.GetEmployeeDataTable(True, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, #1/1/1900#, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, Session("ses_objEmployee").AccountId.ToString, 0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, #1/1/1900#, #1/1/1900#, False, String.Empty, String.Empty, String.Empty, 0, String.Empty, 0, #1/1/1900#, #1/1/1900#, String.Empty, False, String.Empty, String.Empty, String.Empty, #1/1/1900#, String.Empty, #1/1/1900#, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, strSelectColumns, strJoin)
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -145,18 +145,18 @@ Partial Public Class AccountImportExport
 
         Dim objTimesheet As New Timesheets
         Dim strApprovalType, strbilling As String
-        strbilling = radBillingType.SelectedValue.ToString
-        strApprovalType = radApprovalType.SelectedValue.ToString
+        strbilling = radBillingType.SelectedValue
+        strApprovalType = radApprovalType.SelectedValue
 
 
-        Dim strEmployeeId As String = ddEmployee.SelectedValue.ToString
-        Dim strProjectId As String = ddProject.SelectedValue.ToString
+        Dim strEmployeeId As String = ddEmployee.SelectedValue
+        Dim strProjectId As String = ddProject.SelectedValue
         Dim dt As New DataTable
         Dim sb As New System.Text.StringBuilder
         Try
             ' Empty or unparseable date text throws here and goes to the error page, like a failed
             ' query.
-            dt = objTimesheet.GetTimesheetDataTableForIIFExport(strEmployeeId, strProjectId, Convert.ToDateTime(txtStartDate.Text.ToString), Convert.ToDateTime(txtDueDate.Text.ToString), strbilling, strApprovalType, Session("ses_objEmployee").AccountId.ToString)
+            dt = objTimesheet.GetTimesheetDataTableForIIFExport(strEmployeeId, strProjectId, Convert.ToDateTime(txtStartDate.Text), Convert.ToDateTime(txtDueDate.Text), strbilling, strApprovalType, Session("ses_objEmployee").AccountId.ToString)
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")

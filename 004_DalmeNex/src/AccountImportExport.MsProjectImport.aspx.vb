@@ -237,7 +237,7 @@ Partial Public Class AccountImportExport
 
                         ' The saved task is passed on so that its children can refer to its
                         ' TaskId.
-                        Repitor(def_tasks, objTask)
+                        ImportChildTasks(def_tasks, objTask)
 
 
                     Else

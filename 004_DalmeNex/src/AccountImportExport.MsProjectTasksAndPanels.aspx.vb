@@ -12,37 +12,37 @@ Partial Public Class AccountImportExport
     ''' objProjectforMS, objTasks, objTaskBillingHistorys and objProjectMilestone must be set before
     ''' the first call.
     ''' </summary>
-    Public Sub Repitor(ByVal CHILD() As Object, ByVal ParentTask As TTS.Task)
+    Public Sub ImportChildTasks(ByVal CHILD() As Object, ByVal ParentTask As TTS.Task)
         ' Declared outside the loop, so a child whose duration unit is not "w", "d", "h" or "m"
         ' keeps the previous sibling's Duration, or 0 for the first child.
         Dim Duration As Double = 0
         For co As Integer = 0 To CHILD.Length - 1
-            Dim data As net.sf.mpxj.Task = CHILD(co)
+            Dim objPlanTask As net.sf.mpxj.Task = CHILD(co)
 
-            Dim taskname As String = data.getName()
-            Dim duratio = data.getDuration()
+            Dim taskname As String = objPlanTask.getName()
+            Dim objDuration = objPlanTask.getDuration()
 
 
             ' Days are stored as hours at 8 hours per day, so 2.5d becomes 20 and 6h stays 6.
-            If duratio.getUnits.getName = "d" Then
-                Duration = (duratio.getDuration() * 8)
-            ElseIf duratio.getUnits.getName = "h" Then
-                Duration = duratio.getDuration()
-            ElseIf duratio.getUnits.getName = "w" Then
-                Duration = (duratio.getDuration() * 5 * 8)
-            ElseIf duratio.getUnits.getName = "m" Then
-                Duration = (duratio.getDuration() / 60)
+            If objDuration.getUnits.getName = "d" Then
+                Duration = (objDuration.getDuration() * 8)
+            ElseIf objDuration.getUnits.getName = "h" Then
+                Duration = objDuration.getDuration()
+            ElseIf objDuration.getUnits.getName = "w" Then
+                Duration = (objDuration.getDuration() * 5 * 8)
+            ElseIf objDuration.getUnits.getName = "m" Then
+                Duration = (objDuration.getDuration() / 60)
             End If
             ' Round-trips through Java's locale text and .NET Date.Parse, so this only works while
             ' the JVM locale format and the server culture agree on date order.
-            Dim start As String = Date.Parse(data.getStart().toLocaleString).ToShortDateString
-            Dim finish As String = Date.Parse(data.getFinish().toLocaleString).ToShortDateString
+            Dim start As String = Date.Parse(objPlanTask.getStart().toLocaleString).ToShortDateString
+            Dim finish As String = Date.Parse(objPlanTask.getFinish().toLocaleString).ToShortDateString
 
 
-            Dim Complete As Double = Double.Parse(data.getPercentageComplete().doubleValue())
+            Dim Complete As Double = Double.Parse(objPlanTask.getPercentageComplete().doubleValue())
 
 
-            Dim childTasks() = data.getChildTasks().toArray()
+            Dim childTasks() = objPlanTask.getChildTasks().toArray()
 
 
             ' Both branches build the same task and billing record; they differ only in
@@ -76,7 +76,7 @@ Partial Public Class AccountImportExport
                 objsubTask.BillingRateEndDate = finish
                 ' Every imported task, at any depth, goes under the same milestone.
                 objsubTask.MilestoneId = objProjectMilestone.ProjectMilestoneId
-                objsubTask.TaskDesciption = data.getNotes()
+                objsubTask.TaskDesciption = objPlanTask.getNotes()
 
                 ' Save's return value replaces objsubTask, and its TaskId is what the billing
                 ' record and the child tasks link to, so saving must come before both.
@@ -102,7 +102,7 @@ Partial Public Class AccountImportExport
 
                 ' Children are saved only after their parent, because their ParentTaskId comes
                 ' from the parent's saved TaskId.
-                Repitor(childTasks, objsubTask)
+                ImportChildTasks(childTasks, objsubTask)
 
 
             Else
@@ -129,7 +129,7 @@ Partial Public Class AccountImportExport
                 objsubTask.BillingRateStartDate = start
                 objsubTask.BillingRateEndDate = finish
                 objsubTask.MilestoneId = objProjectMilestone.ProjectMilestoneId
-                objsubTask.TaskDesciption = data.getNotes()
+                objsubTask.TaskDesciption = objPlanTask.getNotes()
 
                 objsubTask = objTasks.Save(objsubTask, True, True)
 
@@ -167,14 +167,14 @@ Partial Public Class AccountImportExport
         Dim ArrProject As ArrayList = objProjects.GetAllProjectCode(Session("ses_objEmployee").AccountId.ToString)
 
         For Each objproj As TTS.Project In ArrProject
-            Dim getProject As String = objproj.ProjectCode
+            Dim strCodeSuffix As String = objproj.ProjectCode
             ' Each Substring drops text up to and including one "-". "AB-CD-7" and "AB-7" both
             ' become "7", and "12" stays unchanged because IndexOf returns -1. CInt throws if what
             ' remains is not numeric.
-            getProject = getProject.Substring(getProject.IndexOf("-") + 1)
-            getProject = getProject.Substring(getProject.IndexOf("-") + 1)
-            If CInt(getProject) > slNo Then
-                slNo = getProject
+            strCodeSuffix = strCodeSuffix.Substring(strCodeSuffix.IndexOf("-") + 1)
+            strCodeSuffix = strCodeSuffix.Substring(strCodeSuffix.IndexOf("-") + 1)
+            If CInt(strCodeSuffix) > slNo Then
+                slNo = strCodeSuffix
             End If
         Next
         slNo = slNo + 1
@@ -221,10 +221,10 @@ Partial Public Class AccountImportExport
         ' MPX is a text format whose output depends on locale, so the locale is fixed rather than
         ' taken from the server.
         writer.setLocale(java.util.Locale.ENGLISH)
-        Dim strp As String = Server.MapPath("~\App_Data\Export\Hello.mpx")
+        Dim strExportPath As String = Server.MapPath("~\App_Data\Export\Hello.mpx")
 
-        writer.write(pf, strp)
-        Response.WriteFile(strp)
+        writer.write(pf, strExportPath)
+        Response.WriteFile(strExportPath)
         Response.End()
 
     End Sub

@@ -40,7 +40,7 @@ Partial Public Class AccountImportExport
         Try
             ' The data sources are read for the selected file type. FillFileTypeRadioList must run
             ' first so that radFileType has items and a selection.
-            dt = engEmployeeList.GetDataSource(radFileType.SelectedValue.ToString())
+            dt = engEmployeeList.GetDataSource(radFileType.SelectedValue)
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -126,7 +126,7 @@ Partial Public Class AccountImportExport
     Protected Sub btnProceed_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Data-source IDs belong to one file type, so the same entity has a different ID under
         ' each. Client is 8d3da8bd… under CSV but e07f3468… under Quickbook.
-        Dim selectedDataSource As String = ddDataSource.SelectedValue.ToString()
+        Dim selectedDataSource As String = ddDataSource.SelectedValue
         If radImportExport.SelectedValue = "Export" Then
             If radFileType.SelectedValue = "92ee277e-7818-42e3-8590-9443f3fdfffd" Then 'CSV GUID
                 ' A data source that matches no Case exports nothing and shows no message.
@@ -252,20 +252,20 @@ Partial Public Class AccountImportExport
         ' Creation of object of class clients
         Dim engClients As Clients = New Clients()
 
-        Dim strColumnsSIngle As String() = {"tblClient.ID", "tblClient.ClientName", "tblClient.ClientNick", "tblClient.EmailAddress", "tblClient.Address1", "tblClient.Address2", "tblClient.State", "tblClient.City", "tblClient.Zipcode", "tblClient.Telephone1", "tblClient.Telephone2", "tblClient.Fax", "tblClient.Website", "tblCountry.Name AS ClientCountry", "tblClient.CountryId AS CountryId"}
+        Dim strColumnsSingle As String() = {"tblClient.ID", "tblClient.ClientName", "tblClient.ClientNick", "tblClient.EmailAddress", "tblClient.Address1", "tblClient.Address2", "tblClient.State", "tblClient.City", "tblClient.Zipcode", "tblClient.Telephone1", "tblClient.Telephone2", "tblClient.Fax", "tblClient.Website", "tblCountry.Name AS ClientCountry", "tblClient.CountryId AS CountryId"}
         Dim strjoin As String() = {" LEFT OUTER JOIN tblCountry on tblClient.CountryId = tblCountry.CountryId "}
         dt = New DataTable()
         Dim builderCSV = New StringBuilder()
 
         ' Populating datatable object dt with data to be exported as .csv
         Try
-            dt = engClients.GetClientDataTable(True, "", 0, "", "", "", "", "", "", "", "", "", "", "", "", 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", strColumnsSIngle, strjoin, "")
+            dt = engClients.GetClientDataTable(True, "", 0, "", "", "", "", "", "", "", "", "", "", "", "", 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", strColumnsSingle, strjoin, "")
         Catch ex As Exception
             ' Redirect ends the request, so the CSV loops below never run after a failed query.
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
-        ' Header text is the column name, so the AS aliases in strColumnsSIngle, such as
+        ' Header text is the column name, so the AS aliases in strColumnsSingle, such as
         ' ClientCountry, become the CSV headers.
         For i = 0 To dt.Columns.Count - 1
             builderCSV.Append(dt.Columns(i).ColumnName + ",")
@@ -331,7 +331,7 @@ Partial Public Class AccountImportExport
         Dim engProjects As Projects = New Projects()
 
         'Defining columns and the tables for 
-        Dim strColumnsSIngle As String() = {"tblProject.ID", "tblProject.ProjectName", "tblProject.ProjectCode", "tblProjectType.Name as ProjectType", "tblProject.ProjectDescription", "LEFT(CONVERT(VARCHAR,tblProject.StartDate, 107), 12) as StartDate", "LEFT(CONVERT(VARCHAR,tblProject.DueDate, 107), 12) as DueDate", "tblProject.Duration", "tblStatus.Name as ProjectStatus", "tblClient.ClientName", "tblTeamLead.FirstName + tblTeamLead.LastName as ProjectTeamLeader ", "tblProjectManager.FirstName + tblProjectManager.LastName as ProjectManager", "TimessheetApprovalType.Name as ProjectTimesheetApprovalType", "ExpenseApprovalType.Name as ProjectExpenseApprovalType", "tblProjectBillingType.Name as ProjectBillingType", "tblBillingRateType.Name as ProjectBillingRateType"}
+        Dim strColumnsSingle As String() = {"tblProject.ID", "tblProject.ProjectName", "tblProject.ProjectCode", "tblProjectType.Name as ProjectType", "tblProject.ProjectDescription", "LEFT(CONVERT(VARCHAR,tblProject.StartDate, 107), 12) as StartDate", "LEFT(CONVERT(VARCHAR,tblProject.DueDate, 107), 12) as DueDate", "tblProject.Duration", "tblStatus.Name as ProjectStatus", "tblClient.ClientName", "tblTeamLead.FirstName + tblTeamLead.LastName as ProjectTeamLeader ", "tblProjectManager.FirstName + tblProjectManager.LastName as ProjectManager", "TimessheetApprovalType.Name as ProjectTimesheetApprovalType", "ExpenseApprovalType.Name as ProjectExpenseApprovalType", "tblProjectBillingType.Name as ProjectBillingType", "tblBillingRateType.Name as ProjectBillingRateType"}
         ' Every lookup is a LEFT OUTER JOIN, so a project with no type, client, lead or manager
         ' still exports and the missing names arrive as DBNull. With SQL Server's default null
         ' handling, a null FirstName or LastName makes the whole leader or manager name null.
@@ -343,7 +343,7 @@ Partial Public Class AccountImportExport
         Dim builderCSV = New StringBuilder()
 
         Try
-            dt = engProjects.GetProjectDataTable(True, "", 0, "", "", "", "", "", "", "", #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0, False, 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", "", "", "", "", "", "", "", "", "", "", "", "", strColumnsSIngle, strjoin, "", False, False)
+            dt = engProjects.GetProjectDataTable(True, "", 0, "", "", "", "", "", "", "", #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0, False, 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", "", "", "", "", "", "", "", "", "", "", "", "", strColumnsSingle, strjoin, "", False, False)
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -401,14 +401,14 @@ Partial Public Class AccountImportExport
         Dim engDepartments As Departments = New Departments()
 
         'Column Definitions 
-        Dim strColumnsSIngle As String() = {"tblDepartment.ID", "tblDepartment.Code", "tblDepartment.Name", "tblStatus.Name as DepartmentStatus"}
+        Dim strColumnsSingle As String() = {"tblDepartment.ID", "tblDepartment.Code", "tblDepartment.Name", "tblStatus.Name as DepartmentStatus"}
         Dim strjoin As String() = {"LEFT OUTER JOIN tblStatus on tblDepartment.StatusId = tblStatus.StatusId"}
 
         dt = New DataTable()
         Dim builderCSV = New StringBuilder()
 
         Try
-            dt = engDepartments.GetDepartmentDataTable(True, "", 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", strColumnsSIngle, strjoin)
+            dt = engDepartments.GetDepartmentDataTable(True, "", 0, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", strColumnsSingle, strjoin)
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
@@ -461,7 +461,7 @@ Partial Public Class AccountImportExport
         Dim engEmployees As Employees = New Employees()
 
         'Defining the columns in the table and conection with other tables  
-        Dim strColumnsSIngle As String() = {"tblEmployee.ID", "tblEmployee.LoginId", "tblEmployee.FirstName", "tblEmployee.MiddleInitial", "tblEmployee.LastName", "tblEmployee.EmailAddress", "tblEmployee.Address1", "tblEmployee.Address2", "tblEmployee.State", "tblEmployee.City", "tblEmployee.Zip", "tblCountry.Name as EmployeeCountry", "tblEmployee.HomePhone", "tblEmployee.CellPhone", "tblEmployee.WorkPhoneNo", "tblEmployee.Code as EmployeeCode", "tblDepartment.Name as EmployeeDepartmentName", "tblLocation.Name as EmployeeLocationName", "tblWorkingDayType.Name as EmployeeWorkingDayType", "tblManager.FirstName + tblManager.LastName as EmployeeManager", "LEFT(CONVERT(VARCHAR,tblEmployee.HiredDate, 107), 12) as EmployeeHiredDate", "tblEmployeeType.Name as EmployeeType", "tblHolidayType.Name as EmployeeHolidayType", "tblTimeOffPolicy.Name as EmployeeTimeOffPolicy", "tblEmployee.JobTitle", "tblApproval.Name as EmployeeTimeOffApprovalType", "tblEmployee.CountryId", "tblEmployee.DepartmentId", "tblEmployee.LocationId", "tblEmployee.WorkingDayTypeId", "tblEmployee.EmployeeManagerId", "tblEmployee.EmployeeTypeId", "tblEmployee.HolidayTypeId", "tblEmployee.EmployeeTimeOffPolicyId", "tblEmployee.TimeOffApprovalTypeId"}
+        Dim strColumnsSingle As String() = {"tblEmployee.ID", "tblEmployee.LoginId", "tblEmployee.FirstName", "tblEmployee.MiddleInitial", "tblEmployee.LastName", "tblEmployee.EmailAddress", "tblEmployee.Address1", "tblEmployee.Address2", "tblEmployee.State", "tblEmployee.City", "tblEmployee.Zip", "tblCountry.Name as EmployeeCountry", "tblEmployee.HomePhone", "tblEmployee.CellPhone", "tblEmployee.WorkPhoneNo", "tblEmployee.Code as EmployeeCode", "tblDepartment.Name as EmployeeDepartmentName", "tblLocation.Name as EmployeeLocationName", "tblWorkingDayType.Name as EmployeeWorkingDayType", "tblManager.FirstName + tblManager.LastName as EmployeeManager", "LEFT(CONVERT(VARCHAR,tblEmployee.HiredDate, 107), 12) as EmployeeHiredDate", "tblEmployeeType.Name as EmployeeType", "tblHolidayType.Name as EmployeeHolidayType", "tblTimeOffPolicy.Name as EmployeeTimeOffPolicy", "tblEmployee.JobTitle", "tblApproval.Name as EmployeeTimeOffApprovalType", "tblEmployee.CountryId", "tblEmployee.DepartmentId", "tblEmployee.LocationId", "tblEmployee.WorkingDayTypeId", "tblEmployee.EmployeeManagerId", "tblEmployee.EmployeeTypeId", "tblEmployee.HolidayTypeId", "tblEmployee.EmployeeTimeOffPolicyId", "tblEmployee.TimeOffApprovalTypeId"}
 
         ' Lookups are outer joins, so employees without a department, location, manager or policy
         ' still appear. Their name columns are empty, and the matching Id columns at the end of
@@ -474,7 +474,7 @@ Partial Public Class AccountImportExport
 
         Try
             ' EmployeeHiredDate uses style 107 as well, so it is always quoted for its comma.
-            dt = engEmployees.GetEmployeeDataTable(True, "", "", "", "", "", "", "", "", "", "", #1/1/1900#, "", "", "", "", "", "", Session("ses_objEmployee").AccountId.ToString(), 0, "", "", "", "", "", "", "", "", "", "", "", #1/1/1900#, #1/1/1900#, False, "", "", "", 0, "", 0, #1/1/1900#, #1/1/1900#, "", False, "", "", "", #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", strColumnsSIngle, strjoin)
+            dt = engEmployees.GetEmployeeDataTable(True, "", "", "", "", "", "", "", "", "", "", #1/1/1900#, "", "", "", "", "", "", Session("ses_objEmployee").AccountId.ToString(), 0, "", "", "", "", "", "", "", "", "", "", "", #1/1/1900#, #1/1/1900#, False, "", "", "", 0, "", 0, #1/1/1900#, #1/1/1900#, "", False, "", "", "", #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", strColumnsSingle, strjoin)
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")

@@ -31,12 +31,12 @@ Partial Public Class AccountImportExport
             ' disk and two imports never write to the same file.
             FileName = Guid.NewGuid().ToString("N") & ".csv"
             Extension = Path.GetExtension(FileUpload2.PostedFile.FileName)
-            Dim physicalPath As String = System.Configuration.ConfigurationManager.AppSettings("FolderPath")
-            FileSavePath = Server.MapPath(physicalPath + FileName)
+            Dim FolderPath As String = System.Configuration.ConfigurationManager.AppSettings("FolderPath")
+            FileSavePath = Server.MapPath(FolderPath + FileName)
             FileUpload2.SaveAs(FileSavePath)
-            ' From here FileName holds the full saved path, which is what getColumns reads; the
-            ' file itself is deleted when this import finishes.
-            FileName = FileSavePath.ToString
+            ' From here FileName holds the full saved path, which is what the CsvReader below opens;
+            ' the file itself is deleted when this import finishes.
+            FileName = FileSavePath
             Dim FieldCount As Integer
             Dim Headers As String()
             ' The second argument makes the first row the header row, so columns are matched by
@@ -125,10 +125,10 @@ Partial Public Class AccountImportExport
             Dim dtParentTasks As New Data.DataTable
             FileName = Guid.NewGuid().ToString("N") & ".csv"
             Extension = Path.GetExtension(FileUpload2.PostedFile.FileName)
-            Dim physicalPath As String = System.Configuration.ConfigurationManager.AppSettings("FolderPath")
-            FileSavePath = Server.MapPath(physicalPath + FileName)
+            Dim FolderPath As String = System.Configuration.ConfigurationManager.AppSettings("FolderPath")
+            FileSavePath = Server.MapPath(FolderPath + FileName)
             FileUpload2.SaveAs(FileSavePath)
-            FileName = FileSavePath.ToString
+            FileName = FileSavePath
             Dim FieldCount As Integer
             Dim Headers As String()
             Try

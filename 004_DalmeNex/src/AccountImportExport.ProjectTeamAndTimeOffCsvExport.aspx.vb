@@ -284,9 +284,9 @@ Partial Public Class AccountImportExport
                 ' Convert.ToDateTime parses the text boxes with the current culture. Empty or
                 ' unparsable text throws FormatException inside the Try, which leads to the error
                 ' page.
-                objTable = objTimeOffs.GetEmployeeTimeOffDataTableForCSVExport(True, "", "", Convert.ToDateTime(txtStartDate.Text.ToString), Convert.ToDateTime(txtDueDate.Text.ToString), 0, Nothing, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, #1/1/1900#, "", "", "", "", "", "", "", "", DefaultColumns, Join)
+                objTable = objTimeOffs.GetEmployeeTimeOffDataTableForCSVExport(True, "", "", Convert.ToDateTime(txtStartDate.Text), Convert.ToDateTime(txtDueDate.Text), 0, Nothing, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, #1/1/1900#, "", "", "", "", "", "", "", "", DefaultColumns, Join)
             Else
-                objTable = objTimeOffs.GetEmployeeTimeOffDataTableForCSVExport(True, "", "", Convert.ToDateTime(txtStartDate.Text.ToString), Convert.ToDateTime(txtDueDate.Text.ToString), 0, Nothing, "", ddEmployee.SelectedValue.ToString, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, #1/1/1900#, "", "", "", "", "", "", "", "", DefaultColumns, Join)
+                objTable = objTimeOffs.GetEmployeeTimeOffDataTableForCSVExport(True, "", "", Convert.ToDateTime(txtStartDate.Text), Convert.ToDateTime(txtDueDate.Text), 0, Nothing, "", ddEmployee.SelectedValue, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, #1/1/1900#, "", "", "", "", "", "", "", "", DefaultColumns, Join)
             End If
         Catch ex As Exception
             Session("ses_objException") = ex
@@ -336,9 +336,9 @@ Partial Public Class AccountImportExport
         Dim Join() As String = {"INNER JOIN tblEmployeeTimeOffAproval on tblEmployeeTimeOff.EmployeeTimeOffId = tblEmployeeTimeOffAproval.EmployeeTimeOffId", "LEFT OUTER JOIN tblEmployee on tblEmployeeTimeOff.EmployeeId = tblEmployee.EmployeeId", "LEFT OUTER JOIN tblStatus on tblEmployeeTimeOff.StatusId = tblStatus.StatusId", "LEFT OUTER JOIN tblProject on tblEmployeeTimeOff.ProjectId = tblProject.ProjectId", "LEFT OUTER JOIN tblTimeOffPolicy on tblEmployeeTimeOff.TimeOffPolicyId = tblTimeOffPolicy.TimeOffPolicyId"}
         Try
             If ddEmployee.SelectedValue = "00000000-0000-0000-0000-000000000000" Then
-                objTable = objTimeOffs.GetEmployeeTimeOffDataTableForCSVExport(True, "", "", Convert.ToDateTime(txtStartDate.Text.ToString), Convert.ToDateTime(txtDueDate.Text.ToString), 0, Nothing, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, #1/1/1900#, "", "", "", "", "", "", "", "", DefaultColumns, Join)
+                objTable = objTimeOffs.GetEmployeeTimeOffDataTableForCSVExport(True, "", "", Convert.ToDateTime(txtStartDate.Text), Convert.ToDateTime(txtDueDate.Text), 0, Nothing, "", "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, #1/1/1900#, "", "", "", "", "", "", "", "", DefaultColumns, Join)
             Else
-                objTable = objTimeOffs.GetEmployeeTimeOffDataTableForCSVExport(True, "", "", Convert.ToDateTime(txtStartDate.Text.ToString), Convert.ToDateTime(txtDueDate.Text.ToString), 0, Nothing, "", ddEmployee.SelectedValue.ToString, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, #1/1/1900#, "", "", "", "", "", "", "", "", DefaultColumns, Join)
+                objTable = objTimeOffs.GetEmployeeTimeOffDataTableForCSVExport(True, "", "", Convert.ToDateTime(txtStartDate.Text), Convert.ToDateTime(txtDueDate.Text), 0, Nothing, "", ddEmployee.SelectedValue, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, #1/1/1900#, "", "", "", "", "", "", "", "", DefaultColumns, Join)
             End If
         Catch ex As Exception
             Session("ses_objException") = ex
