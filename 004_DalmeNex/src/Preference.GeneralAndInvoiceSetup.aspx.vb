@@ -28,23 +28,23 @@ Partial Public Class Preference
         ' The account is always taken from the session, never from the form, so the record stays
         ' tied to the logged-in account.
         objOrganization.AccountId = New Guid(Session("ses_objEmployee").AccountId.ToString)
-        objOrganization.Name = txtName.Text.ToString
-        objOrganization.Email = txtEmail.Text.ToString
-        objOrganization.Address1 = txtAddress1.Text.ToString
-        objOrganization.Address2 = txtAddress2.Text.ToString
-        objOrganization.ZipCode = txtZipCode.Text.ToString
-        objOrganization.City = txtCity.Text.ToString
+        objOrganization.Name = txtName.Text
+        objOrganization.Email = txtEmail.Text
+        objOrganization.Address1 = txtAddress1.Text
+        objOrganization.Address2 = txtAddress2.Text
+        objOrganization.ZipCode = txtZipCode.Text
+        objOrganization.City = txtCity.Text
         objOrganization.CountryId = DropDownValue(ddCountry)
-        objOrganization.Telephones = txtTelephone.Text.ToString
-        objOrganization.Fax = txtFax.Text.ToString
+        objOrganization.Telephones = txtTelephone.Text
+        objOrganization.Fax = txtFax.Text
         objOrganization.TimeZoneId = DropDownValue(ddTimeZone)
         ' The account's time zone is saved here straight away, before and apart from the
         ' organization save. It stays changed even if that later save fails.
-        Dim Account As New TTS.Account
-        Dim Accounts As New TTS.Accounts
-        Account = CType(Accounts.GetById(Session("ses_objEmployee").AccountId.ToString), TTS.Account)
-        Account.TimeZoneId = DropDownValue(ddTimeZone)
-        Accounts.Save(Account, True, True)
+        Dim objAccount As New TTS.Account
+        Dim objAccounts As New TTS.Accounts
+        objAccount = CType(objAccounts.GetById(Session("ses_objEmployee").AccountId.ToString), TTS.Account)
+        objAccount.TimeZoneId = DropDownValue(ddTimeZone)
+        objAccounts.Save(objAccount, True, True)
     End Sub
 
     ''' <summary>
@@ -71,7 +71,6 @@ Partial Public Class Preference
 #Region "Page Size"
     Private Sub PageSizeDropDown()
 
-        Dim objPageSize As New TTS.PageSize
         Dim objPageSizes As New TTS.PageSizes
         Dim objPageSizeList As New ArrayList
         Try
@@ -106,7 +105,6 @@ Partial Public Class Preference
 #Region "Currency Symbol"
     Private Sub CurrencySymbDropDown()
 
-        Dim objCurrencySymb As New TTS.Currency
         Dim objCurrencySymbs As New TTS.Currencys
         Dim objCurrencySymbList As New ArrayList
         Try
@@ -138,7 +136,6 @@ Partial Public Class Preference
 
     Private Sub StandardandFormatDropDown()
 
-        Dim objStandardandFormat As New TTS.StandardFormat
         Dim objStandardandFormats As New TTS.StandardFormats
         Dim objStandardandFormatList As New ArrayList
         Try
@@ -260,7 +257,7 @@ Partial Public Class Preference
         objGeneralPreferences.SessionTimeOut = IIf(txtSessionTimeOut.Text = "", 0, txtSessionTimeOut.Text)
         objGeneralPreferences.PageSizeId = DropDownValue(ddPageSize)
         objGeneralPreferences.CurrencySymbol = DropDownValue(ddCurrencySymb)
-        objGeneralPreferences.FromEmailAddress = txtFromEmailAddress.Text.ToString
+        objGeneralPreferences.FromEmailAddress = txtFromEmailAddress.Text
         objGeneralPreferences.StandardandFormatId = DropDownValue(ddStandardandFormat)
         objGeneralPreferences.ShowCompanyOwnLogo = chkShowCompanyOwnLogo.Checked
 
@@ -288,7 +285,7 @@ Partial Public Class Preference
     ''' <summary>
     ''' Re-encodes the image as PNG, whatever its source format.
     ''' </summary>
-    Private Function ImageToByte2(ByVal img As Drawing.Image) As Byte()
+    Private Function ImageToPngBytes(ByVal img As Drawing.Image) As Byte()
         Using stream As New System.IO.MemoryStream()
             img.Save(stream, System.Drawing.Imaging.ImageFormat.Png)
             ' MemoryStream.ToArray still returns the buffer after Close.
@@ -307,10 +304,6 @@ Partial Public Class Preference
 
                 ' Content that is not a readable image makes the Bitmap constructor throw here.
                 Dim bmp As New Bitmap(afuLogoPicture.FileContent)
-                Dim Width, Height As Integer
-                Width = bmp.Width
-                Height = bmp.Height
-                Dim x As Integer = Width / Height
                 Dim newHeight As Integer = 40
                 Dim newWidth As Integer = 40
                 ' Every logo becomes exactly 40 by 40 pixels whatever its proportions, so a 200 by
@@ -323,7 +316,7 @@ Partial Public Class Preference
                 ' antialiasing, replacing the plain resize from the constructor.
                 g.DrawImage(bmp, 0, 0, newWidth, newHeight)
                 Dim arr As Byte()
-                arr = ImageToByte2(b)
+                arr = ImageToPngBytes(b)
                 g.Dispose()
                 b.Dispose()
                 bmp.Dispose()
@@ -341,7 +334,6 @@ Partial Public Class Preference
 
 #Region "Invoice Billing Type"
     Private Sub InvoiceBillingTypeDropDown()
-        Dim objInvoiceBillingType As New TTS.InvoiceBillingType
         Dim objInvoiceBillingTypes As New TTS.InvoiceBillingTypes
         Dim objInvoiceBillingTypeList As New ArrayList
         Try
@@ -422,7 +414,7 @@ Partial Public Class Preference
         objInvoiceSetup.RoundOffTaxValueInInvoice = chkRoundOffTaxValueInInvoice.Checked
         objInvoiceSetup.InvoiceNoPrefix = txtInvoiceNoPrefix.Text
         objInvoiceSetup.InvoiceBillingTypeId = DropDownValue(ddInvoiceBillingType)
-        objInvoiceSetup.InvoiceFooter = txtInvoiceFooter.Text.ToString
+        objInvoiceSetup.InvoiceFooter = txtInvoiceFooter.Text
 
     End Sub
 

@@ -332,7 +332,6 @@ Partial Public Class Preference
     ''' <remarks>
     ''' </remarks>
     Private Sub CountryDropDown()
-        Dim objCountry As New TTS.Country
         Dim objCountrys As New TTS.Countrys
         Dim arlCountrys As New ArrayList
 
@@ -395,7 +394,6 @@ Partial Public Class Preference
     ''' <remarks>
     ''' </remarks>
     Private Sub TimeZoneDropDown()
-        Dim objTimeZone As New TTS.TimeZone
         Dim objTimeZones As New TTS.TimeZones
         Dim arlTimeZones As New ArrayList
 

@@ -48,7 +48,6 @@ Partial Class Preference
     ''' Binds the task sort options, with the value field holding the option id.
     ''' </summary>
     Private Sub SortTaskByDropDown()
-        Dim SortTaskBy As New SortTaskBy
         Dim SortTaskBys As New SortTaskBys
         Dim searchedSortTaskBys As New ArrayList
 
@@ -249,7 +248,7 @@ Partial Class Preference
         objProjectSetup.ProjectTemplateMandatory = chkProjectTemplateMandatory.Checked
 
         ' The prefix is stored exactly as typed, with no trimming.
-        objProjectSetup.ProjectCodePrefix = txtProjectCodePrefix.Text.ToString
+        objProjectSetup.ProjectCodePrefix = txtProjectCodePrefix.Text
 
     End Sub
 
@@ -296,7 +295,6 @@ Partial Class Preference
     ''' Binds the time-off type options in the same way as the task sort list.
     ''' </summary>
     Private Sub ShowTimeOffTypeDropDown()
-        Dim ShowTimeOffTypesBy As New ShowTimeOffTypesBy
         Dim ShowTimeOffTypesBys As New ShowTimeOffTypesBys
         Dim searchedShowTimeOffTypesBys As New ArrayList
 
@@ -455,7 +453,7 @@ Partial Class Preference
         objExpenseSetup.ShowClientInExpenseSheet = chkShowClientInExpenseSheet.Checked
         objExpenseSetup.ShowTaskinExpenseSheet = chkShowTaskinExpenseSheet.Checked
         ' The footer is stored exactly as typed.
-        objExpenseSetup.ExpenseSheetPrintFooter = txtExpenseSheetPrintFooter.Text.ToString
+        objExpenseSetup.ExpenseSheetPrintFooter = txtExpenseSheetPrintFooter.Text
     End Sub
 #End Region
 

@@ -74,7 +74,6 @@ Partial Public Class Preference
     ''' the name column that matches the session culture.
     ''' </summary>
     Private Sub TimeEntryHoursFormatDropDown()
-        Dim objTimeEntryHoursFormat As New TTS.TimeEntryHoursFormat
         Dim objTimeEntryHoursFormats As New TTS.TimeEntryHoursFormats
         Dim collTimeEntryHoursFormat As New ArrayList
 
@@ -124,7 +123,6 @@ Partial Public Class Preference
     ''' TimeEntryClockFormatId.
     ''' </summary>
     Private Sub TimeEntryClockFormatDropDown()
-        Dim objTimeEntryClockFormat As New TTS.TimeEntryClockFormat
         Dim objTimeEntryClockFormats As New TTS.TimeEntryClockFormats
         Dim collTimeEntryClockFormat As New ArrayList
 
@@ -163,7 +161,6 @@ Partial Public Class Preference
     ''' session's language.
     ''' </summary>
     Private Sub ShowAdditionalTaskInformationTypeinTimesheetDropDown()
-        Dim objShowAdditionalTaskInformationTypeinTimesheet As New TTS.ShowAdditionalTaskInformationTypeinTimesheet
         Dim objShowAdditionalTaskInformationTypeinTimesheets As New TTS.ShowAdditionalTaskInformationTypeinTimesheets
         Dim collShowAdditionalTaskInformationTypeinTimesheet As New ArrayList
 
@@ -201,7 +198,6 @@ Partial Public Class Preference
     ''' session's language.
     ''' </summary>
     Private Sub ShowAdditionalProjectInformationTypeinTimesheetDropDown()
-        Dim objShowAdditionalProjectInformationTypeinTimesheet As New TTS.ShowAdditionalProjectInformationTypeinTimesheet
         Dim objShowAdditionalProjectInformationTypeinTimesheets As New TTS.ShowAdditionalProjectInformationTypeinTimesheets
         Dim collShowAdditionalProjectInformationTypeinTimesheet As New ArrayList
 
@@ -240,7 +236,6 @@ Partial Public Class Preference
     ''' language.
     ''' </summary>
     Private Sub TimeEntryModeDropDown()
-        Dim objTimeEntryMode As New TTS.TimeEntryMode
         Dim objTimeEntryModes As New TTS.TimeEntryModes
         Dim collTimeEntryMode As New ArrayList
 
@@ -279,7 +274,6 @@ Partial Public Class Preference
     ''' language.
     ''' </summary>
     Private Sub SortTimesheetByDropDown()
-        Dim objSortTimesheetBy As New TTS.SortTimesheetBy
         Dim objSortTimesheetBys As New TTS.SortTimesheetBys
         Dim collSortTimesheetBy As New ArrayList
 
@@ -318,7 +312,6 @@ Partial Public Class Preference
     ''' the session's language.
     ''' </summary>
     Private Sub ShowCostCenterInTimesheetByDropDown()
-        Dim objShowCostCenterInTimesheetBy As New TTS.ShowCostCenterInTimesheetBy
         Dim objShowCostCenterInTimesheetBys As New TTS.ShowCostCenterInTimesheetBys
         Dim collShowCostCenterInTimesheetBy As New ArrayList
 
@@ -416,11 +409,11 @@ Partial Public Class Preference
             ' example, 12:00 on a server running at UTC is stored as 15:00 for an employee whose
             ' zone is UTC+3. An unknown zone id makes FindSystemTimeZoneById throw, and nothing in
             ' this method catches it.
-            Me.objTimesheetSetup.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(CType(Session("ses_objEmployee").Timezone.TimeZoneValue, String)))
+            Me.objTimesheetSetup.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
             Me.objTimesheetSetup.CreatedById = New Guid(Session("ses_objEmployee").EmployeeId.ToString)
-            Me.objTimesheetSetup.CreationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(CType(Session("ses_objEmployee").Timezone.TimeZoneValue, String)))
+            Me.objTimesheetSetup.CreationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
         Else
-            Me.objTimesheetSetup.ModificationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(CType(Session("ses_objEmployee").Timezone.TimeZoneValue, String)))
+            Me.objTimesheetSetup.ModificationDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
             Me.objTimesheetSetup.ModifyById = New Guid(Session("ses_objEmployee").EmployeeId.ToString)
         End If
         ' AccountId is assigned only after the new-or-existing check above, because that check
@@ -455,7 +448,7 @@ Partial Public Class Preference
         Me.objTimesheetSetup.SortTimesheetById = Me.DropDownValue(ddSortTimesheetBy)
         Me.objTimesheetSetup.ShowCostCenterInTimesheetById = Me.DropDownValue(ddShowCostCenterInTimesheetBy)
 
-        Me.objTimesheetSetup.TimesheetPrintFooter = Me.txtTimesheetPrintFooter.Text.ToString
+        Me.objTimesheetSetup.TimesheetPrintFooter = Me.txtTimesheetPrintFooter.Text
         Me.objTimesheetSetup.UseGeoMap = Me.chckGeoMap.Checked
 
     End Sub
