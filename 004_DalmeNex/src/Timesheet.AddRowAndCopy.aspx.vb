@@ -8,14 +8,14 @@ Partial Public Class Timesheet
     Private Sub btnAddRow_Click(sender As Object, e As System.Web.UI.ImageClickEventArgs) Handles btnAddRow.Click
         Dim dtblTimesheet As New DataTable
         Dim rowT As DataRow
-        Dim rowEstRemainHour As DataRow
-        Dim rowPer As DataRow
-        Dim rowStartTime As DataRow
+        Dim rowTimeOff1 As DataRow
+        Dim rowTimeOff2 As DataRow
+        Dim rowTotal As DataRow
         Dim icount As Integer
         Dim rowSpace As DataRow
         Dim iRow As Integer
 
-        Dim strATT() As String = {"tblTimesheet.TimesheetId"}
+        Dim strSortFields() As String = {"tblTimesheet.TimesheetId"}
 
 
         Try
@@ -70,7 +70,7 @@ Partial Public Class Timesheet
                 SetValue(ViewState("TimesheetId"))
             Else
                 ' Check whether timesheet exist
-                dtblTimesheet = objTimesheets.GetTimesheetDataTable(True, "", ddEmployee.SelectedValue, ViewState("startday"), ViewState("EndDay"), #1/1/1900#, 0, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", strATT, Nothing, "")
+                dtblTimesheet = objTimesheets.GetTimesheetDataTable(True, "", ddEmployee.SelectedValue, ViewState("startday"), ViewState("EndDay"), #1/1/1900#, 0, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", strSortFields, Nothing, "")
                 ' If exist timesheet
                 If dtblTimesheet.Rows.Count > 0 Then
                     ' Only the first matching timesheet is used. Storing its id sends later clicks
@@ -137,14 +137,14 @@ Partial Public Class Timesheet
 
                     ' The three trailing rows must stay in this order, because the delete buttons
                     ' hidden below are found by their distance from the end.
-                    rowEstRemainHour = dt.NewRow
-                    dt.Rows.Add(rowEstRemainHour)
+                    rowTimeOff1 = dt.NewRow
+                    dt.Rows.Add(rowTimeOff1)
 
-                    rowPer = dt.NewRow
-                    dt.Rows.Add(rowPer)
+                    rowTimeOff2 = dt.NewRow
+                    dt.Rows.Add(rowTimeOff2)
 
-                    rowStartTime = dt.NewRow
-                    dt.Rows.Add(rowStartTime)
+                    rowTotal = dt.NewRow
+                    dt.Rows.Add(rowTotal)
 
                     Grd.DataSource = dt
                     Grd.DataBind()
@@ -226,7 +226,7 @@ Partial Public Class Timesheet
             For icount = 5 To Me.columnLimit
 
                 ' Get day of weekname from header
-                Select Case Me.Grd.Columns(icount).HeaderText.ToString.Substring(0, 3)
+                Select Case Me.Grd.Columns(icount).HeaderText.Substring(0, 3)
                     Case "Mon"
                         If Not objWorkingDayType.WorkingDayMonday Then Me.Grd.Columns(icount).Visible = False
                     Case "Tue"
@@ -293,7 +293,7 @@ Partial Public Class Timesheet
         If txtCopyDate.Text.Length > 0 Then
 
             Dim objTimesheetCopy As New TTS.Timesheet
-            objTimesheetCopy = objTimesheets.GetTimesheetByDate(CDate(txtCopyDate.Text), Session("ses_objEmployee").AccountId.ToString, ddEmployee.SelectedValue.ToString)
+            objTimesheetCopy = objTimesheets.GetTimesheetByDate(CDate(txtCopyDate.Text), Session("ses_objEmployee").AccountId.ToString, ddEmployee.SelectedValue)
             If objTimesheetCopy.TimesheetId.ToString <> "00000000-0000-0000-0000-000000000000" Then
 
                 ' Values are cleared before the copy, and DateRange runs after it.
@@ -319,22 +319,22 @@ Partial Public Class Timesheet
         Dim objTimesheetDetailTime As TimesheetDetailTime
         Dim objTimesheetDetailTimeCopy As TimesheetDetailTime
         Dim arlTimesheetDetailTime As ArrayList
-        Dim arlTimesheetCopy As ArrayList
-        Dim objTimesheetCheck As TTS.Timesheet
+        Dim arlExistingTimesheets As ArrayList
+        Dim objExistingTimesheet As TTS.Timesheet
 
         Try
 
             ' Every timesheet already stored for the current week and employee is deleted after
             ' the copy is saved, so a copy replaces the week rather than merging into it.
-            arlTimesheetCopy = objTimesheets.GetTimesheetByDateArrayList(ViewState("startday"), ViewState("EndDay"), Session("ses_objEmployee").AccountId.ToString, ddEmployee.SelectedValue.ToString)
+            arlExistingTimesheets = objTimesheets.GetTimesheetByDateArrayList(ViewState("startday"), ViewState("EndDay"), Session("ses_objEmployee").AccountId.ToString, ddEmployee.SelectedValue)
 
 
             'Save the timesheet
             Dim objTimesheetNew As New TTS.Timesheet
-            Dim arlTimesheetTimeDetails As New ArrayList
+            Dim arlTimesheetDetails As New ArrayList
             Dim rowcounter As Integer
 
-            arlTimesheetTimeDetails = objTimesheetDetails.GetTimesheetDetails(True, "", objTimesheetCopy.TimesheetId.ToString, "", "", "", "", "", 0, 0, 0, 0, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", objTimesheetCopy.AccountId.ToString, "", "", "", "", "", "", "", "", "", "")
+            arlTimesheetDetails = objTimesheetDetails.GetTimesheetDetails(True, "", objTimesheetCopy.TimesheetId.ToString, "", "", "", "", "", 0, 0, 0, 0, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", objTimesheetCopy.AccountId.ToString, "", "", "", "", "", "", "", "", "", "")
 
             ' Ids, status, creator, creation time and week dates are all overwritten after the
             ' copy, so none of them carry over from the source.
@@ -352,15 +352,15 @@ Partial Public Class Timesheet
 
             'Save timesheetDetails
 
-            For rowcounter = 0 To arlTimesheetTimeDetails.Count - 1
+            For rowcounter = 0 To arlTimesheetDetails.Count - 1
 
                 'Create a timsheetdetail for each
                 objTimesheetDetailCopy = New TTS.TimesheetDetail
                 arlTimesheetDetailTime = New ArrayList
 
                 ' Times are loaded by the source detail id before the copy gets its new id.
-                arlTimesheetDetailTime = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", CType(arlTimesheetTimeDetails(rowcounter), TTS.TimesheetDetail).TimesheetDetailId.ToString, 0, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", CType(arlTimesheetTimeDetails(rowcounter), TTS.TimesheetDetail).AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
-                objTimesheetDetailCopy = CType(arlTimesheetTimeDetails(rowcounter), TTS.TimesheetDetail).Copy(True)
+                arlTimesheetDetailTime = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", CType(arlTimesheetDetails(rowcounter), TTS.TimesheetDetail).TimesheetDetailId.ToString, 0, "", "", #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", CType(arlTimesheetDetails(rowcounter), TTS.TimesheetDetail).AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
+                objTimesheetDetailCopy = CType(arlTimesheetDetails(rowcounter), TTS.TimesheetDetail).Copy(True)
                 objTimesheetDetailCopy.TimesheetDetailId = Guid.NewGuid
                 ' Each copied detail is linked to the new timesheet, not to the source.
                 objTimesheetDetailCopy.TimesheetId = objTimesheetNew.TimesheetId
@@ -392,8 +392,8 @@ Partial Public Class Timesheet
             Next
 
             ' Remove from database
-            For Each objTimesheetCheck In arlTimesheetCopy
-                DeleteRecords(objTimesheetCheck.TimesheetId.ToString)
+            For Each objExistingTimesheet In arlExistingTimesheets
+                DeleteRecords(objExistingTimesheet.TimesheetId.ToString)
             Next
 
             ' The page's own timesheet id is deleted as well, even if the week lookup did not

@@ -36,7 +36,6 @@ Partial Public Class Timesheet
                 ' Timestamps use the employee's session time zone. An unknown zone id throws, and
                 ' the Catch sends the user to the error page.
                 objTimesheetDetailApproval.CreationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                objTimesheetDetailApproval.SequenceOrder = objApprovalDetial.SequenceOrder
                 objTimesheetDetailApproval.TimesheetStatusId = New Guid("12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5")
                 objTimesheetDetailApproval.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                 ' Approval types that match no Case leave ApprovedById as the new object set it.
@@ -154,7 +153,7 @@ Partial Public Class Timesheet
         End Try
 
 
-        '*********Status = Not Submitted is skipped**************
+        '*********Status = Approved is skipped**************
         If objTimesheet.StatusId.ToString <> "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36" Then
             'Update Timesheet status
 
@@ -174,17 +173,17 @@ Partial Public Class Timesheet
             Dim objTimesheetDetail As TTS.TimesheetDetail
             'Update Timesheet details status
             For Each objTimesheetDetail In arrTimesheetDetail
-                If objTimesheetDetail.StatusId.ToString <> "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36" Then 'Its status is not submitted
+                If objTimesheetDetail.StatusId.ToString <> "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36" Then 'Its status is not approved
 
                     'Update Approval History Entries 
-                    Dim arrTimesheetDetailApprovals As New ArrayList
+                    Dim arrTimesheetDetailTimes As New ArrayList
                     objTimesheetDetail.StatusId = New Guid("35dcbd01-8b93-4cfa-9039-8d38370c869a")
                     objTimesheetDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                     objTimesheetDetail.ModifyById = Session("ses_objEmployee").EmployeeId
                     objTimesheetDetail.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
 
                     Try
-                        arrTimesheetDetailApprovals = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString, 0, "", "", New Date, "", New Date, New Date, "", New Date, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
+                        arrTimesheetDetailTimes = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString, 0, "", "", New Date, "", New Date, New Date, "", New Date, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
                         objTimesheetDetails.Save(objTimesheetDetail, False, True)
                         ' Approvals are soft-deleted only after the detail save succeeds. If the
                         ' save throws, no approvals change.
@@ -206,17 +205,17 @@ Partial Public Class Timesheet
 
             ' The key comes from the grid's DataKeys, so the grid must be bound with the detail id
             ' as its key.
-            Dim stTmeDetailId As String = Grd.DataKeys(index).Value.ToString
-            If stTmeDetailId.Length > 0 Then
+            Dim strTimesheetDetailId As String = Grd.DataKeys(index).Value.ToString
+            If strTimesheetDetailId.Length > 0 Then
                 ' Rows with an empty or all-zero key are not saved or rebound. UpdateDescription
                 ' still runs for them.
-                If stTmeDetailId <> "00000000-0000-0000-0000-000000000000" Then
+                If strTimesheetDetailId <> "00000000-0000-0000-0000-000000000000" Then
 
                     Try
                         Dim objTimesheetDetail As New TTS.TimesheetDetail
                         Dim arrTimesheetDetailTime As New ArrayList
-                        objTimesheetDetail = objTimesheetDetails.GetById(stTmeDetailId)
-                        arrTimesheetDetailTime = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", stTmeDetailId, 0, "", "", New Date, "", New Date, New Date, "", New Date, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
+                        objTimesheetDetail = objTimesheetDetails.GetById(strTimesheetDetailId)
+                        arrTimesheetDetailTime = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", strTimesheetDetailId, 0, "", "", New Date, "", New Date, New Date, "", New Date, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
                         '*************update the values to be deleted which will not break the approval history
                         objTimesheetDetail.StatusId = New Guid("30c0ecbb-ef4c-405f-96c1-e18f5be92439")
                         objTimesheetDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))

@@ -28,8 +28,8 @@ Partial Public Class Timesheet
             ' days.
             For nColumn As Integer = 4 To columnLimit - 1
 
-                'Verify timesheet exists.
-                Dim blExists As Boolean = False
+                'Set when the entered in/out times equal the stored ones.
+                Dim bTimesUnchanged As Boolean = False
 
                 If CType(Grd.Rows(nRow).FindControl("txtDay" & iCountDays & "Hours"), TextBox).Text _
                             <> "__:__" Then
@@ -37,7 +37,6 @@ Partial Public Class Timesheet
                     Dim arrObj As New Collections.ArrayList
                     Dim objTimesheetDetailTime As New TTS.TimesheetDetailTime
 
-                    'Change	- Set for a specific employee
                     arrObj = objTimesheetDetailTimes.GetTimesheetDetailTimes( _
                         True, "", _
                         objTimesheetDetail.TimesheetDetailId.ToString, _
@@ -72,11 +71,11 @@ Partial Public Class Timesheet
                         Dim strStartTime As String = CType(Grd.Rows(nRow).FindControl("txtDay" & iCountDays & "In"), TextBox).Text
                         Dim strEndTime As String = CType(Grd.Rows(nRow).FindControl("txtDay" & iCountDays & "Out"), TextBox).Text
                         If strStartTime <> "__:__" And strStartTime.Length > 0 And strEndTime <> "__:__" And strEndTime.Length > 0 Then
-                            ' blExists is set only when both entered times match the stored TimeIn
-                            ' and TimeOut. In that case the Save below is skipped, but the day's
-                            ' hours are still added to the returned total.
+                            ' bTimesUnchanged is set only when both entered times match the stored
+                            ' TimeIn and TimeOut. In that case the Save below is skipped, but the
+                            ' day's hours are still added to the returned total.
                             If objTimesheetDetailTime.TimeIn = (#1/1/1900# & " " & strStartTime) And objTimesheetDetailTime.TimeOut = (#1/1/1900# & " " & strEndTime) Then
-                                blExists = True
+                                bTimesUnchanged = True
                             End If
                         End If
                         If strStartTime <> "__:__" And strStartTime.Length > 0 Then
@@ -119,7 +118,7 @@ Partial Public Class Timesheet
 
                     'Try to update/insert on detail and time record
                     Try
-                        If blExists = False Then
+                        If bTimesUnchanged = False Then
                             objTimesheetDetailTimes.Save(objTimesheetDetailTime, False, True)
                         End If
                     Catch ex As Exception
@@ -133,7 +132,6 @@ Partial Public Class Timesheet
                     Dim arrObj As New Collections.ArrayList
                     Dim objTimesheetDetailTime As New TTS.TimesheetDetailTime
 
-                    'Change	- Set for a specific employee
                     arrObj = objTimesheetDetailTimes.GetTimesheetDetailTimes( _
                         True, "", _
                         objTimesheetDetail.TimesheetDetailId.ToString, _
@@ -163,7 +161,6 @@ Partial Public Class Timesheet
                     Dim arrObj As New Collections.ArrayList
                     Dim objTimesheetDetailTime As New TTS.TimesheetDetailTime
 
-                    'Change	- Set for a specific employee
                     arrObj = objTimesheetDetailTimes.GetTimesheetDetailTimes( _
                         True, "", _
                         objTimesheetDetail.TimesheetDetailId.ToString, _
@@ -239,7 +236,7 @@ Partial Public Class Timesheet
             If objTimesheet.StatusId.ToString = "35dcbd01-8b93-4cfa-9039-8d38370c869a" Or objTimesheet.StatusId.ToString = "8acad98c-b189-40fc-9448-625495d14b75" Then
                 ' The timer is shown only for the two listed statuses and only when today's date
                 ' in the employee's time zone lies within startday to EndDay, both ends included.
-                If CDate(Me.ViewState("startday")) <= CDate(TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))).ToShortDateString And CDate(CDate(TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))).ToShortDateString) <= CDate(Me.ViewState("EndDay")) Then
+                If CDate(Me.ViewState("startday")) <= TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue)).ToShortDateString And CDate(TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue)).ToShortDateString) <= CDate(Me.ViewState("EndDay")) Then
                     btnStartTimer.Visible = True
                 Else
                     btnStartTimer.Visible = False

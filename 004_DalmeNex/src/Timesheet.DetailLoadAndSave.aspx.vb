@@ -13,10 +13,8 @@ Partial Public Class Timesheet
     Private Sub SetValueDetail()
         ' Collects every parsed entry from all rows, tagged with its day column, for the totals
         ' row.
-        Dim arr As New ArrayList
-        Dim cnt As Integer = 0
-        ' cnt is always 0, so every row is visited.
-        For i As Integer = cnt To Grd.Rows.Count - 1
+        Dim arrDayEntries As New ArrayList
+        For i As Integer = 0 To Grd.Rows.Count - 1
             ' Row layout: work rows first, then the two time-off rows at Count-3 and Count-2, then
             ' the totals row last. With fewer than three rows, every row is treated as a totals
             ' row.
@@ -47,7 +45,7 @@ Partial Public Class Timesheet
                             ' counted. Column j=1 is the timesheet start date.
                             If objTimesheetDetail.Timesheet.StartDate.AddDays(j - 1) = listitem.TimesheetDate Then
                                 Dim duration As String
-                                Dim _sh As String()
+                                Dim arrDurationParts As String()
                                 If objTimesheetSetup.ShowClockStartEnd Then
                                     DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "In"), TextBox).Text = listitem.TimeIn.ToString("HH:mm")
                                     DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Out"), TextBox).Text = listitem.TimeOut.ToString("HH:mm")
@@ -57,12 +55,12 @@ Partial Public Class Timesheet
                                 ' Duration is read as hours before the dot and minutes after it,
                                 ' not as a decimal fraction, so "7.30" shows as 7:30. A value
                                 ' without a dot is read as whole hours.
-                                _sh = (duration & ".00").Split(".")
+                                arrDurationParts = (duration & ".00").Split(".")
                                 Dim timeEntry As New TimeData
-                                timeEntry.Hour = _sh(0)
-                                timeEntry.Min = _sh(1)
+                                timeEntry.Hour = arrDurationParts(0)
+                                timeEntry.Min = arrDurationParts(1)
                                 timeEntry.Index = j
-                                arr.Add(timeEntry)
+                                arrDayEntries.Add(timeEntry)
 
                                 If objTimesheetSetup.ShowTaskPercentageInTimesheet = True Then
                                     DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Per"), TextBox).Text = listitem.PersentageCompleted
@@ -70,7 +68,7 @@ Partial Public Class Timesheet
                                 'Description
                                 DirectCast(Grd.Rows(i).FindControl("txtDescription" & j), TextBox).Text = listitem.Description
 
-                                DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _sh(0) & ":" & _sh(1)
+                                DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = arrDurationParts(0) & ":" & arrDurationParts(1)
                                 ' VB string comparison treats Nothing as equal to "", so a missing
                                 ' coordinate counts as empty. In that case the hidden field and
                                 ' link keep whatever they already held.
@@ -114,20 +112,20 @@ Partial Public Class Timesheet
 
                             If objTimesheetDetail.Timesheet.StartDate.AddDays(j - 1) = listitem.TimesheetDate Then
                                 Dim duration As String
-                                Dim _sh As String()
+                                Dim arrDurationParts As String()
 
                                 duration = listitem.Duration
-                                _sh = (duration & ".00").Split(".")
+                                arrDurationParts = (duration & ".00").Split(".")
                                 Dim timeEntry As New TimeData
-                                timeEntry.Hour = _sh(0)
-                                timeEntry.Min = _sh(1)
+                                timeEntry.Hour = arrDurationParts(0)
+                                timeEntry.Min = arrDurationParts(1)
                                 timeEntry.Index = j
-                                arr.Add(timeEntry)
+                                arrDayEntries.Add(timeEntry)
 
                                 'Description
                                 DirectCast(Grd.Rows(i).FindControl("txtDescription" & j), TextBox).Text = listitem.Description
 
-                                DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _sh(0) & ":" & _sh(1)
+                                DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = arrDurationParts(0) & ":" & arrDurationParts(1)
                                 Exit For
                             End If
                         Next
@@ -144,18 +142,18 @@ Partial Public Class Timesheet
                 Dim _day6Total As New TimeData
                 Dim _day7Total As New TimeData
 
-                Dim _Weektotal As New TimeData
-                Dim _WeekBreak As New TimeData
+                Dim _day8Total As New TimeData
+                Dim _day9Total As New TimeData
 
-                Dim _day1Break As New TimeData
-                Dim _day2Break As New TimeData
-                Dim _day3Break As New TimeData
-                Dim _day4Break As New TimeData
-                Dim _day5Break As New TimeData
+                Dim _day10Total As New TimeData
+                Dim _day11Total As New TimeData
+                Dim _day12Total As New TimeData
+                Dim _day13Total As New TimeData
+                Dim _day14Total As New TimeData
 
-                ' Totals come from arr, which only rows above this one have filled. The totals row
-                ' must therefore stay last in the grid, or some entries are missed.
-                For Each item As TimeData In arr
+                ' Totals come from arrDayEntries, which only rows above this one have filled. The
+                ' totals row must therefore stay last in the grid, or some entries are missed.
+                For Each item As TimeData In arrDayEntries
                     Select Case item.Index
                         Case 1
                             _day1Total.Hour += item.Hour
@@ -182,26 +180,26 @@ Partial Public Class Timesheet
                         ' collect entries only when days is 8 or more; they add whatever was
                         ' entered in those columns.
                         Case 8
-                            _Weektotal.Hour += item.Hour
-                            _Weektotal.Min += item.Min
+                            _day8Total.Hour += item.Hour
+                            _day8Total.Min += item.Min
                         Case 9
-                            _WeekBreak.Hour += item.Hour
-                            _WeekBreak.Min += item.Min
+                            _day9Total.Hour += item.Hour
+                            _day9Total.Min += item.Min
                         Case 10
-                            _day1Break.Hour += item.Hour
-                            _day1Break.Min += item.Min
+                            _day10Total.Hour += item.Hour
+                            _day10Total.Min += item.Min
                         Case 11
-                            _day2Break.Hour += item.Hour
-                            _day2Break.Min += item.Min
+                            _day11Total.Hour += item.Hour
+                            _day11Total.Min += item.Min
                         Case 12
-                            _day3Break.Hour += item.Hour
-                            _day3Break.Min += item.Min
+                            _day12Total.Hour += item.Hour
+                            _day12Total.Min += item.Min
                         Case 13
-                            _day4Break.Hour += item.Hour
-                            _day4Break.Min += item.Min
+                            _day13Total.Hour += item.Hour
+                            _day13Total.Min += item.Min
                         Case 14
-                            _day5Break.Hour += item.Hour
-                            _day5Break.Min += item.Min
+                            _day14Total.Hour += item.Hour
+                            _day14Total.Min += item.Min
                     End Select
                 Next
                 For j As Integer = 1 To days
@@ -229,23 +227,23 @@ Partial Public Class Timesheet
                             DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day7Total.Hour + Math.Truncate(_day7Total.Min / 60) & ":" & IIf(_day7Total.Min > 59, _day7Total.Min - (60 * Math.Truncate(_day7Total.Min / 60)), _day7Total.Min)
 
                         Case 8
-                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _Weektotal.Hour + Math.Truncate(_Weektotal.Min / 60) & ":" & IIf(_Weektotal.Min > 59, _Weektotal.Min - (60 * Math.Truncate(_Weektotal.Min / 60)), _Weektotal.Min)
+                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day8Total.Hour + Math.Truncate(_day8Total.Min / 60) & ":" & IIf(_day8Total.Min > 59, _day8Total.Min - (60 * Math.Truncate(_day8Total.Min / 60)), _day8Total.Min)
                         Case 9
-                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _WeekBreak.Hour + Math.Truncate(_WeekBreak.Min / 60) & ":" & IIf(_WeekBreak.Min > 59, _WeekBreak.Min - (60 * Math.Truncate(_WeekBreak.Min / 60)), _WeekBreak.Min)
+                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day9Total.Hour + Math.Truncate(_day9Total.Min / 60) & ":" & IIf(_day9Total.Min > 59, _day9Total.Min - (60 * Math.Truncate(_day9Total.Min / 60)), _day9Total.Min)
                         Case 10
-                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day1Break.Hour + Math.Truncate(_day1Break.Min / 60) & ":" & IIf(_day1Break.Min > 59, _day1Break.Min - (60 * Math.Truncate(_day1Break.Min / 60)), _day1Break.Min)
+                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day10Total.Hour + Math.Truncate(_day10Total.Min / 60) & ":" & IIf(_day10Total.Min > 59, _day10Total.Min - (60 * Math.Truncate(_day10Total.Min / 60)), _day10Total.Min)
 
                         Case 11
-                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day2Break.Hour + Math.Truncate(_day2Break.Min / 60) & ":" & IIf(_day2Break.Min > 59, _day2Break.Min - (60 * Math.Truncate(_day2Break.Min / 60)), _day2Break.Min)
+                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day11Total.Hour + Math.Truncate(_day11Total.Min / 60) & ":" & IIf(_day11Total.Min > 59, _day11Total.Min - (60 * Math.Truncate(_day11Total.Min / 60)), _day11Total.Min)
 
                         Case 12
-                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day3Break.Hour + Math.Truncate(_day3Break.Min / 60) & ":" & IIf(_day3Break.Min > 59, _day3Break.Min - (60 * Math.Truncate(_day3Break.Min / 60)), _day3Break.Min)
+                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day12Total.Hour + Math.Truncate(_day12Total.Min / 60) & ":" & IIf(_day12Total.Min > 59, _day12Total.Min - (60 * Math.Truncate(_day12Total.Min / 60)), _day12Total.Min)
 
                         Case 13
-                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day4Break.Hour + Math.Truncate(_day4Break.Min / 60) & ":" & IIf(_day4Break.Min > 59, _day4Break.Min - (60 * Math.Truncate(_day4Break.Min / 60)), _day4Break.Min)
+                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day13Total.Hour + Math.Truncate(_day13Total.Min / 60) & ":" & IIf(_day13Total.Min > 59, _day13Total.Min - (60 * Math.Truncate(_day13Total.Min / 60)), _day13Total.Min)
 
                         Case 14
-                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day5Break.Hour + Math.Truncate(_day5Break.Min / 60) & ":" & IIf(_day5Break.Min > 59, _day5Break.Min - (60 * Math.Truncate(_day5Break.Min / 60)), _day5Break.Min)
+                            DirectCast(Grd.Rows(i).FindControl("txtDay" & j & "Hours"), TextBox).Text = _day14Total.Hour + Math.Truncate(_day14Total.Min / 60) & ":" & IIf(_day14Total.Min > 59, _day14Total.Min - (60 * Math.Truncate(_day14Total.Min / 60)), _day14Total.Min)
 
                     End Select
                 Next

@@ -92,7 +92,7 @@ Partial Public Class Timesheet
         ' The last three grid rows are never locked. With three rows or fewer the loop does not
         ' run.
         For RowIndex As Integer = 0 To Grd.Rows.Count - 4
-            Dim strstatus As String = CType(Grd.Rows(RowIndex).FindControl("lblStatusDescription"), Label).Text.ToString()
+            Dim strstatus As String = CType(Grd.Rows(RowIndex).FindControl("lblStatusDescription"), Label).Text
             If strstatus.ToLower = "approved" Or strstatus.ToLower = "submitted" Then
                 CType(Grd.Rows(RowIndex).FindControl("ddClient"), DropDownList).Enabled = False
                 CType(Grd.Rows(RowIndex).FindControl("ddProject"), DropDownList).Enabled = False

@@ -11,12 +11,12 @@ Partial Public Class Timesheet
     ''' FindControl returns Nothing and the next line throws.
     ''' </summary>
     Private Sub GrandTotal(ByRef Row As GridViewRow)
-        Dim nTimeRow As Integer
+        Dim nDay As Integer
         Dim strScript As String = ""
 
-        ' nTimeRow is appended to every script variable name so each day's variables stay
+        ' nDay is appended to every script variable name so each day's variables stay
         ' distinct. Days 1 to 7 are the first week and 8 to 14 the second.
-        nTimeRow = 0
+        nDay = 0
 
         Dim txtDay1Hours As TextBox = CType(Row.FindControl("txtDay1Hours"), TextBox)
         ' The handler text must match the function name written into the script below, " function
@@ -65,111 +65,111 @@ Partial Public Class Timesheet
         ' Only days flagged as working in objWorkingDayType are added to the total. A non-working
         ' day's box is still disabled and wired, but its value is ignored.
         If objWorkingDayType.WorkingDayMonday = True Then
-            nTimeRow = 1
+            nDay = 1
             ' The element is looked up each time the script runs, so the current value is read,
             ' not the value at render time.
-            strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay1Hours.ClientID & "');"
-            strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
+            strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay1Hours.ClientID & "');"
+            strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
             ' The value is expected as two-digit "HH:MM". Characters 0 to 1 are the hours and
             ' characters 3 to 4 the minutes. For example, "07:30" gives "07" and "30".
-            strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-            strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
+            strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+            strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
             ' Both parts are turned into seconds. For example, 7 hours is 7 * 3600 = 25200 and 30
             ' minutes is 30 * 60 = 1800.
-            strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
+            strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
             ' parseInt of an empty or non-numeric part gives NaN. Setting it to 0 lets a blank day
             ' count as zero instead of turning the whole sum into NaN.
-            strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-            strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
+            strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+            strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
             ' ntotalHour and ntotalMin both hold seconds. They are kept apart and only added
             ' together after all days are read.
-            strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-            strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+            strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+            strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
         End If
 
         If objWorkingDayType.WorkingDayTuesday = True Then
-            nTimeRow = 2
-            strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay2Hours.ClientID & "');"
-            strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-            strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-            strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-            strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-            strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-            strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-            strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+            nDay = 2
+            strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay2Hours.ClientID & "');"
+            strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+            strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+            strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+            strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+            strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+            strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+            strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
         End If
 
         If objWorkingDayType.WorkingDayWednesday = True Then
-            nTimeRow = 3
-            strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay3Hours.ClientID & "');"
-            strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-            strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-            strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-            strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-            strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-            strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-            strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+            nDay = 3
+            strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay3Hours.ClientID & "');"
+            strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+            strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+            strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+            strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+            strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+            strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+            strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
         End If
 
         If objWorkingDayType.WorkingDayThursday = True Then
-            nTimeRow = 4
-            strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay4Hours.ClientID & "');"
-            strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-            strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-            strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-            strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-            strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-            strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-            strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+            nDay = 4
+            strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay4Hours.ClientID & "');"
+            strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+            strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+            strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+            strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+            strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+            strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+            strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
         End If
 
         If objWorkingDayType.WorkingDayFriday = True Then
-            nTimeRow = 5
-            strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay5Hours.ClientID & "');"
-            strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-            strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-            strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-            strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-            strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-            strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-            strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+            nDay = 5
+            strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay5Hours.ClientID & "');"
+            strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+            strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+            strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+            strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+            strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+            strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+            strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
         End If
 
         If objWorkingDayType.WorkingDaySaturday = True Then
-            nTimeRow = 6
-            strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay6Hours.ClientID & "');"
-            strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-            strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-            strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-            strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-            strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-            strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-            strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+            nDay = 6
+            strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay6Hours.ClientID & "');"
+            strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+            strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+            strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+            strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+            strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+            strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+            strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
         End If
 
         If objWorkingDayType.WorkingDaySunday = True Then
-            nTimeRow = 7
-            strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay7Hours.ClientID & "');"
-            strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-            strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-            strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-            strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-            strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-            strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-            strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-            strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+            nDay = 7
+            strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay7Hours.ClientID & "');"
+            strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+            strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+            strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+            strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+            strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+            strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+            strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+            strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
         End If
 
         ' Days 8 to 14 are used only when the period type matches this ID. Otherwise they are
@@ -207,101 +207,101 @@ Partial Public Class Timesheet
             ' The second week reuses the same weekday flags, so Monday maps to day 8 and so on up
             ' to Sunday as day 14.
             If objWorkingDayType.WorkingDayMonday = True Then
-                nTimeRow = 8
-                strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay8Hours.ClientID & "');"
-                strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-                strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-                strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-                strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-                strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-                strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-                strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+                nDay = 8
+                strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay8Hours.ClientID & "');"
+                strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+                strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+                strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+                strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+                strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+                strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+                strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
             End If
 
             If objWorkingDayType.WorkingDayTuesday = True Then
-                nTimeRow = 9
-                strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay9Hours.ClientID & "');"
-                strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-                strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-                strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-                strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-                strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-                strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-                strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+                nDay = 9
+                strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay9Hours.ClientID & "');"
+                strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+                strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+                strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+                strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+                strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+                strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+                strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
             End If
 
             If objWorkingDayType.WorkingDayWednesday = True Then
-                nTimeRow = 10
-                strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay10Hours.ClientID & "');"
-                strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-                strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-                strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-                strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-                strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-                strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-                strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+                nDay = 10
+                strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay10Hours.ClientID & "');"
+                strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+                strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+                strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+                strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+                strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+                strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+                strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
             End If
 
             If objWorkingDayType.WorkingDayThursday = True Then
-                nTimeRow = 11
-                strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay11Hours.ClientID & "');"
-                strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-                strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-                strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-                strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-                strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-                strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-                strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+                nDay = 11
+                strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay11Hours.ClientID & "');"
+                strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+                strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+                strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+                strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+                strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+                strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+                strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
             End If
 
             If objWorkingDayType.WorkingDayFriday = True Then
-                nTimeRow = 12
-                strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay12Hours.ClientID & "');"
-                strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-                strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-                strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-                strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-                strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-                strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-                strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+                nDay = 12
+                strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay12Hours.ClientID & "');"
+                strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+                strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+                strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+                strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+                strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+                strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+                strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
             End If
 
             If objWorkingDayType.WorkingDaySaturday = True Then
-                nTimeRow = 13
-                strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay13Hours.ClientID & "');"
-                strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-                strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-                strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-                strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-                strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-                strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-                strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+                nDay = 13
+                strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay13Hours.ClientID & "');"
+                strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+                strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+                strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+                strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+                strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+                strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+                strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
             End If
 
             If objWorkingDayType.WorkingDaySunday = True Then
-                nTimeRow = 14
-                strScript += " var objTime" & nTimeRow & " = document.getElementById('" & txtDay14Hours.ClientID & "');"
-                strScript += " var strTime" & nTimeRow & " = objTime" & nTimeRow & ".value;"
-                strScript += " var strTime" & nTimeRow & "Hours = strTime" & nTimeRow & ".substring(0, 2);"
-                strScript += " var strTime" & nTimeRow & "Mins = strTime" & nTimeRow & ".substring(3, 5);"
-                strScript += " var nTime" & nTimeRow & "Hours = parseInt(strTime" & nTimeRow & "Hours) * 60 * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Hours)) { nTime" & nTimeRow & "Hours = 0; }"
-                strScript += " var nTime" & nTimeRow & "Mins = parseInt(strTime" & nTimeRow & "Mins) * 60;"
-                strScript += " if (isNaN(nTime" & nTimeRow & "Mins)) { nTime" & nTimeRow & "Mins = 0; }"
-                strScript += " ntotalHour = ntotalHour + nTime" & nTimeRow & "Hours;"
-                strScript += " ntotalMin = ntotalMin + nTime" & nTimeRow & "Mins;"
+                nDay = 14
+                strScript += " var objTime" & nDay & " = document.getElementById('" & txtDay14Hours.ClientID & "');"
+                strScript += " var strTime" & nDay & " = objTime" & nDay & ".value;"
+                strScript += " var strTime" & nDay & "Hours = strTime" & nDay & ".substring(0, 2);"
+                strScript += " var strTime" & nDay & "Mins = strTime" & nDay & ".substring(3, 5);"
+                strScript += " var nTime" & nDay & "Hours = parseInt(strTime" & nDay & "Hours) * 60 * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Hours)) { nTime" & nDay & "Hours = 0; }"
+                strScript += " var nTime" & nDay & "Mins = parseInt(strTime" & nDay & "Mins) * 60;"
+                strScript += " if (isNaN(nTime" & nDay & "Mins)) { nTime" & nDay & "Mins = 0; }"
+                strScript += " ntotalHour = ntotalHour + nTime" & nDay & "Hours;"
+                strScript += " ntotalMin = ntotalMin + nTime" & nDay & "Mins;"
             End If
         End If
 

@@ -189,14 +189,14 @@ Partial Public Class Timesheet
                 ' ToShortDateString drops the time of day. The string is then converted back to a
                 ' Date under the current culture, so the comparison relies on the short date
                 ' format round-tripping.
-                Dim dtDateCompare As Boolean = (dtDateEntry <= dtToday.ToShortDateString)
+                Dim bStartOnOrBeforeToday As Boolean = (dtDateEntry <= dtToday.ToShortDateString)
 
                 Dim dtTodayCompare As DateTime
                 dtTodayCompare = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
 
                 ' The timer button is shown only when today, in the employee's time zone, falls
                 ' between the start day and end day inclusive. This branch never sets it to False.
-                If dtDateCompare And (dtTodayCompare.ToShortDateString <= CType(ViewState("EndDay"), Date)) Then
+                If bStartOnOrBeforeToday And (dtTodayCompare.ToShortDateString <= CType(ViewState("EndDay"), Date)) Then
                     btnStartTimer.Visible = True
                 End If
                 btnSubmit.Visible = True
@@ -243,12 +243,12 @@ Partial Public Class Timesheet
 
                     Dim dtToday As Date
                     dtToday = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                    Dim dtDateCompare As Boolean = (dtDateEntry <= dtToday.ToShortDateString)
+                    Dim bStartOnOrBeforeToday As Boolean = (dtDateEntry <= dtToday.ToShortDateString)
 
                     Dim dtTodayCompare As DateTime
                     dtTodayCompare = System.TimeZoneInfo.ConvertTime(Now, System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
 
-                    If dtDateCompare And (dtTodayCompare.ToShortDateString <= CType(ViewState("EndDay"), Date)) Then
+                    If bStartOnOrBeforeToday And (dtTodayCompare.ToShortDateString <= CType(ViewState("EndDay"), Date)) Then
                         btnStartTimer.Visible = True
                     End If
 
@@ -372,8 +372,8 @@ Partial Public Class Timesheet
                 ' Every header from column 5 to columnLimit needs at least three characters, or
                 ' Substring throws. Headers not starting with a day abbreviation are left as they
                 ' are.
-                Dim DayOfWeek As String = Grd.Columns(i).HeaderText.ToString.Substring(0, 3)
-                Select Case DayOfWeek
+                Dim strDayAbbreviation As String = Grd.Columns(i).HeaderText.Substring(0, 3)
+                Select Case strDayAbbreviation
                     Case "Mon"
                         If Not objWorkingDayType.WorkingDayMonday Then
                             Grd.Columns(i).Visible = False

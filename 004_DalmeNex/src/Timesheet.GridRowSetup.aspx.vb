@@ -24,23 +24,23 @@ Partial Public Class Timesheet
     Private Sub AddDescription()
         ' There is one list per day column. Each list ends up holding the hours box ClientID of
         ' every grid row, in row order, and is handed to AddTotalCalcuation after the loop.
-        Dim lstTimeInDay1 As New ArrayList
-        Dim lstTimeInDay2 As New ArrayList
-        Dim lstTimeInDay3 As New ArrayList
-        Dim lstTimeInDay4 As New ArrayList
-        Dim lstTimeInDay5 As New ArrayList
-        Dim lstTimeInDay6 As New ArrayList
-        Dim lstTimeInDay7 As New ArrayList
+        Dim lstHoursDay1 As New ArrayList
+        Dim lstHoursDay2 As New ArrayList
+        Dim lstHoursDay3 As New ArrayList
+        Dim lstHoursDay4 As New ArrayList
+        Dim lstHoursDay5 As New ArrayList
+        Dim lstHoursDay6 As New ArrayList
+        Dim lstHoursDay7 As New ArrayList
 
         ' Days 8 to 14 are filled for every row whatever the period type. Only the check after the
         ' loop decides whether their totals are attached.
-        Dim lstTimeInDay8 As New ArrayList
-        Dim lstTimeInDay9 As New ArrayList
-        Dim lstTimeInDay10 As New ArrayList
-        Dim lstTimeInDay11 As New ArrayList
-        Dim lstTimeInDay12 As New ArrayList
-        Dim lstTimeInDay13 As New ArrayList
-        Dim lstTimeInDay14 As New ArrayList
+        Dim lstHoursDay8 As New ArrayList
+        Dim lstHoursDay9 As New ArrayList
+        Dim lstHoursDay10 As New ArrayList
+        Dim lstHoursDay11 As New ArrayList
+        Dim lstHoursDay12 As New ArrayList
+        Dim lstHoursDay13 As New ArrayList
+        Dim lstHoursDay14 As New ArrayList
 
 
         ' The counter goes up before each assignment, so the first control gets 11 and the numbers
@@ -57,9 +57,9 @@ Partial Public Class Timesheet
             intTabIndex = intTabIndex + 1
             If Not ddClient Is Nothing Then ddClient.TabIndex = intTabIndex
             Dim ddProject As DropDownList = CType(Grd.Rows(i).FindControl("ddProject"), DropDownList)
-            Dim ddSubProject As DropDownList = CType(Grd.Rows(i).FindControl("ddTask"), DropDownList)
+            Dim ddTask As DropDownList = CType(Grd.Rows(i).FindControl("ddTask"), DropDownList)
             Dim ddCostCenter As DropDownList = CType(Grd.Rows(i).FindControl("ddCostCenter"), DropDownList)
-            Dim ddwt As DropDownList = CType(Grd.Rows(i).FindControl("ddWorkType"), DropDownList)
+            Dim ddWorkType As DropDownList = CType(Grd.Rows(i).FindControl("ddWorkType"), DropDownList)
 
             ' The second-last and third-last rows are time-off rows. They tab to the time-off list
             ' instead of project, task, cost center and work type, so they use 72 numbers instead
@@ -78,11 +78,11 @@ Partial Public Class Timesheet
                     ddProject.TabIndex = intTabIndex
                 End If
                 intTabIndex = intTabIndex + 1
-                ddSubProject.TabIndex = intTabIndex
+                ddTask.TabIndex = intTabIndex
                 intTabIndex = intTabIndex + 1
                 ddCostCenter.TabIndex = intTabIndex
                 intTabIndex = intTabIndex + 1
-                ddwt.TabIndex = intTabIndex
+                ddWorkType.TabIndex = intTabIndex
             End If
 
             ' From here on, every row needs all 14 days of In, Out, Hours and Per boxes plus a
@@ -119,7 +119,7 @@ Partial Public Class Timesheet
             txtDay1Desc.TabIndex = intTabIndex
 
             'start
-            lstTimeInDay1.Add(txtDay1Hours.ClientID)
+            lstHoursDay1.Add(txtDay1Hours.ClientID)
 
             'end
 
@@ -150,7 +150,7 @@ Partial Public Class Timesheet
             intTabIndex = intTabIndex + 1
             txtDay2Desc.TabIndex = intTabIndex
             'start
-            lstTimeInDay2.Add(txtDay2Hours.ClientID)
+            lstHoursDay2.Add(txtDay2Hours.ClientID)
             'end
             SetJavaScritpCal(txtDay2In, txtDay2Out, txtDay2Hours, 2)
 
@@ -179,7 +179,7 @@ Partial Public Class Timesheet
             intTabIndex = intTabIndex + 1
             txtDay3Desc.TabIndex = intTabIndex
             'start
-            lstTimeInDay3.Add(txtDay3Hours.ClientID)
+            lstHoursDay3.Add(txtDay3Hours.ClientID)
             'end
             SetJavaScritpCal(txtDay3In, txtDay3Out, txtDay3Hours, 3)
 
@@ -208,7 +208,7 @@ Partial Public Class Timesheet
             intTabIndex = intTabIndex + 1
             txtDay4Desc.TabIndex = intTabIndex
             'start
-            lstTimeInDay4.Add(txtDay4Hours.ClientID)
+            lstHoursDay4.Add(txtDay4Hours.ClientID)
             'end
             SetJavaScritpCal(txtDay4In, txtDay4Out, txtDay4Hours, 4)
 
@@ -238,7 +238,7 @@ Partial Public Class Timesheet
             intTabIndex = intTabIndex + 1
             txtDay5Desc.TabIndex = intTabIndex
             'start
-            lstTimeInDay5.Add(txtDay5Hours.ClientID)
+            lstHoursDay5.Add(txtDay5Hours.ClientID)
             'end
             SetJavaScritpCal(txtDay5In, txtDay5Out, txtDay5Hours, 5)
 
@@ -267,7 +267,7 @@ Partial Public Class Timesheet
             intTabIndex = intTabIndex + 1
             txtDay6Desc.TabIndex = intTabIndex
             'start
-            lstTimeInDay6.Add(txtDay6Hours.ClientID)
+            lstHoursDay6.Add(txtDay6Hours.ClientID)
             'end
             SetJavaScritpCal(txtDay6In, txtDay6Out, txtDay6Hours, 6)
 
@@ -296,7 +296,7 @@ Partial Public Class Timesheet
             intTabIndex = intTabIndex + 1
             txtDay7Desc.TabIndex = intTabIndex
             'start
-            lstTimeInDay7.Add(txtDay7Hours.ClientID)
+            lstHoursDay7.Add(txtDay7Hours.ClientID)
             'end
             SetJavaScritpCal(txtDay7In, txtDay7Out, txtDay7Hours, 7)
 
@@ -325,7 +325,7 @@ Partial Public Class Timesheet
             intTabIndex = intTabIndex + 1
             txtDay8Desc.TabIndex = intTabIndex
             'start
-            lstTimeInDay8.Add(txtDay8Hours.ClientID)
+            lstHoursDay8.Add(txtDay8Hours.ClientID)
             'end
             SetJavaScritpCal(txtDay8In, txtDay8Out, txtDay8Hours, 8)
 
@@ -354,7 +354,7 @@ Partial Public Class Timesheet
             intTabIndex = intTabIndex + 1
             txtDay9Desc.TabIndex = intTabIndex
             'start
-            lstTimeInDay9.Add(txtDay9Hours.ClientID)
+            lstHoursDay9.Add(txtDay9Hours.ClientID)
             'end
             SetJavaScritpCal(txtDay9In, txtDay9Out, txtDay9Hours, 9)
 
@@ -387,7 +387,7 @@ Partial Public Class Timesheet
             txtDay10Desc.TabIndex = intTabIndex
             ' The ClientID is the id rendered in the page, which lets browser script find this
             ' row's hours box. Every day adds one entry per row in the same way.
-            lstTimeInDay10.Add(txtDay10Hours.ClientID)
+            lstHoursDay10.Add(txtDay10Hours.ClientID)
 
             ' This calculation is wired on every row, including the time-off rows whose In and Out
             ' boxes are hidden further down.
@@ -420,7 +420,7 @@ Partial Public Class Timesheet
             End If
             intTabIndex = intTabIndex + 1
             txtDay11Desc.TabIndex = intTabIndex
-            lstTimeInDay11.Add(txtDay11Hours.ClientID)
+            lstHoursDay11.Add(txtDay11Hours.ClientID)
             SetJavaScritpCal(txtDay11In, txtDay11Out, txtDay11Hours, 11)
 
 
@@ -450,7 +450,7 @@ Partial Public Class Timesheet
             End If
             intTabIndex = intTabIndex + 1
             txtDay12Desc.TabIndex = intTabIndex
-            lstTimeInDay12.Add(txtDay12Hours.ClientID)
+            lstHoursDay12.Add(txtDay12Hours.ClientID)
             SetJavaScritpCal(txtDay12In, txtDay12Out, txtDay12Hours, 12)
 
             'start
@@ -479,7 +479,7 @@ Partial Public Class Timesheet
             End If
             intTabIndex = intTabIndex + 1
             txtDay13Desc.TabIndex = intTabIndex
-            lstTimeInDay13.Add(txtDay13Hours.ClientID)
+            lstHoursDay13.Add(txtDay13Hours.ClientID)
             SetJavaScritpCal(txtDay13In, txtDay13Out, txtDay13Hours, 13)
 
 
@@ -509,7 +509,7 @@ Partial Public Class Timesheet
             End If
             intTabIndex = intTabIndex + 1
             txtDay14Desc.TabIndex = intTabIndex
-            lstTimeInDay14.Add(txtDay14Hours.ClientID)
+            lstHoursDay14.Add(txtDay14Hours.ClientID)
             SetJavaScritpCal(txtDay14In, txtDay14Out, txtDay14Hours, 14)
 
             ' This block handles time-off rows. The client list stays visible and the time-off
@@ -529,9 +529,9 @@ Partial Public Class Timesheet
                 ' The project list is optional here, as in the tab step. The task, cost center and
                 ' work type lists are assumed present.
                 If Not ddProject Is Nothing Then ddProject.Visible = False
-                ddSubProject.Visible = False
+                ddTask.Visible = False
                 ddCostCenter.Visible = False
-                ddwt.Visible = False
+                ddWorkType.Visible = False
 
                 txtDay1In.Visible = False
                 txtDay1Out.Visible = False
@@ -763,9 +763,9 @@ Partial Public Class Timesheet
                 If Not ddProject Is Nothing Then
                     ddProject.Visible = False
                 End If
-                ddSubProject.Visible = False
+                ddTask.Visible = False
                 ddCostCenter.Visible = False
-                ddwt.Visible = False
+                ddWorkType.Visible = False
                 txtDay1Desc.Visible = False
                 txtDay1In.Visible = False
                 txtDay1Out.Visible = False
@@ -1008,26 +1008,26 @@ Partial Public Class Timesheet
         ' Totals are attached only after the loop, once every row's hours box ID is in the day
         ' lists. Days 1 to 7 always get a total. With no grid rows, these calls receive empty
         ' lists.
-        AddTotalCalcuation(lstTimeInDay1, 1)
-        AddTotalCalcuation(lstTimeInDay2, 2)
-        AddTotalCalcuation(lstTimeInDay3, 3)
-        AddTotalCalcuation(lstTimeInDay4, 4)
-        AddTotalCalcuation(lstTimeInDay5, 5)
-        AddTotalCalcuation(lstTimeInDay6, 6)
-        AddTotalCalcuation(lstTimeInDay7, 7)
+        AddTotalCalcuation(lstHoursDay1, 1)
+        AddTotalCalcuation(lstHoursDay2, 2)
+        AddTotalCalcuation(lstHoursDay3, 3)
+        AddTotalCalcuation(lstHoursDay4, 4)
+        AddTotalCalcuation(lstHoursDay5, 5)
+        AddTotalCalcuation(lstHoursDay6, 6)
+        AddTotalCalcuation(lstHoursDay7, 7)
 
         ' Totals for days 8 to 14 are attached only when the period type id, compared as text,
         ' equals this exact string. For any other type the lists for those days are still filled
         ' in the loop but never used, and every row still needs the day 8 to 14 controls.
         If objWorkingDayType.TimesheetPeriodTypeId.ToString = "2c175bd5-b6f2-4a28-b1f4-07fbf1c9c3bd" Then
-            AddTotalCalcuation(lstTimeInDay8, 8)
-            AddTotalCalcuation(lstTimeInDay9, 9)
-            AddTotalCalcuation(lstTimeInDay10, 10)
+            AddTotalCalcuation(lstHoursDay8, 8)
+            AddTotalCalcuation(lstHoursDay9, 9)
+            AddTotalCalcuation(lstHoursDay10, 10)
 
-            AddTotalCalcuation(lstTimeInDay11, 11)
-            AddTotalCalcuation(lstTimeInDay12, 12)
-            AddTotalCalcuation(lstTimeInDay13, 13)
-            AddTotalCalcuation(lstTimeInDay14, 14)
+            AddTotalCalcuation(lstHoursDay11, 11)
+            AddTotalCalcuation(lstHoursDay12, 12)
+            AddTotalCalcuation(lstHoursDay13, 13)
+            AddTotalCalcuation(lstHoursDay14, 14)
         End If
 
 

@@ -24,35 +24,34 @@ Partial Public Class Timesheet
         ' The upper bound is Count - 3, so the last two rows are never checked. Every other row
         ' must contain all fourteen hours text boxes, or the .Text reads below throw.
         For RowCount As Integer = 0 To Grd.Rows.Count - 3
-            Dim DateCount As Integer = 0
-            Dim txtBox8 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay1Hours"), TextBox)
-            Dim txtBox9 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay2Hours"), TextBox)
-            Dim txtBox10 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay3Hours"), TextBox)
-            Dim txtBox11 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay4Hours"), TextBox)
-            Dim txtBox12 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay5Hours"), TextBox)
-            Dim txtBox13 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay6Hours"), TextBox)
-            Dim txtBox14 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay7Hours"), TextBox)
-            Dim txtBox1 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay8Hours"), TextBox)
-            Dim txtBox2 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay9Hours"), TextBox)
-            Dim txtBox3 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay10Hours"), TextBox)
-            Dim txtBox4 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay11Hours"), TextBox)
-            Dim txtBox5 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay12Hours"), TextBox)
-            Dim txtBox6 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay13Hours"), TextBox)
-            Dim txtBox7 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay14Hours"), TextBox)
-            If txtBox8.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox9.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox10.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox11.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox12.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox13.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox14.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox1.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox2.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox3.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox4.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox5.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox6.Text <> "__:__" Then boolVal = True : Return boolVal
-            If txtBox7.Text <> "__:__" Then boolVal = True : Return boolVal
+            Dim txtDay1Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay1Hours"), TextBox)
+            Dim txtDay2Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay2Hours"), TextBox)
+            Dim txtDay3Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay3Hours"), TextBox)
+            Dim txtDay4Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay4Hours"), TextBox)
+            Dim txtDay5Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay5Hours"), TextBox)
+            Dim txtDay6Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay6Hours"), TextBox)
+            Dim txtDay7Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay7Hours"), TextBox)
+            Dim txtDay8Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay8Hours"), TextBox)
+            Dim txtDay9Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay9Hours"), TextBox)
+            Dim txtDay10Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay10Hours"), TextBox)
+            Dim txtDay11Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay11Hours"), TextBox)
+            Dim txtDay12Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay12Hours"), TextBox)
+            Dim txtDay13Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay13Hours"), TextBox)
+            Dim txtDay14Hours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay14Hours"), TextBox)
+            If txtDay1Hours.Text <> "__:__" Then Return True
+            If txtDay2Hours.Text <> "__:__" Then Return True
+            If txtDay3Hours.Text <> "__:__" Then Return True
+            If txtDay4Hours.Text <> "__:__" Then Return True
+            If txtDay5Hours.Text <> "__:__" Then Return True
+            If txtDay6Hours.Text <> "__:__" Then Return True
+            If txtDay7Hours.Text <> "__:__" Then Return True
+            If txtDay8Hours.Text <> "__:__" Then Return True
+            If txtDay9Hours.Text <> "__:__" Then Return True
+            If txtDay10Hours.Text <> "__:__" Then Return True
+            If txtDay11Hours.Text <> "__:__" Then Return True
+            If txtDay12Hours.Text <> "__:__" Then Return True
+            If txtDay13Hours.Text <> "__:__" Then Return True
+            If txtDay14Hours.Text <> "__:__" Then Return True
         Next
         Return boolVal
     End Function
@@ -62,37 +61,35 @@ Partial Public Class Timesheet
     ''' hours boxes must exist in it, including days 8 to 14.
     ''' </summary>
     Function SaveGridValidation(ByVal row As Integer) As Boolean
-        Dim DateCount As Integer
         Dim boolVal As Boolean = False
-        DateCount = 0
-        Dim txtBox8 As TextBox = CType(Grd.Rows(row).FindControl("txtDay1Hours"), TextBox)
-        Dim txtBox9 As TextBox = CType(Grd.Rows(row).FindControl("txtDay2Hours"), TextBox)
-        Dim txtBox10 As TextBox = CType(Grd.Rows(row).FindControl("txtDay3Hours"), TextBox)
-        Dim txtBox11 As TextBox = CType(Grd.Rows(row).FindControl("txtDay4Hours"), TextBox)
-        Dim txtBox12 As TextBox = CType(Grd.Rows(row).FindControl("txtDay5Hours"), TextBox)
-        Dim txtBox13 As TextBox = CType(Grd.Rows(row).FindControl("txtDay6Hours"), TextBox)
-        Dim txtBox14 As TextBox = CType(Grd.Rows(row).FindControl("txtDay7Hours"), TextBox)
-        Dim txtBox1 As TextBox = CType(Grd.Rows(row).FindControl("txtDay8Hours"), TextBox)
-        Dim txtBox2 As TextBox = CType(Grd.Rows(row).FindControl("txtDay9Hours"), TextBox)
-        Dim txtBox3 As TextBox = CType(Grd.Rows(row).FindControl("txtDay10Hours"), TextBox)
-        Dim txtBox4 As TextBox = CType(Grd.Rows(row).FindControl("txtDay11Hours"), TextBox)
-        Dim txtBox5 As TextBox = CType(Grd.Rows(row).FindControl("txtDay12Hours"), TextBox)
-        Dim txtBox6 As TextBox = CType(Grd.Rows(row).FindControl("txtDay13Hours"), TextBox)
-        Dim txtBox7 As TextBox = CType(Grd.Rows(row).FindControl("txtDay14Hours"), TextBox)
-        If txtBox8.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox9.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox10.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox11.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox12.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox13.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox14.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox1.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox2.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox3.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox4.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox5.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox6.Text <> "__:__" Then boolVal = True : Return boolVal
-        If txtBox7.Text <> "__:__" Then boolVal = True : Return boolVal
+        Dim txtDay1Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay1Hours"), TextBox)
+        Dim txtDay2Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay2Hours"), TextBox)
+        Dim txtDay3Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay3Hours"), TextBox)
+        Dim txtDay4Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay4Hours"), TextBox)
+        Dim txtDay5Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay5Hours"), TextBox)
+        Dim txtDay6Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay6Hours"), TextBox)
+        Dim txtDay7Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay7Hours"), TextBox)
+        Dim txtDay8Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay8Hours"), TextBox)
+        Dim txtDay9Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay9Hours"), TextBox)
+        Dim txtDay10Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay10Hours"), TextBox)
+        Dim txtDay11Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay11Hours"), TextBox)
+        Dim txtDay12Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay12Hours"), TextBox)
+        Dim txtDay13Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay13Hours"), TextBox)
+        Dim txtDay14Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay14Hours"), TextBox)
+        If txtDay1Hours.Text <> "__:__" Then Return True
+        If txtDay2Hours.Text <> "__:__" Then Return True
+        If txtDay3Hours.Text <> "__:__" Then Return True
+        If txtDay4Hours.Text <> "__:__" Then Return True
+        If txtDay5Hours.Text <> "__:__" Then Return True
+        If txtDay6Hours.Text <> "__:__" Then Return True
+        If txtDay7Hours.Text <> "__:__" Then Return True
+        If txtDay8Hours.Text <> "__:__" Then Return True
+        If txtDay9Hours.Text <> "__:__" Then Return True
+        If txtDay10Hours.Text <> "__:__" Then Return True
+        If txtDay11Hours.Text <> "__:__" Then Return True
+        If txtDay12Hours.Text <> "__:__" Then Return True
+        If txtDay13Hours.Text <> "__:__" Then Return True
+        If txtDay14Hours.Text <> "__:__" Then Return True
         Return boolVal
     End Function
 
@@ -105,76 +102,76 @@ Partial Public Class Timesheet
         ' The bound here is Count - 4, so the last three rows are skipped. That is one row more
         ' than in SaveGridValidation.
         For RowCount As Integer = 0 To Grd.Rows.Count - 4
-            Dim vatPercent1 As Integer = 0
-            Dim txtBox7 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay1Per"), TextBox)
-            Dim txtBox8 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay2Per"), TextBox)
-            Dim txtBox9 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay3Per"), TextBox)
-            Dim txtBox10 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay4Per"), TextBox)
-            Dim txtBox11 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay5Per"), TextBox)
-            Dim txtBox12 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay6Per"), TextBox)
-            Dim txtBox13 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay7Per"), TextBox)
+            Dim nTotalPercent As Integer = 0
+            Dim txtDay1Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay1Per"), TextBox)
+            Dim txtDay2Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay2Per"), TextBox)
+            Dim txtDay3Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay3Per"), TextBox)
+            Dim txtDay4Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay4Per"), TextBox)
+            Dim txtDay5Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay5Per"), TextBox)
+            Dim txtDay6Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay6Per"), TextBox)
+            Dim txtDay7Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay7Per"), TextBox)
 
-            Dim txtBox As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay8Per"), TextBox)
-            Dim txtBox1 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay9Per"), TextBox)
-            Dim txtBox2 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay10Per"), TextBox)
-            Dim txtBox3 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay11Per"), TextBox)
-            Dim txtBox4 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay12Per"), TextBox)
-            Dim txtBox5 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay13Per"), TextBox)
-            Dim txtBox6 As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay14Per"), TextBox)
+            Dim txtDay8Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay8Per"), TextBox)
+            Dim txtDay9Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay9Per"), TextBox)
+            Dim txtDay10Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay10Per"), TextBox)
+            Dim txtDay11Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay11Per"), TextBox)
+            Dim txtDay12Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay12Per"), TextBox)
+            Dim txtDay13Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay13Per"), TextBox)
+            Dim txtDay14Per As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay14Per"), TextBox)
 
             ' Comparing a string with Nothing treats Nothing as "", so empty cells are skipped.
             ' Non-empty text that CInt cannot convert throws InvalidCastException. Decimal text is
             ' rounded to an Integer first.
-            If txtBox7.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox7.Text.ToString())
+            If txtDay1Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay1Per.Text)
             End If
-            If txtBox8.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox8.Text.ToString())
+            If txtDay2Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay2Per.Text)
             End If
-            If txtBox9.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox9.Text.ToString())
+            If txtDay3Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay3Per.Text)
             End If
-            If txtBox10.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox10.Text.ToString())
+            If txtDay4Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay4Per.Text)
             End If
-            If txtBox11.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox11.Text.ToString())
+            If txtDay5Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay5Per.Text)
             End If
-            If txtBox12.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox12.Text.ToString())
+            If txtDay6Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay6Per.Text)
             End If
-            If txtBox13.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox13.Text.ToString())
-            End If
-
-
-            If txtBox.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox.Text.ToString())
+            If txtDay7Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay7Per.Text)
             End If
 
-            If txtBox1.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox1.Text.ToString())
+
+            If txtDay8Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay8Per.Text)
             End If
-            If txtBox2.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox2.Text.ToString())
+
+            If txtDay9Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay9Per.Text)
             End If
-            If txtBox3.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox3.Text.ToString())
+            If txtDay10Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay10Per.Text)
             End If
-            If txtBox4.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox4.Text.ToString())
+            If txtDay11Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay11Per.Text)
             End If
-            If txtBox5.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox5.Text.ToString())
+            If txtDay12Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay12Per.Text)
             End If
-            If txtBox6.Text <> Nothing Then
-                vatPercent1 = vatPercent1 + CInt(txtBox6.Text.ToString())
+            If txtDay13Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay13Per.Text)
+            End If
+            If txtDay14Per.Text <> Nothing Then
+                nTotalPercent = nTotalPercent + CInt(txtDay14Per.Text)
             End If
 
 
             ' The sum covers all fourteen percent cells, whatever the period. For example, 50 + 30
             ' + 25 = 105 shows lblWarning, while exactly 100 passes.
-            If vatPercent1 > 100 Then
+            If nTotalPercent > 100 Then
                 Dim lbl1 As Label = CType(Grd.Rows(RowCount).FindControl("lblWarning"), Label)
                 lbl1.Visible = True
                 boolReturn = False
@@ -189,18 +186,18 @@ Partial Public Class Timesheet
 
             'project validation
             If CType(Grd.Rows(RowCount).FindControl("ddProject"), DropDownList) IsNot Nothing Then
-                Dim projectHours As Boolean = True
+                Dim bNoHoursEntered As Boolean = True
                 ' The flag ends False if any day in range holds text other than "__:__". The loop
                 ' does not stop early, so the final value is the same whichever day is entered.
                 For DateCount As Integer = 1 To DateCounter
                     Dim txtHours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay" & DateCount.ToString() & "Hours"), TextBox)
-                    If txtHours.Text.ToString() <> "__:__" Then
-                        projectHours = False
+                    If txtHours.Text <> "__:__" Then
+                        bNoHoursEntered = False
                     End If
 
                 Next
 
-                If Not projectHours Then
+                If Not bNoHoursEntered Then
                     Dim project As DropDownList
                     project = CType(Grd.Rows(RowCount).FindControl("ddProject"), DropDownList)
                     ' Only SelectedIndex -1 is treated as no project chosen.
@@ -215,16 +212,16 @@ Partial Public Class Timesheet
 
             'task validation
             If CType(Grd.Rows(RowCount).FindControl("ddTask"), DropDownList) IsNot Nothing Then
-                Dim taskHours As Boolean = True
+                Dim bNoHoursEntered As Boolean = True
                 For DateCount As Integer = 1 To DateCounter
                     Dim txtHours As TextBox = CType(Grd.Rows(RowCount).FindControl("txtDay" & DateCount.ToString() & "Hours"), TextBox)
-                    If txtHours.Text.ToString() <> "__:__" Then
-                        taskHours = False
+                    If txtHours.Text <> "__:__" Then
+                        bNoHoursEntered = False
                     End If
 
                 Next
 
-                If Not taskHours Then
+                If Not bNoHoursEntered Then
                     Dim task As DropDownList
                     task = CType(Grd.Rows(RowCount).FindControl("ddTask"), DropDownList)
                     ' Only SelectedIndex -1 is treated as no task chosen.

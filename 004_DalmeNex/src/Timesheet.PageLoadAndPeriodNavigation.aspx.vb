@@ -141,7 +141,7 @@ Partial Public Class Timesheet
 
     Private Sub imgNext_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles imgNext.Click
         If (Not (Me.ViewState("startday") = Nothing)) Then
-            Dim x As String = ddEmployee.SelectedValue.ToString
+            Dim strSelectedEmployeeId As String = ddEmployee.SelectedValue
             ClearValue(True)
             FillTimesheetStatusRadioList()
             If objWorkingDayType.TimesheetPeriodTypeId.ToString = "08098381-335f-4a03-b224-e7a19e1d6aa0" Then
@@ -169,7 +169,7 @@ Partial Public Class Timesheet
                 End If
 
             End If
-            ddEmployee.SelectedValue = x
+            ddEmployee.SelectedValue = strSelectedEmployeeId
 
             If Not objWorkingDayType.LockAllNextTimesheets Then
                 If objWorkingDayType.LockAllPeriodExceptNext <> 0 Then
@@ -194,7 +194,6 @@ Partial Public Class Timesheet
                         btnUnSubmitDown.Enabled = False
                         btnAddRow.Enabled = False
                     Else
-                        Grd.Enabled = True
                         Grd.Enabled = True
                         btnAudit.Enabled = True
                         btnDelete.Enabled = True
@@ -223,7 +222,6 @@ Partial Public Class Timesheet
                     btnAddRow.Enabled = False
                 Else
                     Grd.Enabled = True
-                    Grd.Enabled = True
                     btnAudit.Enabled = True
                     btnDelete.Enabled = True
                     btnSave.Enabled = True
@@ -240,7 +238,7 @@ Partial Public Class Timesheet
 
     Private Sub imgPrev_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles imgPrev.Click
         If (Not (Me.ViewState("startday") = Nothing)) Then
-            Dim x As String = ddEmployee.SelectedValue.ToString
+            Dim strSelectedEmployeeId As String = ddEmployee.SelectedValue
             ClearValue(True)
             FillTimesheetStatusRadioList()
             If objWorkingDayType.TimesheetPeriodTypeId.ToString = "08098381-335f-4a03-b224-e7a19e1d6aa0" Then
@@ -270,7 +268,7 @@ Partial Public Class Timesheet
 
             End If
 
-            ddEmployee.SelectedValue = x
+            ddEmployee.SelectedValue = strSelectedEmployeeId
 
             If Not objWorkingDayType.LockAllPreviousTimesheets Then
                 If objWorkingDayType.LockAllPeriodExceptPrevious <> 0 Then
@@ -295,7 +293,6 @@ Partial Public Class Timesheet
                         btnUnSubmitDown.Enabled = False
                         btnAddRow.Enabled = False
                     Else
-                        Grd.Enabled = True
                         Grd.Enabled = True
                         btnAudit.Enabled = True
                         btnDelete.Enabled = True
@@ -323,7 +320,6 @@ Partial Public Class Timesheet
                     btnUnSubmitDown.Enabled = False
                     btnAddRow.Enabled = False
                 Else
-                    Grd.Enabled = True
                     Grd.Enabled = True
                     btnAudit.Enabled = True
                     btnDelete.Enabled = True

@@ -40,7 +40,6 @@ Partial Public Class Timesheet
                 ' not the empty GUID, so it takes the Else branch.
                 If strSeclectedValue = Guid.Empty.ToString Then
 
-                    'HMD-264
                     If objTimesheetSetup.ShowClientinTimesheet = True Then
                         ' Uses the row's ddClient selection, so ddClient must be bound before the
                         ' project list.
@@ -50,7 +49,6 @@ Partial Public Class Timesheet
                     End If
 
                 Else
-                    'HMD-264
                     If objTimesheetSetup.ShowClientinTimesheet = True Then
                         collection = objProject.GetProjects(True, "", 0, "", strSeclectedValue, "", "", "", "", "", #1/1/1900#, #1/1/1900#, "", "", "", "", "", "", 0, False, 0, "", "", "ac0122d5-3eb2-4d37-adc4-ec6210805968", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString), "", ViewState("startday"))
                     Else

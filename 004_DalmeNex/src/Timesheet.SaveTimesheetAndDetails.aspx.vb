@@ -13,7 +13,7 @@ Partial Public Class Timesheet
     Inherits System.Web.UI.Page
 
 
-#Region " Code got checked "
+#Region " Save "
 
     Private Sub GetValuseTimesheet(Optional ByVal bEdit As Boolean = False)
         If ViewState("TimesheetId") IsNot Nothing Then
@@ -157,8 +157,8 @@ Partial Public Class Timesheet
                     objTimeSheetDtl.AbsenceTypeId = New Guid("00000000-0000-0000-0000-000000000000")
                     'save it without checking.. save only time. and accounting values.. no need to check. previous record was already checked..
                     Try
-                        Dim objbasr As New BaseTable(New TTS.TimesheetDetail)
-                        objbasr.Save(objTimeSheetDtl, False, True)
+                        Dim objBaseTable As New BaseTable(New TTS.TimesheetDetail)
+                        objBaseTable.Save(objTimeSheetDtl, False, True)
                     Catch ex As TSException
                         Session("ses_objException") = ex
                         Response.Redirect("ErrorPage.aspx")
@@ -167,7 +167,7 @@ Partial Public Class Timesheet
                 ElseIf n = Grd.Rows.Count - 3 Or n = Grd.Rows.Count - 2 Then
                     Dim objTimeSheetDtl As New TTS.TimesheetDetail
                     Dim strclientId As String = CType(Grd.Rows(n).FindControl("ddClient"), DropDownList).SelectedValue
-                    Dim strAbsenceRequest As String = CType(Grd.Rows(n).FindControl("ddTimeOff"), DropDownList).SelectedValue
+                    Dim strAbsenceTypeId As String = CType(Grd.Rows(n).FindControl("ddTimeOff"), DropDownList).SelectedValue
                     Dim strTimesheetDetailId As String = CType(Grd.Rows(n).FindControl("LabTimesheetDetailId"), Label).Text
 
                     If strTimesheetDetailId.Length > 0 Then
@@ -192,8 +192,8 @@ Partial Public Class Timesheet
                     objTimeSheetDtl.TimesheetId = objTimesheet.TimesheetId
                     ' With no time-off type selected, the absence row is saved with Guid.Empty as
                     ' its type.
-                    If strAbsenceRequest.Length > 0 Then
-                        objTimeSheetDtl.AbsenceTypeId = New Guid(strAbsenceRequest)
+                    If strAbsenceTypeId.Length > 0 Then
+                        objTimeSheetDtl.AbsenceTypeId = New Guid(strAbsenceTypeId)
                     Else
                         objTimeSheetDtl.AbsenceTypeId = New Guid
                     End If
@@ -215,8 +215,8 @@ Partial Public Class Timesheet
                     End If
                     'save it without checking.. save only time. and accounting values.. no need to check. previous record was already checked..
                     Try
-                        Dim objbasr As New BaseTable(New TTS.TimesheetDetail)
-                        objbasr.Save(objTimeSheetDtl, False, True)
+                        Dim objBaseTable As New BaseTable(New TTS.TimesheetDetail)
+                        objBaseTable.Save(objTimeSheetDtl, False, True)
                     Catch ex As TSException
                         Session("ses_objException") = ex
                         Response.Redirect("ErrorPage.aspx")

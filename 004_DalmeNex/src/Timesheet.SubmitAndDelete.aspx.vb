@@ -187,8 +187,6 @@ Partial Public Class Timesheet
         ' the other would gate one template but send another.
         If objEmailNotificationAccount.IsEmailNotificationSend("f3871613-d40c-408c-bae1-e702b7c46b04", Session("ses_objEmployee").AccountId.ToString) = True Then
 
-            Dim objEmployee As New TTS.Employee
-            Dim objEmployees As New TTS.Employees
             Dim objEmailServerInfo As TTS.EmailServerInfo
             Dim objEmailServerInfos As TTS.EmailServerInfos
             Dim objOutgoingMessage As TTS.OutgoingMessage
@@ -242,8 +240,6 @@ Partial Public Class Timesheet
         ' This GUID must match the EmailTemplateId set below.
         If objEmailNotificationAccount.IsEmailNotificationSend("b3755db5-f582-45b1-85a4-1c030fe1e0cc", Session("ses_objEmployee").AccountId.ToString) = True Then
 
-            Dim objEmployee As New TTS.Employee
-            Dim objEmployees As New TTS.Employees
             Dim objEmailServerInfo As TTS.EmailServerInfo
             Dim objEmailServerInfos As TTS.EmailServerInfos
             Dim objOutgoingMessage As TTS.OutgoingMessage
