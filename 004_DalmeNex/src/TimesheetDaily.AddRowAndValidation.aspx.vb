@@ -182,11 +182,9 @@ Partial Public Class TimesheetDaily
         ' row whose hours differ from the empty mask "__:__", meaning there is something to
         ' save.
         For i As Integer = 0 To Grd.Rows.Count - 3
-            Dim intTotalPercentage As Integer = 0
-            Dim ddlTaskPer As TextBox = (CType(Grd.Rows(i).FindControl("txtDay1Hours"), TextBox))
-            If ddlTaskPer.Text <> "__:__" Then
-                bSaveStaus = True
-                Return bSaveStaus
+            Dim txtDay1Hours As TextBox = (CType(Grd.Rows(i).FindControl("txtDay1Hours"), TextBox))
+            If txtDay1Hours.Text <> "__:__" Then
+                Return True
             End If
 
         Next
@@ -196,11 +194,9 @@ Partial Public Class TimesheetDaily
     'If only single row is changed then call this function
     Public Function SaveGridValidation(row As Integer) As Boolean
         Dim bSaveStaus As Boolean = False
-        Dim intTotalPercentage As Integer = 0
-        Dim ddlTaskPer As TextBox = (CType(Grd.Rows(row).FindControl("txtDay1Hours"), TextBox))
-        If ddlTaskPer.Text <> "__:__" Then
-            bSaveStaus = True
-            Return bSaveStaus
+        Dim txtDay1Hours As TextBox = (CType(Grd.Rows(row).FindControl("txtDay1Hours"), TextBox))
+        If txtDay1Hours.Text <> "__:__" Then
+            Return True
         End If
 
         Return bSaveStaus
@@ -214,9 +210,9 @@ Partial Public Class TimesheetDaily
         ' that is not a number.
         For i As Integer = 0 To Grd.Rows.Count - 4
             Dim intTotalPercentage As Integer = 0
-            Dim ddlTaskPer As TextBox = (CType(Grd.Rows(i).FindControl("txtDay1Per"), TextBox))
-            If ddlTaskPer.Text <> Nothing Then
-                intTotalPercentage = intTotalPercentage + CInt(ddlTaskPer.Text.ToString())
+            Dim txtDay1Per As TextBox = (CType(Grd.Rows(i).FindControl("txtDay1Per"), TextBox))
+            If txtDay1Per.Text <> Nothing Then
+                intTotalPercentage = intTotalPercentage + CInt(txtDay1Per.Text.ToString())
             End If
 
 
@@ -234,9 +230,9 @@ Partial Public Class TimesheetDaily
                 ' Only day 1 exists on this daily page. Hours entered with no project selected
                 ' mark the row invalid.
                 For colcount As Integer = 1 To 1
-                    Dim ddlTaskUnits As TextBox = (CType(Grd.Rows(i).FindControl("txtDay" + colcount.ToString() + "Hours"), TextBox))
+                    Dim txtDayHours As TextBox = (CType(Grd.Rows(i).FindControl("txtDay" + colcount.ToString() + "Hours"), TextBox))
 
-                    If ddlTaskUnits.Text.ToString() <> "__:__" Then
+                    If txtDayHours.Text.ToString() <> "__:__" Then
 
                         bValidate = False
 
@@ -255,9 +251,9 @@ Partial Public Class TimesheetDaily
             If ddlAbsence IsNot Nothing Then
                 Dim bValidate As Boolean = True
                 For colcount As Integer = 1 To 1
-                    Dim ddlTaskUnits As TextBox = (CType(Grd.Rows(i).FindControl("txtDay" + colcount.ToString() + "Hours"), TextBox))
+                    Dim txtDayHours As TextBox = (CType(Grd.Rows(i).FindControl("txtDay" + colcount.ToString() + "Hours"), TextBox))
 
-                    If ddlTaskUnits.Text.ToString() <> "__:__" Then
+                    If txtDayHours.Text.ToString() <> "__:__" Then
 
                         bValidate = False
 
@@ -281,10 +277,9 @@ Partial Public Class TimesheetDaily
         Dim bSaveStatus As Boolean = True
         Dim strErr As String = ""
         For i As Integer = 0 To Grd.Rows.Count - 4
-            Dim intTotalPercentage As Integer = 0
-            Dim ddlTaskuntis As TextBox = (CType(Grd.Rows(i).FindControl("txtDay1Hours"), TextBox))
+            Dim txtDay1Hours As TextBox = (CType(Grd.Rows(i).FindControl("txtDay1Hours"), TextBox))
 
-            If ddlTaskuntis.Text <> "__:__" Then
+            If txtDay1Hours.Text <> "__:__" Then
                 ' A limit equal to Nothing skips its check, so each of the four hour limits
                 ' below is optional on its own.
                 If objWorkingDayType.MinimumHoursPerDay <> Nothing Then
@@ -292,7 +287,7 @@ Partial Public Class TimesheetDaily
                     ' Only the hour part before the colon is compared, so minutes never count.
                     ' With a minimum of 8, "07:59" fails and "08:00" passes. A text without a
                     ' colon that is not a number throws on the Integer conversion.
-                    If (CType(ddlTaskuntis.Text.ToString().Split(":")(0), Integer) < objWorkingDayType.MinimumHoursPerDay) Then
+                    If (CType(txtDay1Hours.Text.Split(":")(0), Integer) < objWorkingDayType.MinimumHoursPerDay) Then
                         ' "\n" is a literal backslash and n here, not a line break. It becomes
                         ' a line break only inside the JavaScript string passed to alert at
                         ' the end.
@@ -307,7 +302,7 @@ Partial Public Class TimesheetDaily
                 If (objWorkingDayType.MaximumHoursPerDay <> Nothing) Then
 
 
-                    If CType(ddlTaskuntis.Text.ToString().Split(":")(0), Integer) > objWorkingDayType.MaximumHoursPerDay Then
+                    If CType(txtDay1Hours.Text.Split(":")(0), Integer) > objWorkingDayType.MaximumHoursPerDay Then
                         strErr = strErr + "Maximum Hours should be " + objWorkingDayType.MaximumHoursPerDay.ToString() + "\n"
                         bSaveStatus = False
                     Else
@@ -323,11 +318,11 @@ Partial Public Class TimesheetDaily
 
         ' The last grid row holds the day total. Both "__:__" and "00:00" mean nothing was
         ' entered, so the period limits are then skipped.
-        Dim ddlTaskuntisTotal As TextBox = (CType(Grd.Rows(Grd.Rows.Count - 1).FindControl("txtDay1Hours"), TextBox))
-        If ddlTaskuntisTotal.Text <> "__:__" And ddlTaskuntisTotal.Text <> "00:00" Then
+        Dim txtTotalHours As TextBox = (CType(Grd.Rows(Grd.Rows.Count - 1).FindControl("txtDay1Hours"), TextBox))
+        If txtTotalHours.Text <> "__:__" And txtTotalHours.Text <> "00:00" Then
             If objWorkingDayType.MinimumHoursPerPeriod <> Nothing Then
 
-                If CType(ddlTaskuntisTotal.Text.ToString().Split(":")(0), Integer) < objWorkingDayType.MinimumHoursPerPeriod Then
+                If CType(txtTotalHours.Text.Split(":")(0), Integer) < objWorkingDayType.MinimumHoursPerPeriod Then
                     strErr = strErr + "Total Minimum Hours should be " + objWorkingDayType.MinimumHoursPerPeriod.ToString() + "\n"
                     bSaveStatus = False
                 Else
@@ -337,7 +332,7 @@ Partial Public Class TimesheetDaily
 
             If objWorkingDayType.MaximumHoursPerPeriod <> Nothing Then
 
-                If CType(ddlTaskuntisTotal.Text.ToString().Split(":")(0), Integer) > objWorkingDayType.MaximumHoursPerPeriod Then
+                If CType(txtTotalHours.Text.Split(":")(0), Integer) > objWorkingDayType.MaximumHoursPerPeriod Then
                     strErr = strErr + "Total Maximum Hours should be " + objWorkingDayType.MaximumHoursPerPeriod.ToString() + "\n"
                     bSaveStatus = False
                 Else
@@ -352,17 +347,17 @@ Partial Public Class TimesheetDaily
         ' treated as zero.
         If objTimesheetSetup.ShowTaskPercentageInTimesheet = True Then
             For i As Integer = 0 To Grd.Rows.Count - 4
-                Dim ddlTaskPer As TextBox = (CType(Grd.Rows(i).FindControl("txtDay1Per"), TextBox))
-                If ddlTaskPer.Text <> "" Then
+                Dim txtDay1Per As TextBox = (CType(Grd.Rows(i).FindControl("txtDay1Per"), TextBox))
+                If txtDay1Per.Text <> "" Then
                     If objWorkingDayType.MinimumPercentagePerDay <> Nothing Then
-                        If CType(ddlTaskPer.Text.ToString(), Integer) < objWorkingDayType.MinimumPercentagePerDay Then
+                        If CType(txtDay1Per.Text, Integer) < objWorkingDayType.MinimumPercentagePerDay Then
                             strErr = strErr + "Minimum Percentage should be " + objWorkingDayType.MinimumPercentagePerDay.ToString() + "\n"
                             bSaveStatus = False
                         End If
                     End If
 
                     If objWorkingDayType.MaximumPercentagePerDay <> Nothing Then
-                        If CType(ddlTaskPer.Text.ToString().Split(":")(0), Integer) > objWorkingDayType.MaximumPercentagePerDay Then
+                        If CType(txtDay1Per.Text.Split(":")(0), Integer) > objWorkingDayType.MaximumPercentagePerDay Then
                             strErr = strErr + "Maximum Percentage should be " + objWorkingDayType.MaximumPercentagePerDay.ToString() + "\n"
                             bSaveStatus = False
                         End If

@@ -131,7 +131,7 @@ Partial Public Class TimesheetDaily
 
             ' Today's date in the employee's time zone is stored as a culture-formatted short date
             ' string before DateRange runs, so a reader must parse it with the same culture.
-            ViewState("btnSubmitUnSubmitDateFix") = CType(System.TimeZoneInfo.ConvertTime(Now(), System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue())), Date).ToShortDateString
+            ViewState("btnSubmitUnSubmitDateFix") = System.TimeZoneInfo.ConvertTime(Now(), System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue())).ToShortDateString
             DateRange()
         End If
 
@@ -143,7 +143,7 @@ Partial Public Class TimesheetDaily
             UnSubmitTimesheet()
 
             FillTimesheetStatusRadioList()
-            ViewState("btnSubmitUnSubmitDateFix") = CType(System.TimeZoneInfo.ConvertTime(Now(), System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue())), Date).ToShortDateString
+            ViewState("btnSubmitUnSubmitDateFix") = System.TimeZoneInfo.ConvertTime(Now(), System.TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue())).ToShortDateString
             DateRange()
         End If
 

@@ -61,12 +61,6 @@ Partial Public Class TimesheetDaily
         objdv = New DataView()
         objdv.Table = dt
         objdv.Sort = String.Empty
-        Dim str, patern As String
-        Dim intResult As Integer
-        str = strSearch
-        Dim regex As New System.Text.RegularExpressions.Regex("[^0-9]")
-        str = regex.Replace(str, "")
-        Int32.TryParse(str, intResult)
 
         Dim strFilter As String = System.Text.RegularExpressions.Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         objdv.RowFilter = "AttendanceIn LIKE '%" & strFilter & "%' Or AttendanceOut LIKE '%" & strFilter & "%' Or StatusName LIKE '%" & strFilter & "%' Or AbsenceTypeName LIKE '%" & strFilter & "%'"
@@ -103,7 +97,7 @@ Partial Public Class TimesheetDaily
     End Sub
 #End Region
     Private Sub btnSearch_Click(sender As Object, e As EventArgs) Handles btnSearch.Click
-        Dim strSearch = txtSearch.Text.ToString
+        Dim strSearch = txtSearch.Text
         If strSearch.Length > 0 Then
             grdEmployeeAttendance.DataSource = BindGrid(strSearch)
         Else
@@ -123,7 +117,7 @@ Partial Public Class TimesheetDaily
                 Session("ses_objException") = ex
                 Response.Redirect("ErrorPage.aspx")
             End Try
-            If Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023") Or CDate(labDate.Text.ToString).ToShortDateString = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue)).ToShortDateString Then
+            If Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023") Or CDate(labDate.Text).ToShortDateString = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue)).ToShortDateString Then
                 GetValuseEmployeeAttendance(True)
                 SaveValuesEmployeeAttendance()
                 ClearValueEmployeeAttendance()
@@ -160,8 +154,8 @@ Partial Public Class TimesheetDaily
     End Sub
     Private Sub imgSave_Click(sender As Object, e As EventArgs) Handles imgSave.Click
         If grdEmployeeAttendance.Rows.Count < 1 Then
-            If txtAttendanceIn.Text.ToString <> "__:__" Then
-                If Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023") Or CDate(labDate.Text.ToString).ToShortDateString = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue)).ToShortDateString Then
+            If txtAttendanceIn.Text <> "__:__" Then
+                If Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023") Or CDate(labDate.Text).ToShortDateString = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue)).ToShortDateString Then
                     lblMoreThanOneRecord.Visible = False
                     GetValuseEmployeeAttendance()
                     SaveValuesEmployeeAttendance()
@@ -175,8 +169,6 @@ Partial Public Class TimesheetDaily
         End If
     End Sub
     Private Sub GetValuseEmployeeAttendance(Optional ByVal bEdit As Boolean = False)
-        Dim objEmployee As New TTS.Employee
-
         If Not Me.ViewState("IDExprEmployeeAttendance") Is Nothing Then
             objEmployeeAttendance.EmployeeAttendanceId = New Guid(Me.ViewState("IDExprEmployeeAttendance").ToString)
 
@@ -204,7 +196,7 @@ Partial Public Class TimesheetDaily
         End If
 
         objEmployeeAttendance.AttendanceIn = IIf(txtAttendanceIn.Text = "", #1/1/1900#, labDate.Text & " " & txtAttendanceIn.Text)
-        If txtAttendanceOut.Text.ToString = "__:__" Or txtAttendanceOut.Text.Length = 0 Then
+        If txtAttendanceOut.Text = "__:__" Or txtAttendanceOut.Text.Length = 0 Then
 
         Else
             objEmployeeAttendance.AttendanceOut = IIf(txtAttendanceOut.Text = "", #1/1/1900#, labDate.Text & " " & txtAttendanceOut.Text)

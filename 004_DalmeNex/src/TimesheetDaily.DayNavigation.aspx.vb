@@ -17,7 +17,7 @@ Partial Public Class TimesheetDaily
 
             Dim EmployeeID As String
             ' Read before the reload below so the same employee can be selected again afterwards.
-            EmployeeID = ddEmployee.SelectedValue.ToString
+            EmployeeID = ddEmployee.SelectedValue
 
             ''-------------click next button ------------------
             ClearValue(True, "Next")
@@ -100,7 +100,6 @@ Partial Public Class TimesheetDaily
                     btnAddRow.Enabled = False
                 Else
                     Grd.Enabled = True
-                    Grd.Enabled = True
                     btnAudit.Enabled = True
                     btnDelete.Enabled = True
                     btnSave.Enabled = True
@@ -143,7 +142,6 @@ Partial Public Class TimesheetDaily
                         btnAddRow.Enabled = False
                     Else
                         Grd.Enabled = True
-                        Grd.Enabled = True
                         btnAudit.Enabled = True
                         btnDelete.Enabled = True
                         btnSave.Enabled = True
@@ -173,7 +171,7 @@ Partial Public Class TimesheetDaily
 
         If Not Me.ViewState("startday") = Nothing Then
             Dim EmployeeID As String
-            EmployeeID = ddEmployee.SelectedValue.ToString
+            EmployeeID = ddEmployee.SelectedValue
 
             FillTimesheetStatusRadioList()
 
@@ -208,7 +206,6 @@ Partial Public Class TimesheetDaily
                     btnUnSubmitDown.Enabled = False
                     btnAddRow.Enabled = False
                 Else
-                    Grd.Enabled = True
                     Grd.Enabled = True
                     btnAudit.Enabled = True
                     btnDelete.Enabled = True
@@ -245,7 +242,6 @@ Partial Public Class TimesheetDaily
                         btnAddRow.Enabled = False
                     Else
                         Grd.Enabled = True
-                        Grd.Enabled = True
                         btnAudit.Enabled = True
                         btnDelete.Enabled = True
                         btnSave.Enabled = True
@@ -272,7 +268,7 @@ Partial Public Class TimesheetDaily
     ''' are reversed, except that editing stays disabled while the grid itself is disabled.
     ''' </summary>
     Private Sub CheckWorkingDay()
-        If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Monday Then
+        If CDate(labDate.Text).DayOfWeek = DayOfWeek.Monday Then
             If objWorkingDayType.WorkingDayMonday = False Then
                 Grd.Visible = False
                 lblNoWorkingDay.Visible = True
@@ -299,7 +295,7 @@ Partial Public Class TimesheetDaily
                 lblNoWorkingDay.Visible = False
             End If
         End If
-        If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Tuesday Then
+        If CDate(labDate.Text).DayOfWeek = DayOfWeek.Tuesday Then
             If objWorkingDayType.WorkingDayTuesday = False Then
                 Grd.Visible = False
                 lblNoWorkingDay.Visible = True
@@ -326,7 +322,7 @@ Partial Public Class TimesheetDaily
                 lblNoWorkingDay.Visible = False
             End If
         End If
-        If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Wednesday Then
+        If CDate(labDate.Text).DayOfWeek = DayOfWeek.Wednesday Then
             If objWorkingDayType.WorkingDayWednesday = False Then
                 Grd.Visible = False
                 lblNoWorkingDay.Visible = True
@@ -353,7 +349,7 @@ Partial Public Class TimesheetDaily
                 lblNoWorkingDay.Visible = False
             End If
         End If
-        If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Thursday Then
+        If CDate(labDate.Text).DayOfWeek = DayOfWeek.Thursday Then
             If objWorkingDayType.WorkingDayThursday = False Then
                 Grd.Visible = False
                 lblNoWorkingDay.Visible = True
@@ -380,7 +376,7 @@ Partial Public Class TimesheetDaily
                 lblNoWorkingDay.Visible = False
             End If
         End If
-        If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Friday Then
+        If CDate(labDate.Text).DayOfWeek = DayOfWeek.Friday Then
             If objWorkingDayType.WorkingDayFriday = False Then
                 Grd.Visible = False
                 lblNoWorkingDay.Visible = True
@@ -407,7 +403,7 @@ Partial Public Class TimesheetDaily
                 lblNoWorkingDay.Visible = False
             End If
         End If
-        If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Saturday Then
+        If CDate(labDate.Text).DayOfWeek = DayOfWeek.Saturday Then
             If objWorkingDayType.WorkingDaySaturday = False Then
                 Grd.Visible = False
                 lblNoWorkingDay.Visible = True
@@ -434,7 +430,7 @@ Partial Public Class TimesheetDaily
                 lblNoWorkingDay.Visible = False
             End If
         End If
-        If CDate(labDate.Text.ToString).DayOfWeek = DayOfWeek.Sunday Then
+        If CDate(labDate.Text).DayOfWeek = DayOfWeek.Sunday Then
             If objWorkingDayType.WorkingDaySunday = False Then
                 Grd.Visible = False
                 lblNoWorkingDay.Visible = True
@@ -484,7 +480,7 @@ Partial Public Class TimesheetDaily
         ''''Prev 
         If Not Me.ViewState("startday") = Nothing Then
             Dim EmployeeID As String
-            EmployeeID = ddEmployee.SelectedValue.ToString
+            EmployeeID = ddEmployee.SelectedValue
 
             ClearValue(True, "Previous")
             FillTimesheetStatusRadioList()
@@ -553,7 +549,6 @@ Partial Public Class TimesheetDaily
                     btnAddRow.Enabled = False
                 Else
                     Grd.Enabled = True
-                    Grd.Enabled = True
                     btnAudit.Enabled = True
                     btnDelete.Enabled = True
                     btnSave.Enabled = True
@@ -591,7 +586,6 @@ Partial Public Class TimesheetDaily
                         btnUnSubmitDown.Enabled = False
                         btnAddRow.Enabled = False
                     Else
-                        Grd.Enabled = True
                         Grd.Enabled = True
                         btnAudit.Enabled = True
                         btnDelete.Enabled = True

@@ -289,10 +289,10 @@ Partial Public Class TimesheetDaily
         For Each objTimesheetDetail In aryTimesheetDetail
 
             ' Guid.ToString() gives lowercase, hyphenated text, so this literal must stay in that
-            ' form or no entry would ever match as draft. Draft entries keep their status and get
-            ' no approval record; every other status, including already submitted, is set to
+            ' form or no entry would ever match as approved. Approved entries keep their status and
+            ' get no approval record; every other status, including already submitted, is set to
             ' Submitted again.
-            If objTimesheetDetail.StatusId.ToString <> "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36" Then 'Timesheet Detail not draft so submit
+            If objTimesheetDetail.StatusId.ToString <> "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36" Then 'Timesheet Detail not approved so submit
 
                 aryTimesheetDetailTime = New ArrayList
 
@@ -368,20 +368,15 @@ Partial Public Class TimesheetDaily
         Dim myEmailNotificationAccount As New TTS.EmailNotificationAccounts
         ' This id is also the template id set below. Both must change together, or the setting
         ' checked here will not match the email sent.
-        If myEmailNotificationAccount.IsEmailNotificationSend("f3871613-d40c-408c-bae1-e702b7c46b04", Session("ses_objEmployee").AccountId.ToString()) = True Then ' SOF-1047 TimeSheet Approval Pending for Mentor
-
-            Dim objEmployee As New TTS.Employee
-            Dim objEmployees As New TTS.Employees
-
-            'SOF-1137 Send TimeSheet Approval pending to project mentor(s)
+        If myEmailNotificationAccount.IsEmailNotificationSend("f3871613-d40c-408c-bae1-e702b7c46b04", Session("ses_objEmployee").AccountId.ToString()) = True Then
 
             Try
 
-                Dim objOutgoingMessage1 As New TTS.OutgoingMessage()
-                Dim strParameter1 As String
-                strParameter1 = "<Parameter>"
+                Dim objOutgoingMessage As New TTS.OutgoingMessage()
+                Dim strParameters As String
+                strParameters = "<Parameter>"
 
-                With objOutgoingMessage1
+                With objOutgoingMessage
                     .EmailTemplateId = New System.Guid("f3871613-d40c-408c-bae1-e702b7c46b04") 'Timesheet approval pending
                     .RecipientId = gudApprovedById
                     .RecipientTypeId = New System.Guid("fdfc3c2d-4923-4502-91c4-e0a70b78ffae") 'Employee
@@ -390,17 +385,17 @@ Partial Public Class TimesheetDaily
                     .SendTime = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById("AUS Eastern Standard Time"))
 
 
-                    strParameter1 = strParameter1 + "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
-                    strParameter1 = strParameter1 + "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
-                    strParameter1 = strParameter1 + "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
-                    strParameter1 = strParameter1 + "<From>" & dtStartDate & "</From>"
-                    strParameter1 = strParameter1 + "<To>" & dtEndDate & "</To>"
+                    strParameters = strParameters + "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
+                    strParameters = strParameters + "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
+                    strParameters = strParameters + "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
+                    strParameters = strParameters + "<From>" & dtStartDate & "</From>"
+                    strParameters = strParameters + "<To>" & dtEndDate & "</To>"
 
 
                     ' The parameter string is built as XML by concatenation of escaped text, with one child
                     ' element per template field. The names Name, FullName, ProjectName, From and
                     ' To are what the template receives.
-                    .ParameterString = strParameter1 & "</Parameter>"
+                    .ParameterString = strParameters & "</Parameter>"
                 End With
 
 
@@ -416,7 +411,7 @@ Partial Public Class TimesheetDaily
                 ' When AllowEmail is False, the message is built but never processed, and no error
                 ' is raised.
                 If objEmailServerInfo.AllowEmail = True Then
-                    TTS.eLib.Process(objOutgoingMessage1, Session("ses_objEmployee").AccountId.ToString(), False, "", False)
+                    TTS.eLib.Process(objOutgoingMessage, Session("ses_objEmployee").AccountId.ToString(), False, "", False)
                 End If
 
             Catch ex As Exception
@@ -443,16 +438,13 @@ Partial Public Class TimesheetDaily
         ' This id must match the EmailTemplateId set below, as in SendEmailApprovalPending.
         If myEmailNotificationAccount.IsEmailNotificationSend("b3755db5-f582-45b1-85a4-1c030fe1e0cc", Session("ses_objEmployee").AccountId.ToString()) = True Then
 
-            Dim objEmployee As New TTS.Employee
-            Dim objEmployees As New TTS.Employees
-
             Try
 
-                Dim objOutgoingMessage1 As New TTS.OutgoingMessage()
-                Dim strParameter1 As String
-                strParameter1 = "<Parameter>"
+                Dim objOutgoingMessage As New TTS.OutgoingMessage()
+                Dim strParameters As String
+                strParameters = "<Parameter>"
 
-                With objOutgoingMessage1
+                With objOutgoingMessage
                     .EmailTemplateId = New System.Guid("b3755db5-f582-45b1-85a4-1c030fe1e0cc") 'Timesheet approval pending for Client Approver
                     .RecipientId = gudApprovedById
                     ' This recipient type is Client Worker, the only difference in the message
@@ -460,16 +452,16 @@ Partial Public Class TimesheetDaily
                     .RecipientTypeId = New System.Guid("d9a37912-284f-4efb-bd12-51e8fedd7190") 'Client Worker
                     .SendTime = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById("AUS Eastern Standard Time"))
 
-                    strParameter1 = strParameter1 + "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
+                    strParameters = strParameters + "<Name>" & System.Security.SecurityElement.Escape(strFullName) & "</Name>"
                     ' FullName is the signed-in employee, while Name is the strFullName passed in
                     ' by the caller.
-                    strParameter1 = strParameter1 + "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
-                    strParameter1 = strParameter1 + "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
-                    strParameter1 = strParameter1 + "<From>" & dtStartDate & "</From>"
-                    strParameter1 = strParameter1 + "<To>" & dtEndDate & "</To>"
+                    strParameters = strParameters + "<FullName>" & System.Security.SecurityElement.Escape(CStr(Session("ses_objEmployee").FullName)) & "</FullName>"
+                    strParameters = strParameters + "<ProjectName>" & System.Security.SecurityElement.Escape(strProjectName) & "</ProjectName>"
+                    strParameters = strParameters + "<From>" & dtStartDate & "</From>"
+                    strParameters = strParameters + "<To>" & dtEndDate & "</To>"
 
 
-                    .ParameterString = strParameter1 & "</Parameter>"
+                    .ParameterString = strParameters & "</Parameter>"
                 End With
 
                 'Save and run notifications based on their trigger time
@@ -479,7 +471,7 @@ Partial Public Class TimesheetDaily
                 objEmailServerInfo = objEmailServerInfos.GetById("ffb04aa6-be1b-4ab4-a320-a3ea2cb43566")
 
                 If objEmailServerInfo.AllowEmail = True Then
-                    TTS.eLib.Process(objOutgoingMessage1, Session("ses_objEmployee").AccountId.ToString, False, "", False)
+                    TTS.eLib.Process(objOutgoingMessage, Session("ses_objEmployee").AccountId.ToString, False, "", False)
                 End If
 
             Catch ex As Exception

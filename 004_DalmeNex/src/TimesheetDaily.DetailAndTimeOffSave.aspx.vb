@@ -112,7 +112,6 @@ Partial Public Class TimesheetDaily
                     ' from a dropdown.
                     objTimesheetDetail.AbsenceTypeId = New Guid("00000000-0000-0000-0000-000000000000")
                     Try
-                        Dim objBaseTable As New BaseTable(New TTS.TimesheetDetail)
                         objTimesheetDetail = DirectCast((objTimesheetDetails.Save(objTimesheetDetail, True, True)), TTS.TimesheetDetail)
                         ' This recomputes the hours from every stored time entry of the detail and
                         ' saves again. Its figures replace the ones set just above.
@@ -169,7 +168,6 @@ Partial Public Class TimesheetDaily
                         objTimesheetDetail.TotalDuration = Utilities.ConvertDecimalIntoHours(objTimesheetDetail.NonBillableHours)
                     End If
                     Try
-                        Dim objBaseTable As New BaseTable(New TTS.TimesheetDetail)
                         objTimesheetDetail = objTimesheetDetails.Save(objTimesheetDetail, True, True)
                         UpdateTotalHoursOfTimesheetDetail(objTimesheetDetail)
                     Catch ex As TSException

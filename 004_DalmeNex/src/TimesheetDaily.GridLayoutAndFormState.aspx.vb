@@ -9,8 +9,6 @@ Partial Public Class TimesheetDaily
     Private Sub AddDescription()
 
         Dim arrColTotalDay1 As New ArrayList
-        Dim arrColTotalDay As New ArrayList
-        Dim strScriptTotal As String = ""
         ' Tab indexes are bumped before each assignment, so the first control gets 11. A client
         ' slot is used up even when a row has no client list.
         Dim nTabIndex As Integer = 10
@@ -272,7 +270,7 @@ Partial Public Class TimesheetDaily
         ' The loop stops at Count-4, so the two time-off rows and the total row are never locked
         ' here.
         For intI As Integer = 0 To Grd.Rows.Count - 4
-            Dim strStatus As String = CType(Grd.Rows(intI).FindControl("lblStatusDescription"), Label).Text.ToString
+            Dim strStatus As String = CType(Grd.Rows(intI).FindControl("lblStatusDescription"), Label).Text
             If strStatus.ToLower = "approved" Or strStatus.ToLower = "submitted" Then
 
                 CType(Grd.Rows(intI).FindControl("ddClient"), DropDownList).Enabled = False
@@ -375,7 +373,7 @@ Partial Public Class TimesheetDaily
 
         btnDelete.Attributes("onclick") = "javascript:return confirm('Are you sure to delete Timesheet  " & objTimesheet.StartDate.ToShortDateString & " - " & objTimesheet.EndDate.ToShortDateString & " of " & EscapeJsText(objTimesheet.Employee.FullName) & " ?')"
         If objTimesheet.StatusId.ToString = "12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5" Then
-            'Partially Approved timesheet
+            'Submitted timesheet
             btnUnSubmit.Visible = True
             btnUnSubmitDown.Visible = True
             btnDelete.Visible = False

@@ -153,25 +153,25 @@ Partial Public Class TimesheetDaily
                 Next
 
                 ' Only the day-1 total is written; cases 2 to 7 are never reached by this loop.
-                For date1 = 1 To 1
-                    Select Case date1
+                For nDay = 1 To 1
+                    Select Case nDay
                         Case 1
                             ' Whole hours are carried out of the summed minutes. Example: 3.50
                             ' plus 2.40 sums to 5 h 90 min, shown as "6:30". Minutes below 10 are
                             ' not padded, so 6 h 5 min shows as "6:5".
-                            CType(Grd.Rows(i).FindControl("txtDay" & date1 & "Hours"), TextBox).Text = timeDataDay1.Hour + Math.Truncate(timeDataDay1.Min / 60) & ":" & IIf(timeDataDay1.Min > 59, timeDataDay1.Min - (60 * Math.Truncate(timeDataDay1.Min / 60)), timeDataDay1.Min)
+                            CType(Grd.Rows(i).FindControl("txtDay" & nDay & "Hours"), TextBox).Text = timeDataDay1.Hour + Math.Truncate(timeDataDay1.Min / 60) & ":" & IIf(timeDataDay1.Min > 59, timeDataDay1.Min - (60 * Math.Truncate(timeDataDay1.Min / 60)), timeDataDay1.Min)
                         Case 2
-                            CType(Grd.Rows(i).FindControl("txtDay" & date1 & "Hours"), TextBox).Text = timeDataDay2.Hour + Math.Truncate(timeDataDay2.Min / 60) & ":" & IIf(timeDataDay2.Min > 59, timeDataDay2.Min - (60 * Math.Truncate(timeDataDay2.Min / 60)), timeDataDay2.Min)
+                            CType(Grd.Rows(i).FindControl("txtDay" & nDay & "Hours"), TextBox).Text = timeDataDay2.Hour + Math.Truncate(timeDataDay2.Min / 60) & ":" & IIf(timeDataDay2.Min > 59, timeDataDay2.Min - (60 * Math.Truncate(timeDataDay2.Min / 60)), timeDataDay2.Min)
                         Case 3
-                            CType(Grd.Rows(i).FindControl("txtDay" & date1 & "Hours"), TextBox).Text = timeDataDay3.Hour + Math.Truncate(timeDataDay3.Min / 60) & ":" & IIf(timeDataDay3.Min > 59, timeDataDay3.Min - (60 * Math.Truncate(timeDataDay3.Min / 60)), timeDataDay3.Min)
+                            CType(Grd.Rows(i).FindControl("txtDay" & nDay & "Hours"), TextBox).Text = timeDataDay3.Hour + Math.Truncate(timeDataDay3.Min / 60) & ":" & IIf(timeDataDay3.Min > 59, timeDataDay3.Min - (60 * Math.Truncate(timeDataDay3.Min / 60)), timeDataDay3.Min)
                         Case 4
-                            CType(Grd.Rows(i).FindControl("txtDay" & date1 & "Hours"), TextBox).Text = timeDataDay4.Hour + Math.Truncate(timeDataDay4.Min / 60) & ":" & IIf(timeDataDay4.Min > 59, timeDataDay4.Min - (60 * Math.Truncate(timeDataDay4.Min / 60)), timeDataDay4.Min)
+                            CType(Grd.Rows(i).FindControl("txtDay" & nDay & "Hours"), TextBox).Text = timeDataDay4.Hour + Math.Truncate(timeDataDay4.Min / 60) & ":" & IIf(timeDataDay4.Min > 59, timeDataDay4.Min - (60 * Math.Truncate(timeDataDay4.Min / 60)), timeDataDay4.Min)
                         Case 5
-                            CType(Grd.Rows(i).FindControl("txtDay" & date1 & "Hours"), TextBox).Text = timeDataDay5.Hour + Math.Truncate(timeDataDay5.Min / 60) & ":" & IIf(timeDataDay5.Min > 59, timeDataDay5.Min - (60 * Math.Truncate(timeDataDay5.Min / 60)), timeDataDay5.Min)
+                            CType(Grd.Rows(i).FindControl("txtDay" & nDay & "Hours"), TextBox).Text = timeDataDay5.Hour + Math.Truncate(timeDataDay5.Min / 60) & ":" & IIf(timeDataDay5.Min > 59, timeDataDay5.Min - (60 * Math.Truncate(timeDataDay5.Min / 60)), timeDataDay5.Min)
                         Case 6
-                            CType(Grd.Rows(i).FindControl("txtDay" & date1 & "Hours"), TextBox).Text = timeDataDay6.Hour + Math.Truncate(timeDataDay6.Min / 60) & ":" & IIf(timeDataDay6.Min > 59, timeDataDay6.Min - (60 * Math.Truncate(timeDataDay6.Min / 60)), timeDataDay6.Min)
+                            CType(Grd.Rows(i).FindControl("txtDay" & nDay & "Hours"), TextBox).Text = timeDataDay6.Hour + Math.Truncate(timeDataDay6.Min / 60) & ":" & IIf(timeDataDay6.Min > 59, timeDataDay6.Min - (60 * Math.Truncate(timeDataDay6.Min / 60)), timeDataDay6.Min)
                         Case 7
-                            CType(Grd.Rows(i).FindControl("txtDay" & date1 & "Hours"), TextBox).Text = timeDataDay7.Hour + Math.Truncate(timeDataDay7.Min / 60) & ":" & IIf(timeDataDay7.Min > 59, timeDataDay7.Min - (60 * Math.Truncate(timeDataDay7.Min / 60)), timeDataDay7.Min)
+                            CType(Grd.Rows(i).FindControl("txtDay" & nDay & "Hours"), TextBox).Text = timeDataDay7.Hour + Math.Truncate(timeDataDay7.Min / 60) & ":" & IIf(timeDataDay7.Min > 59, timeDataDay7.Min - (60 * Math.Truncate(timeDataDay7.Min / 60)), timeDataDay7.Min)
                     End Select
                 Next
 

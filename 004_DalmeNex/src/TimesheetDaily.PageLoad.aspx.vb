@@ -8,7 +8,7 @@ Partial Public Class TimesheetDaily
 #Region "Page load Main"
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim dtStartDay As Date
+        Dim dtToday As Date
         If Session("ses_object_type") Is Nothing Then
             Response.Redirect("Login.aspx")
             Response.End()
@@ -64,9 +64,9 @@ Partial Public Class TimesheetDaily
         imgupdate.Attributes.Add("onclick", "return TimeComparison('" + txtAttendanceIn.ClientID + "','" + txtAttendanceOut.ClientID + "');")
 
         If Session("ses_objEmployee").IsEmployeeHaveRole("5159c39b-159f-458e-9ea2-e8eb529a728f") Then
-            Dim TodayDate = labDate.Text
-            dtStartDay = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-            If TodayDate <> dtStartDay.ToShortDateString Then
+            Dim strShownDate = labDate.Text
+            dtToday = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+            If strShownDate <> dtToday.ToShortDateString Then
                 btnAdd.Visible = False
             End If
         End If

@@ -13,8 +13,9 @@ Partial Public Class TimesheetDaily
     ''' Binds the drop-down named strDropDownName in grid row nRow for the list picked by
     ''' strSelectFieldName and returns its selected value. strSelectFieldId is the saved selection
     ''' to restore.
+    ''' strParentId filters the list: the client id for projects, the project id for tasks.
     ''' </summary>
-    Private Function FillDropdown(ByVal strDropDownName As String, ByVal strSelectFieldName As String, ByVal nRow As Integer, Optional ByVal strSeclectedValue As String = "", Optional ByVal strSelectFieldId As String = "") As String
+    Private Function FillDropdown(ByVal strDropDownName As String, ByVal strSelectFieldName As String, ByVal nRow As Integer, Optional ByVal strParentId As String = "", Optional ByVal strSelectFieldId As String = "") As String
 
         Dim drp As DropDownList = CType(Grd.Rows(nRow).FindControl(strDropDownName), DropDownList)
 
@@ -33,7 +34,7 @@ Partial Public Class TimesheetDaily
                 Dim project As New Projects
                 ' When the passed value is the all-zero Guid, the client filter comes from the
                 ' row's client list instead.
-                If strSeclectedValue = "00000000-0000-0000-0000-000000000000" Then
+                If strParentId = "00000000-0000-0000-0000-000000000000" Then
                     ' objTimesheetSetup must be set before this branch runs.
                     If objTimesheetSetup.ShowClientinTimesheet = True Then
                         alData = project.GetProjects(, , , , CType(Grd.Rows(nRow).FindControl("ddClient"), DropDownList).SelectedValue, , , , , , , , , , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
@@ -43,7 +44,7 @@ Partial Public Class TimesheetDaily
                     End If
                 Else
                     If objTimesheetSetup.ShowClientinTimesheet = True Then
-                        alData = project.GetProjects(, , , , strSeclectedValue, , , , , , , , , , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
+                        alData = project.GetProjects(, , , , strParentId, , , , , , , , , , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
                     Else
                         alData = project.GetProjects(, , , , , , , , , , , , , , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
                     End If
@@ -56,12 +57,12 @@ Partial Public Class TimesheetDaily
                 ' and the list is bound empty below.
                 If CType(Grd.Rows(nRow).FindControl("ddProject"), DropDownList).SelectedIndex <> -1 Then
                     Dim task As New Tasks
-                    If strSeclectedValue = "00000000-0000-0000-0000-000000000000" Then
+                    If strParentId = "00000000-0000-0000-0000-000000000000" Then
                         ' With no TimesheetId in ViewState, a fixed filter value is passed. An
                         ' existing timesheet passes none.
                         alData = task.GetTasks(, , , CType(Grd.Rows(nRow).FindControl("ddProject"), DropDownList).SelectedValue, , , , , , , , , , , , , , , , , , , , , , , , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
                     Else
-                        alData = task.GetTasks(, , , strSeclectedValue, , , , , , , , , , , , , , , , , , , , , , , , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
+                        alData = task.GetTasks(, , , strParentId, , , , , , , , , , , , , , , , , , , , , , , , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , , , , , , CStr(IIf(Session("ses_objEmployee").IsEmployeeHaveRole("40660cae-ea8f-420c-966f-eb0d1eb4a023", "afd634e4-7d2e-4ed2-b74b-e15bb2f4e845"), "", Session("ses_objEmployee").EmployeeId.ToString)), , Me.ViewState("startday"))
                     End If
                     drp.DataValueField = "TaskId"
                     drp.DataTextField = "TaskName"
@@ -84,9 +85,9 @@ Partial Public Class TimesheetDaily
                 drp.DataTextField = "Name"
 
             Case "LabWorkTypeId"
-                Dim workigtype As New WorkingTypes
+                Dim objWorkingTypes As New WorkingTypes
                 Dim wt As New TTS.WorkingType
-                alData = workigtype.GetWorkingTypes(, , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , )
+                alData = objWorkingTypes.GetWorkingTypes(, , , , , , IIf(Me.ViewState("TimesheetId") Is Nothing, "ac0122d5-3eb2-4d37-adc4-ec6210805968", ""), , , , , , Session("ses_objEmployee").AccountId.ToString, , )
                 wt.Name = "<None>"
                 wt.WorkingTypeId = New Guid("00000000-0000-0000-0000-000000000000")
                 alData.Insert(0, wt)

@@ -18,13 +18,13 @@ Partial Public Class TimesheetDaily
         Dim decReturn As Decimal = 0
         Dim nDay As Integer = 1
 
-        Dim boolRecordExists As Boolean
+        Dim bTimesUnchanged As Boolean
 
         If nRow < Grd.Rows.Count - 3 Then
             ' Runs once and nDay stays 1, so every control name resolves to the day-1 boxes, e.g.
             ' "txtDay1Hours".
             For nColumn As Integer = 4 To 4
-                boolRecordExists = False
+                bTimesUnchanged = False
 
                 ' "__:__" is the empty input mask, so an untouched row is neither saved nor
                 ' counted.
@@ -34,7 +34,7 @@ Partial Public Class TimesheetDaily
                     ' Looks up an existing time record for this detail, date and account. The
                     ' first match is edited in place and gets modify stamps; otherwise a new
                     ' object gets creation stamps.
-                    objTimesheetDetailTimesArray = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString, 0, "", "", CDate(labDate.Text.ToString()), "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
+                    objTimesheetDetailTimesArray = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString, 0, "", "", CDate(labDate.Text), "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
                     If objTimesheetDetailTimesArray.Count > 0 Then
                         objTimesheetDetailTime = objTimesheetDetailTimesArray(0)
                         objTimesheetDetailTime.ModificationDate = objTimesheetDetail.ModificationDate
@@ -54,12 +54,12 @@ Partial Public Class TimesheetDaily
                         Dim sTimeOutValue As String = CType(Grd.Rows(nRow).FindControl("txtDay" + nDay.ToString() + "Out"), TextBox).Text
 
                         ' When both clock times are filled and equal the stored ones on the
-                        ' 1/1/1900 date base, boolRecordExists makes the Save below be skipped for
+                        ' 1/1/1900 date base, bTimesUnchanged makes the Save below be skipped for
                         ' this row.
                         If sTimeInValue <> "__:__" And sTimeInValue.Length > 0 And sTimeOutValue <> "__:__" And sTimeOutValue.Length > 0 Then
                             If objTimesheetDetailTime.TimeIn = CDate(CStr(#1/1/1900#) & " " & sTimeInValue) And
                                 objTimesheetDetailTime.TimeOut = CDate(CStr(#1/1/1900#) & " " & sTimeOutValue) Then
-                                boolRecordExists = True
+                                bTimesUnchanged = True
                             End If
                         End If
 
@@ -104,7 +104,7 @@ Partial Public Class TimesheetDaily
                     decReturn += objTimesheetDetailTime.TimeHours
 
                     Try
-                        If Not boolRecordExists Then objTimesheetDetailTimes.Save(objTimesheetDetailTime, False, True)
+                        If Not bTimesUnchanged Then objTimesheetDetailTimes.Save(objTimesheetDetailTime, False, True)
                     Catch ex As Exception
                         ' The exception is kept in session for ErrorPage.aspx. Response.Redirect
                         ' ends the request here, so no later rows are saved.
@@ -118,7 +118,7 @@ Partial Public Class TimesheetDaily
                 If CType(Grd.Rows(nRow).FindControl("txtDay" + nDay.ToString() + "Hours"), TextBox).Text <> "__:__" Then
                     Dim objTimesheetDetailTimesArray As New ArrayList
                     Dim objTimesheetDetailTime As New TimesheetDetailTime
-                    objTimesheetDetailTimesArray = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString, 0, "", "", CDate(labDate.Text.ToString()), "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
+                    objTimesheetDetailTimesArray = objTimesheetDetailTimes.GetTimesheetDetailTimes(True, "", objTimesheetDetail.TimesheetDetailId.ToString, 0, "", "", CDate(labDate.Text), "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", True, "", 0, 0)
                     If objTimesheetDetailTimesArray.Count > 0 Then
                         objTimesheetDetailTime = objTimesheetDetailTimesArray(0)
                         objTimesheetDetailTime.ModificationDate = objTimesheetDetail.ModificationDate
@@ -237,9 +237,9 @@ Partial Public Class TimesheetDaily
         Dim ddClient As DropDownList = CType(sender, DropDownList)
         Dim objRow As GridViewRow = CType(ddClient.NamingContainer, GridViewRow)
 
-        Dim nClientId As String = ddClient.SelectedValue
+        Dim strClientId As String = ddClient.SelectedValue
 
-        FillValueGrdProjectDropDown(objRow.RowIndex, nClientId)
+        FillValueGrdProjectDropDown(objRow.RowIndex, strClientId)
         FillValueGrdTaskDropDown(objRow.RowIndex)
         UpdateDescription()
 
