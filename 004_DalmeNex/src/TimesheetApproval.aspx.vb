@@ -822,7 +822,7 @@ Public Class TimesheetApproval
                                 ' modifier and date change.
                                 If objTimesheetDetails.GetTimesheetDetails(True, "", gudTimesheetId, "", "", "", "", "", 0D, 0D, 0D, 0D, "12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "00000000-0000-0000-0000-000000000000", "8acad98c-b189-40fc-9448-625495d14b75").Count = 0 Then
 
-                                    Dim tDz As New ArrayList
+                                    Dim arrDetails As New ArrayList
                                     Dim objTimesheet As New TTS.Timesheet
 
                                     objTimesheet = objTimesheets.GetById(gudTimesheetId)
@@ -833,21 +833,21 @@ Public Class TimesheetApproval
                                     objTimesheet.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                                     objTimesheets.Save(objTimesheet, False, True)
 
-                                    tDz = objTimesheetDetails.GetTimesheetDetails(True, "", gudTimesheetId, "", "00000000-0000-0000-0000-000000000000", "", "", "", 0D, 0D, 0D, 0D, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "")
-                                    For Each tD As TTS.TimesheetDetail In tDz
+                                    arrDetails = objTimesheetDetails.GetTimesheetDetails(True, "", gudTimesheetId, "", "00000000-0000-0000-0000-000000000000", "", "", "", 0D, 0D, 0D, 0D, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "")
+                                    For Each objDetail As TTS.TimesheetDetail In arrDetails
                                         If IsCheckedApproved = True Then
-                                            tD.StatusId = New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
-                                            tD.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+                                            objDetail.StatusId = New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
+                                            objDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                                         ElseIf IsCheckedRejected = True Then
-                                            tD.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
-                                            tD.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+                                            objDetail.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+                                            objDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                                         End If
 
-                                        tD.ModifyById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
-                                        tD.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+                                        objDetail.ModifyById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
+                                        objDetail.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
                                         ' The detail returned by Save replaces the loop variable,
                                         ' so later steps in the loop see the saved object.
-                                        tD = objTimesheetDetails.Save(tD, True, True)
+                                        objDetail = objTimesheetDetails.Save(objDetail, True, True)
                                     Next
                                 End If
                             End If
@@ -904,7 +904,7 @@ Public Class TimesheetApproval
 
                                 If objTimesheetDetails.GetTimesheetDetails(True, "", gudTimesheetId, "", "", "", "", "", 0D, 0D, 0D, 0D, "12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objClientEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "00000000-0000-0000-0000-000000000000", "8acad98c-b189-40fc-9448-625495d14b75").Count = 0 Then
 
-                                    Dim tDz As New ArrayList
+                                    Dim arrDetails As New ArrayList
                                     Dim objTimesheet As New TTS.Timesheet
 
                                     objTimesheet = objTimesheets.GetById(gudTimesheetId)
@@ -915,26 +915,26 @@ Public Class TimesheetApproval
                                     objTimesheet.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
                                     objTimesheets.Save(objTimesheet, False, True)
 
-                                    tDz = objTimesheetDetails.GetTimesheetDetails(True, "", gudTimesheetId, "", "00000000-0000-0000-0000-000000000000", "", "", "", 0D, 0D, 0D, 0D, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objClientEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "")
-                                    For Each tD As TTS.TimesheetDetail In tDz
+                                    arrDetails = objTimesheetDetails.GetTimesheetDetails(True, "", gudTimesheetId, "", "00000000-0000-0000-0000-000000000000", "", "", "", 0D, 0D, 0D, 0D, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objClientEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "")
+                                    For Each objDetail As TTS.TimesheetDetail In arrDetails
                                         If IsCheckedApproved = True Then
-                                            tD.StatusId = New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
-                                            tD.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+                                            objDetail.StatusId = New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
+                                            objDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
                                         ElseIf IsCheckedRejected = True Then
-                                            tD.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
-                                            tD.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+                                            objDetail.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+                                            objDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
                                         End If
 
-                                        tD.ModifyById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
-                                        tD.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-                                        tD = objTimesheetDetails.Save(tD, True, True)
+                                        objDetail.ModifyById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
+                                        objDetail.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+                                        objDetail = objTimesheetDetails.Save(objDetail, True, True)
 
                                         If IsCheckedApproved = True Then
                                             ' In this branch rates are recalculated for every
                                             ' detail of the timesheet while the loop runs. The
                                             ' Employee branch instead calls SetRates once, for the
                                             ' approved detail only, before this lookup.
-                                            SetRates(tD.TimesheetDetailId)
+                                            SetRates(objDetail.TimesheetDetailId)
                                         End If
                                     Next
                                 End If
@@ -1077,81 +1077,81 @@ Public Class TimesheetApproval
     End Sub
 
     Private Sub RejectionTree(ByVal TimesheetDetailId As Guid)
-        Dim tda As New TTS.TimesheetDetailApprovals
-        Dim tdz As ArrayList
-        Dim tdb As New TTS.TimesheetDetail
-        Dim tds As New TTS.TimesheetDetails
-        Dim ts As New TTS.Timesheets
+        Dim objDetailApprovals As New TTS.TimesheetDetailApprovals
+        Dim arrDetailApprovals As ArrayList
+        Dim objRejectedDetail As New TTS.TimesheetDetail
+        Dim objDetails As New TTS.TimesheetDetails
+        Dim objSheets As New TTS.Timesheets
 
         ' The approver, status and sequence filters are left empty here, unlike the pending query.
         ' So every approval row for the detail in this account is loaded, and all levels are
         ' marked rejected, not just the caller's level.
-        tdz = tda.GetTimesheetDetailApprovals(True, "", TimesheetDetailId.ToString, "", #1/1/1900#, "", "", "", Session("ses_objEmployee").AccountId.ToString, "", 0, "", #1/1/1900#, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "")
+        arrDetailApprovals = objDetailApprovals.GetTimesheetDetailApprovals(True, "", TimesheetDetailId.ToString, "", #1/1/1900#, "", "", "", Session("ses_objEmployee").AccountId.ToString, "", 0, "", #1/1/1900#, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "")
 
-        tdb = tds.GetById(TimesheetDetailId.ToString)
+        objRejectedDetail = objDetails.GetById(TimesheetDetailId.ToString)
 
         ' Each approval row gets the rejection time and the caller as the rejecting user,
         ' including rows that were already approved.
-        For Each tdx As TTS.TimesheetDetailApproval In tdz
+        For Each objDetailApproval As TTS.TimesheetDetailApproval In arrDetailApprovals
 
-            tdx.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+            objDetailApproval.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
 
-            tdx.RejectionOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-            tdx.RejectedById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
+            objDetailApproval.RejectionOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+            objDetailApproval.RejectedById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
 
-            tdx.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-            tda.Save(tdx, False, True)
+            objDetailApproval.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+            objDetailApprovals.Save(objDetailApproval, False, True)
         Next
 
         ' The detail and its timesheet are set to the rejected status even when other levels had
         ' already approved.
-        tdb.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
-        tdb.ModifyById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
-        tdb.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-        tdb.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-        tds.Save(tdb, False, True)
+        objRejectedDetail.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+        objRejectedDetail.ModifyById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
+        objRejectedDetail.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+        objRejectedDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+        objDetails.Save(objRejectedDetail, False, True)
 
         ' The timesheet is reached through the detail's Timesheet property and saved through a
         ' separate Timesheets instance.
-        tdb.Timesheet.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
-        tdb.Timesheet.ModifyById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
-        tdb.Timesheet.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-        tdb.Timesheet.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-        ts.Save(tdb.Timesheet, False, True)
+        objRejectedDetail.Timesheet.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+        objRejectedDetail.Timesheet.ModifyById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
+        objRejectedDetail.Timesheet.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+        objRejectedDetail.Timesheet.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+        objSheets.Save(objRejectedDetail.Timesheet, False, True)
     End Sub
     Private Sub RejectionTreeForClientEmp(ByVal TimesheetDetailId As Guid)
-        Dim tda As New TTS.TimesheetDetailApprovals
-        Dim tdz As ArrayList
-        Dim tdb As New TTS.TimesheetDetail
-        Dim tds As New TTS.TimesheetDetails
-        Dim ts As New TTS.Timesheets
+        Dim objDetailApprovals As New TTS.TimesheetDetailApprovals
+        Dim arrDetailApprovals As ArrayList
+        Dim objRejectedDetail As New TTS.TimesheetDetail
+        Dim objDetails As New TTS.TimesheetDetails
+        Dim objSheets As New TTS.Timesheets
 
-        tdz = tda.GetTimesheetDetailApprovals(True, "", TimesheetDetailId.ToString, "", #1/1/1900#, "", "", "", Session("ses_objClientEmployee").AccountId.ToString, "", 0, "", #1/1/1900#, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "")
+        arrDetailApprovals = objDetailApprovals.GetTimesheetDetailApprovals(True, "", TimesheetDetailId.ToString, "", #1/1/1900#, "", "", "", Session("ses_objClientEmployee").AccountId.ToString, "", 0, "", #1/1/1900#, "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "")
 
-        tdb = tds.GetById(TimesheetDetailId.ToString)
+        objRejectedDetail = objDetails.GetById(TimesheetDetailId.ToString)
 
-        For Each tdx As TTS.TimesheetDetailApproval In tdz
+        For Each objDetailApproval As TTS.TimesheetDetailApproval In arrDetailApprovals
 
-            tdx.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+            objDetailApproval.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
 
-            tdx.RejectionOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-            tdx.RejectedById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
+            objDetailApproval.RejectionOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+            objDetailApproval.RejectedById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
 
-            tdx.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-            tda.Save(tdx, False, True)
+            objDetailApproval.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+            objDetailApprovals.Save(objDetailApproval, False, True)
         Next
 
-        tdb.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
-        tdb.ModifyById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
-        tdb.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-        tdb.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-        tds.Save(tdb, False, True)
+        objRejectedDetail.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+        objRejectedDetail.ModifyById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
+        objRejectedDetail.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+        objRejectedDetail.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+        objDetails.Save(objRejectedDetail, False, True)
 
-        tdb.Timesheet.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
-        tdb.Timesheet.ModifyById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
-        tdb.Timesheet.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-        tdb.Timesheet.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-        ts.Save(tdb.Timesheet, False, True)
+        objRejectedDetail.Timesheet.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+        objRejectedDetail.Timesheet.ModifyById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
+        objRejectedDetail.Timesheet.ModificationDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+        objRejectedDetail.Timesheet.StatusChangeDate = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+        objSheets.Save(objRejectedDetail.Timesheet, False, True)
     End Sub
 
     ''' <summary>
@@ -1169,22 +1169,22 @@ Public Class TimesheetApproval
             ' pending filter. Levels that belong to other approvers are never touched here.
             arr = objTimesheetDetailApprovals.GetTimesheetDetailApprovals(True, "", objTimesheetDetailApproval.TimesheetDetailId.ToString, Session("ses_objEmployee").EmployeeId.ToString, #1/1/1900#, "ac0122d5-3eb2-4d37-adc4-ec6210805968", "", "", Session("ses_objEmployee").AccountId.ToString, "", intSequence, "", #1/1/1900#, "", "12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "")
 
-            For Each tda As TTS.TimesheetDetailApproval In arr
+            For Each objDetailApproval As TTS.TimesheetDetailApproval In arr
                 If IsCheckedApproved = True Then
-                    tda.StatusId = New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
+                    objDetailApproval.StatusId = New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
 
-                    tda.ApprovedOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                    tda.ApprovedById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
+                    objDetailApproval.ApprovedOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+                    objDetailApproval.ApprovedById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
                 ElseIf IsCheckedRejected = True Then
-                    tda.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+                    objDetailApproval.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
 
-                    tda.RejectionOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                    tda.RejectedById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
+                    objDetailApproval.RejectionOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+                    objDetailApproval.RejectedById = If(Session("ses_objEmployee").EmployeeId Is Nothing, Nothing, Session("ses_objEmployee").EmployeeId)
                 End If
                 ' Any existing comment on the row is overwritten, and an empty text box writes an
                 ' empty comment.
-                tda.Comments = strComments
-                objTimesheetDetailApprovals.Save(tda, False, True)
+                objDetailApproval.Comments = strComments
+                objTimesheetDetailApprovals.Save(objDetailApproval, False, True)
 
                 ' Set inside the loop, so an empty result returns False.
                 blnReturn = True
@@ -1192,20 +1192,20 @@ Public Class TimesheetApproval
         ElseIf Session("ses_object_type") = SessionObjects.My.Enum_ObjectType.ClientEmployee Then
             arr = objTimesheetDetailApprovals.GetTimesheetDetailApprovals(True, "", objTimesheetDetailApproval.TimesheetDetailId.ToString, Session("ses_objClientEmployee").ClientEmployeeId.ToString, #1/1/1900#, "ac0122d5-3eb2-4d37-adc4-ec6210805968", "", "", Session("ses_objClientEmployee").AccountId.ToString, "", intSequence, "", #1/1/1900#, "", "12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", "", "", "", "", "", "", "", "", "")
 
-            For Each tda As TTS.TimesheetDetailApproval In arr
+            For Each objDetailApproval As TTS.TimesheetDetailApproval In arr
                 If IsCheckedApproved = True Then
-                    tda.StatusId = New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
+                    objDetailApproval.StatusId = New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
 
-                    tda.ApprovedOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-                    tda.ApprovedById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
+                    objDetailApproval.ApprovedOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+                    objDetailApproval.ApprovedById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
                 ElseIf IsCheckedRejected = True Then
-                    tda.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
+                    objDetailApproval.StatusId = New Guid("8acad98c-b189-40fc-9448-625495d14b75")
 
-                    tda.RejectionOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
-                    tda.RejectedById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
+                    objDetailApproval.RejectionOn = TimeZoneInfo.ConvertTime(Now(), TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objClientEmployee").Timezone.TimeZoneValue))
+                    objDetailApproval.RejectedById = If(Session("ses_objClientEmployee").ClientEmployeeId Is Nothing, Nothing, Session("ses_objClientEmployee").ClientEmployeeId)
                 End If
-                tda.Comments = strComments
-                objTimesheetDetailApprovals.Save(tda, False, True)
+                objDetailApproval.Comments = strComments
+                objTimesheetDetailApprovals.Save(objDetailApproval, False, True)
 
                 blnReturn = True
             Next
