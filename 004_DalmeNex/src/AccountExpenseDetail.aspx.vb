@@ -143,14 +143,14 @@ Public Class AccountExpenseDetail
 
     Public Sub CheckExpenseStatus()
 
-        Dim objScr As New TTS.AccountExpense
-        Dim objScr2 As New AccountExpenses
+        Dim objCurrentExpense As New TTS.AccountExpense
+        Dim objCurrentExpenses As New AccountExpenses
 
         If Not strAccountExpenseId = "" Then
 
-            objScr = objScr2.GetById(strAccountExpenseId)
+            objCurrentExpense = objCurrentExpenses.GetById(strAccountExpenseId)
 
-            If objScr.StatusId.ToString() = "12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5" Then
+            If objCurrentExpense.StatusId.ToString() = "12ad7f06-0ccb-4bc8-a315-5bc17d49ffe5" Then
                 Grd.Enabled = False
                 GrdApproval.Enabled = False
                 btnAdd.Visible = False
@@ -165,7 +165,7 @@ Public Class AccountExpenseDetail
                 ddReimbursementCurrency.Enabled = False
 
             End If
-            If objScr.StatusId.ToString() = "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36" Then
+            If objCurrentExpense.StatusId.ToString() = "0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36" Then
                 Grd.Enabled = False
                 GrdApproval.Enabled = False
                 btnAdd.Visible = False
@@ -331,11 +331,11 @@ Public Class AccountExpenseDetail
         Dim arrJoinApproval() As String = {" LEFT OUTER JOIN tblEmployee on tblAccountExpenseDetailApproval.ApprovedById = tblEmployee.EmployeeId", " LEFT OUTER JOIN tblStatus on tblAccountExpenseDetailApproval.StatusId = tblStatus.StatusId" _
                                   , " LEFT OUTER JOIN tblProject on tblAccountExpenseDetailApproval.ProjectId = tblProject.ProjectId"}
 
-        Dim objScv As New AccountExpenseDetailApprovals
+        Dim objApprovals As New AccountExpenseDetailApprovals
         Dim dt As New DataTable
 
         Try
-            dt = objScv.GetAccountExpenseDetailApprovalDataTable(True, "", "", "", #1/1/1900#, "", "", "", Session("ses_objEmployee").AccountId.ToString(), strAccountExpenseId, Nothing, "", "", "", "", "", "", "", "", arrFieldApproval, arrJoinApproval, True, False)
+            dt = objApprovals.GetAccountExpenseDetailApprovalDataTable(True, "", "", "", #1/1/1900#, "", "", "", Session("ses_objEmployee").AccountId.ToString(), strAccountExpenseId, Nothing, "", "", "", "", "", "", "", "", arrFieldApproval, arrJoinApproval, True, False)
         Catch ex As Exception
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")

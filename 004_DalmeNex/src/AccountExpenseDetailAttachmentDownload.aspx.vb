@@ -17,17 +17,13 @@ Public Class AccountExpenseDetailAttachmentDownload
         End If
         FileToOpen = New FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\BraveTra\ExpenseAttachment\" & Path.GetFileName(fileName))
         If (FileToOpen.Exists()) Then
-            Try
-                Response.Clear()
-                Response.AddHeader("Content-Disposition", "attachment; filename=" & FileToOpen.Name.Substring(36))
-                Response.AddHeader("Content-Length", FileToOpen.Length.ToString())
-                Response.ContentType = "application/octet-stream"
-                Response.Flush()
-                Response.TransmitFile(FileToOpen.FullName)
-                Response.End()
-            Catch ex As Exception
-                Throw
-            End Try
+            Response.Clear()
+            Response.AddHeader("Content-Disposition", "attachment; filename=" & FileToOpen.Name.Substring(36))
+            Response.AddHeader("Content-Length", FileToOpen.Length.ToString())
+            Response.ContentType = "application/octet-stream"
+            Response.Flush()
+            Response.TransmitFile(FileToOpen.FullName)
+            Response.End()
         Else
             Response.Redirect("AccountExpenseDetailAttachment.aspx?AccountExpenseDetailId=" & strAccountExpenseDetailId)
         End If

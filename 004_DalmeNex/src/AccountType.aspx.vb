@@ -51,8 +51,8 @@ Public Class AccountType
             With odNavigation
                 .AddLink("Account Type", "AccountType.aspx")
             End With
-            Dim panel1 As UserControl = Page.FindControl("tagMenu")
-            Dim odmenu As MenuTag = panel1
+            Dim panelMenu As UserControl = Page.FindControl("tagMenu")
+            Dim odmenu As MenuTag = panelMenu
             odmenu.strMenuId = "b4bd36ad-78d6-4efb-a97b-3130a279136e"
             odmenu.strMenuItem = "Additional  Setup"
             odmenu.strMenuSub = "Account Type"

@@ -152,10 +152,10 @@ Public Class AllProjectsofOrganization
     Private Sub SetValue()
         ' The Items.Count guard avoids reading SelectedItem on an empty list. Each value goes
         ' through SafeGuid, so only Guid-format text reaches GetSQL.
-        strProjectTypeId = SafeGuid(CType(If(ddProjectType.Items.Count > 0, ddProjectType.SelectedItem.Value, "00000000-0000-0000-0000-000000000000"), String))
-        strProjectStatusId = SafeGuid(CType(If(ddProjectStatus.Items.Count > 0, ddProjectStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000"), String))
-        strClientId = SafeGuid(CType(If(ddClients.Items.Count > 0, ddClients.SelectedItem.Value, "00000000-0000-0000-0000-000000000000"), String))
-        strStatusId = SafeGuid(CType(If(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000"), String))
+        strProjectTypeId = SafeGuid(If(ddProjectType.Items.Count > 0, ddProjectType.SelectedItem.Value, "00000000-0000-0000-0000-000000000000"))
+        strProjectStatusId = SafeGuid(If(ddProjectStatus.Items.Count > 0, ddProjectStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000"))
+        strClientId = SafeGuid(If(ddClients.Items.Count > 0, ddClients.SelectedItem.Value, "00000000-0000-0000-0000-000000000000"))
+        strStatusId = SafeGuid(If(radStatus.Items.Count > 0, radStatus.SelectedItem.Value, "00000000-0000-0000-0000-000000000000"))
     End Sub
     
     ''' <summary>

@@ -286,7 +286,7 @@ Public Class Client
         ' Store the selected key before the currency list is rebuilt. BillingRateCurrencyDropDown
         ' and SetValue read IDExpr, and update, delete and GetValuse use it to tell an edit from
         ' an insert.
-        Me.ViewState("IDExpr") = CType(Grd.DataKeys(e.NewSelectedIndex).Value.ToString, String)
+        Me.ViewState("IDExpr") = Grd.DataKeys(e.NewSelectedIndex).Value.ToString
         BillingRateCurrencyDropDown()
 
         SetValue(Grd.DataKeys(e.NewSelectedIndex).Value.ToString)

@@ -581,7 +581,7 @@ Public Class ClientEmployee
         SetTimesZoneDropdown()
         txtLoginId.Text = objClientEmployee.LoginId.ToString
 
-        SetValuesStatus(CType(objClientEmployee.StatusId.ToString, String))
+        SetValuesStatus(objClientEmployee.StatusId.ToString)
 
         imgSave.Visible = False
         btnSaveMore.Visible = False

@@ -129,7 +129,6 @@ Partial Public Class EmployeeBillingRateHistory
 #Region "Create and Save"
 
     Private Sub FillStatusRadioList()
-        Dim ObjBase As New TTS.Status
         Dim al As New ArrayList
 
         Try

@@ -103,11 +103,7 @@ Public Class EmployeeLayout
             objClientEmployee.LayoutLeft = strLayoutLeft
         End If
 
-        Try
-            objClientEmployees.Save(objClientEmployee, False, True)
-        Catch ex As Exception
-            Throw
-        End Try
+        objClientEmployees.Save(objClientEmployee, False, True)
     End Sub
 
     Private Sub UpdateColor()
@@ -125,11 +121,7 @@ Public Class EmployeeLayout
             objEmployee.LayoutLeft = strLayoutLeft
         End If
 
-        Try
-            objEmployees.Save(objEmployee, False, True)
-        Catch ex As Exception
-            Throw
-        End Try
+        objEmployees.Save(objEmployee, False, True)
     End Sub
 
 End Class

@@ -50,12 +50,12 @@ Public Class EmployeeProfile
         ' The index counts positions in arr, which match the item order after DataBind. With no
         ' matching country the first item stays selected.
         If objEmployee.EmployeeId <> Nothing Then
-            Dim veri As Integer = 0
+            Dim intIndex As Integer = 0
             For Each objCountry In arr
                 If objCountry.CountryId = objEmployee.CountryId Then
-                    ddCountry.SelectedIndex = veri
+                    ddCountry.SelectedIndex = intIndex
                 End If
-                veri = veri + 1
+                intIndex = intIndex + 1
             Next
 
         End If

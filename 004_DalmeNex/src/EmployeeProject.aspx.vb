@@ -212,7 +212,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddProjectType.Items.Count - 1 Step 1
-                If CType(objProject.ProjectTypeId.ToString, String) = ddProjectType.Items(intCount).Value Then
+                If objProject.ProjectTypeId.ToString = ddProjectType.Items(intCount).Value Then
                     ddProjectType.SelectedIndex = intCount
                     ddProjectType.DataBind()
                     Exit For
@@ -246,7 +246,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddClient.Items.Count - 1 Step 1
-                If CType(objProject.ClientId.ToString, String) = ddClient.Items(intCount).Value Then
+                If objProject.ClientId.ToString = ddClient.Items(intCount).Value Then
                     ddClient.SelectedIndex = intCount
                     ddClient.DataBind()
                     Exit For
@@ -282,7 +282,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddClientContact.Items.Count - 1 Step 1
-                If CType(objProject.ClientContactId.ToString, String) = ddClientContact.Items(intCount).Value Then
+                If objProject.ClientContactId.ToString = ddClientContact.Items(intCount).Value Then
                     ddClientContact.SelectedIndex = intCount
                     ddClientContact.DataBind()
                     Exit For
@@ -318,7 +318,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddClientDepartment.Items.Count - 1 Step 1
-                If CType(objProject.ClientDepartmentId.ToString, String) = ddClientDepartment.Items(intCount).Value Then
+                If objProject.ClientDepartmentId.ToString = ddClientDepartment.Items(intCount).Value Then
                     ddClientDepartment.SelectedIndex = intCount
                     ddClientDepartment.DataBind()
                     Exit For
@@ -370,7 +370,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddProjectStatus.Items.Count - 1 Step 1
-                If CType(objProject.ProjectStatusId.ToString, String) = ddProjectStatus.Items(intCount).Value Then
+                If objProject.ProjectStatusId.ToString = ddProjectStatus.Items(intCount).Value Then
                     ddProjectStatus.SelectedIndex = intCount
                     ddProjectStatus.DataBind()
                     Exit For
@@ -407,7 +407,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddTeamLead.Items.Count - 1 Step 1
-                If CType(objProject.TeamLeadId.ToString, String) = ddTeamLead.Items(intCount).Value Then
+                If objProject.TeamLeadId.ToString = ddTeamLead.Items(intCount).Value Then
                     ddTeamLead.SelectedIndex = intCount
                     ddTeamLead.DataBind()
                     Exit For
@@ -444,7 +444,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddProjectManager.Items.Count - 1 Step 1
-                If CType(objProject.ProjectManagerId.ToString, String) = ddProjectManager.Items(intCount).Value Then
+                If objProject.ProjectManagerId.ToString = ddProjectManager.Items(intCount).Value Then
                     ddProjectManager.SelectedIndex = intCount
                     ddProjectManager.DataBind()
                     Exit For
@@ -477,7 +477,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddTimesheetApprovalType.Items.Count - 1 Step 1
-                If CType(objProject.TimesheetApprovalTypeId.ToString, String) = ddTimesheetApprovalType.Items(intCount).Value Then
+                If objProject.TimesheetApprovalTypeId.ToString = ddTimesheetApprovalType.Items(intCount).Value Then
                     ddTimesheetApprovalType.SelectedIndex = intCount
                     ddTimesheetApprovalType.DataBind()
                     Exit For
@@ -510,7 +510,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddExpenseApprovalType.Items.Count - 1 Step 1
-                If CType(objProject.ExpenseApprovalTypeId.ToString, String) = ddExpenseApprovalType.Items(intCount).Value Then
+                If objProject.ExpenseApprovalTypeId.ToString = ddExpenseApprovalType.Items(intCount).Value Then
                     ddExpenseApprovalType.SelectedIndex = intCount
                     ddExpenseApprovalType.DataBind()
                     Exit For
@@ -538,7 +538,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddProjectBillingType.Items.Count - 1 Step 1
-                If CType(objProject.ProjectBillingTypeId.ToString, String) = ddProjectBillingType.Items(intCount).Value Then
+                If objProject.ProjectBillingTypeId.ToString = ddProjectBillingType.Items(intCount).Value Then
                     ddProjectBillingType.SelectedIndex = intCount
                     ddProjectBillingType.DataBind()
                     Exit For
@@ -566,7 +566,7 @@ Public Class EmployeeProject
 
         If Not objProject.ProjectId = Nothing Then
             For intCount As Integer = 0 To ddBillingRateType.Items.Count - 1 Step 1
-                If CType(objProject.BillingRateTypeId.ToString, String) = ddBillingRateType.Items(intCount).Value Then
+                If objProject.BillingRateTypeId.ToString = ddBillingRateType.Items(intCount).Value Then
                     ddBillingRateType.SelectedIndex = intCount
                     ddBillingRateType.DataBind()
                     Exit For
@@ -878,8 +878,8 @@ Public Class EmployeeProject
         ClearValue()
         ' The proposed ID is one more than the value IDCheck returns for the account. The user can
         ' still change it.
-        Dim intSeeks As Integer = objProjects.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
-        txtID.Text = intSeeks.ToString
+        Dim intNewId As Integer = objProjects.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
+        txtID.Text = intNewId.ToString
         If objProjectSetup.AutoGenerateProjectCode Then
             GenerateProjectCode()
         End If
@@ -922,8 +922,8 @@ Public Class EmployeeProject
         SaveValues()
         SaveProjectTeam()
         ClearValue()
-        Dim intSeeks As Integer = objProjects.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
-        txtID.Text = intSeeks.ToString
+        Dim intNewId As Integer = objProjects.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
+        txtID.Text = intNewId.ToString
         If objProjectSetup.AutoGenerateProjectCode Then
             GenerateProjectCode()
         End If

@@ -63,22 +63,22 @@ Public Class EmployeeTimeOffAuditReport
     End Sub
 
     Private Sub EmployeeDropDown()
-        Dim snap As New TTS.Employee
-        Dim snaps As New TTS.Employees
+        Dim objEmployee As New TTS.Employee
+        Dim objEmployees As New TTS.Employees
         Dim arrList As New ArrayList
         ' The first matching role wins, and only the last branch offers "<All>".
         If Session("ses_objEmployee").IsEmployeeHaveRole("5159c39b-159f-458e-9ea2-e8eb529a728f") Then
-            arrList = snaps.GetEmployees(True, Session("ses_objEmployee").EmployeeId.ToString, , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString)
+            arrList = objEmployees.GetEmployees(True, Session("ses_objEmployee").EmployeeId.ToString, , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString)
         ElseIf Session("ses_objEmployee").IsEmployeeHaveRole("3134980e-432f-4fda-a0b3-8a4196c02d0f") Then
-            arrList = snaps.GetEmployees(True, , , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , Session("ses_objEmployee").EmployeeId.ToString)
+            arrList = objEmployees.GetEmployees(True, , , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString, , , , , , , Session("ses_objEmployee").EmployeeId.ToString)
         Else
-            arrList = snaps.GetEmployees(True, , , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString)
-            With snap
+            arrList = objEmployees.GetEmployees(True, , , , , , , , , , , , , , , , , , Session("ses_objEmployee").AccountId.ToString)
+            With objEmployee
                 .EmployeeId = New Guid("00000000-0000-0000-0000-000000000000")
                 .FirstName = "<All>"
             End With
             ' Inserted at index 0 so "<All>" is the default selection.
-            arrList.Insert(0, snap)
+            arrList.Insert(0, objEmployee)
         End If
         ddEmployee.DataSource = arrList
         ddEmployee.DataValueField = "EmployeeId"

@@ -102,9 +102,7 @@ Public Class EmployeeTimeOffEntry
         tagFormC1.strHeader = "TimeOff Status"
     End Sub
     Function GetAvailableLeave(ByVal gudTimeOffTypeId As String, gudEmployeeId As String) As String
-        Dim strReturn As String
-        strReturn = objEmployeeTimeOffStatuss.GetAvailableEmployeeTimeOff(gudTimeOffTypeId, gudEmployeeId, Session("ses_objEmployee").AccountId.ToString())
-        Return strReturn
+        Return objEmployeeTimeOffStatuss.GetAvailableEmployeeTimeOff(gudTimeOffTypeId, gudEmployeeId, Session("ses_objEmployee").AccountId.ToString())
 
     End Function
     Private Sub FillStatusRadioList()

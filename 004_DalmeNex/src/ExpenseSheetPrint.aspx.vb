@@ -38,14 +38,14 @@ Public Class ExpenseSheetPrint
         If Not (Request.QueryString("AccountExpenseId") Is Nothing) Then
             strAccountExpenseId = Request.QueryString("AccountExpenseId")
 
-            Dim ntg As NavigationTag = CType(CType(Me.Page.FindControl("tagNavigation"), Global.System.Web.UI.UserControl), DalmeNex.NavigationTag)
+            Dim ntg As NavigationTag = CType(Me.Page.FindControl("tagNavigation"), DalmeNex.NavigationTag)
             With ntg
                 .AddLink("My Expense Sheet", "AccountExpense.aspx")
                 .AddLink(objAccountExpense.Description & IIf(objAccountExpense.Description.Length = 0, "", " - ") & "My Expense Entry", "AccountExpenseDetail.aspx?AccountExpenseId=" & strAccountExpenseId)
                 .AddLink("Expense Sheet Print", "ExpenseSheetPrint.aspx?AccountExpenseId=" & strAccountExpenseId)
             End With
 
-            Dim tagMn As MenuTag = CType(CType(Me.Page.FindControl("tagMenu"), Global.System.Web.UI.UserControl), DalmeNex.MenuTag)
+            Dim tagMn As MenuTag = CType(Me.Page.FindControl("tagMenu"), DalmeNex.MenuTag)
             With tagMn
                 .strMenuId = "318b650a-47c3-4b39-9c6d-0bc758f25a3b"
                 .strMenuItem = "My Expense Sheet"
@@ -102,10 +102,10 @@ Public Class ExpenseSheetPrint
 
     Private Sub LoadTag()
 
-        Dim tagStartTag As StartTags = CType(CType(Me.Page.FindControl("tagStartTags"), Global.System.Web.UI.UserControl), DalmeNex.StartTags)
+        Dim tagStartTag As StartTags = CType(Me.Page.FindControl("tagStartTags"), DalmeNex.StartTags)
         tagStartTag.SetFilePrivileges()
 
-        Dim tagHd As HeaderTag = CType(CType(Me.Page.FindControl("tagHeader"), Global.System.Web.UI.UserControl), DalmeNex.HeaderTag)
+        Dim tagHd As HeaderTag = CType(Me.Page.FindControl("tagHeader"), DalmeNex.HeaderTag)
         tagHd.strHeader = objAccountExpense.Description & IIf(objAccountExpense.Description.Length = 0, "", " - ") & "Expense Sheet"
 
 

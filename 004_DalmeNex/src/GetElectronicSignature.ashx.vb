@@ -9,19 +9,19 @@ Public Class GetElectronicSignature
 
         Dim id As Guid = Guid.Parse(context.Request.QueryString("ID").ToString)
 
-        Dim FST As IO.Stream = ShowEmpImage(id)
+        Dim stmSignature As IO.Stream = GetSignatureStream(id)
         ReadBuffer = New Byte(4096) {}
 
-        If FST.Length > 0 Then
-            Dim iReadValue As Integer = FST.Read(ReadBuffer, 0, 4096)
+        If stmSignature.Length > 0 Then
+            Dim iReadValue As Integer = stmSignature.Read(ReadBuffer, 0, 4096)
             Do While iReadValue > 0
                 context.Response.OutputStream.Write(ReadBuffer, 0, iReadValue)
-                iReadValue = FST.Read(ReadBuffer, 0, 4096)
+                iReadValue = stmSignature.Read(ReadBuffer, 0, 4096)
             Loop
         End If
     End Sub
 
-    Function ShowEmpImage(ByVal gEmployeeId As Guid) As IO.Stream
+    Function GetSignatureStream(ByVal gEmployeeId As Guid) As IO.Stream
         Dim _cEmpPic As New TTS.EmployeePic
         Dim _cEmpPics As New TTS.EmployeePics
         _cEmpPic = CType(_cEmpPics.GetById(gEmployeeId.ToString), TTS.EmployeePic)

@@ -374,9 +374,9 @@ Public Class Invoice
     ''' </summary>
     Public Function GetReciveAmount(ByVal gudInvoiveId As Guid, ByVal gudAccountId As Guid) As Decimal
 
-        Dim TTSReceiveAmount As New TTS.InvoiceReceivable
-        TTSReceiveAmount = objInvoiceReceivables.GetInvoiceReceivable(gudInvoiveId.ToString, gudAccountId.ToString)
-        Return TTSReceiveAmount.ReceiveAmount
+        Dim objInvoiceReceivable As New TTS.InvoiceReceivable
+        objInvoiceReceivable = objInvoiceReceivables.GetInvoiceReceivable(gudInvoiveId.ToString, gudAccountId.ToString)
+        Return objInvoiceReceivable.ReceiveAmount
     End Function
 
     ''' <summary>
@@ -391,41 +391,41 @@ Public Class Invoice
         ' within the current page and matches Grd.DataKeys.
         Dim gvrDelete As GridViewRow = DirectCast(lbtn.NamingContainer, GridViewRow)
 
-        Dim TTSInvoice As New TTS.Invoice
-        Dim TTSs As New Invoices
+        Dim objDeletedInvoice As New TTS.Invoice
+        Dim objInvoicesDelete As New Invoices
 
-        Dim TTSexpes As New ArrayList
-        Dim TTSexpesss As New InvoiceExpenses
+        Dim arrInvoiceExpenses As New ArrayList
+        Dim objInvoiceExpenses As New InvoiceExpenses
 
-        Dim TTSTimeSheets As New ArrayList
-        Dim TTSTimeSheetss As New InvoiceTimesheets
+        Dim arrInvoiceTimesheets As New ArrayList
+        Dim objInvoiceTimesheets As New InvoiceTimesheets
 
         Try
 
             'Change Invoices Status  
-            TTSInvoice = TTSs.GetById(Grd.DataKeys(gvrDelete.RowIndex).Value.ToString)
-            TTSInvoice.StatusId = Guid.Parse("30c0ecbb-ef4c-405f-96c1-e18f5be92439")
+            objDeletedInvoice = objInvoicesDelete.GetById(Grd.DataKeys(gvrDelete.RowIndex).Value.ToString)
+            objDeletedInvoice.StatusId = Guid.Parse("30c0ecbb-ef4c-405f-96c1-e18f5be92439")
             ' Now is the server's local time converted to the employee's zone. An unknown zone id
             ' throws, which leads to the error page.
-            TTSInvoice.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
+            objDeletedInvoice.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
             ' Each record is saved on its own. If a later step fails, the records saved before it
             ' keep their new status.
-            TTSs.Save(TTSInvoice, False, True)
+            objInvoicesDelete.Save(objDeletedInvoice, False, True)
 
             'For Change status of invioce Expeses
-            TTSexpes = TTSexpesss.GetInvoiceExpenses(True, "", Grd.DataKeys(gvrDelete.RowIndex).Value.ToString, "", "", "", "", Nothing, "", "", Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "")
-            For Each objExpense As TTS.InvoiceExpense In TTSexpes
+            arrInvoiceExpenses = objInvoiceExpenses.GetInvoiceExpenses(True, "", Grd.DataKeys(gvrDelete.RowIndex).Value.ToString, "", "", "", "", Nothing, "", "", Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "")
+            For Each objExpense As TTS.InvoiceExpense In arrInvoiceExpenses
                 objExpense.StatusId = Guid.Parse("30c0ecbb-ef4c-405f-96c1-e18f5be92439")
                 objExpense.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                TTSexpesss.Save(objExpense, False, True)
+                objInvoiceExpenses.Save(objExpense, False, True)
             Next
 
             'For Change status of invioce TimeSheets
-            TTSTimeSheets = TTSTimeSheetss.GetInvoiceTimesheets(True, "", Grd.DataKeys(gvrDelete.RowIndex).Value.ToString, "", "", "", Nothing, Nothing, Nothing, Nothing, "", "", Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", #1/1/1900#, "", "", "", "", "", "", "", "")
-            For Each objTimesheet As TTS.InvoiceTimesheet In TTSTimeSheets
+            arrInvoiceTimesheets = objInvoiceTimesheets.GetInvoiceTimesheets(True, "", Grd.DataKeys(gvrDelete.RowIndex).Value.ToString, "", "", "", Nothing, Nothing, Nothing, Nothing, "", "", Nothing, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", #1/1/1900#, "", "", "", "", "", "", "", "")
+            For Each objTimesheet As TTS.InvoiceTimesheet In arrInvoiceTimesheets
                 objTimesheet.StatusId = Guid.Parse("30c0ecbb-ef4c-405f-96c1-e18f5be92439")
                 objTimesheet.StatusChangeDate = TimeZoneInfo.ConvertTime(Now, TimeZoneInfo.FindSystemTimeZoneById(Session("ses_objEmployee").Timezone.TimeZoneValue))
-                TTSTimeSheetss.Save(objTimesheet, False, True)
+                objInvoiceTimesheets.Save(objTimesheet, False, True)
             Next
 
         Catch ex As Exception

@@ -154,9 +154,9 @@ Public Class InvoiceTimesheet
     End Sub
 
     Private Sub Grd_SelectedIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewSelectEventArgs) Handles Grd.SelectedIndexChanging
-        Dim UserName As String = objInvoiceTimesheets.GetById(Grd.DataKeys(e.NewSelectedIndex).Value.ToString).InvoiceId.ToString
+        Dim strInvoiceId As String = objInvoiceTimesheets.GetById(Grd.DataKeys(e.NewSelectedIndex).Value.ToString).InvoiceId.ToString
 
-        Response.Redirect("InvoiceEdit.aspx?InvoiceId=" + UserName)
+        Response.Redirect("InvoiceEdit.aspx?InvoiceId=" + strInvoiceId)
     End Sub
 
     Private Sub Grd_PageIndexChanging(sender As Object, e As GridViewPageEventArgs) Handles Grd.PageIndexChanging

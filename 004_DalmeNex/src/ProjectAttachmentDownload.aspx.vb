@@ -17,17 +17,13 @@ Partial Public Class ProjectAttachmentDownload
         Dim DownloadTo As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
         Dim fii As IO.FileInfo = New IO.FileInfo(DownloadTo & "\BraveTra\ProjectAttachment\" & IO.Path.GetFileName(fullName))
         If fii.Exists = True Then
-            Try
-                Response.Clear()
-                Response.AddHeader("Content-Disposition", "attachment; filename=" & fii.Name.Substring(36))
-                Response.AddHeader("Content-Length", fii.Length.ToString)
-                Response.ContentType = "application/octet-stream"
-                Response.Flush()
-                Response.TransmitFile(fii.FullName)
-                Response.End()
-            Catch ex As Exception
-                Throw
-            End Try
+            Response.Clear()
+            Response.AddHeader("Content-Disposition", "attachment; filename=" & fii.Name.Substring(36))
+            Response.AddHeader("Content-Length", fii.Length.ToString)
+            Response.ContentType = "application/octet-stream"
+            Response.Flush()
+            Response.TransmitFile(fii.FullName)
+            Response.End()
         Else
             Response.Redirect("ProjectAttachment.aspx?ProjectId=" + ProjectId)
         End If

@@ -502,10 +502,10 @@ Public Class ProjectEmployee
                         SaveValues(objTaskTeam)
                     Next
                 ElseIf chkProject = True Then
-                    Dim objTasks As New ArrayList()
-                    Dim objTasksif As New Tasks()
-                    objTasks = objTasksif.GetTasks(True, "", 0, strProjectId, "", "", "", "", "", "", 0, 0, #1/1/1900#, #1/1/1900#, "", "", False, False, False, False, False, 0, 0, 0, "", "", 0, "", 0, #1/1/1900#, #1/1/1900#, "ac0122d5-3eb2-4d37-adc4-ec6210805968", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "", "", "", "", "")
-                    For Each objTask As TTS.Task In objTasks
+                    Dim arrTasks As New ArrayList()
+                    Dim objTasks As New Tasks()
+                    arrTasks = objTasks.GetTasks(True, "", 0, strProjectId, "", "", "", "", "", "", 0, 0, #1/1/1900#, #1/1/1900#, "", "", False, False, False, False, False, 0, 0, 0, "", "", 0, "", 0, #1/1/1900#, #1/1/1900#, "ac0122d5-3eb2-4d37-adc4-ec6210805968", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "", "", "", "", "", "", "", "", "")
+                    For Each objTask As TTS.Task In arrTasks
                         Dim objTaskTeam As New TaskTeam()
                         objTaskTeam.AccountId = New Guid(Session("ses_objEmployee").AccountId.ToString)
                         objTaskTeam.CreatedById = New Guid(Session("ses_objEmployee").EmployeeId.ToString)

@@ -213,20 +213,20 @@ Public Class ProjectEmployeeRate
         Response.Redirect("Project.aspx")
     End Sub
 
-    Private Sub GetFunctionName()
+    Private Sub LoadProjectEmployeeRate()
         Dim colProjectEmployeeRates As New ArrayList
 
         colProjectEmployeeRates = objProjectEmployeeRates.GetProjectEmployeeRates(True, "", ddWorkType.SelectedItem.Value, strProjectId, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString(), "", "", "", "")
 
         If colProjectEmployeeRates.Count > 0 Then
-            '---get Function Name Info of the first function 
+            '---load the first rate for the selected work type
             Me.objProjectEmployeeRate = colProjectEmployeeRates.Item(0)
             ViewState("IDExpr") = objProjectEmployeeRate.ProjectEmployeeRateId.ToString()
         End If
     End Sub
 
     Private Sub DataGridProjectEmployee()
-        GetFunctionName()
+        LoadProjectEmployeeRate()
 
         If ViewState("IDExpr") IsNot Nothing Then
 

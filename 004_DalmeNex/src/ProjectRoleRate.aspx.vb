@@ -257,7 +257,7 @@ Public Class ProjectRoleRate
 
     End Sub
 
-    Private Sub GetFunctionName()
+    Private Sub LoadProjectRoleRate()
         Dim collist As New ArrayList
         collist = objProjectRoleRates.GetProjectRoleRates(True, "", strProjectId, ddWorkType.SelectedItem.Value, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session.Item("ses_objEmployee").AccountId.ToString, "", "", "")
         If collist.Count > 0 Then
@@ -268,7 +268,7 @@ Public Class ProjectRoleRate
 
     Private Sub DataGridProjectRole()
 
-        Call GetFunctionName()
+        Call LoadProjectRoleRate()
         If Not Me.ViewState("IDExpr") Is Nothing Then
 
             colProjectRoleRateDetails = objProjectRoleRateDetails.GetProjectRoleRateDetails(True, "", Me.ViewState("IDExpr").ToString, "", Nothing, "", Nothing, "", Nothing, Nothing, #1/1/1900#, #1/1/1900#, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session.Item("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "")

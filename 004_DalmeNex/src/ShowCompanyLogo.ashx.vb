@@ -10,7 +10,7 @@ Public Class ShowCompanyLogo
         Dim Stream As System.IO.Stream
         Dim buffer() As Byte
 
-        Stream = ShowEmpImage(gID)
+        Stream = GetLogoStream(gID)
         ReDim buffer(4096)
 
         If Stream.Length > 0 Then
@@ -22,13 +22,13 @@ Public Class ShowCompanyLogo
             Loop
         End If
     End Sub
-    Public Function ShowEmpImage(ByVal gAccountId As Guid) As IO.Stream
-        Dim objAccount As TTS.GeneralPreferences = New TTS.GeneralPreferences
-        Dim objAccounts As TTS.GeneralPreferencess = New TTS.GeneralPreferencess
-        objAccount = objAccounts.GetById(gAccountId.ToString())
+    Public Function GetLogoStream(ByVal gAccountId As Guid) As IO.Stream
+        Dim objGeneralPreferences As TTS.GeneralPreferences = New TTS.GeneralPreferences
+        Dim objGeneralPreferencess As TTS.GeneralPreferencess = New TTS.GeneralPreferencess
+        objGeneralPreferences = objGeneralPreferencess.GetById(gAccountId.ToString())
 
-        If Not (objAccount.Logo Is Nothing) Then
-            Return New IO.MemoryStream(objAccount.Logo.ToArray())
+        If Not (objGeneralPreferences.Logo Is Nothing) Then
+            Return New IO.MemoryStream(objGeneralPreferences.Logo.ToArray())
         End If
         Return New IO.MemoryStream(0)
     End Function

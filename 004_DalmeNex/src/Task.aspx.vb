@@ -1488,8 +1488,6 @@ Public Class Task
         Try
             Dim dtStart As Date = CDate(txtStartDate.Text)
             Dim Days As Decimal = CDec(txtDuration.Text)
-            Dim Rt As New TTS.Holiday
-            Dim Rts As New Holidays
             Dim NoSat As Integer = 0
             Dim NoSun As Integer = 0
             Dim nextDate As Date = dtStart.AddDays(Convert.ToDouble(Days - 1))

@@ -101,7 +101,6 @@ Public Class TaxCode
 
 #Region "Status Function"
     Private Sub FillStatusRadioList()
-        Dim statsz As New TTS.Status
         Dim arr As New ArrayList
         Try
             arr = TTS.Utilities.GetStatus("", True, bSetStatusEnabeDisable, "")
