@@ -20,7 +20,6 @@ Partial Public Class Timesheet
     ''' loop does not run and the result is False.
     ''' </summary>
     Function SaveGridValidation() As Boolean
-        Dim boolVal As Boolean = False
         ' The upper bound is Count - 3, so the last two rows are never checked. Every other row
         ' must contain all fourteen hours text boxes, or the .Text reads below throw.
         For RowCount As Integer = 0 To Grd.Rows.Count - 3
@@ -53,7 +52,7 @@ Partial Public Class Timesheet
             If txtDay13Hours.Text <> "__:__" Then Return True
             If txtDay14Hours.Text <> "__:__" Then Return True
         Next
-        Return boolVal
+        Return False
     End Function
 
     ''' <summary>
@@ -61,7 +60,6 @@ Partial Public Class Timesheet
     ''' hours boxes must exist in it, including days 8 to 14.
     ''' </summary>
     Function SaveGridValidation(ByVal row As Integer) As Boolean
-        Dim boolVal As Boolean = False
         Dim txtDay1Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay1Hours"), TextBox)
         Dim txtDay2Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay2Hours"), TextBox)
         Dim txtDay3Hours As TextBox = CType(Grd.Rows(row).FindControl("txtDay3Hours"), TextBox)
@@ -90,7 +88,7 @@ Partial Public Class Timesheet
         If txtDay12Hours.Text <> "__:__" Then Return True
         If txtDay13Hours.Text <> "__:__" Then Return True
         If txtDay14Hours.Text <> "__:__" Then Return True
-        Return boolVal
+        Return False
     End Function
 
     ''' <summary>

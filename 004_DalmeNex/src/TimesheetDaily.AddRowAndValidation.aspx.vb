@@ -177,7 +177,6 @@ Partial Public Class TimesheetDaily
     End Function
 
     Public Function SaveGridValidation() As Boolean
-        Dim bSaveStaus As Boolean = False
         ' Stops before the last two rows, which are not entry rows. Returns True at the first
         ' row whose hours differ from the empty mask "__:__", meaning there is something to
         ' save.
@@ -188,18 +187,17 @@ Partial Public Class TimesheetDaily
             End If
 
         Next
-        Return bSaveStaus
+        Return False
     End Function
 
     'If only single row is changed then call this function
     Public Function SaveGridValidation(row As Integer) As Boolean
-        Dim bSaveStaus As Boolean = False
         Dim txtDay1Hours As TextBox = (CType(Grd.Rows(row).FindControl("txtDay1Hours"), TextBox))
         If txtDay1Hours.Text <> "__:__" Then
             Return True
         End If
 
-        Return bSaveStaus
+        Return False
     End Function
 
 
