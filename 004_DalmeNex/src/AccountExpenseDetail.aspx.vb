@@ -189,6 +189,10 @@ Public Class AccountExpenseDetail
     Private Sub VerifyData()
         If Not strAccountExpenseId = Nothing Then
             objAccountExpense = objAccountExpenses.GetById(strAccountExpenseId)
+            If objAccountExpense.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+                Response.Write("You are not authorized to view this page.")
+                Response.End()
+            End If
 
             btnUpdateExpense.Visible = True
             btnDeleteExpense.Visible = True

@@ -333,6 +333,10 @@ Public Class EmployeeTimeOffEntry
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objEmployeeTimeOff.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         SetTimeOffTypeDropdown()
         txtStartDate.Text = IIf(objEmployeeTimeOff.StartDate = #1/1/1900#, "", objEmployeeTimeOff.StartDate.ToShortDateString())
         txtEndDate.Text = IIf(objEmployeeTimeOff.EndDate = #1/1/1900#, "", objEmployeeTimeOff.EndDate.ToShortDateString())

@@ -64,6 +64,10 @@ Public Class ExpenseSheetPrint
             End If
 
             objAccountExpense = objAccountExpenses.GetById(strAccountExpenseId)
+            If objAccountExpense.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+                Response.Write("You are not authorized to view this page.")
+                Response.End()
+            End If
             objEmployeePic = objEmployeesPics.GetById(objAccountExpense.CreatedById.ToString())
 
 

@@ -59,6 +59,10 @@ Public Class TimeOffAudit
         End If
 
         objTimeOff = objTimeOffs.GetById(strTimeOffId)
+        If objTimeOff.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         LoadTag()
 
         ' This is registered through ScriptManager on every request, so it runs again after

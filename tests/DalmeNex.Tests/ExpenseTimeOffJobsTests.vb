@@ -2,11 +2,12 @@
 Public Class ExpenseTimeOffJobsTests
     Private Shared ReadOnly gudActive As New Guid("ac0122d5-3eb2-4d37-adc4-ec6210805968"), gudApproved As New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
 
-    Private Shared objMine As TTS.Employee
+    Private Shared objMine, objOther As TTS.Employee
 
-    ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out.
+    ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out; objOther: a second account.
     Public Sub New(ByVal objSite As SiteFixture)
         If objMine Is Nothing Then objMine = objSite.MakeAccount()
+        If objOther Is Nothing Then objOther = objSite.MakeAccount()
     End Sub
 
     Private ReadOnly Property strEmployeeId As String
@@ -261,5 +262,24 @@ Public Class ExpenseTimeOffJobsTests
         Assert.Equal(0D, objAfter.Consumed)
         Assert.Equal(objBefore.Available + 8, objAfter.Available)
         Assert.Equal(1, New TTS.EmployeeTimeOffCarryFarwords().GetEmployeeTimeOffCarryFarwordDataTable("", strEmployeeId, #1/1/1900#, gudVacation.ToString(), CInt(objBefore.Available), CInt(objBefore.Available) + 8).Rows.Count)
+    End Sub
+
+    ' Rule: an expense sheet or a time off of another account, opened by its id, is refused on each page and none of it shown.
+    <Fact>
+    Public Sub OtherAccountsExpenseSheetAndTimeOffAreRefused()
+        Dim strOther As String = "Other" & DateTime.Now.Ticks, gudDraft As New Guid("35dcbd01-8b93-4cfa-9039-8d38370c869a")
+        Dim objSheet As New TTS.AccountExpense With {.EmployeeId = objOther.EmployeeId, .Description = strOther, .ExpenseDate = #3/17/2031#,
+            .ReimbursementCurrencyId = objOther.Account.CurrencyId, .StatusId = gudDraft, .StatusChangeDate = Now, .CreationDate = Now, .CreatedById = objOther.EmployeeId, .AccountId = objOther.AccountId}
+        objSheet = CType(New TTS.AccountExpenses().Save(objSheet, True, True), TTS.AccountExpense)
+        Dim objTimeOff As New TTS.EmployeeTimeOff With {.Description = strOther, .StartDate = #3/17/2031#, .EndDate = #3/18/2031#, .EmployeeId = objOther.EmployeeId,
+            .StatusId = gudDraft, .StatusChangeDate = Now, .CreationDate = Now, .CreatedById = objOther.EmployeeId, .AccountId = objOther.AccountId}
+        objTimeOff = CType(New TTS.EmployeeTimeOffs().Save(objTimeOff, True, True), TTS.EmployeeTimeOff)
+        Dim objBrowser As Browser = SignIn()
+        For Each strUrl As String In {"AccountExpenseDetail.aspx?AccountExpenseId=" & objSheet.AccountExpenseId.ToString(), "ExpenseSheetPrint.aspx?AccountExpenseId=" & objSheet.AccountExpenseId.ToString(),
+                                       "EmployeeTimeOffEntry.aspx?EmployeeTimeOffId=" & objTimeOff.EmployeeTimeOffId.ToString(), "TimeOffAudit.aspx?TimeOffId=" & objTimeOff.EmployeeTimeOffId.ToString()}
+            Dim strPage As String = objBrowser.Get(strUrl)
+            Assert.Contains("You are not authorized to view this page.", strPage)
+            Assert.DoesNotContain(strOther, strPage) : Assert.DoesNotContain("2031", strPage)
+        Next
     End Sub
 End Class
