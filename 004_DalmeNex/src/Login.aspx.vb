@@ -82,8 +82,6 @@ Public Class Login
                                 Session("ses_Language_Culture") = objEmployee.Account.Language.Culture
                                 Response.Cookies("TS_EmployeeLoginId").Value = strLoginId
                                 Response.Cookies("TS_EmployeeLoginId").Expires = DateTime.Now.AddDays(3)
-                                Response.Cookies("TS_EmployeePassword").Value = strPassword
-                                Response.Cookies("TS_EmployeePassword").Expires.AddDays(3)
 
                                 Response.Redirect("Dashboard.aspx")
                             Else
@@ -133,8 +131,6 @@ Public Class Login
 
                             Response.Cookies("TS_ClientEmployeeLoginId").Value = strLoginId
                             Response.Cookies("TS_ClientEmployeeLoginId").Expires = DateTime.Now.AddDays(3)
-                            Response.Cookies("TS_ClientEmployeePassword").Value = strPassword
-                            Response.Cookies("TS_ClientEmployeePassword").Expires.AddDays(3)
 
                             Response.Redirect("TimesheetApproval.aspx")
                         Else
@@ -204,8 +200,6 @@ Public Class Login
                         Session("ses_Language_Culture") = objEmployee.Account.Language.Culture
                         Response.Cookies("TS_EmployeeLoginId").Value = strLoginId
                         Response.Cookies("TS_EmployeeLoginId").Expires = DateTime.Now.AddDays(3)
-                        Response.Cookies("TS_EmployeePassword").Value = txtPassword.Text
-                        Response.Cookies("TS_EmployeePassword").Expires.AddDays(3)
 
                         Response.Redirect("Dashboard.aspx")
 
