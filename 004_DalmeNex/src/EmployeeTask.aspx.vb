@@ -992,6 +992,9 @@ Partial Public Class EmployeeTask
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        For Each objRow As DataRow In dt.Rows
+            objRow.Item("TaskName") = HttpUtility.HtmlEncode(objRow.Item("TaskName").ToString)
+        Next
         If Not Me.ViewState("sortExpr") Is Nothing Then
             uv = New DataView
             uv.Table = dt
@@ -1117,7 +1120,11 @@ Partial Public Class EmployeeTask
 
         Dim strFilterSearch As String = Regex.Replace(strSearch.Replace("'", "''"), "[\[\]\*%]", "[$0]")
         uv.RowFilter = "TaskCode LIKE '%" + strFilterSearch + "%' Or TaskName LIKE '%" + strFilterSearch + "%' Or StartDate LIKE '%" + strFilterSearch + "%' Or DueDate LIKE '%" + strFilterSearch + "%' Or TaskStatusName LIKE '%" + strFilterSearch + "%' Or PriorityName LIKE '%" + strFilterSearch + "%' Or StatusName LIKE '%" + strFilterSearch + "%' Or ID in (" & intNumber & ")"
-        Return uv
+        dt = uv.ToTable()
+        For Each objRow As DataRow In dt.Rows
+            objRow.Item("TaskName") = HttpUtility.HtmlEncode(objRow.Item("TaskName").ToString)
+        Next
+        Return dt.DefaultView
     End Function
 
     ''' <summary>

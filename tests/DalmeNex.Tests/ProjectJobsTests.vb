@@ -178,6 +178,16 @@ Public Class ProjectJobsTests
         Assert.Contains("- Task", objBrowser.PostBack(strUrl, "txtMilestoneDescription", "Wired", "txtMilestoneDate", "02/14/2025", "chkCompleted", "on", "imgupdate", "Update"))
         Assert.True(New TTS.ProjectMilestones().GetProjectMilestones(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.ProjectMilestone).Single().Completed)
         Assert.Contains("'Wiring', 'Web Tester',25));", objBrowser.Get("EmployeeGantt.aspx?ProjectId=" & objProject.ProjectId.ToString))
+        ' a task name with markup shows as text after a search or a sort too, as on the first load
+        strUrl = "EmployeeTask.aspx?ProjectId=" & objProject.ProjectId.ToString
+        objBrowser.Get(strUrl)
+        objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+        objBrowser.PostBack(strUrl, "txtTaskName", "Cabling", "txtStartDate", "02/03/2025", "txtDueDate", "02/14/2025", "chkAssignedTo$0", objEmployee.EmployeeId.ToString, "radStatus", strEnable, "imgSave", "Save")
+        Dim objTask As TTS.Task = New TTS.Tasks().GetTasks(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.Task).Single(Function(o) o.TaskName = "Cabling")
+        objTask.TaskName = "<b>Cabling</b>" : Call New TTS.Tasks().Save(objTask)
+        Assert.Contains("<td>&lt;b&gt;Cabling&lt;/b&gt;</td>", objBrowser.Get(strUrl))
+        Assert.Contains("<td>&lt;b&gt;Cabling&lt;/b&gt;</td>", objBrowser.PostBack(strUrl, "txtSearch", "Cabling", "btnSearch", "Search"))
+        Assert.Contains("<td>&lt;b&gt;Cabling&lt;/b&gt;</td>", objBrowser.PostBack(strUrl, "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Sort$TaskName"))
         Assert.Equal(intBlank, New TTS.Projects().GetProjects(gudAccountId:=Guid.Empty.ToString).Count)
     End Sub
 
