@@ -16,7 +16,7 @@ Public Class EmployeeLayout
     Dim strEmployeeId As String = ""
     Dim strClientEmployeeId As String = ""
 
-    <WebMethod()> _
+    <WebMethod(EnableSession:=True)> _
     Public Sub GetColor(ByVal sColor As String, ByVal nEmployeeId As String)
         strEmployeeId = nEmployeeId
         strColor = sColor
@@ -25,7 +25,7 @@ Public Class EmployeeLayout
         End If
     End Sub
 
-    <WebMethod()> _
+    <WebMethod(EnableSession:=True)> _
     Public Sub GetLayout(ByVal sLayout As String, ByVal nEmployeeId As String)
         strEmployeeId = nEmployeeId
         strLayout = sLayout
@@ -34,7 +34,7 @@ Public Class EmployeeLayout
         End If
     End Sub
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Sub GetLayoutTop(ByVal sLayoutTop As String, ByVal nEmployeeId As String)
         strEmployeeId = nEmployeeId
         strLayoutTop = sLayoutTop
@@ -43,7 +43,7 @@ Public Class EmployeeLayout
         End If
     End Sub
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Sub GetLayoutLeft(ByVal sLayoutLeft As String, ByVal nEmployeeId As String)
         strEmployeeId = nEmployeeId
         strLayoutLeft = sLayoutLeft
@@ -53,7 +53,7 @@ Public Class EmployeeLayout
     End Sub
 
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Sub GetClientEmployeeColor(ByVal sColor As String, ByVal nClientEmployeeId As String)
         strClientEmployeeId = nClientEmployeeId
         strColor = sColor
@@ -62,7 +62,7 @@ Public Class EmployeeLayout
         End If
     End Sub
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Sub GetClientEmployeeLayout(ByVal sLayout As String, ByVal nClientEmployeeId As String)
         strClientEmployeeId = nClientEmployeeId
         strLayout = sLayout
@@ -71,7 +71,7 @@ Public Class EmployeeLayout
         End If
     End Sub
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Sub GetClientEmployeeLayoutTop(ByVal sLayoutTop As String, ByVal nClientEmployeeId As String)
         strClientEmployeeId = nClientEmployeeId
         strLayoutTop = sLayoutTop
@@ -80,7 +80,7 @@ Public Class EmployeeLayout
         End If
     End Sub
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Sub GetClientEmployeeLayoutLeft(ByVal sLayoutLeft As String, ByVal nClientEmployeeId As String)
         strClientEmployeeId = nClientEmployeeId
         strLayoutLeft = sLayoutLeft
@@ -92,6 +92,7 @@ Public Class EmployeeLayout
     Private Sub UpdateClientEmployeeColor()
         Dim objClientEmployee As New TTS.ClientEmployee
         Dim objClientEmployees As New TTS.ClientEmployees
+        If Session("ses_objClientEmployee") Is Nothing OrElse New Guid(strClientEmployeeId) <> New Guid(Session("ses_objClientEmployee").ClientEmployeeId.ToString) Then Exit Sub
         objClientEmployee = objClientEmployees.GetById(strClientEmployeeId)
         If strColor.Length > 0 Then
             objClientEmployee.Color = strColor
@@ -109,6 +110,7 @@ Public Class EmployeeLayout
     Private Sub UpdateColor()
         Dim objEmployee As New TTS.Employee
         Dim objEmployees As New TTS.Employees
+        If Session("ses_objEmployee") Is Nothing OrElse New Guid(strEmployeeId) <> New Guid(Session("ses_objEmployee").EmployeeId.ToString) Then Exit Sub
         objEmployee = objEmployees.GetById(strEmployeeId)
 
         If strColor.Length > 0 Then

@@ -107,6 +107,7 @@ Public Class EmployeeProfile
 
 
     Private Sub imgupdate_Click(sender As Object, e As System.EventArgs) Handles imgupdate.Click
+        If Not IsNumeric(txtEmployeeId.Text) Then Exit Sub
         ' The uniqueness check runs only when the number differs from the stored one, so keeping
         ' your own number never counts as a clash. The non-short-circuit And still calls
         ' EmployeeNumberCheck every time.

@@ -5,10 +5,12 @@ Public Class ProfileClientJobsTests
     Private Shared ReadOnly objCrypt As New Encryption.RijndaelEnhancedEncryptionForPassword
 
     Private Shared objMine As TTS.Employee
+    Private ReadOnly objSite As SiteFixture
 
     ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out.
     Public Sub New(ByVal objSite As SiteFixture)
         If objMine Is Nothing Then objMine = objSite.MakeAccount()
+        Me.objSite = objSite
     End Sub
 
     Private Shared Function Shown(ByVal strPage As String, ByVal strId As String) As String
@@ -30,6 +32,23 @@ Public Class ProfileClientJobsTests
         Call New TTS.EmployeeRoles().Save(New TTS.EmployeeRole With {.AccountId = objEmployee.AccountId, .EmployeeId = objEmployee.EmployeeId, .RoleId = New Guid("40660cae-ea8f-420c-966f-eb0d1eb4a023")})
         Return objEmployee
     End Function
+
+    ' Calls a method of EmployeeLayout.asmx as a page script does (JSON), in the session TestSession.ashx
+    ' makes from strSession ("" calls with no session).
+    Private Shared Sub CallLayout(ByVal strSession As String, ByVal strMethod As String, ByVal strJson As String)
+        Dim objCookies As New CookieContainer
+        If strSession <> "" Then
+            Dim objLogIn As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & "TestSession.ashx?" & strSession), HttpWebRequest)
+            objLogIn.CookieContainer = objCookies
+            objLogIn.GetResponse().Close()
+        End If
+        Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & "EmployeeLayout.asmx/" & strMethod), HttpWebRequest)
+        objRequest.CookieContainer = objCookies
+        objRequest.Method = "POST" : objRequest.ContentType = "application/json"
+        Dim bytBody As Byte() = Encoding.UTF8.GetBytes(strJson)
+        objRequest.GetRequestStream().Write(bytBody, 0, bytBody.Length)
+        objRequest.GetResponse().Close()
+    End Sub
 
     Private Shared Function Reload(ByVal objEmployee As TTS.Employee) As TTS.Employee
         Return New TTS.Employees().GetById(objEmployee.EmployeeId.ToString())
@@ -80,6 +99,12 @@ Public Class ProfileClientJobsTests
         ' an employee number that another active employee has is refused
         Assert.Contains("LabEmployeeId", objBrowser.PostForm("EmployeeProfile.aspx", "txtEmployeeId", objMine.ID.ToString(), "imgupdate", "Update"))
         Assert.Equal(77, Reload(objEmployee).ID)
+        ' an empty or non-numeric number is refused and saves nothing
+        For Each strNumber As String In {"", "abc"}
+            Assert.NotEqual("Record updated", Shown(objBrowser.PostForm("EmployeeProfile.aspx", "txtEmployeeId", strNumber, "txtCity", "Shelbyville", "imgupdate", "Update"), "labupdate"))
+        Next
+        Assert.Equal("Springfield", Reload(objEmployee).City)
+        Assert.Equal(77, Reload(objEmployee).ID)
         objBrowser.Get("ChangePassword.aspx")
         Assert.Contains("LabCurrent", objBrowser.PostForm("ChangePassword.aspx", "txtCurrentPassword", "wrong", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"))
         ' a confirmation that differs from the new password changes nothing
@@ -87,12 +112,14 @@ Public Class ProfileClientJobsTests
         Assert.Equal("secret", objCrypt.PerformDecryption(Reload(objEmployee).Password))
         Assert.Equal("Record updated", Shown(objBrowser.PostForm("ChangePassword.aspx", "txtCurrentPassword", "secret", "TxtNewPassword", "new1", "TxtConfirmNewPassword", "new1", "imgupdate", "Update"), "labupdate"))
         Assert.Equal("new1", objCrypt.PerformDecryption(Reload(objEmployee).Password))
-        Dim objRequest As HttpWebRequest = CType(WebRequest.Create(SiteFixture.strBase & "EmployeeLayout.asmx/GetColor"), HttpWebRequest)
-        objRequest.Method = "POST" : objRequest.ContentType = "application/json"
-        Dim bytBody As Byte() = Encoding.UTF8.GetBytes("{""sColor"":""teal"",""nEmployeeId"":""" & objEmployee.EmployeeId.ToString() & """}")
-        objRequest.GetRequestStream().Write(bytBody, 0, bytBody.Length)
-        objRequest.GetResponse().Close()
-        Assert.Equal("teal", Reload(objEmployee).Color)
+        ' the colour changes only in the employee's own session
+        Dim strColor As String = Reload(objEmployee).Color
+        Dim strJson As String = "{""sColor"":""olive"",""nEmployeeId"":""" & objEmployee.EmployeeId.ToString() & """}"
+        CallLayout("", "GetColor", strJson)
+        CallLayout("EmployeeId=" & objMine.EmployeeId.ToString(), "GetColor", strJson)
+        Assert.Equal(strColor, Reload(objEmployee).Color)
+        CallLayout("EmployeeId=" & objEmployee.EmployeeId.ToString(), "GetColor", strJson)
+        Assert.Equal("olive", Reload(objEmployee).Color)
     End Sub
 
     <Fact>
@@ -150,6 +177,11 @@ Public Class ProfileClientJobsTests
         objBrowser.Get(strUrl) : objBrowser.PostForm(strUrl, "btnAdd", "Add New")
         strPage = objBrowser.PostForm(strUrl, "txtBillingRate", "55", "txtEmployeeRate", "35", "txtStartDate", "01/01/2026", "txtEnadDate", "12/31/2026", "radStatus", gudActive.ToString(), "imgSave", "Save")
         Assert.Contains("55.00", strPage)
+        ' an employee of another account is refused
+        Dim objOther As TTS.Employee = objSite.MakeAccount()
+        strPage = objBrowser.Get("ProjectEmployee.aspx?EmployeeId=" & objOther.EmployeeId.ToString())
+        Assert.Contains("You are not authorized to view this page.", strPage)
+        Assert.DoesNotContain(objOther.FullName & " - Project", strPage)
     End Sub
 
     <Fact>
@@ -183,6 +215,12 @@ Public Class ProfileClientJobsTests
         Dim objCE As TTS.ClientEmployee = CType(New TTS.ClientEmployees().GetClientEmployees(strLoginId:=strLogin)(0), TTS.ClientEmployee)
         Assert.Equal("pw1", objCrypt.PerformDecryption(objCE.Password))
         Dim strCE As String = objCE.ClientEmployeeId.ToString()
+        ' the colour changes only in the client employee's own session
+        Dim strJson As String = "{""sColor"":""navy"",""nClientEmployeeId"":""" & strCE & """}"
+        CallLayout("", "GetClientEmployeeColor", strJson)
+        Assert.Equal("teal", New TTS.ClientEmployees().GetById(strCE).Color)
+        CallLayout("ClientEmployeeId=" & strCE, "GetClientEmployeeColor", strJson)
+        Assert.Equal("navy", New TTS.ClientEmployees().GetById(strCE).Color)
         objBrowser.Get("ResetCustomerPassword.aspx")
         strPage = objBrowser.PostForm("ResetCustomerPassword.aspx", "ddClientEmployee", strCE, "TxtNewPassword", "pw2", "TxtConfirmNewPassword", "pw2", "imgupdate", "Update")
         Assert.Equal("Olga Outside password has been successfully changed.", Shown(strPage, "labupdate"))
