@@ -62,6 +62,10 @@ Public Class TimesheetPrint
         Dim timesheetList As New Timesheets
 
         currentTimesheet = timesheetList.GetById(strTimesheetId)
+        If currentTimesheet.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         LoadTag()
 
         objWorkingDayType = Session("ses_objEmployee").WorkingDayType
@@ -402,7 +406,7 @@ Public Class TimesheetPrint
     Private Sub SetValue()
 
 
-        labEmployeeName.Text = "<b> Employee : </b>" & objTimesheet.Employee.FullName
+        labEmployeeName.Text = "<b> Employee : </b>" & HttpUtility.HtmlEncode(objTimesheet.Employee.FullName)
 
         labPeriod.Text = "<b> Period : </b>" & objTimesheet.StartDate.ToShortDateString & " - " & objTimesheet.EndDate.ToShortDateString
         LabTotalDuration.Text = GetTimeFormat(objTimesheet.TotalDuration)

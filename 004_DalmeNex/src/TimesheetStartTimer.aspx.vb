@@ -17,6 +17,8 @@ Partial Public Class TimesheetStartTimer
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
+        If Session("ses_objEmployee") Is Nothing Then Response.Redirect("Login.aspx")
+
         strTimesheetId = Request.QueryString("TimesheetId")
 
         If (strTimesheetId = Nothing) Then
@@ -24,10 +26,10 @@ Partial Public Class TimesheetStartTimer
             Response.[End]()
         End If
 
-        strEmployeeId = Request.QueryString("EmployeeId")
+        strEmployeeId = Session("ses_objEmployee").EmployeeId.ToString
 
         strColor = Request.QueryString("Color")
-        strAccountId = Request.QueryString("AccountId")
+        strAccountId = Session("ses_objEmployee").AccountId.ToString
 
         Try
             objTimesheet = objTimesheets.GetById(strTimesheetId)
@@ -37,6 +39,11 @@ Partial Public Class TimesheetStartTimer
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+
+        If objTimesheet.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
 

@@ -138,6 +138,8 @@ Public Class TimesheetJobsTests
 
     ' Job: the timer popup of this week's saved timesheet (own account: the weekly job submits this week): pick the other
     ' client and its task B, start (its script fills the start time and the elapsed 01:30:00), end: 1:30 lands today.
+    ' The timer takes the employee and account from the session, not the address; the print page encodes the employee's
+    ' name; a user of another account is refused this timesheet on both pages.
     <Fact>
     Public Sub StartAndEndTheTimer()
         Dim objTimer As TTS.Employee = objSite.MakeAccount()
@@ -158,6 +160,19 @@ Public Class TimesheetJobsTests
         ' A copy from a date of the shown week keeps that week's entries.
         strPage = objBrowser.PostForm("Timesheet.aspx", "txtCopyDate", Today.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture), "btnCopy", "Copy")
         Assert.Matches("value=""8:0+"" name=""Grd\$ctl0\d\$txtDay1Hours""", strPage)
+        Dim objOther As TTS.Task = MakeTasks(objMine, "O" & DateTime.Now.Ticks Mod 100000)(0)
+        strPage = objBrowser.Get(strUrl.Replace(objTimer.AccountId.ToString, objMine.AccountId.ToString).Replace(objTimer.EmployeeId.ToString, objMine.EmployeeId.ToString))
+        Assert.Contains(objTask.Project().ClientId.ToString, strPage)
+        Assert.DoesNotContain(objOther.Project().ClientId.ToString, strPage)
+        objTimer.FirstName = "Tim <b>"
+        Call New TTS.Employees().Save(objTimer, False, True)
+        Assert.Contains("Tim &lt;b&gt; Tester", objBrowser.Get("TimesheetPrint.aspx?TimesheetId=" & strTimesheetId))
+        Dim objMineBrowser As Browser = LogIn(objMine)
+        For Each strPage In {objMineBrowser.Get("TimesheetPrint.aspx?TimesheetId=" & strTimesheetId), objMineBrowser.Get(strUrl)}
+            Assert.Contains("You are not authorized to view this page.", strPage)
+            Assert.DoesNotContain("Tim ", strPage)
+            Assert.DoesNotContain(objTask.Project().ClientId.ToString, strPage)
+        Next
     End Sub
 
     ' A client employee and a timesheet approval in three steps: 1 this employee, 2 that client employee, 3 this employee.
