@@ -709,18 +709,18 @@ Public Class TimesheetPrint
 
 
                 If objTimesheetSetup.ShowClientinTimesheet = True Then
-                    CType(Grd.Rows(i).FindControl("LabClientName"), Label).Text = MyTimeSheeetDetail.Client.ClientName
+                    CType(Grd.Rows(i).FindControl("LabClientName"), Label).Text = HttpUtility.HtmlEncode(MyTimeSheeetDetail.Client.ClientName)
                 End If
 
-                CType(Grd.Rows(i).FindControl("LabPojectName"), Label).Text = MyTimeSheeetDetail.Project.ProjectName
-                CType(Grd.Rows(i).FindControl("LabTaskName"), Label).Text = MyTimeSheeetDetail.Task.TaskName
+                CType(Grd.Rows(i).FindControl("LabPojectName"), Label).Text = HttpUtility.HtmlEncode(MyTimeSheeetDetail.Project.ProjectName)
+                CType(Grd.Rows(i).FindControl("LabTaskName"), Label).Text = HttpUtility.HtmlEncode(MyTimeSheeetDetail.Task.TaskName)
 
                 If objTimesheetSetup.ShowCostCenterinTimeSheet = True Then
-                    CType(Grd.Rows(i).FindControl("LabCostCenterName"), Label).Text = MyTimeSheeetDetail.CostCenter.Name
+                    CType(Grd.Rows(i).FindControl("LabCostCenterName"), Label).Text = HttpUtility.HtmlEncode(MyTimeSheeetDetail.CostCenter.Name)
                 End If
 
                 If objTimesheetSetup.ShowWorkTypeinTimeSheet = True Then
-                    CType(Grd.Rows(i).FindControl("LabWorkTypeName"), Label).Text = MyTimeSheeetDetail.WorkType.Name
+                    CType(Grd.Rows(i).FindControl("LabWorkTypeName"), Label).Text = HttpUtility.HtmlEncode(MyTimeSheeetDetail.WorkType.Name)
                 End If
 
 

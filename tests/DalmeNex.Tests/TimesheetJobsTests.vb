@@ -224,7 +224,7 @@ Public Class TimesheetJobsTests
         Assert.Matches(strPeriod & "[^<]*</td><td>10.15</td><td>Rejected</td><td>\w{3} \d\d, \d{4}</td><td>\w{3} \d\d, \d{4}</td>", strPage)
     End Sub
 
-    ' Job: a submitted week (three weeks back): the periods list, the audit trail with its PDF, the print page.
+    ' Job: a submitted week (three weeks back): the periods list, the audit trail with its PDF, the print page (names as text).
     <Fact>
     Public Sub ReviewAuditAndPrintMyTimesheets()
         Dim colTasks As ArrayList = MakeTasks(objMine, "R" & DateTime.Now.Ticks Mod 100000)
@@ -253,12 +253,15 @@ Public Class TimesheetJobsTests
         Assert.Contains("id=""txtSearchDetail""", objBrowser.PostForm(strAuditUrl, "txtSearchDetail", "[Task*]", "btnSearchDetail", "Search"))
         Assert.StartsWith("%PDF", objBrowser.PostForm(objBrowser.strLastUrl.Replace(SiteFixture.strBase, ""), "btnPDFDetail.x", "1", "btnPDFDetail.y", "1"))
         Assert.EndsWith("%%EOF" & vbLf, objBrowser.strPage)
+        Dim objProject As TTS.Project = CType(colTasks(0), TTS.Task).Project() : objProject.ProjectName = "Project <b>"
+        Call New TTS.Projects().Save(objProject, False, True)
         objBrowser.Get("Timesheet.aspx?TimesheetId=" & strTimesheetId)
         strPage = objBrowser.PostForm("Timesheet.aspx", "btnPrint", "Print")
         Assert.Contains("TimesheetPrint.aspx", objBrowser.strLastUrl)
         Assert.Contains("12.50", strPage)
         Assert.Contains("<b>04:30</b>", strPage)
         Assert.Contains(">12:30</span>", strPage)
+        Assert.Contains(">Project &lt;b&gt;<", strPage)
         For Each strHandler As String In {"ShowCompanyLogo", "GetElectronicSignature"}
             Assert.Contains(strHandler & ".ashx?ID=", strPage)
             Assert.StartsWith("GIF89a", objBrowser.Get(Regex.Match(strPage, "src=""(" & strHandler & ".ashx\?ID=[^""]+)""").Groups(1).Value))
