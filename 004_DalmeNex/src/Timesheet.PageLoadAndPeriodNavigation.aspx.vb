@@ -42,6 +42,10 @@ Partial Public Class Timesheet
 
             If strTimesheetId IsNot Nothing Then
                 objTimesheet = objTimesheets.GetById(strTimesheetId)
+                If objTimesheet.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+                    Response.Write("You are not authorized to view this page.")
+                    Response.End()
+                End If
                 Me.ViewState("startday") = objTimesheet.StartDate.ToShortDateString
                 Me.ViewState("EndDay") = objTimesheet.EndDate.ToShortDateString
                 Me.ViewState("TimesheetId") = strTimesheetId

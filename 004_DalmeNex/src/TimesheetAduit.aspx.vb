@@ -34,6 +34,10 @@ Public Class TimesheetAduit
             Response.End()
         End If
         objTimesheet = objTimesheets.GetById(strTimesheetId)
+        If objTimesheet.AccountId <> New Guid(Session.Item("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         LoadTag()
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)
         GeneralPreferences = GeneralPreferencess.GetById(Session.Item("ses_objEmployee").AccountId.ToString)

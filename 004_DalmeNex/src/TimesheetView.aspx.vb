@@ -65,6 +65,10 @@ Public Class TimesheetView
             objUser = Session("ses_objEmployee")
             objWorkingDayType = objUser.WorkingDayType
         End If
+        If objTimesheet.AccountId <> New Guid(objUser.AccountId.ToString) OrElse (strTimesheetDetailId <> Nothing AndAlso objTimesheetDetails.GetById(strTimesheetDetailId).AccountId <> New Guid(objUser.AccountId.ToString)) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         objTimesheetSetup = objTimesheetSetups.GetById(objUser.AccountId.ToString)
 

@@ -268,6 +268,28 @@ Public Class TimesheetJobsTests
         Next
     End Sub
 
+    ' Rule: a timesheet of another account, opened by its id (or its row with a timesheet of one's own), is refused on each
+    ' page, to an employee and to a client employee, and none of it shown.
+    <Fact>
+    Public Sub OtherAccountsTimesheetIsRefused()
+        Dim objOther As TTS.Employee = objSite.MakeAccount(), strOther As String = "Other" & DateTime.Now.Ticks
+        objOther.FirstName = strOther
+        Call New TTS.Employees().Save(objOther, False, True)
+        Dim objDetail As TTS.TimesheetDetail = Detail(FillWeek(LogIn(objOther), 5, MakeTasks(objOther, "X" & DateTime.Now.Ticks Mod 100000), False, "03:17", "11:17"), 3)
+        Dim objBrowser As Browser = LogIn(objMine)
+        Dim strMine As String = Detail(FillWeek(objBrowser, 5, MakeTasks(objMine, "Y" & DateTime.Now.Ticks Mod 100000), False), 2).TimesheetId.ToString
+        Dim objClientEmployee As TTS.ClientEmployee = Nothing
+        MakeApproval(objClientEmployee)
+        Dim objClient As New Browser()
+        objClient.Get("TestSession.ashx?ClientEmployeeId=" & objClientEmployee.ClientEmployeeId.ToString)
+        Dim strId As String = "TimesheetId=" & objDetail.TimesheetId.ToString, strRow As String = "&TimesheetDetailId=" & objDetail.TimesheetDetailId.ToString
+        For Each strPage As String In {objBrowser.Get("Timesheet.aspx?" & strId), objBrowser.Get("TimesheetDaily.aspx?" & strId), objBrowser.Get("TimesheetAduit.aspx?" & strId),
+                                       objBrowser.Get("TimesheetView.aspx?" & strId & strRow), objClient.Get("TimesheetView.aspx?" & strId & strRow), objBrowser.Get("TimesheetView.aspx?TimesheetId=" & strMine & strRow)}
+            Assert.Contains("You are not authorized to view this page.", strPage)
+            Assert.DoesNotContain(strOther, strPage) : Assert.DoesNotContain("3:17", strPage) : Assert.DoesNotContain(objDetail.Timesheet().StartDate.ToString("M/d/yyyy"), strPage)
+        Next
+    End Sub
+
     ' The saved detail of grid row n (Grd_ctl0n) of the page.
     Private Function Detail(ByVal strPage As String, ByVal intRow As Integer) As TTS.TimesheetDetail
         Return New TTS.TimesheetDetails().GetById(Regex.Match(strPage, "<span id=""Grd_ctl0" & intRow & "_LabTimesheetDetailId""[^>]*>([^<]+)<").Groups(1).Value)
