@@ -59,6 +59,10 @@ Partial Public Class EmployeeBillingRateHistory
             Response.End()
         End If
         objEmployee = objEmployees.GetById(strEmployeeId)
+        If objEmployee.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
 

@@ -42,6 +42,10 @@ Public Class EmployeeRoles
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objEmployee.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         LoadTag()
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)
 

@@ -78,6 +78,11 @@ Public Class ProjectEmployeeBillingRateHistory
             Response.Write("You are not authorized to view this page.")
             Response.End()
         End If
+        objProject = objProjects.GetById(strProjectId)
+        If objProject.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
 

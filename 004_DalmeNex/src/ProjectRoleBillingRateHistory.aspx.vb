@@ -79,6 +79,11 @@ Partial Class ProjectRoleBillingRateHistory
             Response.End()
 
         End If
+        objProject = objProjects.GetById(strProjectId)
+        If objProject.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables",

@@ -39,6 +39,10 @@ Partial Class TaskBillingRateHistory
         End If
 
         objTask = objTasks.GetById(strTaskId)
+        If objTask.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)

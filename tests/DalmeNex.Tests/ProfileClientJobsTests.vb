@@ -236,4 +236,41 @@ Public Class ProfileClientJobsTests
         objBrowser.PostForm("ClientEmployeeChangePassword.aspx", "txtCurrentPassword", "pw2", "TxtNewPassword", "pw3", "TxtConfirmNewPassword", "pw3", "imgupdate", "Update")
         Assert.Equal("pw3", objCrypt.PerformDecryption(New TTS.ClientEmployees().GetById(strCE).Password))
     End Sub
+
+    ' Rule: the rate, rate history and role pages refuse a project, task or employee of another account, and show none of it.
+    <Fact>
+    Public Sub OtherAccountsRatesAndRolesPagesAreRefused()
+        Dim objOther As TTS.Employee = objSite.MakeAccount(), strOther As String = "Other" & DateTime.Now.Ticks
+        objOther.FirstName = strOther : Call New TTS.Employees().Save(objOther)
+        Dim objProject As New TTS.Project With {.AccountId = objOther.AccountId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ProjectCode = "O1", .ProjectName = strOther, .ProjectDescription = "", .StartDate = Today, .DueDate = Today.AddMonths(1)}
+        objProject = New TTS.Projects().Save(objProject, True, True)
+        Dim objTask As New TTS.Task With {.AccountId = objOther.AccountId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ProjectId = objProject.ProjectId, .ID = 1, .TaskCode = "T1", .TaskName = strOther, .TaskDesciption = "d", .StartDate = Today, .DueDate = Today.AddDays(10), .BillingRateStartDate = Today, .BillingRateEndDate = Today, .Duration = 8}
+        objTask = New TTS.Tasks().Save(objTask, True, True)
+        Dim strProject As String = "ProjectId=" & objProject.ProjectId.ToString(), strEmployee As String = "EmployeeId=" & objOther.EmployeeId.ToString(), strAny As String = Guid.NewGuid().ToString()
+        Dim objBrowser As Browser = LogIn(objMine)
+        For Each strUrl As String In {"ProjectRoleBillingRateHistory.aspx?" & strProject & "&ProjectRoleId=" & strAny & "&WorkTypeId=" & strAny, "ProjectEmployeeBillingRateHistory.aspx?" & strProject & "&" & strEmployee & "&WorkTypeId=" & strAny,
+                                       "EmployeeBillingRateHistory.aspx?" & strEmployee, "TaskBillingRateHistory.aspx?TaskId=" & objTask.TaskId.ToString(), "ProjectEmployeeRate.aspx?" & strProject,
+                                       "ProjectRoleRate.aspx?" & strProject, "ProjectEmployeeRole.aspx?" & strProject & "&ProjectRoleRateId=" & strAny, "EmployeeRoles.aspx?" & strEmployee}
+            Dim strPage As String = objBrowser.Get(strUrl)
+            Assert.Contains("You are not authorized to view this page.", strPage)
+            Assert.DoesNotContain(strOther, strPage)
+        Next
+    End Sub
+
+    ' Rule: Update of a rate history row within the project's dates saves it (the dates are checked against the loaded project).
+    <Fact>
+    Public Sub RateHistoryRowWithinTheProjectUpdates()
+        Dim objProject As New TTS.Project With {.AccountId = objMine.AccountId, .StatusId = gudActive, .StatusChangeDate = Now, .CreationDate = Now, .ProjectCode = "U1", .ProjectName = "Rates" & DateTime.Now.Ticks, .ProjectDescription = "", .StartDate = #1/1/2025#, .DueDate = #12/31/2025#}
+        objProject = New TTS.Projects().Save(objProject, True, True)
+        Dim strIds As String = "ProjectId=" & objProject.ProjectId.ToString() & "&WorkTypeId=" & Guid.NewGuid().ToString()
+        Dim objBrowser As Browser = LogIn(objMine)
+        For Each strUrl As String In {"ProjectRoleBillingRateHistory.aspx?" & strIds & "&ProjectRoleId=" & Guid.NewGuid().ToString(), "ProjectEmployeeBillingRateHistory.aspx?" & strIds & "&EmployeeId=" & objMine.EmployeeId.ToString()}
+            objBrowser.Get(strUrl) : objBrowser.PostForm(strUrl, "btnAdd", "Add New")
+            objBrowser.PostForm(strUrl, "txtBillingRate", "55", "txtEmployeeRate", "35", "txtStartDate", "02/01/2025", "txtEnadDate", "02/28/2025", "radStatus", gudActive.ToString(), "imgSave", "Save")
+            objBrowser.PostForm(strUrl, "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$0")
+            ' a row within the project's dates is saved by Update, with no date warning
+            Assert.DoesNotContain(">after project due date</span>", objBrowser.PostForm(strUrl, "txtBillingRate", "77", "txtEmployeeRate", "35", "txtStartDate", "02/01/2025", "txtEnadDate", "02/28/2025", "radStatus", gudActive.ToString(), "imgupdate", "Update"))
+            Assert.Contains("<td>77.00</td>", objBrowser.Get(strUrl))
+        Next
+    End Sub
 End Class
