@@ -75,6 +75,10 @@ Public Class AccountExpenseAudit
             Response.End()
         End If
         objAccountExpense = objAccountExpenses.GetById(strAccountExpenseId)
+        If objAccountExpense.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         LoadTag()
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)
         GeneralPreferences = GeneralPreferencess.GetById(Session("ses_objEmployee").AccountId.ToString)

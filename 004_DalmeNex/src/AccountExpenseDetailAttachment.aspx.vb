@@ -65,6 +65,10 @@ Public Partial Class AccountExpenseDetailAttachment
             Session("ses_objException") = exp
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objAccountExpenseDetail.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)

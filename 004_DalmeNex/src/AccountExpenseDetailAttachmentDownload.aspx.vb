@@ -15,6 +15,11 @@ Public Class AccountExpenseDetailAttachmentDownload
             Response.Write("You are not authorized to view this page.")
             Response.End()
         End If
+        Dim objAttachment As TTS.AccountExpenseDetailAttachment = New TTS.AccountExpenseDetailAttachments().GetById(Left(Path.GetFileName(fileName), 36))
+        If Session("ses_objEmployee") Is Nothing OrElse objAttachment.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         FileToOpen = New FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\BraveTra\ExpenseAttachment\" & Path.GetFileName(fileName))
         If (FileToOpen.Exists()) Then
             Response.Clear()

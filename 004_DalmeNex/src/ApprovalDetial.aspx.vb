@@ -62,6 +62,10 @@ Inherits System.Web.UI.Page
             strApprovalId = Me.ViewState("IDAPPROVAL")
             objApproval = objApprovals.GetById(strApprovalId)
         End If
+        If strApprovalId.Length > 0 AndAlso objApproval.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
 

@@ -51,6 +51,10 @@ Partial Public Class ClientDepartment
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objClient.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         LoadTag()
         ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)
         Me.GeneralPreferences = Me.GeneralPreferencess.GetById(Session("ses_objEmployee").AccountId.ToString)

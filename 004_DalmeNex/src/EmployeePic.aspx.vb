@@ -23,6 +23,10 @@ Public Class EmployeePic
 
         If Not String.IsNullOrEmpty(strEmployeeId) Then
             objEmployeePic = objEmployeePics.GetById(strEmployeeId)
+            If objEmployeePic.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+                Response.Write("You are not authorized to view this page.")
+                Response.End()
+            End If
             If Not IsDBNull(objEmployeePic.Picture) AndAlso Not objEmployeePic.Picture Is Nothing Then
                 Try
 

@@ -2,6 +2,7 @@ Imports System.Web
 
 Public Class GetElectronicSignature
     Implements System.Web.IHttpHandler
+    Implements System.Web.SessionState.IReadOnlySessionState
 
     Public Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
         context.Response.ContentType = "image/jpeg"
@@ -25,6 +26,10 @@ Public Class GetElectronicSignature
         Dim _cEmpPic As New TTS.EmployeePic
         Dim _cEmpPics As New TTS.EmployeePics
         _cEmpPic = CType(_cEmpPics.GetById(gEmployeeId.ToString), TTS.EmployeePic)
+        If HttpContext.Current.Session("ses_objEmployee") Is Nothing OrElse _cEmpPic.AccountId <> New Guid(HttpContext.Current.Session("ses_objEmployee").AccountId.ToString) Then
+            HttpContext.Current.Response.Write("You are not authorized to view this page.")
+            HttpContext.Current.Response.End()
+        End If
 
         If Not _cEmpPic.Signature Is Nothing Then
             Return New IO.MemoryStream(_cEmpPic.Signature.ToArray())

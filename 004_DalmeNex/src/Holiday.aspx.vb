@@ -39,6 +39,10 @@ Public Class HoliDay
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objHolidayType.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         ' This runs on postbacks too, because the headers depend on objHolidayType, which is
         ' loaded again on each request.

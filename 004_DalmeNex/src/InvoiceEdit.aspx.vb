@@ -16,6 +16,10 @@ Public Class InvoiceEdit
                 Response.End()
             End If
             Dim objInvoiceId As New System.Guid(Request.QueryString("InvoiceId").ToString())
+            If CType(New TTS.Invoices().GetById(objInvoiceId.ToString), TTS.Invoice).AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+                Response.Write("You are not authorized to view this page.")
+                Response.End()
+            End If
             LoadTag()
             If Not IsPostBack Then
                 ClientDropDown()

@@ -2,11 +2,16 @@ Imports System.Web
 
 Public Class ShowCompanyLogo
     Implements System.Web.IHttpHandler
+    Implements System.Web.SessionState.IReadOnlySessionState
 
 
     Public Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
         context.Response.ContentType = "image/jpeg"
         Dim gID As Guid = Guid.Parse(context.Request.QueryString("ID").ToString())
+        If context.Session("ses_objEmployee") Is Nothing OrElse gID <> New Guid(context.Session("ses_objEmployee").AccountId.ToString) Then
+            context.Response.Write("You are not authorized to view this page.")
+            context.Response.End()
+        End If
         Dim Stream As System.IO.Stream
         Dim buffer() As Byte
 

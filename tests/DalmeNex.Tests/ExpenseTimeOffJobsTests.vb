@@ -96,7 +96,8 @@ Public Class ExpenseTimeOffJobsTests
         objBrowser.PostBack(strUrl, "btnAdd", "Add New")
         strPage = objBrowser.PostFile(strUrl, "afufile", "receipt.txt", Encoding.UTF8.GetBytes("taxi receipt"), "txtID", "1", "txtComments", "Receipt", "radStatus", gudActive.ToString(), "imgSave", "Save")
         Dim strLink As String = WebUtility.HtmlDecode(Regex.Match(strPage, "href=""(AccountExpenseDetailAttachmentDownload[^""]+)""").Groups(1).Value)
-        Assert.Equal("taxi receipt", New Browser().Get(strLink))
+        Assert.Equal("taxi receipt", objBrowser.Get(strLink))
+        Assert.DoesNotContain("taxi receipt", New Browser().Get(strLink))
         strUrl = "AccountExpenseDetail.aspx?AccountExpenseId=" & objSheet.AccountExpenseId.ToString()
         objBrowser.Get(strUrl)
         Assert.Contains("Submitted", objBrowser.PostBack(strUrl, "btnSubmited", "Submit Expense Sheet"))
@@ -264,7 +265,8 @@ Public Class ExpenseTimeOffJobsTests
         Assert.Equal(1, New TTS.EmployeeTimeOffCarryFarwords().GetEmployeeTimeOffCarryFarwordDataTable("", strEmployeeId, #1/1/1900#, gudVacation.ToString(), CInt(objBefore.Available), CInt(objBefore.Available) + 8).Rows.Count)
     End Sub
 
-    ' Rule: an expense sheet or a time off of another account, opened by its id, is refused on each page and none of it shown.
+    ' Rule: an expense sheet (its audit, a line's attachments and an attachment's file) or a time off of another account,
+    ' opened by its id, is refused on each page and none of it shown.
     <Fact>
     Public Sub OtherAccountsExpenseSheetAndTimeOffAreRefused()
         Dim strOther As String = "Other" & DateTime.Now.Ticks, gudDraft As New Guid("35dcbd01-8b93-4cfa-9039-8d38370c869a")
@@ -274,9 +276,19 @@ Public Class ExpenseTimeOffJobsTests
         Dim objTimeOff As New TTS.EmployeeTimeOff With {.Description = strOther, .StartDate = #3/17/2031#, .EndDate = #3/18/2031#, .EmployeeId = objOther.EmployeeId,
             .StatusId = gudDraft, .StatusChangeDate = Now, .CreationDate = Now, .CreatedById = objOther.EmployeeId, .AccountId = objOther.AccountId}
         objTimeOff = CType(New TTS.EmployeeTimeOffs().Save(objTimeOff, True, True), TTS.EmployeeTimeOff)
+        Dim objDetail As New TTS.AccountExpenseDetail With {.AccountExpenseId = objSheet.AccountExpenseId, .Description = strOther, .ExpenseEntryDate = #3/17/2031#, .StatusId = gudDraft, .AccountId = objOther.AccountId}
+        objDetail = CType(New TTS.AccountExpenseDetails().Save(objDetail, True, True), TTS.AccountExpenseDetail)
+        Dim objAttachment As New TTS.AccountExpenseDetailAttachment With {.AccountExpenseDetailId = objDetail.AccountExpenseDetailId, .FileName = "note.txt", .Comments = strOther, .StatusId = gudDraft, .AccountId = objOther.AccountId}
+        objAttachment = CType(New TTS.AccountExpenseDetailAttachments().Save(objAttachment, True, True), TTS.AccountExpenseDetailAttachment)
+        Dim strFile As String = objAttachment.AccountExpenseDetailAttachmentId.ToString() & "note.txt"
+        Dim strFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "BraveTra", "ExpenseAttachment")
+        Directory.CreateDirectory(strFolder)
+        System.IO.File.WriteAllText(Path.Combine(strFolder, strFile), strOther)
         Dim objBrowser As Browser = SignIn()
         For Each strUrl As String In {"AccountExpenseDetail.aspx?AccountExpenseId=" & objSheet.AccountExpenseId.ToString(), "ExpenseSheetPrint.aspx?AccountExpenseId=" & objSheet.AccountExpenseId.ToString(),
-                                       "EmployeeTimeOffEntry.aspx?EmployeeTimeOffId=" & objTimeOff.EmployeeTimeOffId.ToString(), "TimeOffAudit.aspx?TimeOffId=" & objTimeOff.EmployeeTimeOffId.ToString()}
+                                       "EmployeeTimeOffEntry.aspx?EmployeeTimeOffId=" & objTimeOff.EmployeeTimeOffId.ToString(), "TimeOffAudit.aspx?TimeOffId=" & objTimeOff.EmployeeTimeOffId.ToString(),
+                                       "AccountExpenseAudit.aspx?AccountExpenseId=" & objSheet.AccountExpenseId.ToString(), "AccountExpenseDetailAttachment.aspx?AccountExpenseDetailId=" & objDetail.AccountExpenseDetailId.ToString(),
+                                       "AccountExpenseDetailAttachmentDownload.aspx?AccountExpenseDetailId=" & objDetail.AccountExpenseDetailId.ToString() & "&FileName=" & strFile}
             Dim strPage As String = objBrowser.Get(strUrl)
             Assert.Contains("You are not authorized to view this page.", strPage)
             Assert.DoesNotContain(strOther, strPage) : Assert.DoesNotContain("2031", strPage)

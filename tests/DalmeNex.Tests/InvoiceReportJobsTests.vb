@@ -7,11 +7,12 @@ Public Class InvoiceReportJobsTests
     Private Shared ReadOnly gudApproved As New Guid("0ba5f387-f6cd-4075-8aa9-6b0c9cc75d36")
     Private Shared intInvoiceNo As Integer = 100
 
-    Private Shared objMine As TTS.Employee
+    Private Shared objMine, objOther As TTS.Employee
 
-    ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out.
+    ' An account of these tests' own (SiteFixture.MakeAccount), so other classes' data stays out; objOther: a second account.
     Public Sub New(ByVal objSite As SiteFixture)
         If objMine Is Nothing Then objMine = objSite.MakeAccount()
+        If objOther Is Nothing Then objOther = objSite.MakeAccount()
         objEmployee = objMine
     End Sub
 
@@ -129,6 +130,31 @@ Public Class InvoiceReportJobsTests
         objBrowser.Get("Invoice.aspx")
         Assert.StartsWith("%PDF", Submit(objBrowser, "Invoice.aspx", "btnPDF.x", "1", "btnPDF.y", "1"))
         Assert.EndsWith("%%EOF", objBrowser.strPage.TrimEnd())
+    End Sub
+
+    ' Rule: an invoice, the company logo, a signature or a picture of another account, opened by its id, is refused and none
+    ' of it shown; the account's own logo, signature and picture show to its signed-in employee, the logo to no one signed out.
+    <Fact>
+    Public Sub OtherAccountsInvoiceLogoSignatureAndPictureAreRefused()
+        Dim strOther As String = "Other" & DateTime.Now.Ticks, strMine As String = "Mine" & DateTime.Now.Ticks
+        Dim objInvoice As TTS.Invoice = New TTS.Invoices().Save(New TTS.Invoice With {.InvoiceNo = 2031, .PONumber = strOther, .Description = strOther, .InvoiceDate = #3/17/2031#, .StatusId = gudEnable, .AccountId = objOther.AccountId})
+        For Each objOwner As TTS.Employee In {objOther, objEmployee}
+            Dim bytData As Byte() = Encoding.ASCII.GetBytes(If(objOwner Is objOther, strOther, strMine))
+            Dim objPreference As TTS.GeneralPreferences = New TTS.GeneralPreferencess().GetById(objOwner.AccountId.ToString)
+            objPreference.Logo = bytData : Call New TTS.GeneralPreferencess().Save(objPreference)
+            Call New TTS.EmployeePics().Save(New TTS.EmployeePic With {.EmployeeId = objOwner.EmployeeId, .Signature = bytData, .Picture = bytData, .AccountId = objOwner.AccountId})
+        Next
+        Dim objBrowser As Browser = LogIn()
+        For Each strUrl As String In {"InvoiceEdit.aspx?InvoiceId=" & objInvoice.InvoiceId.ToString, "ShowCompanyLogo.ashx?ID=" & objOther.AccountId.ToString,
+                                       "GetElectronicSignature.ashx?ID=" & objOther.EmployeeId.ToString, "EmployeePic.aspx?EmployeeId=" & objOther.EmployeeId.ToString}
+            Dim strPage As String = objBrowser.Get(strUrl)
+            Assert.Contains("You are not authorized to view this page.", strPage)
+            Assert.DoesNotContain(strOther, strPage) : Assert.DoesNotContain("2031", strPage)
+        Next
+        Assert.Equal(strMine, objBrowser.Get("ShowCompanyLogo.ashx?ID=" & objEmployee.AccountId.ToString))
+        Assert.Equal(strMine, objBrowser.Get("GetElectronicSignature.ashx?ID=" & objEmployee.EmployeeId.ToString))
+        Assert.Equal(strMine, objBrowser.Get("EmployeePic.aspx?EmployeeId=" & objEmployee.EmployeeId.ToString))
+        Assert.DoesNotContain(strMine, New Browser().Get("ShowCompanyLogo.ashx?ID=" & objEmployee.AccountId.ToString))
     End Sub
 
     <Fact>

@@ -4,12 +4,13 @@ Public Class SetupAdminJobsTests
     Private Const strActive As String = "ac0122d5-3eb2-4d37-adc4-ec6210805968"
     Private Const strCsv As String = "92ee277e-7818-42e3-8590-9443f3fdfffd"
     Private Const strCsvDepartment As String = "e86f82ea-072d-4138-a16c-0ecf784c891f"
-    Private Shared objMine As TTS.Employee
+    Private Shared objMine, objOther As TTS.Employee
 
     ' An account of these tests' own, so that others' data (e.g. project codes that are not
-    ' numbers, which the MS Project import's code generation refuses) stays out of these jobs.
+    ' numbers, which the MS Project import's code generation refuses) stays out of these jobs; objOther: a second account.
     Public Sub New(ByVal objSite As SiteFixture)
         If objMine Is Nothing Then objMine = objSite.MakeAccount()
+        If objOther Is Nothing Then objOther = objSite.MakeAccount()
     End Sub
 
     Private ReadOnly Property strAccountId As String
@@ -93,6 +94,24 @@ Public Class SetupAdminJobsTests
         objBrowser.PostBack("ApprovalDetial.aspx", "txtName", "Twice", "btnUpdateApproval", "Update Approval")
         objBrowser.PostBack("ApprovalDetial.aspx", "txtName", "Twice", "btnUpdateApproval", "Update Approval")
         Assert.Equal(intApprovals + 1, New TTS.Approvals().GetApprovals(gudAccountId:=strAccountId).Count)
+    End Sub
+
+    ' Rule: a holiday type, an approval or a client of another account, opened by its id, is refused on each page and none of it shown.
+    <Fact>
+    Public Sub OtherAccountsHolidayTypeApprovalAndClientAreRefused()
+        Dim strOther As String = "Other" & DateTime.Now.Ticks
+        Dim objHolidayType As New TTS.HolidayType With {.HolidayTypeId = Guid.NewGuid(), .Name = strOther, .StatusId = New Guid(strActive), .AccountId = objOther.AccountId}
+        Call New TTS.HolidayTypes().Save(objHolidayType, False, True)
+        Dim objApproval As New TTS.Approval With {.ApprovalId = Guid.NewGuid(), .Name = strOther, .StatusId = New Guid(strActive), .AccountId = objOther.AccountId}
+        Call New TTS.Approvals().Save(objApproval, False, True)
+        Dim objClient As New TTS.Client With {.ClientId = Guid.NewGuid(), .ClientName = strOther, .StatusId = New Guid(strActive), .AccountId = objOther.AccountId}
+        Call New TTS.Clients().Save(objClient, False, True)
+        For Each strUrl As String In {"Holiday.aspx?HolidayTypeId=" & objHolidayType.HolidayTypeId.ToString(), "ApprovalDetial.aspx?ApprovalId=" & objApproval.ApprovalId.ToString(),
+                                       "ClientContact.aspx?ClientId=" & objClient.ClientId.ToString(), "ClientDepartment.aspx?ClientId=" & objClient.ClientId.ToString()}
+            Dim strPage As String = Open(strUrl).strPage
+            Assert.Contains("You are not authorized to view this page.", strPage)
+            Assert.DoesNotContain(strOther, strPage)
+        Next
     End Sub
 
     <Fact>
