@@ -33,6 +33,10 @@ Public Class EmployeeGantt
             Session.Item("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objProject.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         Call LoadTag()
 
         ScriptManager.RegisterClientScriptBlock(Me.Page, GetType(String), "setupResponsiveTables", "setupResponsiveTables();", True)

@@ -75,6 +75,10 @@ Partial Public Class EmployeeTask
                 Session("ses_objException") = ex
                 Response.Redirect("ErrorPage.aspx")
             End Try
+            If objProject.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+                Response.Write("You are not authorized to view this page.")
+                Response.End()
+            End If
             strSource = "MyProject"
         Else
             strSource = "MyTask"

@@ -35,6 +35,10 @@ Public Class Gantt
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objProject.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         LoadTag()
 

@@ -13,6 +13,10 @@ Partial Public Class ProjectAttachmentDownload
             Response.Write("You are not authorized to view this page.")
             Response.End()
         End If
+        If Session("ses_objEmployee") Is Nothing OrElse New TTS.ProjectAttachments().GetById(Left(IO.Path.GetFileName(fullName), 36)).AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
         Dim DownloadTo As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
         Dim fii As IO.FileInfo = New IO.FileInfo(DownloadTo & "\BraveTra\ProjectAttachment\" & IO.Path.GetFileName(fullName))

@@ -52,6 +52,10 @@ Public Class ProjectMilestone
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objProject.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
 
 
         ' Must run after objProject is loaded, because the headers use ProjectName.

@@ -67,6 +67,10 @@ Public Class Task
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")
         End Try
+        If objProject.AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         objTaskSetup = objTaskSetups.GetById(Session("ses_objEmployee").AccountId.ToString)
 
         LoadTag()

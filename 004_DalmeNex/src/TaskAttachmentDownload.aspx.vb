@@ -13,6 +13,10 @@ Public Class TaskAttachmentDownload
             Response.Write("You are not authorized to view this page.")
             Response.End()
         End If
+        If Session("ses_objEmployee") Is Nothing OrElse New TTS.TaskAttachments().GetById(Left(Path.GetFileName(fileName), 36)).AccountId <> New Guid(Session("ses_objEmployee").AccountId.ToString) Then
+            Response.Write("You are not authorized to view this page.")
+            Response.End()
+        End If
         FileToOpen = New FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\BraveTra\TaskAttachment\" & Path.GetFileName(fileName))
         If (FileToOpen.Exists()) Then
             Try

@@ -2,19 +2,20 @@
 ' the tasks of a project, my projects / my tasks, project export; run over HTTP behind the licence check.
 <Collection("site")>
 Public Class ProjectJobsTests
-    Private Shared objMine As TTS.Employee
+    Private Shared objMine, objOther As TTS.Employee
     Private ReadOnly objEmployee As TTS.Employee
 
     ' An account of these tests' own (the fixture's way), so that others' data (e.g. project codes
-    ' that are not numbers, which code generation refuses) stays out of these jobs.
+    ' that are not numbers, which code generation refuses) stays out of these jobs; objOther: a second account.
     Public Sub New(ByVal objSite As SiteFixture)
         If objMine Is Nothing Then objMine = objSite.MakeAccount()
+        If objOther Is Nothing Then objOther = objSite.MakeAccount()
         objEmployee = objMine
     End Sub
 
-    Private Function LoggedIn() As Browser
+    Private Function LoggedIn(Optional ByVal objAs As TTS.Employee = Nothing) As Browser
         Dim objBrowser As New Browser()
-        objBrowser.Get("TestSession.ashx?EmployeeId=" & objEmployee.EmployeeId.ToString())
+        objBrowser.Get("TestSession.ashx?EmployeeId=" & If(objAs, objEmployee).EmployeeId.ToString())
         Return objBrowser
     End Function
 
@@ -226,5 +227,31 @@ Public Class ProjectJobsTests
         Assert.Contains(">before project start</span>", strPage)
         Assert.Contains(">after project due date</span>", strPage)
         Assert.Empty(New TTS.ProjectRoleRates().GetProjectRoleRates(True, "", strProjectId))
+    End Sub
+
+    <Fact>
+    Public Sub OtherAccountsProjectsTasksAndFilesAreRefused()
+        Dim strOther As String = "Other" & DateTime.Now.Ticks
+        Dim objProject As New TTS.Project With {.ProjectId = Guid.NewGuid(), .ID = 1, .ProjectCode = "P1", .ProjectName = strOther, .StartDate = #3/17/2031#, .DueDate = #3/18/2031#,
+            .StatusId = New Guid(strEnable), .StatusChangeDate = Now, .CreationDate = Now, .AccountId = objOther.AccountId}
+        Call New TTS.Projects().Save(objProject, False, True)
+        Dim objTask As New TTS.Task With {.TaskId = Guid.NewGuid(), .ProjectId = objProject.ProjectId, .ID = 1, .TaskCode = "T1", .TaskName = strOther, .TaskDesciption = "", .StartDate = #3/17/2031#, .DueDate = #3/18/2031#,
+            .BillingRateStartDate = Today, .BillingRateEndDate = Today, .StatusId = New Guid(strEnable), .StatusChangeDate = Now, .CreationDate = Now, .AccountId = objOther.AccountId}
+        Call New TTS.Tasks().Save(objTask, False, True)
+        ' the other account's own files, uploaded as its pages do; their download links
+        Dim objOwner As Browser = LoggedIn(objOther), lstLinks As New List(Of String)
+        For Each strUrl As String In {"ProjectAttachment.aspx?ProjectId=" & objProject.ProjectId.ToString, "TaskAttachment.aspx?TaskId=" & objTask.TaskId.ToString}
+            objOwner.Get(strUrl) : objOwner.PostBack(strUrl, "btnAdd", "Add New")
+            lstLinks.Add(Link(objOwner.PostFile(strUrl, "afufile", strOther & ".txt", Encoding.UTF8.GetBytes(strOther), "txtID", "1", "radStatus", strEnable, "imgSave", "Save"), strOther & ".txt"))
+            Assert.Equal(strOther, objOwner.Get(lstLinks.Last()))
+        Next
+        Dim objBrowser As Browser = LoggedIn()
+        For Each strUrl As String In lstLinks.Concat({"Task.aspx?ProjectId=", "EmployeeTask.aspx?ProjectId=", "ProjectAttachment.aspx?ProjectId=", "ProjectMilestone.aspx?ProjectId=", "Gantt.aspx?ProjectId=", "EmployeeGantt.aspx?ProjectId="}.Select(Function(o) o & objProject.ProjectId.ToString)).Concat({"TaskAttachment.aspx?TaskId=" & objTask.TaskId.ToString})
+            Dim strPage As String = objBrowser.Get(strUrl)
+            Assert.Contains("You are not authorized to view this page.", strPage)
+            Assert.DoesNotContain(strOther, strPage) : Assert.DoesNotContain("2031", strPage)
+        Next
+        ' and no file at all without a sign-in
+        Assert.DoesNotContain(strOther, New Browser().Get(lstLinks.First()))
     End Sub
 End Class
