@@ -229,6 +229,7 @@ Public Class ProjectJobsTests
         Assert.Empty(New TTS.ProjectRoleRates().GetProjectRoleRates(True, "", strProjectId))
     End Sub
 
+    ' Rule: a project, a task or their files of another account, opened by its id, is refused on each page and none of it shown.
     <Fact>
     Public Sub OtherAccountsProjectsTasksAndFilesAreRefused()
         Dim strOther As String = "Other" & DateTime.Now.Ticks
