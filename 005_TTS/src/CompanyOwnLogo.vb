@@ -154,10 +154,10 @@ Public Class CompanyOwnLogos
         Return Search(strSql)
     End Function
 
-    Public Function DeleteCompanyOwnLogo(ByVal intCompanyOwnLogoId As Integer) As Boolean
+    Public Function DeleteCompanyOwnLogo(ByVal gudCompanyOwnLogoId As String) As Boolean
         Dim strSql As String
         strSql = " Delete from " & objBaseRecordObject.GetTableName _
-        & " where " & objBaseRecordObject.GetPrimaryFieldName & " = " & intCompanyOwnLogoId & ""
+        & " where " & objBaseRecordObject.GetPrimaryFieldName & " = '" & gudCompanyOwnLogoId.Replace("'", "''") & "'"
         Return ExecuteSQL(strSql)
     End Function
 End Class

@@ -121,8 +121,8 @@ Public Class EmployeeRoles
         strSQL += IIf(strCriteria = "", "", " where") + strCriteria
         Return MyBase.Search(strSQL)
     End Function
-    Public Function DeleteEmployeeRole(ByVal intEmployeeRoleId As Integer) As Boolean
-        Dim strSQL As String = " Delete from " + Me.objBaseRecordObject.GetTableName + " where " + Me.objBaseRecordObject.GetPrimaryFieldName + " = " & intEmployeeRoleId & ""
+    Public Function DeleteEmployeeRole(ByVal gudEmployeeRoleId As String) As Boolean
+        Dim strSQL As String = " Delete from " + Me.objBaseRecordObject.GetTableName + " where " + Me.objBaseRecordObject.GetPrimaryFieldName + " = '" + Replace(gudEmployeeRoleId, "'", "''") + "'"
         Return ExecuteSQL(strSQL)
     End Function
 End Class

@@ -644,9 +644,9 @@ Public Class EmployeeTimeOffs
 
     End Function
 
-    Public Function DeleteEmployeeTimeOffTime(ByVal strEmployeeId As String, ByVal dtDate As Date) As Integer
+    Public Function DeleteEmployeeTimeOffTime(ByVal strEmployeeId As String, ByVal dtDate As Date) As Decimal
 
-        Dim intSumTimeOff As Integer = 0
+        Dim intSumTimeOff As Decimal = 0
 
         ' get sum of hoursoff to update
         Dim strSQL As String = ""

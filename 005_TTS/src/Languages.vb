@@ -168,8 +168,8 @@ Public Class Languages
 
     End Function
 
-    Public Function DeleteLanguage(ByVal intLanguageId As Integer) As Boolean
-        Dim strSQL As String = " Delete from " & objBaseRecordObject.GetTableName() & " where " & objBaseRecordObject.GetPrimaryFieldName() & " = " & intLanguageId & ""
+    Public Function DeleteLanguage(ByVal gudLanguageId As String) As Boolean
+        Dim strSQL As String = " Delete from " & objBaseRecordObject.GetTableName() & " where " & objBaseRecordObject.GetPrimaryFieldName() & " = '" & gudLanguageId.Replace("'", "''") & "'"
         Return ExecuteSQL(strSQL)
     End Function
 

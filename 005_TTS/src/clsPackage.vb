@@ -170,10 +170,10 @@ Public Class Packages
         Return Search(strSQL)
     End Function
 
-    Public Function DeletePackage(ByVal intPackageId As Integer) As Boolean
+    Public Function DeletePackage(ByVal gudPackageId As String) As Boolean
         Dim strSQLstring As String
 
-        strSQLstring = " Delete from " & objBaseRecordObject.GetTableName & " where " & objBaseRecordObject.GetPrimaryFieldName & " = " & intPackageId & ""
+        strSQLstring = " Delete from " & objBaseRecordObject.GetTableName & " where " & objBaseRecordObject.GetPrimaryFieldName & " = '" & Replace(gudPackageId, "'", "''") & "'"
         Return ExecuteSQL(strSQLstring)
     End Function
 

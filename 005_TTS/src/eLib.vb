@@ -86,21 +86,22 @@ Public Module eLib
 
         Dim nReturn As Boolean = True
 
-        'Thread to sending Email. So it helps save time not to wait email return the moment it is send.
-        Dim args(3) As Object
+        'Thread to sending Email. SendMail waits for it, so its result says whether the mail went out.
+        Dim args(4) As Object
         args(0) = objSentMail
         args(1) = strAccountId
         args(2) = nAllow
         args(3) = nIsDownloadVersion
         ' The array order here must match the indexes SendMailUsingThread reads: mail, account,
-        ' allow flag, download flag.
+        ' allow flag, download flag; it sets args(4) to True once the mail is sent.
         Dim thrMail As New System.Threading.Thread(AddressOf SendMailUsingThread)
         thrMail.Priority = System.Threading.ThreadPriority.Lowest
         thrMail.Start(args)
+        thrMail.Join()
 
-        ' This is always True and is returned before the worker thread has tried to send. Callers
-        ' that stamp and save on this result record the mail whether or not delivery later
-        ' succeeds.
+        ' False when AllowEmail is off (and nAllow not given) or the send failed, so callers stamp
+        ' and save only mail that went out.
+        nReturn = args(4)
         Return nReturn
 
     End Function
@@ -184,6 +185,7 @@ Public Module eLib
                     End Try
 
                 End If
+                args(4) = True
             Catch ex As Exception
 
                 Dim objError As New TSError

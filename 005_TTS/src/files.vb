@@ -148,16 +148,16 @@ Public Class Files
     ''' <param name="sFileId">FileId of the record to get (optional).</param>
     ''' <param name="strOrderByClause">Field names that you want the returned records sorted by (optional).</param>
     ''' <returns>Returns ArrayList of File objects</returns>
-    Public Function GetFiles(Optional ByVal sFileId As Short = 0, _
+    Public Function GetFiles(Optional ByVal sFileId As String = "0", _
                              Optional ByVal strOrderByClause As String = "FileId", _
                              Optional ByVal strFileName As String = "", Optional ByVal strEmployeeId As String = "", Optional ByVal strClientEmployeeId As String = "") As ArrayList
         Dim strWhere As String = ""
         Dim strSQL As String
         strSQL = "SELECT * FROM " & _
                             objBaseRecordObject.GetTableName()
-        If sFileId > 0 Then
+        If sFileId <> "0" Then
             strWhere += IIf(strWhere = "", "", " and ")
-            strWhere += " FileId = " & sFileId.ToString
+            strWhere += " FileId = '" & Replace(sFileId, "'", "''") & "'"
         End If
         If strEmployeeId.Length > 0 Then
             strWhere += IIf(strWhere = "", "", " and ")
