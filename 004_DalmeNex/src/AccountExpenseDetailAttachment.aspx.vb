@@ -348,7 +348,7 @@ Public Partial Class AccountExpenseDetailAttachment
             End Try
 
 
-            bExist = objAccountExpenseDetailAttachment.ID <> CInt(txtID.Text) And objAccountExpenseDetailAttachments.IDCheck(txtID.Text.ToString, Session("ses_objEmployee").AccountId.ToString)
+            bExist = objAccountExpenseDetailAttachment.ID <> CInt(txtID.Text) AndAlso objAccountExpenseDetailAttachments.GetAccountExpenseDetailAttachments(True, "", strAccountExpenseDetailId, "", "", 0L, CInt(txtID.Text), "", "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString).Count > 0
 
             If bExist = True Then
                 LabID.Visible = True

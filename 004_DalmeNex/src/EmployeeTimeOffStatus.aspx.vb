@@ -117,6 +117,7 @@ Public Class EmployeeTimeOffStatus
             With objTimeOffPolicyDetials
                 arrayTimeOffPolicyDetials = .GetTimeOffPolicyDetials(True, "", objTimeOffPolicy.TimeOffPolicyId.ToString, objTimeOffType.TimeOffTypeId.ToString, #1/1/1900#, 0, 0, "", "", 0, 0, "", #1/1/1900#, #1/1/1900#, "", #1/1/1900#, "", Session("ses_objEmployee").AccountId.ToString, "", "", "", "", "", "")
             End With
+            If arrayTimeOffPolicyDetials.Count = 0 OrElse arrayEmployeeTimeOffStatus.Count = 0 Then Continue For
             objTimeOffPolicyDetial = arrayTimeOffPolicyDetials(0)
             objEmployeeTimeOffStatus = arrayEmployeeTimeOffStatus(0)
             dblTotalAvailableTime = 0

@@ -98,6 +98,12 @@ Public Class ExpenseTimeOffJobsTests
         Dim strLink As String = WebUtility.HtmlDecode(Regex.Match(strPage, "href=""(AccountExpenseDetailAttachmentDownload[^""]+)""").Groups(1).Value)
         Assert.Equal("taxi receipt", objBrowser.Get(strLink))
         Assert.DoesNotContain("taxi receipt", New Browser().Get(strLink))
+        ' a second attachment (ID 2): its update to the first's ID 1 is refused, to a free ID 3 saved
+        objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+        strPage = objBrowser.PostFile(strUrl, "afufile", "hotel.txt", Encoding.UTF8.GetBytes("hotel receipt"), "txtID", "2", "txtComments", "Hotel bill", "radStatus", gudActive.ToString(), "imgSave", "Save")
+        objBrowser.PostForm(strUrl, "__EVENTTARGET", "Grd", "__EVENTARGUMENT", Regex.Match(strPage, "Hotel bill[\s\S]*?(Select\$\d+)").Groups(1).Value)
+        Assert.Contains("ID already exists", objBrowser.PostForm(strUrl, "txtID", "1", "imgupdate", "Update"))
+        Assert.Matches("<td>3</td><td><a[^>]*>hotel.txt</a></td><td>Hotel bill", objBrowser.PostForm(strUrl, "txtID", "3", "imgupdate", "Update"))
         strUrl = "AccountExpenseDetail.aspx?AccountExpenseId=" & objSheet.AccountExpenseId.ToString()
         objBrowser.Get(strUrl)
         Assert.Contains("Submitted", objBrowser.PostBack(strUrl, "btnSubmited", "Submit Expense Sheet"))
@@ -234,6 +240,8 @@ Public Class ExpenseTimeOffJobsTests
         Assert.Equal(40D, CType(colDetails(0), TTS.TimeOffPolicyDetial).InitialSetToHours)
         Dim objAdded As TTS.Employee = AddEmployee(objBrowser, strPolicy)
         Assert.Equal(objPolicy.TimeOffPolicyId, objAdded.EmployeeTimeOffPolicyId)
+        ' a type made after the policy, in neither the policy nor the balances: Reset passes it by
+        Call New TTS.TimeOffTypes().Save(New TTS.TimeOffType With {.TimeOffTypeId = Guid.NewGuid(), .Name = "Study", .StatusId = gudActive, .AccountId = objMine.AccountId}, False, True)
         ' the added employee's status page: the policy's types at their initial hours; Reset adds the earned hours once
         Dim strUrl As String = "EmployeeTimeOffStatus.aspx?EmployeeId=" & objAdded.EmployeeId.ToString()
         Assert.Equal(colDetails.Count, Regex.Matches(objBrowser.Get(strUrl), "<td>[^<]+</td><td>40</td><td>0</td><td>40</td>").Count)
