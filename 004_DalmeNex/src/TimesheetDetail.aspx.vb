@@ -131,7 +131,7 @@ Partial Public Class TimesheetDetail
         ' The selected row's data key becomes the TimesheetId query value.
         strId = Grd.DataKeys(e.NewSelectedIndex).Value.ToString
 
-        Response.Redirect("TimesheetDetail.aspx?TimesheetId=" + strId)
+        Response.Redirect("Timesheet.aspx?TimesheetId=" + strId)
     End Sub
 
     Private Sub Grd_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles Grd.PageIndexChanging

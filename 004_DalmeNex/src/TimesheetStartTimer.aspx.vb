@@ -204,7 +204,7 @@ Partial Public Class TimesheetStartTimer
 
                                 Dim arrTime As String() = txtTotalTime.Text.Split(":"c)
 
-                                objTimesheetDetailTime.Duration = arrTime(0) + "." + arrTime(1)
+                                objTimesheetDetailTime.Duration = Utilities.ConvertDecimalIntoHours(objTimesheetDetailTime.TimeHours + Utilities.ConvertHoursIntoDecimal(arrTime(0) + "." + arrTime(1)))
 
 
                                 objTimesheetDetailTime.TimeHours = Utilities.ConvertHoursIntoDecimal(objTimesheetDetailTime.Duration)

@@ -412,20 +412,20 @@ Public Class TimesheetView
                             DirectCast(Grd.Rows(i).FindControl("LabDay" & y & "Per"), Label).Text = ("<b>" & objTotalDay14.Per & "%</b>")
                     End Select
                 Next
-                If objTotalDay1.Hour = 0 Then Grd.Columns(6).Visible = False
-                If objTotalDay2.Hour = 0 Then Grd.Columns(7).Visible = False
-                If objTotalDay3.Hour = 0 Then Grd.Columns(8).Visible = False
-                If objTotalDay4.Hour = 0 Then Grd.Columns(9).Visible = False
-                If objTotalDay5.Hour = 0 Then Grd.Columns(10).Visible = False
-                If objTotalDay6.Hour = 0 Then Grd.Columns(11).Visible = False
-                If objTotalDay7.Hour = 0 Then Grd.Columns(12).Visible = False
-                If objTotalDay8.Hour = 0 Then Grd.Columns(13).Visible = False
-                If objTotalDay9.Hour = 0 Then Grd.Columns(14).Visible = False
-                If objTotalDay10.Hour = 0 Then Grd.Columns(15).Visible = False
-                If objTotalDay11.Hour = 0 Then Grd.Columns(16).Visible = False
-                If objTotalDay12.Hour = 0 Then Grd.Columns(17).Visible = False
-                If objTotalDay13.Hour = 0 Then Grd.Columns(18).Visible = False
-                If objTotalDay14.Hour = 0 Then Grd.Columns(19).Visible = False
+                If objTotalDay1.Hour = 0 And objTotalDay1.Min = 0 Then Grd.Columns(6).Visible = False
+                If objTotalDay2.Hour = 0 And objTotalDay2.Min = 0 Then Grd.Columns(7).Visible = False
+                If objTotalDay3.Hour = 0 And objTotalDay3.Min = 0 Then Grd.Columns(8).Visible = False
+                If objTotalDay4.Hour = 0 And objTotalDay4.Min = 0 Then Grd.Columns(9).Visible = False
+                If objTotalDay5.Hour = 0 And objTotalDay5.Min = 0 Then Grd.Columns(10).Visible = False
+                If objTotalDay6.Hour = 0 And objTotalDay6.Min = 0 Then Grd.Columns(11).Visible = False
+                If objTotalDay7.Hour = 0 And objTotalDay7.Min = 0 Then Grd.Columns(12).Visible = False
+                If objTotalDay8.Hour = 0 And objTotalDay8.Min = 0 Then Grd.Columns(13).Visible = False
+                If objTotalDay9.Hour = 0 And objTotalDay9.Min = 0 Then Grd.Columns(14).Visible = False
+                If objTotalDay10.Hour = 0 And objTotalDay10.Min = 0 Then Grd.Columns(15).Visible = False
+                If objTotalDay11.Hour = 0 And objTotalDay11.Min = 0 Then Grd.Columns(16).Visible = False
+                If objTotalDay12.Hour = 0 And objTotalDay12.Min = 0 Then Grd.Columns(17).Visible = False
+                If objTotalDay13.Hour = 0 And objTotalDay13.Min = 0 Then Grd.Columns(18).Visible = False
+                If objTotalDay14.Hour = 0 And objTotalDay14.Min = 0 Then Grd.Columns(19).Visible = False
             Else
                 Dim objTimesheetDetail As New TTS.TimesheetDetail
                 Dim arrTimesheetDetailTimes As New ArrayList

@@ -143,7 +143,7 @@ Public Class TimesheetJobsTests
     <Fact>
     Public Sub StartAndEndTheTimer()
         Dim objTimer As TTS.Employee = objSite.MakeAccount()
-        Dim objTask As TTS.Task = MakeTasks(objTimer, "T" & DateTime.Now.Ticks Mod 100000)(1)
+        Dim colTimer As ArrayList = MakeTasks(objTimer, "T" & DateTime.Now.Ticks Mod 100000), objTask As TTS.Task = colTimer(1)
         Dim colTasks As ArrayList = MakeTasks(objTimer, "S" & DateTime.Now.Ticks Mod 100000)
         Dim objBrowser As Browser = LogIn(objTimer)
         Dim strUrl As String = Regex.Match(WebUtility.HtmlDecode(FillWeek(objBrowser, 0, colTasks, False)), "window.open\('(TimesheetStartTimer.aspx[^']+)'").Groups(1).Value
@@ -157,6 +157,17 @@ Public Class TimesheetJobsTests
         strPage = objBrowser.Get("Timesheet.aspx")
         Assert.Contains("value=""14:00"" name=""txtTotalHours""", strPage)
         If Today.DayOfWeek Mod 6 <> 0 Then Assert.Matches("value=""1:30"" name=""Grd\$ctl0\d\$txtDay" & Today.DayOfWeek & "Hours""", strPage)
+        ' A second run of task B today adds its 1:30 to today's entry; a first run of task A (00:30) makes its row, whose day shows in the view.
+        For Each objRun As TTS.Task In {objTask, colTimer(0)}
+            objBrowser.Get(strUrl)
+            objBrowser.PostForm(strUrl, "__EVENTTARGET", "ddClients", "ddClients", objTask.Project().ClientId.ToString)
+            objBrowser.PostForm(strUrl, "ddTasks", objRun.TaskId.ToString, "txtStartTime", "11:00:00", "DateTimer", If(objRun Is objTask, "01:30:00", "00:30:00"), "Hidden", "5400", "btnEndTimer", "End")
+        Next
+        Assert.Equal(3D, CDec(New TTS.TimesheetDetails().GetTimesheetDetails(True, "", strTimesheetId, "", "", objTask.TaskId.ToString)(0).BillableHours))
+        Assert.Equal(16D, CDec(New TTS.Timesheets().GetById(strTimesheetId).TotalHours))
+        Dim objRowA As TTS.TimesheetDetail = New TTS.TimesheetDetails().GetTimesheetDetails(True, "", strTimesheetId, "", "", colTimer(0).TaskId.ToString)(0)
+        Assert.Contains("<b>00:30</b>", objBrowser.Get("TimesheetView.aspx?TimesheetId=" & strTimesheetId & "&TimesheetDetailId=" & objRowA.TimesheetDetailId.ToString))
+        Assert.Contains("value=""16:00"" name=""txtTotalHours""", objBrowser.Get("Timesheet.aspx"))
         ' A copy from a date of the shown week keeps that week's entries.
         strPage = objBrowser.PostForm("Timesheet.aspx", "txtCopyDate", Today.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture), "btnCopy", "Copy")
         Assert.Matches("value=""8:0+"" name=""Grd\$ctl0\d\$txtDay1Hours""", strPage)
@@ -240,6 +251,10 @@ Public Class TimesheetJobsTests
         Assert.Contains("""" & Today.AddDays(-21 - (Today.DayOfWeek + 6) Mod 7).ToString("MMM dd, yyyy") & " - ", objBrowser.PostForm("TimesheetDetail.aspx", "btnCSV.x", "1", "btnCSV.y", "1"))
         objBrowser.Get("TimesheetDetail.aspx")
         Assert.EndsWith("%%EOF", objBrowser.PostForm("TimesheetDetail.aspx", "btnPDF.x", "1", "btnPDF.y", "1").TrimEnd())
+        ' Edit on its row of the periods list opens that timesheet.
+        strPage = objBrowser.Get("TimesheetDetail.aspx")
+        objBrowser.PostForm("TimesheetDetail.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", Regex.Match(strPage, Today.AddDays(-21 - (Today.DayOfWeek + 6) Mod 7).ToString("MMM dd, yyyy") & " - .*?&#39;(Select\$\d+)&#39;", RegexOptions.Singleline).Groups(1).Value)
+        Assert.EndsWith("/Timesheet.aspx?TimesheetId=" & strTimesheetId, objBrowser.strLastUrl)
         objBrowser.Get("Timesheet.aspx?TimesheetId=" & strTimesheetId)
         strPage = objBrowser.PostForm("Timesheet.aspx", "btnAudit", "Audit")
         Assert.Contains("TimesheetAduit.aspx?TimesheetId=" & strTimesheetId, objBrowser.strLastUrl)
