@@ -84,10 +84,10 @@ Public Class BillingRateTypes
     ''' <summary>
     ''' The integer is written as plain digits with no quotes.
     ''' </summary>
-    Public Function DeleteBillingRateType(ByVal intBillingRateTypeId As Integer) As Boolean
+    Public Function DeleteBillingRateType(ByVal gudBillingRateTypeId As String) As Boolean
         Dim strSQL As String
         strSQL = " Delete from " & objBaseRecordObject.GetTableName & _
-            " where " & objBaseRecordObject.GetPrimaryFieldName & " = " & intBillingRateTypeId & ""
+            " where " & objBaseRecordObject.GetPrimaryFieldName & " = '" & Replace(gudBillingRateTypeId, "'", "''") & "'"
         DeleteBillingRateType = ExecuteSQL(strSQL)
     End Function
 End Class

@@ -83,10 +83,10 @@ Public Class Billings
     ''' <summary>
     ''' The id is written into the SQL unquoted.
     ''' </summary>
-    Public Function DeleteBilling(ByVal intBillingId As Integer) As Boolean
+    Public Function DeleteBilling(ByVal gudBillingId As String) As Boolean
         Dim strSQL As String
         strSQL = " Delete from " & objBaseRecordObject.GetTableName & _
-            " where " & objBaseRecordObject.GetPrimaryFieldName & " = " & intBillingId & ""
+            " where " & objBaseRecordObject.GetPrimaryFieldName & " = '" & Replace(gudBillingId, "'", "''") & "'"
         DeleteBilling = ExecuteSQL(strSQL)
     End Function
 End Class

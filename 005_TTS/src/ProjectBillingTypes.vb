@@ -77,10 +77,10 @@ Public Class ProjectBillingTypes
         GetProjectBillingTypes = Search(strSQL)
     End Function
 
-    Public Function DeleteProjectBillingType(ByVal intProjectBillingTypeId As Integer) As Boolean
+    Public Function DeleteProjectBillingType(ByVal gudProjectBillingTypeId As String) As Boolean
         Dim strSQL As String
 
-        strSQL = " Delete from " & objBaseRecordObject.GetTableName & " where " & objBaseRecordObject.GetPrimaryFieldName & " = " & intProjectBillingTypeId & ""
+        strSQL = " Delete from " & objBaseRecordObject.GetTableName & " where " & objBaseRecordObject.GetPrimaryFieldName & " = '" & Replace(gudProjectBillingTypeId, "'", "''") & "'"
 
         DeleteProjectBillingType = ExecuteSQL(strSQL)
     End Function

@@ -34,6 +34,24 @@ Public Class GuidKeyTests
         Assert.True(objPackages.DeletePackage(objPackage.PackageId.ToString))
         Assert.False(Exists("tblPackage", "PackageId", objPackage.PackageId))
 
+        Dim objBillings As New TTS.Billings()
+        Dim objBilling As New TTS.Billing() With {.Name = "Test " & gudAccount.ToString}
+        objBillings.Save(objBilling)
+        Assert.True(objBillings.DeleteBilling(objBilling.BillingId.ToString))
+        Assert.False(Exists("tblBilling", "BillingId", objBilling.BillingId))
+
+        Dim objBillingRateTypes As New TTS.BillingRateTypes()
+        Dim objBillingRateType As New TTS.BillingRateType() With {.Name = "Test " & gudAccount.ToString}
+        objBillingRateTypes.Save(objBillingRateType)
+        Assert.True(objBillingRateTypes.DeleteBillingRateType(objBillingRateType.BillingRateTypeId.ToString))
+        Assert.False(Exists("tblBillingRateType", "BillingRateTypeId", objBillingRateType.BillingRateTypeId))
+
+        Dim objProjectBillingTypes As New TTS.ProjectBillingTypes()
+        Dim objProjectBillingType As New TTS.ProjectBillingType() With {.Name = "Test " & gudAccount.ToString}
+        objProjectBillingTypes.Save(objProjectBillingType)
+        Assert.True(objProjectBillingTypes.DeleteProjectBillingType(objProjectBillingType.ProjectBillingTypeId.ToString))
+        Assert.False(Exists("tblProjectBillingType", "ProjectBillingTypeId", objProjectBillingType.ProjectBillingTypeId))
+
         ' GetFiles by the seeded page's FileId.
         Dim objFiles As New TTS.Files()
         Dim objFile As TTS.File = CType(Assert.Single(objFiles.GetFiles(0, "FileId", "TimesheetApproval.aspx")), TTS.File)
