@@ -1409,7 +1409,7 @@ Partial Public Class EmployeeTask
         If Me.ViewState("PARENTTASKID") = objTask.TaskId.ToString Then
             LabParentTask.Visible = True
         Else
-            StartDateForCheck = Date.Parse(txtStartDate.Text)
+            StartDateForCheck = IIf(txtStartDate.Text = "", objTask.StartDate, txtStartDate.Text)
             If txtDueDate.Text <> "" Then
                 EndDateForCheck = Date.Parse(txtDueDate.Text)
             End If
@@ -1485,7 +1485,7 @@ Partial Public Class EmployeeTask
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub imgSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles imgSave.Click
-        StartDateForCheck = Date.Parse(txtStartDate.Text)
+        StartDateForCheck = IIf(txtStartDate.Text = "", objTask.StartDate, txtStartDate.Text)
         If txtDueDate.Text <> "" Then
             EndDateForCheck = Date.Parse(txtDueDate.Text)
         End If
@@ -1548,7 +1548,7 @@ Partial Public Class EmployeeTask
             Loop Until objCheckTask.objParentTask.ParentTaskId = Guid.Parse("00000000-0000-0000-0000-000000000000")
         End If
 
-        If objTask.DueDate.ToShortDateString <> "1/1/1900" Then
+        If objTask.DueDate.ToShortDateString <> "1/1/1900" AndAlso strDueDate <> "" Then
             If objTask.DueDate < EndDateForCheck Then
                 Dim Days As Integer = (EndDateForCheck.Subtract(objTask.DueDate)).TotalDays
                 objProject.DueDate = objProject.DueDate.AddDays(Days)

@@ -126,14 +126,14 @@ Partial Public Class Project
         btnWord.Visible = False
         btnExcel.Visible = False
         btnPDF.Visible = False
-        ' ID rule as in btnAdd_Click. ClearValue skips txtID in wizard mode, so the ID set here
-        ' survives the call below.
+        ' ID rule as in btnAdd_Click. ClearValue empties txtProjectCode, so it runs before the
+        ' ID and code are filled in.
+        clearvalue()
         Dim ID As Integer = objProjects.IDCheck(Session("ses_objEmployee").AccountId.ToString) + 1
         txtID.Text = ID.ToString
         If (objProjectSetup.AutoGenerateProjectCode = True) Then
             GenerateProjectCode()
         End If
-        clearvalue()
     End Sub
 
     Private Sub EmployeeCheckBox()
@@ -883,7 +883,6 @@ Partial Public Class Project
                 Session("ses_objException") = ex
                 Response.Redirect("ErrorPage.aspx")
             End Try
-            SaveValues()
             ClearValue()
             upAddIn.Visible = False
             DataGrid()
@@ -1077,8 +1076,8 @@ Partial Public Class Project
     Private Sub SaveValues()
         Try
             objProject = objProjects.Save(objProject, True, True)
-            ' A "Default" milestone is added after each successful save made through this method.
-            CreateDummyMilestone()
+            ' A "Default" milestone is added after a new project's save (add mode, IDExpr not set).
+            If Me.ViewState("IDExpr") Is Nothing Then CreateDummyMilestone()
         Catch ex As TTS.TSException
             Session("ses_objException") = ex
             Response.Redirect("ErrorPage.aspx")

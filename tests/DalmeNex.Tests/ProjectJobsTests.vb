@@ -88,6 +88,24 @@ Public Class ProjectJobsTests
         Assert.Equal("the plan", objBrowser.Get(Link(objBrowser.strPage, "plan.txt")))
         AddTask(objBrowser, objProject)
         Assert.Contains("g.AddTaskDetail(new Task('1/13/2025', '1/24/2025', 'Survey', 'Web Tester',40));g.Draw();", objBrowser.Get("Gantt.aspx?ProjectId=" & objProject.ProjectId.ToString))
+        ' an update adds no second Default milestone; a delete saves no blank project
+        Dim intBlank As Integer = New TTS.Projects().GetProjects(gudAccountId:=Guid.Empty.ToString).Count
+        objBrowser.Get("Project.aspx")
+        objBrowser.PostBack("Project.aspx", "txtSearch", objProject.ProjectName, "btnSearch", "Search")
+        objBrowser.PostForm("Project.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$0")
+        objBrowser.PostForm("Project.aspx", "imgupdate", "Update")
+        Assert.Equal(New String() {"Default", "Design done"}, New TTS.ProjectMilestones().GetProjectMilestones(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.ProjectMilestone).Select(Function(o) o.MilestoneDescription).OrderBy(Function(o) o).ToArray())
+        objBrowser.PostBack("Project.aspx", "txtSearch", objProject.ProjectName, "btnSearch", "Search")
+        objBrowser.PostForm("Project.aspx", "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$0")
+        Assert.DoesNotContain("ErrorPage.aspx", objBrowser.PostBack("Project.aspx", "imgDelete", "Delete") & objBrowser.strLastUrl)
+        Assert.Empty(New TTS.Projects().GetProjects(strProjectName:=objProject.ProjectName, gudAccountId:=objEmployee.AccountId.ToString))
+        Assert.Equal(intBlank, New TTS.Projects().GetProjects(gudAccountId:=Guid.Empty.ToString).Count)
+        ' the wizard saves the code it generated
+        Dim strName As String = "Wizard" & DateTime.Now.Ticks
+        Dim strCode As String = Regex.Match(objBrowser.Get("Project.aspx?wizard=true"), "value=""([^""]*)""[^>]*name=""txtProjectCode""").Groups(1).Value
+        Assert.Matches("^\d+$", strCode)
+        objBrowser.PostForm("Project.aspx?wizard=true", "txtProjectName", strName, "btnWizardSave", "Save & continue")
+        Assert.Equal(strCode, New TTS.Projects().GetProjects(strProjectName:=strName, gudAccountId:=objEmployee.AccountId.ToString).Cast(Of TTS.Project).Single().ProjectCode)
     End Sub
 
     <Fact>
@@ -189,6 +207,16 @@ Public Class ProjectJobsTests
         Assert.Contains("<td>&lt;b&gt;Cabling&lt;/b&gt;</td>", objBrowser.Get(strUrl))
         Assert.Contains("<td>&lt;b&gt;Cabling&lt;/b&gt;</td>", objBrowser.PostBack(strUrl, "txtSearch", "Cabling", "btnSearch", "Search"))
         Assert.Contains("<td>&lt;b&gt;Cabling&lt;/b&gt;</td>", objBrowser.PostBack(strUrl, "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Sort$TaskName"))
+        ' an update that empties the due date, then the start date, saves them empty and moves no project date
+        For Each strField As String In {"txtDueDate", "txtStartDate"}
+            objBrowser.PostBack(strUrl, "txtSearch", "Wiring", "btnSearch", "Search")
+            objBrowser.PostForm(strUrl, "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$0")
+            objBrowser.PostForm(strUrl, strField, "", "imgupdate", "Update")
+        Next
+        objTask = New TTS.Tasks().GetTasks(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.Task).Single(Function(o) o.TaskName = "Wiring")
+        Assert.Equal({#1/1/1900#, #1/1/1900#}, {objTask.StartDate, objTask.DueDate})
+        objProject = New TTS.Projects().GetById(objProject.ProjectId.ToString)
+        Assert.Equal({#1/6/2025#, #3/31/2025#}, {objProject.StartDate, objProject.DueDate})
         Assert.Equal(intBlank, New TTS.Projects().GetProjects(gudAccountId:=Guid.Empty.ToString).Count)
     End Sub
 

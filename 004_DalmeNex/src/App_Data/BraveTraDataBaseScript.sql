@@ -1815,6 +1815,7 @@ CREATE TABLE [dbo].[tblTaskAttachment] (
 	[ModificationDate] datetime NULL,
 	[ModifyById] uniqueidentifier NULL,
 	[AccountId] uniqueidentifier NULL,
+	[ProjectId] uniqueidentifier NULL,
 	CONSTRAINT [PK_tblTaskAttachment] PRIMARY KEY ([TaskAttachmentId])
 )
 GO
