@@ -657,46 +657,46 @@ Public Class TimesheetPrint
 
                 Next
 
-                If MyTotal1.Hour = 0 Then
+                If MyTotal1.Hour = 0 And MyTotal1.Min = 0 Then
                     Grd.Columns(6).Visible = False
                 End If
-                If MyTotal2.Hour = 0 Then
+                If MyTotal2.Hour = 0 And MyTotal2.Min = 0 Then
                     Grd.Columns(7).Visible = False
                 End If
-                If MyTotal3.Hour = 0 Then
+                If MyTotal3.Hour = 0 And MyTotal3.Min = 0 Then
                     Grd.Columns(8).Visible = False
                 End If
-                If MyTotal4.Hour = 0 Then
+                If MyTotal4.Hour = 0 And MyTotal4.Min = 0 Then
                     Grd.Columns(9).Visible = False
                 End If
-                If MyTotal5.Hour = 0 Then
+                If MyTotal5.Hour = 0 And MyTotal5.Min = 0 Then
                     Grd.Columns(10).Visible = False
                 End If
-                If MyTotal6.Hour = 0 Then
+                If MyTotal6.Hour = 0 And MyTotal6.Min = 0 Then
                     Grd.Columns(11).Visible = False
                 End If
-                If MyTotal7.Hour = 0 Then
+                If MyTotal7.Hour = 0 And MyTotal7.Min = 0 Then
                     Grd.Columns(12).Visible = False
                 End If
-                If MyTotal8.Hour = 0 Then
+                If MyTotal8.Hour = 0 And MyTotal8.Min = 0 Then
                     Grd.Columns(13).Visible = False
                 End If
-                If MyTotal9.Hour = 0 Then
+                If MyTotal9.Hour = 0 And MyTotal9.Min = 0 Then
                     Grd.Columns(14).Visible = False
                 End If
-                If MyTotal10.Hour = 0 Then
+                If MyTotal10.Hour = 0 And MyTotal10.Min = 0 Then
                     Grd.Columns(15).Visible = False
                 End If
-                If MyTotal11.Hour = 0 Then
+                If MyTotal11.Hour = 0 And MyTotal11.Min = 0 Then
                     Grd.Columns(16).Visible = False
                 End If
-                If MyTotal12.Hour = 0 Then
+                If MyTotal12.Hour = 0 And MyTotal12.Min = 0 Then
                     Grd.Columns(17).Visible = False
                 End If
-                If MyTotal13.Hour = 0 Then
+                If MyTotal13.Hour = 0 And MyTotal13.Min = 0 Then
                     Grd.Columns(18).Visible = False
                 End If
-                If MyTotal14.Hour = 0 Then
+                If MyTotal14.Hour = 0 And MyTotal14.Min = 0 Then
                     Grd.Columns(19).Visible = False
                 End If
 

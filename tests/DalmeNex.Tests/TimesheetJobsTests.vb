@@ -281,6 +281,9 @@ Public Class TimesheetJobsTests
             Assert.Contains(strHandler & ".ashx?ID=", strPage)
             Assert.StartsWith("GIF89a", objBrowser.Get(Regex.Match(strPage, "src=""(" & strHandler & ".ashx\?ID=[^""]+)""").Groups(1).Value))
         Next
+        ' a day with only minutes keeps its column in the print
+        FillWeek(objBrowser, 4, colTasks, False, "00:30", "08:30")
+        Assert.Contains("<b>00:30</b>", objBrowser.PostForm("Timesheet.aspx", "btnPrint", "Print"))
     End Sub
 
     ' Rule: a timesheet of another account, opened by its id (or its row with a timesheet of one's own), is refused on each
