@@ -84,9 +84,7 @@ Public Module eLib
     End Function
     Public Function SendMail(ByRef objSentMail As SentMail, ByVal strAccountId As String, Optional ByVal nAllow As Boolean = False, Optional ByVal nIsDownloadVersion As Boolean = False) As Boolean
 
-        Dim nReturn As Boolean = True
-
-        'Thread to sending Email. SendMail waits for it, so its result says whether the mail went out.
+        'Sends the mail on this thread, so the result says whether the mail went out.
         Dim args(4) As Object
         args(0) = objSentMail
         args(1) = strAccountId
@@ -94,15 +92,11 @@ Public Module eLib
         args(3) = nIsDownloadVersion
         ' The array order here must match the indexes SendMailUsingThread reads: mail, account,
         ' allow flag, download flag; it sets args(4) to True once the mail is sent.
-        Dim thrMail As New System.Threading.Thread(AddressOf SendMailUsingThread)
-        thrMail.Priority = System.Threading.ThreadPriority.Lowest
-        thrMail.Start(args)
-        thrMail.Join()
+        SendMailUsingThread(args)
 
         ' False when AllowEmail is off (and nAllow not given) or the send failed, so callers stamp
         ' and save only mail that went out.
-        nReturn = args(4)
-        Return nReturn
+        Return args(4)
 
     End Function
 
