@@ -36,12 +36,12 @@ Public Class AccountExpenseAudit
                                 "tblAccountExpenseAudit.FieldName", _
                                 "tblAccountExpenseAudit.OldValue", _
                                 "tblAccountExpenseAudit.NewValue", _
-                                "(tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
+                                "(tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '')+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
     Dim strFieldWithoutId() As String = {" LEFT(CONVERT(VARCHAR,tblAccountExpenseAudit.UpdateDate, 107), 12) as UpdateDate", _
                                 "tblAccountExpenseAudit.FieldName", _
                                 "tblAccountExpenseAudit.OldValue", _
                                 "tblAccountExpenseAudit.NewValue", _
-                                "(tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
+                                "(tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '')+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
     Dim strJoin() As String = {" LEFT OUTER JOIN tblEmployee on tblAccountExpenseAudit.UpdateById = tblEmployee.EmployeeId"}
     Dim dtDetail As New DataTable
     Dim strFieldDetail() As String = {"tblAccountExpenseDetailAudit.AccountExpenseDetailAuditId", _
@@ -52,7 +52,7 @@ Public Class AccountExpenseAudit
                                        "tblAccountExpenseDetailAudit.FieldName", _
                                        "tblAccountExpenseDetailAudit.OldValue", _
                                        "tblAccountExpenseDetailAudit.NewValue", _
-                                       "(tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
+                                       "(tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '')+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
     Dim strFieldWithoutIdDetail() As String = {"LEFT(CONVERT(VARCHAR,tblAccountExpenseDetailAudit.UpdateDate, 107), 12) as UpdateDate", _
                                        "tblProject.ProjectName as ProjectName", _
                                        "tblExpense.Name as ExpenseName", _
@@ -60,7 +60,7 @@ Public Class AccountExpenseAudit
                                        "tblAccountExpenseDetailAudit.FieldName", _
                                        "tblAccountExpenseDetailAudit.OldValue", _
                                        "tblAccountExpenseDetailAudit.NewValue", _
-                                       "(tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
+                                       "(tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '')+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
     Dim strJoinDetail() As String = {" LEFT OUTER JOIN tblProject on tblAccountExpenseDetailAudit.ProjectId = tblProject.ProjectId", _
                                       " LEFT OUTER JOIN tblExpense on tblAccountExpenseDetailAudit.ExpenseId = tblExpense.ExpenseId", _
                                       " LEFT OUTER JOIN tblEmployee on tblAccountExpenseDetailAudit.UpdateById = tblEmployee.EmployeeId"}

@@ -330,7 +330,7 @@ Public Class AccountExpenseDetail
     End Sub
 
     Private Sub DataGridApproval()
-        Dim arrFieldApproval() As String = {"tblAccountExpenseDetailApproval.AccountExpenseDetailApprovalId", "(tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial+ ' ' + tblEmployee.LastName) as ApprovedByName", _
+        Dim arrFieldApproval() As String = {"tblAccountExpenseDetailApproval.AccountExpenseDetailApprovalId", "(tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '')+ ' ' + tblEmployee.LastName) as ApprovedByName", _
                                "LEFT(CONVERT(VARCHAR,tblAccountExpenseDetailApproval.ApprovedOn, 107), 12) as ApprovedOn", "tblStatus.Name as StatusName", "tblAccountExpenseDetailApproval.Comments", "tblProject.ProjectName as ProjectName"}
         Dim arrJoinApproval() As String = {" LEFT OUTER JOIN tblEmployee on tblAccountExpenseDetailApproval.ApprovedById = tblEmployee.EmployeeId", " LEFT OUTER JOIN tblStatus on tblAccountExpenseDetailApproval.StatusId = tblStatus.StatusId" _
                                   , " LEFT OUTER JOIN tblProject on tblAccountExpenseDetailApproval.ProjectId = tblProject.ProjectId"}

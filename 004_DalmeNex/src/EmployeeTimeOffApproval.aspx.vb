@@ -25,7 +25,7 @@ Public Class EmployeeTimeOffApproval
     ''' </summary>
     Private strField() As String = {"dbo.tblEmployeeTimeOffAproval.EmployeeTimeOffAprovalId",
                                     "dbo.tblEmployeeTimeOffAproval.EmployeeTimeOffId",
-                                    "dbo.tblEmployee.FirstName + ' ' + dbo.tblEmployee.MiddleInitial + ' ' + dbo.tblEmployee.LastName AS EmployeeName",
+                                    "dbo.tblEmployee.FirstName + ' ' + ISNULL(dbo.tblEmployee.MiddleInitial, '') + ' ' + dbo.tblEmployee.LastName AS EmployeeName",
                                     "dbo.tblTimeOffType.Name AS TimeOffTypeName",
                                     "dbo.tblEmployeeTimeOff.Description",
                                     "dbo.tblEmployeeTimeOff.DayOff",
@@ -36,7 +36,7 @@ Public Class EmployeeTimeOffApproval
     ''' <summary>
     ''' Column list for the exports, without the id and sequence columns.
     ''' </summary>
-    Private strFieldWithoutId() As String = {"dbo.tblEmployee.FirstName + ' ' + dbo.tblEmployee.MiddleInitial + ' ' + dbo.tblEmployee.LastName AS EmployeeName",
+    Private strFieldWithoutId() As String = {"dbo.tblEmployee.FirstName + ' ' + ISNULL(dbo.tblEmployee.MiddleInitial, '') + ' ' + dbo.tblEmployee.LastName AS EmployeeName",
                                     "dbo.tblTimeOffType.Name AS TimeOffTypeName",
                                     "dbo.tblEmployeeTimeOff.Description",
                                     "dbo.tblEmployeeTimeOff.DayOff",

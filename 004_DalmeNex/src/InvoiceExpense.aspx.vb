@@ -27,12 +27,12 @@ Public Class InvoiceExpense
     Dim dt As New DataTable
 #Region "Variable"
     'strField declare that which fields you want to show in gridview
-    Private strField() As String = {" dbo.tblInvoiceExpense.InvoiceExpenseId", "dbo.tblEmployee.FirstName + ' ' + dbo.tblEmployee.MiddleInitial + ' ' + dbo.tblEmployee.LastName AS EmployeeName", " dbo.tblProject.ProjectName", "dbo.tblInvoiceExpense.Description AS ExpenseName", "dbo.tblExpenseType.Name AS ExpenseType", "dbo.tblInvoice.Description", " dbo.tblInvoice.InvoiceNo", "dbo.tblInvoiceExpense.BillableAmount AS Amount", "dbo.tblInvoice.PONumber", "LEFT(CONVERT(Varchar, dbo.tblInvoice.InvoiceDate, 106), 12) AS InvoiceDate"}
+    Private strField() As String = {" dbo.tblInvoiceExpense.InvoiceExpenseId", "dbo.tblEmployee.FirstName + ' ' + ISNULL(dbo.tblEmployee.MiddleInitial, '') + ' ' + dbo.tblEmployee.LastName AS EmployeeName", " dbo.tblProject.ProjectName", "dbo.tblInvoiceExpense.Description AS ExpenseName", "dbo.tblExpenseType.Name AS ExpenseType", "dbo.tblInvoice.Description", " dbo.tblInvoice.InvoiceNo", "dbo.tblInvoiceExpense.BillableAmount AS Amount", "dbo.tblInvoice.PONumber", "LEFT(CONVERT(Varchar, dbo.tblInvoice.InvoiceDate, 106), 12) AS InvoiceDate"}
     ''' <summary>
     ''' Same list as strField without InvoiceExpenseId, so the Word, Excel and PDF files leave out
     ''' the key column. Keep the two lists in step.
     ''' </summary>
-    Private strFieldWithoutId() As String = {"dbo.tblEmployee.FirstName + ' ' + dbo.tblEmployee.MiddleInitial + ' ' + dbo.tblEmployee.LastName AS EmployeeName", " dbo.tblProject.ProjectName", "dbo.tblInvoiceExpense.Description AS ExpenseName", "dbo.tblExpenseType.Name AS ExpenseType", "dbo.tblInvoice.Description", " dbo.tblInvoice.InvoiceNo", "dbo.tblInvoiceExpense.BillableAmount AS Amount", "dbo.tblInvoice.PONumber", "LEFT(CONVERT(Varchar, dbo.tblInvoice.InvoiceDate, 106), 12) AS InvoiceDate"}
+    Private strFieldWithoutId() As String = {"dbo.tblEmployee.FirstName + ' ' + ISNULL(dbo.tblEmployee.MiddleInitial, '') + ' ' + dbo.tblEmployee.LastName AS EmployeeName", " dbo.tblProject.ProjectName", "dbo.tblInvoiceExpense.Description AS ExpenseName", "dbo.tblExpenseType.Name AS ExpenseType", "dbo.tblInvoice.Description", " dbo.tblInvoice.InvoiceNo", "dbo.tblInvoiceExpense.BillableAmount AS Amount", "dbo.tblInvoice.PONumber", "LEFT(CONVERT(Varchar, dbo.tblInvoice.InvoiceDate, 106), 12) AS InvoiceDate"}
 
     ''' <summary>
     ''' Each entry ends with the join keyword that the next entry completes, so the entries must

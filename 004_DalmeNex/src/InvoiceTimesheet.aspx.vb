@@ -35,7 +35,7 @@ Public Class InvoiceTimesheet
     ''' </summary>
     Dim strField() As String = {"dbo.tblInvoiceTimesheet.InvoiceTimesheetId", _
                                 "LEFT(CONVERT(Varchar, dbo.tblInvoiceTimesheet.TimesheetDate, 106), 12) AS Date", _
-                                "dbo.tblEmployee.FirstName + ' ' + dbo.tblEmployee.MiddleInitial + ' ' + dbo.tblEmployee.LastName AS EmployeeName", _
+                                "dbo.tblEmployee.FirstName + ' ' + ISNULL(dbo.tblEmployee.MiddleInitial, '') + ' ' + dbo.tblEmployee.LastName AS EmployeeName", _
                                 "dbo.tblProject.ProjectName", _
                                 "dbo.tblTask.TaskName", _
                                 " dbo.tblInvoice.InvoiceNo", _
@@ -52,7 +52,7 @@ Public Class InvoiceTimesheet
     ''' id.
     ''' </summary>
     Dim strFieldWithoutId() As String = {"LEFT(CONVERT(Varchar, dbo.tblInvoiceTimesheet.TimesheetDate, 106), 12) AS Date", _
-                                         "dbo.tblEmployee.FirstName + ' ' + dbo.tblEmployee.MiddleInitial + ' ' + dbo.tblEmployee.LastName AS EmployeeName", _
+                                         "dbo.tblEmployee.FirstName + ' ' + ISNULL(dbo.tblEmployee.MiddleInitial, '') + ' ' + dbo.tblEmployee.LastName AS EmployeeName", _
                                          "dbo.tblProject.ProjectName", _
                                          "dbo.tblTask.TaskName", _
                                          " dbo.tblInvoice.InvoiceNo", _

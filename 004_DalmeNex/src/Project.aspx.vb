@@ -137,7 +137,7 @@ Partial Public Class Project
     End Sub
 
     Private Sub EmployeeCheckBox()
-        Dim listField() As String = {"tblEmployee.EmployeeId", "tblEmployee.ID", "tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial +' ' + tblEmployee.LastName as Name", "tblEmployee.EmailAddress", "tblDepartment.Name as DepartmentName", "tblLocation.Name as LocationName", "tblStatus.Name as StatusName"}
+        Dim listField() As String = {"tblEmployee.EmployeeId", "tblEmployee.ID", "tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '') +' ' + tblEmployee.LastName as Name", "tblEmployee.EmailAddress", "tblDepartment.Name as DepartmentName", "tblLocation.Name as LocationName", "tblStatus.Name as StatusName"}
         Dim listJoin() As String = {" LEFT OUTER JOIN  tblStatus on tblEmployee.StatusId = tblStatus.StatusId", " LEFT OUTER JOIN  tblDepartment on tblEmployee.DepartmentId = tblDepartment.DepartmentId", " LEFT OUTER JOIN  tblLocation on tblEmployee.LocationId = tblLocation.LocationId"}
         Dim objDt As New DataTable
         Dim objEmployees As New TTS.Employees

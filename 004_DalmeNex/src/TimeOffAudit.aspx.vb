@@ -25,14 +25,14 @@ Public Class TimeOffAudit
 
     'variable to store the parameters in the database
     Dim strField() As String = {"tblTimeOffAudit.TimeOffAuditId", " LEFT(CONVERT(VARCHAR,tblTimeOffAudit.UpdateDate, 107), 12) as UpdateDate", "tblTimeOffAudit.FieldName",
-                                               "tblTimeOffAudit.OldValue", "tblTimeOffAudit.NewValue", "(tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
+                                               "tblTimeOffAudit.OldValue", "tblTimeOffAudit.NewValue", "(tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '')+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
 
     ''' <summary>
     ''' The exports use this list, so TimeOffAuditId never appears in Word, Excel, PDF or CSV
     ''' output.
     ''' </summary>
     Dim strFieldWithoutId() As String = {" LEFT(CONVERT(VARCHAR,tblTimeOffAudit.UpdateDate, 107), 12) as UpdateDate", "tblTimeOffAudit.FieldName",
-                                        "tblTimeOffAudit.OldValue", "tblTimeOffAudit.NewValue", "(tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
+                                        "tblTimeOffAudit.OldValue", "tblTimeOffAudit.NewValue", "(tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '')+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
 
     'variable to store the parameters in the database
     Dim strJoin() As String = {" LEFT OUTER JOIN tblEmployee on tblTimeOffAudit.UpdateById = tblEmployee.EmployeeId"}

@@ -18,8 +18,8 @@ Public Class TimesheetAduit
     Dim objTimesheetDetailAudits As New TTS.TimesheetDetailAudits
     Dim dt As New DataTable
     Dim strTimesheetId As String
-    Dim strField() As String = {"tblTimesheetAudit.TimesheetAuditId", " LEFT(CONVERT(VARCHAR,tblTimesheetAudit.UpdateDate, 107), 12) as UpdateDate", "tblTimesheetAudit.FieldName", "tblTimesheetAudit.OldValue", "tblTimesheetAudit.NewValue", "(tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
-    Dim strFieldWithoutId() As String = {" LEFT(CONVERT(VARCHAR,tblTimesheetAudit.UpdateDate, 107), 12) as UpdateDate", "tblTimesheetAudit.FieldName", "tblTimesheetAudit.OldValue", "tblTimesheetAudit.NewValue", "(tblEmployee.FirstName + ' ' + tblEmployee.MiddleInitial+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
+    Dim strField() As String = {"tblTimesheetAudit.TimesheetAuditId", " LEFT(CONVERT(VARCHAR,tblTimesheetAudit.UpdateDate, 107), 12) as UpdateDate", "tblTimesheetAudit.FieldName", "tblTimesheetAudit.OldValue", "tblTimesheetAudit.NewValue", "(tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '')+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
+    Dim strFieldWithoutId() As String = {" LEFT(CONVERT(VARCHAR,tblTimesheetAudit.UpdateDate, 107), 12) as UpdateDate", "tblTimesheetAudit.FieldName", "tblTimesheetAudit.OldValue", "tblTimesheetAudit.NewValue", "(tblEmployee.FirstName + ' ' + ISNULL(tblEmployee.MiddleInitial, '')+ ' ' + tblEmployee.LastName) as NameUpdateBy"}
     Dim strJoin() As String = {" LEFT OUTER JOIN tblEmployee on tblTimesheetAudit.UpdateById = tblEmployee.EmployeeId"}
     Dim dtDetail As New DataTable
 

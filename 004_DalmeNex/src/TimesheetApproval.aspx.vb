@@ -30,15 +30,15 @@ Public Class TimesheetApproval
     ''' EmployeeName, TimesheetPeriods and TotalHours are the column names used by the search filter
     ''' and the sort. Renaming any of them breaks search and sort. Style 107 gives "Mon dd, yyyy",
     ''' which is exactly 12 characters, so each period reads start date, dash, end date. Under SQL
-    ''' Server's default null handling, a NULL middle initial or NULL hours makes the whole
-    ''' concatenated name or total NULL.
+    ''' Server's default null handling, NULL hours make the whole total NULL; a NULL middle
+    ''' initial is read as empty, so the name stays.
     ''' </summary>
-    Private strField As String() = {"dbo.tblEmployee.FirstName + ' ' + dbo.tblEmployee.MiddleInitial + ' ' + dbo.tblEmployee.LastName AS EmployeeName", "dbo.tblTimesheetDetail.BillableHours", "dbo.tblTimesheetDetailApproval.TimesheetDetailId", "dbo.tblTimesheetDetail.NonBillableHours", "LEFT(CONVERT(VARCHAR, dbo.tblTimesheet.StartDate, 107), 12) + ' - ' + LEFT(CONVERT(VARCHAR, dbo.tblTimesheet.EndDate, 107), 12) AS TimesheetPeriods", "dbo.tblTimesheetDetailApproval.TimesheetDetailApprovalId", "dbo.tblTimesheetDetail.BillableHours + dbo.tblTimesheetDetail.NonBillableHours AS TotalHours", "dbo.tblTimesheetDetailApproval.TimesheetId", "dbo.tblTimesheetDetailApproval.SequenceOrder"}
+    Private strField As String() = {"dbo.tblEmployee.FirstName + ' ' + ISNULL(dbo.tblEmployee.MiddleInitial, '') + ' ' + dbo.tblEmployee.LastName AS EmployeeName", "dbo.tblTimesheetDetail.BillableHours", "dbo.tblTimesheetDetailApproval.TimesheetDetailId", "dbo.tblTimesheetDetail.NonBillableHours", "LEFT(CONVERT(VARCHAR, dbo.tblTimesheet.StartDate, 107), 12) + ' - ' + LEFT(CONVERT(VARCHAR, dbo.tblTimesheet.EndDate, 107), 12) AS TimesheetPeriods", "dbo.tblTimesheetDetailApproval.TimesheetDetailApprovalId", "dbo.tblTimesheetDetail.BillableHours + dbo.tblTimesheetDetail.NonBillableHours AS TotalHours", "dbo.tblTimesheetDetailApproval.TimesheetId", "dbo.tblTimesheetDetailApproval.SequenceOrder"}
     ''' <summary>
     ''' Used by the exports, so the downloaded files carry only the name, hours and period columns,
     ''' without ids.
     ''' </summary>
-    Private strFieldWithoutId As String() = {"dbo.tblEmployee.FirstName + ' ' + dbo.tblEmployee.MiddleInitial + ' ' + dbo.tblEmployee.LastName AS EmployeeName", "dbo.tblTimesheetDetail.BillableHours", "dbo.tblTimesheetDetail.NonBillableHours", "LEFT(CONVERT(VARCHAR, dbo.tblTimesheet.StartDate, 107), 12) + ' - ' + LEFT(CONVERT(VARCHAR, dbo.tblTimesheet.EndDate, 107), 12) AS TimesheetPeriods", "dbo.tblTimesheetDetail.BillableHours + dbo.tblTimesheetDetail.NonBillableHours AS TotalHours"}
+    Private strFieldWithoutId As String() = {"dbo.tblEmployee.FirstName + ' ' + ISNULL(dbo.tblEmployee.MiddleInitial, '') + ' ' + dbo.tblEmployee.LastName AS EmployeeName", "dbo.tblTimesheetDetail.BillableHours", "dbo.tblTimesheetDetail.NonBillableHours", "LEFT(CONVERT(VARCHAR, dbo.tblTimesheet.StartDate, 107), 12) + ' - ' + LEFT(CONVERT(VARCHAR, dbo.tblTimesheet.EndDate, 107), 12) AS TimesheetPeriods", "dbo.tblTimesheetDetail.BillableHours + dbo.tblTimesheetDetail.NonBillableHours AS TotalHours"}
     ''' <summary>
     ''' Outer joins keep approval rows even when the detail, timesheet or employee row is missing.
     ''' In that case the joined columns come back NULL.

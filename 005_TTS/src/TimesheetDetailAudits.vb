@@ -13,12 +13,12 @@ Public Class TimesheetDetailAudits
   Public Function GetTimesheetDetailAuditDataTable(strTimesheetId As String, strAccountId As String) As DataTable
     Dim dt As DataTable
     ' Style 107 renders the date as Mon dd, yyyy text cut to 12 characters, so UpdateDate arrives
-    ' as a string. Under default SQL Server settings, a NULL in any name part makes NameUpdateBy
-    ' NULL.
+    ' as a string. Under default SQL Server settings, a NULL first or last name makes NameUpdateBy
+    ' NULL; a NULL middle initial is read as empty.
     Dim strStatement As String = _
     " Select  LEFT(CONVERT(VARCHAR,tblTimesheetDetailAudit.UpdateDate, 107), 12) as UpdateDate" _
     & " , tblProject.ProjectName ,tblTask.TaskName, tblTimesheetDetailAudit.TotalTime" _
-    & ",  tblTimesheetDetailAudit.FieldName, tblTimesheetDetailAudit.OldValue, tblTimesheetDetailAudit.NewValue,  (tblEmployee.FirstName + ' ' +  tblEmployee.MiddleInitial  + ' ' + tblEmployee.LastName) as NameUpdateBy" _
+    & ",  tblTimesheetDetailAudit.FieldName, tblTimesheetDetailAudit.OldValue, tblTimesheetDetailAudit.NewValue,  (tblEmployee.FirstName + ' ' +  ISNULL(tblEmployee.MiddleInitial, '')  + ' ' + tblEmployee.LastName) as NameUpdateBy" _
     & "  from tblTimesheetDetailAudit " _
     & " left outer join tblTimesheetDetail  on  tblTimesheetDetailAudit.TimesheetDetailId = tblTimesheetDetail.TimesheetDetailId " _
     & " left outer join tblProject on  tblTimesheetDetailAudit.ProjectId = tblProject.ProjectId  " _

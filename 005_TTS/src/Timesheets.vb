@@ -228,7 +228,7 @@ Public Class Timesheets
         Dim strQuery As String
         Dim strWhere As String = ""
 
-        strQuery = "SELECT dbo.tblTimesheet.TimeEntryDate AS DATE, dbo.tblEmployee.FirstName + dbo.tblEmployee.MiddleInitial + dbo.tblEmployee.LastName AS EMP,dbo.tblClient.ClientName AS JOB, dbo.tblTimesheetDetailTime.Description AS NOTE,dbo.tblTimesheetDetailTime.TimeHours AS DURATION,(CASE WHEN dbo.tblTask.Billable = 1 THEN 1 ELSE 0 END) AS BILLINGSTATUS,dbo.tblTask.Taskcode AS ITEM,dbo.tblProject.ProjectName AS PROJ "
+        strQuery = "SELECT dbo.tblTimesheet.TimeEntryDate AS DATE, dbo.tblEmployee.FirstName + ISNULL(dbo.tblEmployee.MiddleInitial, '') + dbo.tblEmployee.LastName AS EMP,dbo.tblClient.ClientName AS JOB, dbo.tblTimesheetDetailTime.Description AS NOTE,dbo.tblTimesheetDetailTime.TimeHours AS DURATION,(CASE WHEN dbo.tblTask.Billable = 1 THEN 1 ELSE 0 END) AS BILLINGSTATUS,dbo.tblTask.Taskcode AS ITEM,dbo.tblProject.ProjectName AS PROJ "
         strQuery = strQuery + " FROM dbo.tblTimesheet INNER JOIN "
         strQuery = strQuery + " dbo.tblTimesheetDetail ON dbo.tblTimesheet.TimesheetId = dbo.tblTimesheetDetail.TimesheetId INNER JOIN "
         strQuery = strQuery + " dbo.tblTimesheetDetailTime ON dbo.tblTimesheetDetail.TimesheetDetailId = dbo.tblTimesheetDetailTime.TimesheetDetailId LEFT OUTER JOIN "

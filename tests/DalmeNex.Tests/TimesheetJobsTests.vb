@@ -215,8 +215,13 @@ Public Class TimesheetJobsTests
         Dim objBrowser As Browser = LogIn(objMine)
         Dim objDetail As TTS.TimesheetDetail = Detail(FillWeek(objBrowser, 2, colTasks, True, "02:09", "10:09"), 2)
         Assert.Contains("(No Timesheet", objClient.Get("TimesheetApproval.aspx"))
+        ' the submitter with no middle initial (NULL) is named on the list and found by a name search
+        Dim objSubmitter As TTS.Employee = New TTS.Employees().GetById(objMine.EmployeeId.ToString)
+        objSubmitter.MiddleInitial = Nothing : Call New TTS.Employees().Save(objSubmitter)
         Dim strPage As String = objBrowser.Get("TimesheetApproval.aspx")
         Assert.Equal(2, Regex.Matches(strPage, "value=""rbApproved""").Count)
+        Assert.Contains("<td>Web  Tester</td>", strPage)
+        Assert.Equal(2, Regex.Matches(objBrowser.PostBack("TimesheetApproval.aspx", "txtSearch", "Tester", "btnSearch", "Search"), "value=""rbApproved""").Count)
         Assert.Contains("08:00", objBrowser.Get(Regex.Match(strPage, "href=""(TimesheetView.aspx[^""]+)""").Groups(1).Value.Replace("&amp;", "&")))
         Assert.Contains("<b>02:09</b>", objBrowser.Get(Regex.Matches(strPage, "href=""(TimesheetView.aspx[^""]+)""")(1).Groups(1).Value.Replace("&amp;", "&")))
         objBrowser.Get("TimesheetApproval.aspx")
