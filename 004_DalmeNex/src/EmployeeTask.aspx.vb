@@ -1160,6 +1160,7 @@ Partial Public Class EmployeeTask
         txtID.Text = ""
         chkAssignedTo.SelectedIndex = -1
         txtParentTask.Text = ""
+        Me.ViewState("PARENTTASKID") = Nothing
         'chkMilestone Id
         ddMilestone.SelectedIndex = -1
         txtTaskCode.Text = ""

@@ -724,6 +724,7 @@ Public Class Task
     Private Sub ClearValue()
         chkAssignedTo.SelectedIndex = -1
         txtParentTask.Text = ""
+        ViewState("PARENTTASKID") = Nothing
         ddMilestone.SelectedIndex = -1
         txtTaskCode.Text = ""
         txtTaskName.Text = ""

@@ -218,6 +218,18 @@ Public Class ProjectJobsTests
         objProject = New TTS.Projects().GetById(objProject.ProjectId.ToString)
         Assert.Equal({#1/6/2025#, #3/31/2025#}, {objProject.StartDate, objProject.DueDate})
         Assert.Equal(intBlank, New TTS.Projects().GetProjects(gudAccountId:=Guid.Empty.ToString).Count)
+        ' a task with a parent picked, then Add New: the new task is saved with no parent, as the empty box shows
+        Dim objChild As TTS.Task = New TTS.Tasks().GetTasks(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.Task).Single(Function(o) o.TaskName = "<b>Cabling</b>")
+        objChild.ParentTaskId = objTask.TaskId : Call New TTS.Tasks().Save(objChild)
+        For Each strPage As String In {"EmployeeTask.aspx", "Task.aspx"}
+            strUrl = strPage & "?ProjectId=" & objProject.ProjectId.ToString
+            objBrowser.Get(strUrl)
+            objBrowser.PostBack(strUrl, "txtSearch", "Cabling", "btnSearch", "Search")
+            objBrowser.PostForm(strUrl, "__EVENTTARGET", "Grd", "__EVENTARGUMENT", "Select$0")
+            objBrowser.PostBack(strUrl, "btnAdd", "Add New")
+            objBrowser.PostBack(strUrl, "txtTaskName", strPage, "txtStartDate", "02/03/2025", "txtDueDate", "02/14/2025", "chkAssignedTo$0", objEmployee.EmployeeId.ToString, "radStatus", strEnable, "imgSave", "Save")
+            Assert.Equal(Guid.Empty, New TTS.Tasks().GetTasks(gudProjectId:=objProject.ProjectId.ToString).Cast(Of TTS.Task).Single(Function(o) o.TaskName = strPage).ParentTaskId)
+        Next
     End Sub
 
     <Fact>
