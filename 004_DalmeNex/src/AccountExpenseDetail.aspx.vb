@@ -395,7 +395,7 @@ Public Class AccountExpenseDetail
         ddEmployee.DataSource = arLevel
         ddEmployee.DataValueField = "EmployeeId"
         ddEmployee.DataTextField = "FullName"
-        ddEmployee.SelectedValue = Session("ses_objEmployee").EmployeeId.ToString
+        ddEmployee.SelectedValue = IIf(ddEmployee.SelectedValue = "", Session("ses_objEmployee").EmployeeId.ToString, ddEmployee.SelectedValue)
         ddEmployee.DataBind()
     End Sub
 
@@ -404,7 +404,7 @@ Public Class AccountExpenseDetail
             Dim i As Integer = 0
             For i = 0 To ddEmployee.Items.Count - 1
                 If objAccountExpense.EmployeeId.ToString = ddEmployee.Items(i).Value Then
-                    ddEmployee.SelectedIndex = i
+                    ddEmployee.SelectedValue = ddEmployee.Items(i).Value
                     ddEmployee.DataBind()
                     Exit For
                 End If

@@ -115,7 +115,24 @@ Public Class ExpenseTimeOffJobsTests
 
     <Fact>
     Public Sub ExpenseSheetWithTwoLinesAndAttachmentIsSubmitted()
-        EnterAndSubmitSheet(SignIn(), MakeProject(Nothing))
+        Dim objProject As TTS.Project = MakeProject(Nothing)
+        Dim objBrowser As Browser = SignIn()
+        EnterAndSubmitSheet(objBrowser, objProject)
+        ' a draft sheet that the manager gives to another employee while saving a line keeps that employee on a later sheet update
+        Dim strOther As String = AddEmployee(objBrowser, "Standard").EmployeeId.ToString()
+        Dim strSheet As String = "For" & DateTime.Now.Ticks
+        Dim arLine As String() = {"txtDescriptionExpense", strSheet, "txtExpenseDate", "12/01/2026", "ddReimbursementCurrency", objMine.Account.CurrencyId.ToString(), "ddProject", objProject.ProjectId.ToString(),
+            "txtDescription", "Taxi line", "txtExpenseEntryDate", "12/01/2026", "ddCurrency", objMine.Account.CurrencyId.ToString(), "txtAmount", "7", "radStatus", gudActive.ToString(), "imgSave", "Save"}
+        Dim strUrl As String = "AccountExpenseDetail.aspx"
+        For Each strEmployee As String In {strEmployeeId, strOther}
+            objBrowser.Get(strUrl)
+            objBrowser.PostBack(strUrl, "txtDescriptionExpense", strSheet, "btnAdd", "Add New")
+            objBrowser.PostBack(strUrl, arLine.Concat({"ddEmployee", strEmployee, "txtID", FieldValue(objBrowser.strPage, "txtID"), "ddExpense", OptionValue(objBrowser.strPage, "ddExpense", "Taxi")}).ToArray())
+            If strEmployee = strEmployeeId Then strUrl &= "?AccountExpenseId=" & CType(New TTS.AccountExpenses().GetAccountExpenses(True, "", strEmployeeId, strSheet)(0), TTS.AccountExpense).AccountExpenseId.ToString()
+        Next
+        objBrowser.PostForm(strUrl, "btnUpdateExpense", "Update")
+        Assert.Equal(New Guid(strOther), CType(New TTS.AccountExpenses().GetAccountExpenses(True, "", "", strSheet)(0), TTS.AccountExpense).EmployeeId)
+        Assert.Contains("<option selected=""selected"" value=""" & strOther & """>", objBrowser.Get(strUrl))
     End Sub
 
     <Fact>
