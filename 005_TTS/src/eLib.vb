@@ -85,22 +85,20 @@ Public Module eLib
     Public Function SendMail(ByRef objSentMail As SentMail, ByVal strAccountId As String, Optional ByVal nAllow As Boolean = False, Optional ByVal nIsDownloadVersion As Boolean = False) As Boolean
 
         'Sends the mail on this thread, so the result says whether the mail went out.
-        Dim args(4) As Object
+        Dim args(3) As Object
         args(0) = objSentMail
         args(1) = strAccountId
         args(2) = nAllow
         args(3) = nIsDownloadVersion
         ' The array order here must match the indexes SendMailUsingThread reads: mail, account,
-        ' allow flag, download flag; it sets args(4) to True once the mail is sent.
-        SendMailUsingThread(args)
-
+        ' allow flag, download flag.
         ' False when AllowEmail is off (and nAllow not given) or the send failed, so callers stamp
         ' and save only mail that went out.
-        Return args(4)
+        Return SendMailUsingThread(args)
 
     End Function
 
-    Public Sub SendMailUsingThread(ByVal args As Object)
+    Public Function SendMailUsingThread(ByVal args As Object) As Boolean
 
         Dim aryErrors As ArrayList
 
@@ -179,7 +177,7 @@ Public Module eLib
                     End Try
 
                 End If
-                args(4) = True
+                SendMailUsingThread = True
             Catch ex As Exception
 
                 Dim objError As New TSError
@@ -202,7 +200,7 @@ Public Module eLib
 
         End If
 
-    End Sub
+    End Function
 
     Public Sub Process(ByVal objOutgoingMessage As OutgoingMessage, ByVal strAccountId As String, Optional ByVal nAllow As Boolean = False, Optional ByVal strRoster As String = "", Optional ByVal nIsDownloadVersion As Boolean = False)
         Dim nIndex As Integer
